@@ -1,0 +1,13 @@
+using System;
+
+namespace quavitra
+{
+    /// <summary>
+    /// Serializable so it can be passed across application domain boundaries.
+    /// </summary>
+    [Serializable]
+    public class HtmlEditorException : ApplicationException
+    {
+        public HtmlEditorException(string message) : base(message) { }
+    }
+}

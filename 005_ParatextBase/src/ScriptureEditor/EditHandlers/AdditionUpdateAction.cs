@@ -1,0 +1,19 @@
+using Paratext.Data;
+using Paratext.InternalShared.ScriptureEditor;
+using Paratext.UsfmToken;
+using PtxUtils;
+using SIL.Scripture;
+using SIL.Xml;
+
+namespace Paratext.Base.ScriptureEditor.EditHandlers
+{
+	/// <summary>
+	/// How an addition is changed: refreshed from the edited HTML, removed, or given new content.
+	/// </summary>
+	enum AdditionUpdateAction
+	{
+		UpdateFromHtml,
+		Delete,
+		ReplaceContent
+	}
+}

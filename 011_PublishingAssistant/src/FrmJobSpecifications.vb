@@ -1,0 +1,266 @@
+Option Strict Off
+Imports System.ComponentModel
+Imports Paratext.Data
+Imports PtxUtils
+Imports SIL.Scripture
+Imports System.Web
+Imports System.IO.File
+
+
+Namespace PublishingAssistant
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class FrmJobSpecifications
+    Inherits System.Windows.Forms.Form
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Friend WithEvents LabelConcColWidth As System.Windows.Forms.Label
+    Friend WithEvents LabelppConcContinueKeyword As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppConcordance As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppCJKNoteStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents ppPageBinding As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppPageBinding As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppParagraphJustification As System.Windows.Forms.ComboBox
+    Friend WithEvents ppDiacriticPositioning As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppParagraphJustification As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppDiacriticPositioning As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppCharacterDirection As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppCharacterDirection As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppKashidas As System.Windows.Forms.ComboBox
+    Friend WithEvents ppHindiDigits As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppKashidas As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppHindiDigits As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppCJKNoteStyle As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppHorizontalScaling As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppHorizontalScaling As System.Windows.Forms.TextBox
+    Friend WithEvents ppOMA As System.Windows.Forms.ComboBox
+    Friend WithEvents ppNRComposer As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppOMA As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppNRComposer As System.Windows.Forms.LinkLabel
+    Friend WithEvents GroupBoxInDesign_Middle_East As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBoxDiglot As System.Windows.Forms.GroupBox
+    Friend WithEvents LabelppDiglotColumnLayout As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppDiglotColumnLayout As System.Windows.Forms.ComboBox
+    Friend WithEvents ppDiglotRunningHeaderSource As System.Windows.Forms.ComboBox
+    Friend WithEvents ppDiglotAlignmentOptions As System.Windows.Forms.ComboBox
+    Friend WithEvents ppDiglotSecondaryProject As System.Windows.Forms.ComboBox
+    Friend WithEvents ppDiglot As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppDiglotFnFrameAtBottom As System.Windows.Forms.LinkLabel
+    ''' <summary>
+    ''' This is a TextBox, not a combo, so any value can be typed into it. It must be parsed before
+    ''' use as a number.
+    ''' </summary>
+    Friend WithEvents LabelppDiglotSecondaryProjectColWidth As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppDiglotSecondaryProjectColWidth As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppDiglotSecondaryProject As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppDiglot As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppDiglotPgNumSource As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppDiglotPgNumSource As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppDiglotRunningHeaderSource As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppDiglotAlignmentOptions As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppDiglotFnFrameAtBottom As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppRunningHeaderSpaceBelow As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppFontRunningHeaderSize As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppFontRunningHeaderSize As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppRunningHeaderNonConsecutiveSeparator As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppRunningHeaderConsecutiveSeparator As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppRunningHeaderChapterVerseSeparator As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppRunningHeaderSpaceBelow As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppColumnGutterRuleTopOffset As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppDiglotSecondaryProjectJob As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppDiglotSecondaryProjectJob As System.Windows.Forms.LinkLabel
+    Friend WithEvents GroupBoxMinor_Section_Headings As System.Windows.Forms.GroupBox
+    Friend WithEvents ppFontTitleSubSectionReferenceSize As System.Windows.Forms.TextBox
+    Friend WithEvents ppSpacingTitleSubSectionMarginBottom As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppSpacingTitleSubSectionMarginBottom As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppSpacingTitleSubSectionMarginTop As System.Windows.Forms.TextBox
+    Friend WithEvents ppSpacingTitleSubSectionInterline As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppSpacingTitleSubSectionMarginTop As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppFontTitleSubSectionReferenceStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents ppAlignTitleSubSection As System.Windows.Forms.ComboBox
+    Friend WithEvents ppFontTitleSubSectionStyle As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppSpacingTitleSubSectionInterline As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppFontTitleSubSectionSize As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppFontTitleSubSectionSize As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppAlignTitleSubSection As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppFontTitleSubSectionReferenceSize As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelppFontTitleSubSectionReferenceStyle As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppConcNumberOfColumns As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelppConcNumberOfColumns As System.Windows.Forms.LinkLabel
+    ''' <summary>
+    ''' A single ErrorProvider can flag any number of controls, each with its own error text. A flag
+    ''' stays visible next to its control until that control's error is cleared, even after the
+    ''' value is corrected.
+    ''' </summary>
+    Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
+    Friend WithEvents ButtonRefreshStyles As System.Windows.Forms.Button
+    Friend WithEvents HelpBoxControlJobSpecs As HelpSystem.HelpBoxControl
+    Friend WithEvents PictureBoxTemplate As System.Windows.Forms.PictureBox
+    Friend WithEvents LabelHeaderCenter As System.Windows.Forms.Label
+    Friend WithEvents ppHeaderInsideLP As System.Windows.Forms.ComboBox
+    Friend WithEvents ppHeaderCenterLP As System.Windows.Forms.ComboBox
+    Friend WithEvents ppHeaderOutsideLP As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelHeaderOutside As System.Windows.Forms.Label
+    Friend WithEvents LabelHeaderLP As System.Windows.Forms.LinkLabel
+    Friend WithEvents GroupBoxRunningHeaderFooter As System.Windows.Forms.GroupBox
+    Friend WithEvents LabelFooter As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppFooterInside As System.Windows.Forms.ComboBox
+    Friend WithEvents ppFooterCenter As System.Windows.Forms.ComboBox
+    Friend WithEvents ppFooterOutside As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelHeaderRP As System.Windows.Forms.LinkLabel
+    Friend WithEvents LabelHeaderInside As System.Windows.Forms.Label
+    Friend WithEvents ppHeaderInsideRP As System.Windows.Forms.ComboBox
+    Friend WithEvents ppHeaderOutsideRP As System.Windows.Forms.ComboBox
+    Friend WithEvents ppHeaderCenterRP As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBoxCentered_Chapter_Numbers As System.Windows.Forms.GroupBox
+    Friend WithEvents ppSpacingTitleCenteredChapterMarginTop As System.Windows.Forms.TextBox
+    Friend WithEvents LabelppSpacingTitleCenteredChapterMarginBottom As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppSpacingTitleCenteredChapterMarginBottom As System.Windows.Forms.TextBox
+    Friend WithEvents LinkLabelppMarginalVersesTextMarker As System.Windows.Forms.LinkLabel
+    Friend WithEvents LinkLabelppMarginalVersesHideInBody As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppMarginalVersesOffset As System.Windows.Forms.TextBox
+    Friend WithEvents LinkLabelppMarginalVersesOffset As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppMarginalVersesLocation As System.Windows.Forms.ComboBox
+    Friend WithEvents LinkLabelppMarginalVersesLocation As System.Windows.Forms.LinkLabel
+    Friend WithEvents LinkLabelppMarginalVerses As System.Windows.Forms.LinkLabel
+    Friend WithEvents ppMarginalVerses As System.Windows.Forms.ComboBox
+    Friend WithEvents ppMarginalVersesHideInBody As System.Windows.Forms.ComboBox
+    Friend WithEvents ppImageToCaptionSpace As System.Windows.Forms.TextBox
+    Friend WithEvents LinkLabelppImageToCaptionSpace As System.Windows.Forms.LinkLabel
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ImportPA5xJobToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    ''' <summary>
+    ''' A LineShape is drawn by the ShapeContainer that hosts it. It is not an ordinary child
+    ''' control, so it appears through ShapeContainer2 rather than as a Controls entry of its own.
+    ''' These two fields tie the form to the Visual Basic PowerPacks assembly.
+    ''' </summary>
+    Friend WithEvents ShapeContainer2 As Microsoft.VisualBasic.PowerPacks.ShapeContainer
+    ''' <summary>
+    ''' This line is drawn only while it belongs to ShapeContainer2's shapes. Removing it from that
+    ''' container hides it, even though this field still refers to it.
+    ''' </summary>
+    Friend WithEvents LineShape1 As Microsoft.VisualBasic.PowerPacks.LineShape
+    Friend WithEvents CopyJobToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ButtonOpenJob As System.Windows.Forms.Button
+    Friend WithEvents ButtonOpenInDesign As System.Windows.Forms.Button
+
+#Region "Class level variables"
+    ''' <summary>
+    ''' This is form-wide state. Boolean fields here start False and reference fields start Nothing
+    ''' until assigned, so anything that reads them before they are set sees those defaults. Private
+    ''' members are visible across every Partial part of this class, but not outside it.
+    ''' </summary>
+    Private m_CreatingNewJob As Boolean
+    Private m_ScrText As ScrText
+    Private m_SelectedBooks As BookSet
+    ''' <summary>
+    ''' This stays Nothing until a dictionary is assigned. With the default comparer the string keys
+    ''' are case-sensitive, so keys that differ only in case are separate entries. Add throws on a
+    ''' duplicate key, while the indexer overwrites silently. Reading a missing key through the
+    ''' indexer throws KeyNotFoundException; TryGetValue does not. Values are typed only as Control,
+    ''' so the ComboBox, TextBox, RadioButton and ComboBoxFont entries need a cast, or late binding
+    ''' under Option Strict Off, to reach members specific to their type.
+    ''' </summary>
+    Private m_AllPPcontrols As Dictionary(Of String, Control)
+    Private m_Job As Job
+    Private m_IgnoreClick As Boolean
+    ''' <summary>
+    ''' ReadOnly means this can be assigned only in its declaration or in a constructor of this
+    ''' class. The localizer object itself may still change state.
+    ''' </summary>
+    Private ReadOnly m_Localizer As NetLoc.ParatextLocalizer
+    Private m_Loading As Boolean
+    Private m_ProcessingJobSelection As Boolean
+    ''' <summary>
+    ''' This holds a second form. A form shown with Show is disposed when it closes; one shown with
+    ''' ShowDialog is not. Whether this reference is still usable after closing therefore depends on
+    ''' how the form was opened.
+    ''' </summary>
+    Private m_FrmSBLayout As FrmCustomPageLayout
+    Private m_SBPageDef As SBPageDefinition
+    Private m_NewJobResetSpecs As Boolean
+
+#End Region
+
+#Region "Form Load and Close"
+    Private programmaticFontSelectionChange As Boolean
+    ''' <summary>
+    ''' This stays Nothing until assigned. In Visual Basic, = treats Nothing and a zero-length
+    ''' string as equal, so a test written with = cannot tell an unset field from an assigned blank
+    ''' one.
+    ''' </summary>
+    Private readOnlyJob As String
+
+#End Region
+
+#Region "FrmJobSpecifications_Load and associated routines"
+    ''' <summary>
+    ''' The JetBrains UsedImplicitly attribute tells JetBrains code inspections that this member is
+    ''' read or written in a way they cannot trace. A lack of visible references to IsReady is
+    ''' therefore no reason to delete or rename it.
+    ''' </summary>
+    <JetBrains.Annotations.UsedImplicitly> _
+    Private IsReady As Boolean
+
+#End Region
+
+#Region "Font Management"
+    ''' <summary>
+    ''' The same ordering and key rules apply as for noIDFontCatalog. Unlike that field, this one
+    ''' can be pointed at a different dictionary at any time, and code still holding the old
+    ''' reference keeps seeing the old contents.
+    ''' </summary>
+    Private currentFontCatalog As SortedDictionary(Of String, FontFamilyItem)
+    ''' <summary>
+    ''' This key is stored separately from currentFontCatalog. Assigning one without the other lets
+    ''' the two disagree.
+    ''' </summary>
+    Private currentFontCatalogKey As String
+    ''' <summary>
+    ''' ReadOnly fixes only the reference after construction. Entries can still be added to or
+    ''' removed from the SortedDictionary it points at. Entries are kept in key order under the
+    ''' default string comparer, which is culture-sensitive rather than ordinal. A Nothing key
+    ''' throws, and Add with an existing key throws.
+    ''' </summary>
+    Private ReadOnly noIDFontCatalog As SortedDictionary(Of String, FontFamilyItem)
+
+#End Region
+
+    ''' <summary>
+    ''' Width and height are held as text, not numbers. Under Option Strict Off they convert
+    ''' implicitly when used in arithmetic. Text that does not parse throws InvalidCastException at
+    ''' that point, not when it is stored.
+    ''' </summary>
+    Private m_CustomPODWidth As String
+    Private m_CustomPODHeight As String
+
+#Region "Unexpected exceptions while saving and associated routines"
+    'inClickExecute prevents handling of unexpected exceptions until we are out of ClickExecute
+    Private inClickExecute As Boolean
+    Private newHeadingDefault As Boolean
+    ''' <summary>
+    ''' Visual Basic names are case-insensitive, so this field has exactly the same name as its
+    ''' type, BreakingChanges.
+    ''' </summary>
+    Private breakingChanges As BreakingChanges
+    ''' <summary>
+    ''' This holds an exception object as ordinary state. It stays Nothing until assigned and keeps
+    ''' its last value until overwritten or reset.
+    ''' </summary>
+    Private caughtException As PAException
+    Private catchExceptions As Boolean
+
+#End Region
+
+#Region "Module Variable for Selected Alignment Tool Tab"
+    ''' <summary>
+    ''' This holds the TabPage itself rather than an index, so it still names the same page if other
+    ''' pages are inserted or removed. It does not follow the TabControl's selection by itself and
+    ''' stays Nothing until assigned.
+    ''' </summary>
+    Private m_SelectedAlignmentHelperToolTab As TabPage
+#End Region
+
+End Class
+End Namespace

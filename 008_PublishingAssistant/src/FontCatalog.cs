@@ -925,6 +925,7 @@ namespace PublishingAssistant
     }
     #endregion // Class FontFamilyCatalogItem
 
+#if false // repeat: 011 FontStyleItem.cs holds the newer, fuller FontStyleItem
     #region Class FontStyleItem
     /// <summary>
     /// Describes a unique combination of font name, file name, and style name
@@ -958,6 +959,7 @@ namespace PublishingAssistant
         }
     }
     #endregion // Class FontStyleItem
+#endif
 
     #region Class FontCatalogRegionItem
     public class FontCatalogRegionItem

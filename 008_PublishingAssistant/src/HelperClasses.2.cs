@@ -30,6 +30,7 @@ namespace PublishingAssistant
 		}
 	}
 
+#if false // repeats: 011 holds the newer ManualInsertionItem, PABook, PAColumn and Utilities.IDClassUtilities
 	// Class that holds one of the various types of 'manual insertions' - ie, notes or figures.
 	public class ManualInsertionItem
 	{
@@ -740,4 +741,5 @@ namespace PublishingAssistant
 			return (from object o in boxed select (double)o).ToArray();
 		}
 	}
+#endif
 }

@@ -129,6 +129,7 @@ namespace PublishingAssistant
 	}
 	#endregion
 
+#if false // repeat: 011 IDSwatch.cs holds the newer IDSwatch
 	#region IDSwatch
 	public class IDSwatch
 	{
@@ -195,4 +196,5 @@ namespace PublishingAssistant
 		}
 	}
 	#endregion
+#endif
 }

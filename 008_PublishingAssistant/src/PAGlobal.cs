@@ -119,6 +119,7 @@ namespace PublishingAssistant
 		#endregion
 	}
 
+#if false // repeat: 011 PAException.cs holds the newer PAException
 	public class PAException : Exception
 	{
 		protected PAException(string englishMessage, string localizedMessage) : base(englishMessage)
@@ -141,4 +142,5 @@ namespace PublishingAssistant
 				Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Error);
 		}
 	}
+#endif
 }

@@ -26,7 +26,7 @@ using Condition = InDesign.Condition;
 
 namespace PublishingAssistant.Utilities
 {
-    public static class IDUtilities
+    public static partial class IDUtilities
     {
         static bool typeLibraryFixAlreadyTried;
 
@@ -1402,6 +1402,7 @@ namespace PublishingAssistant.Utilities
             return paragraph.Tracking;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static double[] MyTextWrapOffset(object textWrapOffset)
         {
             if (textWrapOffset is Array array)
@@ -1434,7 +1435,9 @@ namespace PublishingAssistant.Utilities
                 Trace.Fail("IDUtilities MyTextWrapOffset()");
             throw new ArgumentException("The argument is not convertible to a double array.");
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static IDTextFrame MyParentTextFrame(object obj)
         {
             if (obj is TextFrame || obj is EndnoteTextFrame)
@@ -1470,6 +1473,7 @@ namespace PublishingAssistant.Utilities
                 return null;
             }
         }
+#endif
 
         public static IDTextFrame ContainingTextFrame(object o, Page page)
         {
@@ -1500,6 +1504,7 @@ namespace PublishingAssistant.Utilities
             return null;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static T IDParentUntilClassEncountered<T>(object o)
         {
             if (o is T t) return t;
@@ -1514,6 +1519,7 @@ namespace PublishingAssistant.Utilities
 
             return default(T);
         }
+#endif
 
         public static Page GetSelectedPage(IDocument doc, bool preferActivePageIfSelectionIsOnDifferentSpread = false)
         {
@@ -1774,6 +1780,7 @@ namespace PublishingAssistant.Utilities
             return PrivateInOverflow(tsr);
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow: text in overflow has no measurable baseline.
         /// </summary>
         [DebuggerNonUserCode]
@@ -1795,6 +1802,7 @@ namespace PublishingAssistant.Utilities
             }
             return false;
         }
+#endif
 
         public static List<TextStyleRange> MyInDesignSearchForTextStyleRanges(object o, string charStyleName, Document iddoc)
         {
@@ -2082,6 +2090,7 @@ namespace PublishingAssistant.Utilities
             return (StrokeStyle)ItemFromCollection_ErrorMasked(col, key);
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         [DebuggerNonUserCode]
         public static object ItemFromCollection_ErrorMasked(object col, string key)
         {
@@ -2104,20 +2113,25 @@ namespace PublishingAssistant.Utilities
                 return null;
             }
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static double UsableFrameHeight(IDTextFrame tf)
         {
             double[] tfGB = tf.IDGeometricBounds();
 
             return tfGB[2] - tfGB[0] - InSetSpacingTop(tf) - InSetSpacingBottom(tf) - FrameStrokeWeight(tf) * 2;
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static double FrameStrokeWeight(IDTextFrame tf)
         {
             Document doc = IDParentUntilClassEncountered<Document>(tf);
             return UnitUtilities.ConvertUnits(tf.IDStrokeWeight(), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits,
                 2, doc);
         }
+#endif
 
         public static double InSetSpacingTop(IDTextFrame tf)
         {
@@ -2129,6 +2143,7 @@ namespace PublishingAssistant.Utilities
             return tf.TextFramePreferences.IDInsetSpacing()[2];
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         [DebuggerNonUserCode]
         public static Document GetActiveIdDoc()
         {
@@ -2150,6 +2165,7 @@ namespace PublishingAssistant.Utilities
                 throw;
             }
         }
+#endif
 
         public static IDTextFrame GetFrameByLabel(string name, Page pg, bool matchPartialName = true)
         {
@@ -2308,6 +2324,7 @@ namespace PublishingAssistant.Utilities
             return (Group) activeObj;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary>GetActivePicImage() returns rectangle object.
         /// returns null if the app is not running or the selection cannot be traced back to a rectangle.
         /// </summary>
@@ -2378,7 +2395,9 @@ namespace PublishingAssistant.Utilities
             }
             return (Rectangle)activeObj;
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static idTextWrapModes MyTextWrapTypes(string twType)
         {
             if ((int)IDScriptVersion < 3)
@@ -2415,6 +2434,7 @@ namespace PublishingAssistant.Utilities
                     return 0;
             }
         }
+#endif
 
         /// <summary>
         /// Sets ActivePage and Selection to given page.
@@ -2473,6 +2493,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static bool TextFrameIsEmpty(IDTextFrame tf)
         {
             if (tf == null) return true;
@@ -2487,6 +2508,7 @@ namespace PublishingAssistant.Utilities
 
             return true;
         }
+#endif
 
         [DebuggerNonUserCode]
         private static double LineDescent_ErrorMasked(Line l)
@@ -2621,6 +2643,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static double[] MyGetGeometricBounds(IDTextFrame tf)
         {
             if (tf.Parent is Group group)
@@ -2628,6 +2651,7 @@ namespace PublishingAssistant.Utilities
 
             return tf.IDGeometricBounds();
         }
+#endif
 
         public static bool ResetPara(Document idDoc, Paragraph idPara)
         {
@@ -2775,12 +2799,14 @@ namespace PublishingAssistant.Utilities
             return GeometryUtilities.GbIntersection(tf.IDGeometricBounds(), gbFigure) != null;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static void SetFrameHeightToMinimumAllowedSize(IDTextFrame tf)
         {
             double[] distances = tf.IDGeometricBounds();
             distances[2] = distances[0] + 0.0000001;
             tf.GeometricBounds = distances;
         }
+#endif
 
         // 'Bottom Offset' in the 'Text Wrap' dialog is set to 1pt by default for rectangles containing a photo.
         public static void RemoveRectangleBottomOffset(Group grp)
@@ -2801,6 +2827,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static void MySetGeometricBounds(IDTextFrame tf, double[] gb)
         {
             try
@@ -2860,6 +2887,7 @@ namespace PublishingAssistant.Utilities
                 throw;
             }
         }
+#endif
 
         private static bool GetAutoSizingType_ErrorMasked(IDTextFrame tf)
         {
@@ -2883,6 +2911,7 @@ namespace PublishingAssistant.Utilities
             return false;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static Paragraph GetFirstParagraphInStoryThatIsNotInAFrame(IDTextFrame tfintro)
         {
             Paragraphs paras = tfintro.ParentStory.Paragraphs;
@@ -2893,6 +2922,7 @@ namespace PublishingAssistant.Utilities
             }
             return null;
         }
+#endif
 
         public static bool EnoughRoomForTextUnderFrame(Page pg, IDTextFrame tf, double requiredAmount)
         {
@@ -2936,6 +2966,7 @@ namespace PublishingAssistant.Utilities
             return leading;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static Document MyParentDocument(object o)
         {
             if (o is Document doc) return doc;
@@ -2950,6 +2981,7 @@ namespace PublishingAssistant.Utilities
 
             return ob as Document;
         }
+#endif
 
         public static Page MyParentPage(object o)
         {

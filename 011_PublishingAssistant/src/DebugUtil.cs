@@ -35,7 +35,7 @@ namespace PublishingAssistant
         {
             if (System.Runtime.Remoting.RemotingServices.IsTransparentProxy(o))
             {
-                return System.Runtime.Remoting.RemotingServices.GetRealProxy(o).GetProxiedObject();
+                return ((TransparentProxy)System.Runtime.Remoting.RemotingServices.GetRealProxy(o)).GetProxiedObject();
             }
             return o;
         }

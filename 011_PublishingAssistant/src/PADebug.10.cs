@@ -1,4 +1,3 @@
-using InDesign = Interop.InDesign;
 using System;
 using System.Collections.Generic;
 

@@ -1,6 +1,5 @@
 using System;
 using System.Linq;
-using InDesign=Interop.InDesign;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant

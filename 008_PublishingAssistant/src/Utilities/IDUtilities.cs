@@ -501,7 +501,7 @@ namespace PublishingAssistant.Utilities
             {
                 try
                 {
-                    var type = Type.GetTypeFromProgID(inDesignApplicationName);
+                    var type = Microsoft.VisualBasic.Interaction.CreateObject(inDesignApplicationName);
 
                     if (type == null) // don't even bother if InDesign isnt installed
                     {
@@ -510,7 +510,7 @@ namespace PublishingAssistant.Utilities
                         throw new InvalidPADataException(kmessage, localizedMessage);
                     }
 
-                    return (Application)Activator.CreateInstance(type);
+                    return (Application)type;
                 }
                 catch (COMException e)
                 {
@@ -1882,9 +1882,9 @@ namespace PublishingAssistant.Utilities
                             // delete the contents in several steps
                             IDO.TextStyleRanges(o2).IDItem(i).Contents = "";
                         }
-                        TextStyleRange tsr = IDO.TextStyleRanges(o2).IDItem(1);
-                        tsr.Contents = fullWord.Trim();
-                        textStyleRanges.Add(tsr);
+                        TextStyleRange firstRange = IDO.TextStyleRanges(o2).IDItem(1);
+                        firstRange.Contents = fullWord.Trim();
+                        textStyleRanges.Add(firstRange);
                         errorWord = fullWord;
                     }
                     else

@@ -8,7 +8,6 @@ using NetLoc;
 using SIL.Scripture;
 using Newtonsoft.Json;
 
-using InDesign = Interop.InDesign;
 
 using PublishingAssistant.Illustrations;
 using PublishingAssistant.Utilities;

@@ -9,7 +9,6 @@ using PublishingAssistant.StudyBible;
 using PublishingAssistant.Utilities;
 using NetLoc;
 using Paratext.Data;
-using InDesign = Interop.InDesign;
 using PtxUtils;
 using System.Windows.Forms;
 using PtxUtils.Threading;

@@ -9,7 +9,6 @@ using PublishingAssistant.Utilities;
 using static PublishingAssistant.Utilities.IllustrationUtilities;
 
 using BookNames = Paratext.Data.BookNames;
-using InDesign = Interop.InDesign;
 
 namespace PublishingAssistant.Documents
 {

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Xml;
 using System.Xml.Serialization;
-using InDesign = Interop.InDesign;
 using PublishingAssistant.Utilities;
 using PublishingAssistant.StudyBible;
 using PublishingAssistant.PALibraries;

@@ -1,4 +1,3 @@
-using InDesign = Interop.InDesign;
 using System.Linq;
 using PublishingAssistant.Geometry;
 using System.Windows.Forms;

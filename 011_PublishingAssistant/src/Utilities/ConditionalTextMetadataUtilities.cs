@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using InDesign = Interop.InDesign;
 using System.Text.RegularExpressions;
 using Paratext.Data;
 using PublishingAssistant.Extensions;

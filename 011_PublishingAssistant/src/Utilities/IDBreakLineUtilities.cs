@@ -11,7 +11,6 @@ using SIL.Linq;
 
 using Paratext.Data;
 using PtxUtils;
-using InDesign = Interop.InDesign;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.PAForms;
 using PrintThis = System.Diagnostics.Trace;

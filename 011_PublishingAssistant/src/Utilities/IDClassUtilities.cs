@@ -1,7 +1,7 @@
 using System.Diagnostics;
 using System.Linq;
 
-using Interop.InDesign;
+using InDesign;
 using SIL.Linq;
 using PtxUtils;
 using PrintThis = System.Diagnostics.Trace;

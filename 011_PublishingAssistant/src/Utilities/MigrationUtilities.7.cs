@@ -7,7 +7,6 @@ using PublishingAssistant.Headers;
 using PublishingAssistant.Utilities.Migration;
 using SIL.PublishingSolution;
 using SIL.Scripture;
-using InDesign = Interop.InDesign;
 using Path = System.IO.Path;
 
 namespace PublishingAssistant.Utilities

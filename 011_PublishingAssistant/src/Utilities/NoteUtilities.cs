@@ -15,7 +15,6 @@ using PublishingAssistant.StudyBible;
 
 using static PublishingAssistant.Utilities.ReferenceUtilities;
 
-using InDesign = Interop.InDesign;
 
 namespace PublishingAssistant.Utilities
 {

@@ -5,7 +5,6 @@ using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using NetLoc;
 using PtxUtils;
-using InDesign = Interop.InDesign;
 
 namespace PublishingAssistant.Utilities
 {

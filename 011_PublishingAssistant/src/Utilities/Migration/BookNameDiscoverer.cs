@@ -3,7 +3,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows;
-using InDesign = Interop.InDesign;
 using SilTools;
 using InDesignTools;
 using PublishingAssistant.Documents;

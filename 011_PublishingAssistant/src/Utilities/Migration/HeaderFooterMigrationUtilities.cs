@@ -1,6 +1,5 @@
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
-using InDesign = Interop.InDesign;
 
 namespace PublishingAssistant.Utilities.Migration
 {

@@ -9,6 +9,8 @@ namespace PtxUtils
 	{
 		bool UpgradeNeeded { get; set; }
 		bool EnableFormSnapping { get; set; }
+		/// <summary>Objects that Memento.Set keeps, as XML under their key.</summary>
+		SerializableStringDictionary MementoData { get; set; }
 		void SafeSave();
 	}
 

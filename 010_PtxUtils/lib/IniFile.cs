@@ -1,0 +1,147 @@
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Text;
+
+namespace PtxUtils
+{
+	/// <summary>
+	/// An ini file on disk: Load reads it, Read/Write/Remove work on the loaded lines and Save
+	/// writes them back to Filename.
+	/// </summary>
+	public class IniFile
+	{
+		private readonly IniLines lines = new IniLines();
+
+		public IniFile(string filename)
+		{
+			Filename = filename;
+		}
+
+		public string Filename { get; set; }
+
+		/// <summary>Reads the file (an absent file gives no lines).</summary>
+		public void Load()
+		{
+			Load(File.Exists(Filename) ? File.ReadAllLines(Filename) : new string[0]);
+		}
+
+		protected void Load(IEnumerable<string> iniLines)
+		{
+			lines.Load(iniLines);
+		}
+
+		public void Save()
+		{
+			lines.Save(Filename);
+		}
+
+		/// <summary>Starts the section empty, replacing any keys it had.</summary>
+		public void Create(string section)
+		{
+			lines.WriteSection(section, Enumerable.Empty<KeyValuePair<string, string>>());
+		}
+
+		public string Read(string section, string key, string defaultValue)
+		{
+			var value = lines.Read(section, key);
+			return value == null ? defaultValue : Unescape(value);
+		}
+
+		public void Write(string section, string key, string value)
+		{
+			lines.Write(section, key, Escape(value ?? ""));
+		}
+
+		public IEnumerable<KeyValuePair<string, string>> ReadSection(string section)
+		{
+			return lines.ReadSection(section).Select(p => new KeyValuePair<string, string>(p.Key, Unescape(p.Value))).ToList();
+		}
+
+		public void Remove(string section, string key)
+		{
+			lines.Remove(section, key);
+		}
+
+		public override string ToString() => lines.ToString();
+
+		protected virtual string Escape(string value) => value;
+
+		protected virtual string Unescape(string value) => value;
+	}
+
+	/// <summary>
+	/// An ini file whose values are escaped so that any text survives a line: backslash, line
+	/// breaks, tabs, leading and trailing spaces and characters outside printable ASCII are
+	/// written as \\-escapes (\s, \r, \n, \t, \uXXXX). With AlternateFunctionality set, values
+	/// are written and read as they are, for files kept in the plain form.
+	/// </summary>
+	public class EscapedIniFile : IniFile
+	{
+		public EscapedIniFile(string filename) : base(filename)
+		{
+		}
+
+		public bool AlternateFunctionality { get; set; }
+
+		protected override string Escape(string value)
+		{
+			if (AlternateFunctionality)
+				return value;
+			var sb = new StringBuilder();
+			for (int i = 0; i < value.Length; i++)
+			{
+				char c = value[i];
+				if (c == ' ' && (i == 0 || i == value.Length - 1))
+					sb.Append(@"\s");
+				else if (c == '\r')
+					sb.Append(@"\r");
+				else if (c == '\n')
+					sb.Append(@"\n");
+				else if (c == '\t')
+					sb.Append(@"\t");
+				else if (c == '\\' || c < ' ' || c > '~')
+					sb.Append(@"\u").Append(((int)c).ToString("x4"));
+				else
+					sb.Append(c);
+			}
+			return sb.ToString();
+		}
+
+		protected override string Unescape(string value)
+		{
+			if (AlternateFunctionality)
+				return value;
+			var sb = new StringBuilder();
+			for (int i = 0; i < value.Length; i++)
+			{
+				char c = value[i];
+				if (c != '\\' || i == value.Length - 1)
+				{
+					sb.Append(c);
+					continue;
+				}
+				char next = value[++i];
+				switch (next)
+				{
+					case 's': sb.Append(' '); break;
+					case 'r': sb.Append('\r'); break;
+					case 'n': sb.Append('\n'); break;
+					case 't': sb.Append('\t'); break;
+					case 'u':
+						if (i + 4 < value.Length && int.TryParse(value.Substring(i + 1, 4), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out int code))
+						{
+							sb.Append((char)code);
+							i += 4;
+						}
+						else
+							sb.Append('\\').Append(next);
+						break;
+					default: sb.Append(next); break;
+				}
+			}
+			return sb.ToString();
+		}
+	}
+}

@@ -6,7 +6,6 @@ using Paratext.Data;
 using System.Reflection;
 using PtxUtils.Progress;
 using PtxUtils;
-using PublishingAssistant.Classes.IniSettings;
 using PublishingAssistant.PAForms;
 using PublishingAssistant.Utilities;
 

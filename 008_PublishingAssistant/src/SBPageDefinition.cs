@@ -14,7 +14,7 @@ using PtxUtils.UI;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.Utilities;
 
-namespace PublishingAssistant
+namespace PublishingAssistant.StudyBible
 {
 	public class SBPageDefinition : IXmlSerializable
 	{

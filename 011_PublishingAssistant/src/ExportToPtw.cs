@@ -11,9 +11,7 @@ using Paratext.Data;
 using Paratext.Data.Users;
 using PublishingAssistant.Utilities;
 using PublishingAssistant.Extensions;
-using PublishingAssistant.Controllers;
 using PublishingAssistant.Documents;
-using PublishingAssistant.EditorControllers;
 using PublishingAssistant.PAForms;
 using SIL.Scripture;
 

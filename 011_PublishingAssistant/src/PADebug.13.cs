@@ -8,7 +8,6 @@ using System.Windows.Forms;
 using SIL.Scripture;
 using Paratext.Data;
 using PublishingAssistant.Extensions;
-using PublishingAssistant.Model;
 using PublishingAssistant.Utilities;
 using InDesign;
 using LibGit2Sharp;

@@ -6,7 +6,6 @@ using System.Runtime.InteropServices;
 using System.Text.RegularExpressions;
 using InDesign;
 using Paratext.Data;
-using PublishingAssistant.Model;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant

@@ -1,6 +1,5 @@
 #region Using statements
 using InDesign;
-using PublishingAssistant.Classes;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.Utilities;
 using System;

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Drawing;
 using Newtonsoft.Json.Linq;
-using PublishingAssistant.Model.SizeAndSpace;
 using PublishingAssistant.Utilities;
 using PtxUtils;
 

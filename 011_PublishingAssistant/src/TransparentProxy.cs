@@ -445,9 +445,6 @@ namespace PublishingAssistant
 
 		public static void WriteIDCallHistory(string filename) => System.IO.File.WriteAllText(filename, IDCallHistory());
 
-		/// <summary>The object behind this proxy (what d.Unwrap and IDO hand on).</summary>
-		public object GetProxiedObject() => instance;
-
 		public string GetProxiedObjectType()
 		{
 			// Fetching this is an expensive operation (DLL lookups) and gets called a lot (26 times writing a page)

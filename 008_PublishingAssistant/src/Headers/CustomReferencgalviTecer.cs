@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Specialized;
 using SIL.Scripture;
-using PublishingAssistant.DataManagers;
 using PublishingAssistant.Interfaces;
 using PublishingAssistant.NumberScripts;
 

@@ -7,7 +7,6 @@ using PublishingAssistant.Illustrations;
 using PublishingAssistant.StudyBible;
 using PublishingAssistant.Utilities;
 using System;
-using System.Collections.Immutable;
 using System.Linq;
 
 namespace PublishingAssistant.DocumentNotes

@@ -2,16 +2,17 @@ using InDesign;
 using NetLoc;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.StudyBible;
-using PublishingAssistant.Utilities;
+using PublishingAssistant.DocumentNotes;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text.RegularExpressions;
 
-namespace PublishingAssistant.DocumentNotes
+namespace PublishingAssistant.Utilities
 {
-	public class NoteUtilities
+	public partial class NoteUtilities
  	{
+#if false // repeats: Utilities/NoteUtilities.cs holds the newer copies of these members
 		static List<Tuple<string, string, List<NoteInfo>>> cachedNotes = new List<Tuple<string, string, List<NoteInfo>>>();
 
 		public static void ResetNotesCache()
@@ -244,6 +245,7 @@ namespace PublishingAssistant.DocumentNotes
 			}
 			return ret.Trim();
 		}
+#endif
 
 		public static Asset AddSideBarFrameToLibrary(ESBNoteFrame esbNoteFrame, Library library, PALibraries.ManualInsertionItem manualInsertionItem)
 		{

@@ -11,23 +11,12 @@ using Newtonsoft.Json;
 
 using PublishingAssistant.Illustrations;
 using PublishingAssistant.Utilities;
-using PublishingAssistant.UI;
-using PublishingAssistant.UI.BaseClasses;
-using PublishingAssistant.UI.Widgets;
-using PublishingAssistant.WebAccess;
-using PublishingAssistant.Scripture;
-using PublishingAssistant.Controllers;
 using PublishingAssistant.StudyBible;
 using PublishingAssistant.Extensions;
 
-using static PublishingAssistant.Utilities.ConversionUtilities;
-using static PublishingAssistant.Utilities.GlobalStrings;
-using static PublishingAssistant.Utilities.LogUtilities;
-using static PublishingAssistant.Utilities.MergeUtility;
 using static PublishingAssistant.Utilities.ParseUtilities;
-using static PublishingAssistant.Illustrations.IllustrationUtilities;
+using static PublishingAssistant.Utilities.IllustrationUtilities;
 using static PublishingAssistant.Utilities.IDBugFixUtilities;
-using PublishingAssistant.Controllers.Illustrations;
 
 namespace PublishingAssistant.Documents
 {

@@ -7,23 +7,13 @@ using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
-using DidWhat = PublishingAssistant.Utilities.UndoOperationStack.DidWhat;
 using static PublishingAssistant.Extensions.IDCollectionExtensions;
-using static PublishingAssistant.Extensions.IDListExtensions;
 using static PublishingAssistant.Extensions.IDPageExtensions;
-using static PublishingAssistant.Extensions.IDStoryExtensions;
-using static PublishingAssistant.Extensions.IDPageItemExtensions;
-using static PublishingAssistant.Utilities.DateUtilities;
 using static PublishingAssistant.Utilities.FileUtilities;
 using static PublishingAssistant.Utilities.IDUtilities;
-using static PublishingAssistant.Utilities.StyleUtilities;
 using static PublishingAssistant.Utilities.UnitUtilities;
-using static PublishingAssistant.Utilities.WPFUtilities;
-using static PublishingAssistant.Utilities.MiscUtilities;
 using static PublishingAssistant.Utilities.CancelUtilities;
-using static PublishingAssistant.Utilities.WordUtilities;
 using Path = System.IO.Path;
-using PublishingAssistant.Resources;
 
 namespace PublishingAssistant.Documents
 {

@@ -11,7 +11,6 @@ using PublishingAssistant.DocumentNotes;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.Headers;
 using PublishingAssistant.PAForms;
-using PublishingAssistant.Script.Jobs;
 using PublishingAssistant.Utilities;
 
 using SIL.Scripture;

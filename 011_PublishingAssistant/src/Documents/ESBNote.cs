@@ -2,8 +2,6 @@ using System;
 using System.Text.RegularExpressions;
 
 using PublishingAssistant.Extensions;
-using PublishingAssistant.Resources;
-using PublishingAssistant.Scripture;
 using PublishingAssistant.Utilities;
 
 using static PublishingAssistant.Utilities.IllustrationUtilities;

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text.RegularExpressions;
 using PublishingAssistant.NumberScripts;
-using static PublishingAssistant.Headers.HeaderContentsEnum;
+using static PublishingAssistant.HeaderContentsEnum;
 
 
 namespace PublishingAssistant.Headers

@@ -1,7 +1,7 @@
 using System;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
-using static PublishingAssistant.Headers.HeaderContentsEnum;
+using static PublishingAssistant.HeaderContentsEnum;
 
 
 namespace PublishingAssistant.Headers

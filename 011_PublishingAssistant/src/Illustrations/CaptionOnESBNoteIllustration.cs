@@ -1,7 +1,6 @@
 using System.Linq;
 using PublishingAssistant.Geometry;
 using System.Windows.Forms;
-using PublishingAssistant.UI;
 using PublishingAssistant.Utilities;
 using PublishingAssistant.Extensions;
 

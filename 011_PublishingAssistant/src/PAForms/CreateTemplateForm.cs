@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using PtxUtils;
 using NetLoc;
-using PublishingAssistant.Script;
 using PublishingAssistant.Utilities;
 // ReSharper disable LocalizableElement
 

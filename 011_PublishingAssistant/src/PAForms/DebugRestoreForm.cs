@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using PublishingAssistant.Model;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.PAForms

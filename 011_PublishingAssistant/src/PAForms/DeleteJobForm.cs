@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Paratext.Base;
 using Paratext.Data;
 using PublishingAssistant.Properties;
-using PublishingAssistant.Model;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.PAForms

@@ -16,13 +16,8 @@ using Paratext.Data.ScrVers;
 using Paratext.Data.Users;
 using PtxUtils;
 using PtxUtils.Progress;
-using PublishingAssistant.DocumentContents;
-using PublishingAssistant.DocumentModel;
 using PublishingAssistant.PAForms;
-using PublishingAssistant.PAForms.Utilities;
-using PublishingAssistant.PrintingServices.InDesign;
 using PublishingAssistant.Properties;
-using PublishingAssistant.Scripts;
 using PublishingAssistant.Utilities;
 using SIL.Scripture;
 

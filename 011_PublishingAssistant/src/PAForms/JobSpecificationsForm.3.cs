@@ -14,11 +14,8 @@ using InDesign;
 using NetLoc;
 using PtxUtils;
 
-using PublishingAssistant.HyphenationRules;
 using PublishingAssistant.NumberScripts;
 using PublishingAssistant.PAForms.Controls;
-using PublishingAssistant.TemplatePackages;
-using PublishingAssistant.PublicationInformationSettings;
 using PublishingAssistant.Utilities;
 using PublishingAssistant.Headers;
 

@@ -6,23 +6,16 @@ using System.Diagnostics;
 using System.Linq;
 using System.Web;
 using System.Windows.Forms;
-using PublishingAssistant.PAControls;
 using Paratext.Data;
-using PublishingAssistant.DataAccess;
 using PublishingAssistant.PAForms.Controls;
 using PublishingAssistant.PAForms;
-using PublishingAssistant.Resources;
 using PublishingAssistant.Utilities;
 using PtxUtils;
 using Rectangle = System.Drawing.Rectangle;
 using System.Data;
 using System.Globalization;
 using Microsoft.Win32;
-using PublishingAssistant.Model.Markup;
-using PublishingAssistant.Model;
 using static System.Collections.Specialized.BitVector32;
-using PublishingAssistant.UI;
-using PublishingAssistant.PAForms.JobSpecificationsFormControls;
 
 namespace PublishingAssistant.PAForms
 {

@@ -9,28 +9,19 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using PtxUtils;
-using PublishingAssistant.EditAllChanges_FileFormat;
 using NetLoc;
 using PublishingAssistant.PAForms.Controls;
 using PublishingAssistant.Utilities;
 using Paratext.Data;
 using Paratext.Data.ProjectFileAccess;
 using SIL.Scripture;
-using DiffPlex.Wpf;
-using PublishingAssistant.SbStyles;
 using SIL.WritingSystems;
-using PublishingAssistant.Scripts;
 using SubsystemInterfaces;
 using static PublishingAssistant.PAForms.JobSpecificationsFormConfiguration;
 using static PublishingAssistant.PAGlobal;
-using static PublishingAssistant.Utilities.BooksNamesAndOrder;
-using static PublishingAssistant.Utilities.MacroStrings;
 using static PtxUtils.ErrorUtils;
 using static PtxUtils.MessageUtils;
-using static PublishingAssistant.Utilities.RtfUtilities;
 using static PublishingAssistant.Utilities.PathUtilities;
-using static PublishingAssistant.Utilities.MessageUI;
-using static PublishingAssistant.Utilities.PermHandlingUtilities;
 
 namespace PublishingAssistant.PAForms
 {

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using PtxUtils;
 using NetLoc;
-using PublishingAssistant.Scripts.PA_Utility;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.PAForms

@@ -14,12 +14,7 @@ using Paratext.Data.RegistryServerAccess;
 using Paratext.Data.Users;
 using PrintDraft;
 using PtxUtils;
-using PublishingAssistant.Document;
-using PublishingAssistant.Model;
-using PublishingAssistant.PAThreads;
-using PublishingAssistant.PAWorkers;
 using PublishingAssistant.Properties;
-using PublishingAssistant.Spellchecking;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.PAForms

@@ -20,16 +20,8 @@ using Paratext.Data.Users;
 using Paratext.Data.ProjectSettingsAccess;
 
 using PublishingAssistant.Documents;
-using PublishingAssistant.Documents.Components;
-using PublishingAssistant.Documents.Enums;
 using PublishingAssistant.Illustrations;
-using PublishingAssistant.IndesignUtilities;
-using PublishingAssistant.Jobs;
 using PublishingAssistant.Utilities;
-using PublishingAssistant.ParatextAccess;
-using PublishingAssistant.ReportUtilities;
-using PublishingAssistant.RunPageUtilities;
-using PublishingAssistant.SFMUtilities;
 
 using PtxUtils;
 using PtxUtils.Progress;

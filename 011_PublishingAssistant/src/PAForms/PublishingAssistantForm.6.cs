@@ -9,8 +9,6 @@ using System.Net.NetworkInformation;
 using NetLoc;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
-using PublishingAssistant.PAForms.Augmented_Files;
-using PublishingAssistant.PAForms.Library;
 using Paratext.PluginInterfaces;
 using PtxUtils;
 

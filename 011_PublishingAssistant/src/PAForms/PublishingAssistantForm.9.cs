@@ -15,14 +15,8 @@ using InDesignDataType;
 using Microsoft.CSharp.RuntimeBinder;
 using Newtonsoft.Json;
 using NLoc;
-using PublishingAssistant.DocumentMetadata;
 using PublishingAssistant.PAForms.Controls;
-using PublishingAssistant.PAForms.Miscellaneous;
-using PublishingAssistant.PAScript;
 using PublishingAssistant.Properties;
-using PublishingAssistant.Scripts;
-using PublishingAssistant.SendReceiveAndJobVariations;
-using PublishingAssistant.SystemFramework;
 
 namespace PublishingAssistant.PAForms
 {

@@ -22,13 +22,9 @@ namespace PublishingAssistant.PAForms
 	using PtxUtils.UI;
 	using PtxUtils.UI.CustomAlert;
 	using PtxUtils.UI.Progress;
-	using PublishingAssistant.Commands;
 	using PublishingAssistant.Documents;
 	using PublishingAssistant.Feedback;
-	using PublishingAssistant.ImportExport;
 	using PublishingAssistant.PAForms.Controls;
-	using PublishingAssistant.scripts.ContactiveMethods;
-	using PublishingAssistant.ScriptsLibrary;
 	using PublishingAssistant.Utilities;
 	using SIL.Scripture;
 	using SIL.WritingSystems;

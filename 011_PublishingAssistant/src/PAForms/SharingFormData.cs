@@ -6,11 +6,9 @@ using Paratext.Data;
 using PtxUtils;
 using Paratext.Data.Repository;
 using NetLoc;
-using PublishingAssistant.Resources;
 using PtxUtils.CLI;
 using PtxUtils.Sharing;
 using PAForms.Shared;
-using PublishingAssistant.Common;
 using PtxUtils.UI;
 using Paratext.Data.UserAccess;
 

@@ -1,5 +1,4 @@
 using System;
-using System.DirectoryServices.Protocols;
 using System.IO;
 using System.Linq;
 using System.Reflection;

@@ -12,7 +12,6 @@ using InDesign.Extensions;
 using Newtonsoft.Json;
 using NetLoc;
 using PtxUtils;
-using PublishingAssistant.CustomLayoutBase;
 using PublishingAssistant.DocumentNotes;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
@@ -20,10 +19,9 @@ using PublishingAssistant.Illustrations;
 using PublishingAssistant.PAForms;
 using PublishingAssistant.PALibraries;
 using PublishingAssistant.PAStories;
-using PublishingAssistant.QuickStyles;
 using PublishingAssistant.Utilities;
 using static InDesign.Extensions.EventFilter;
-using static PublishingAssistant.DocumentNotes.NoteUtilities;
+using static PublishingAssistant.Utilities.NoteUtilities;
 using static PublishingAssistant.Extensions.IDCollectionExtensions;
 using static PublishingAssistant.Extensions.IDDocumentExtensions;
 using static PublishingAssistant.Extensions.IDExtensionsForSBAssets;
@@ -43,7 +41,6 @@ using static PublishingAssistant.Utilities.PAUtilities;
 using static PublishingAssistant.Utilities.ParseUtilities;
 using static PublishingAssistant.Utilities.SBUtilities;
 using static PublishingAssistant.Utilities.TaggedTextUtilities;
-using static PublishingAssistant.Utilities.TextMetadataUtilities;
 using static PublishingAssistant.Utilities.UnitUtilities;
 
 namespace PublishingAssistant.StudyBible

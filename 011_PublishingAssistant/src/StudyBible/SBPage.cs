@@ -11,7 +11,6 @@ using PublishingAssistant.Geometry;
 using PublishingAssistant.Headers;
 using PublishingAssistant.Illustrations;
 using PublishingAssistant.PALibraries;
-using PublishingAssistant.Screens;
 using PublishingAssistant.Utilities;
 using Application = InDesign.Application;
 using PtxUtils;

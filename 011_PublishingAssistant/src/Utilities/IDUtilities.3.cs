@@ -6,10 +6,7 @@ using System.Linq;
 using System.Windows.Forms;
 
 using PublishingAssistant.Documents;
-using PublishingAssistant.Dockable;
-using PublishingAssistant.Styles;
 using Color = System.Drawing.Color;
-using PublishingAssistant.Tools;
 using PublishingAssistant.Extensions;
 
 namespace PublishingAssistant.Utilities
@@ -17,7 +14,6 @@ namespace PublishingAssistant.Utilities
 	#region Using Declarations
 	using Graphics = System.Drawing.Graphics;
     using PAForms;
-    using PublishingAssistant.Reporting;
 
     #endregion
 

@@ -9,8 +9,6 @@ using NetLoc;
 using PtxUtils;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
-using PublishingAssistant.StyleData;
-using PublishingAssistant.UTE.Items;
 
 namespace PublishingAssistant.Utilities
 {

@@ -15,7 +15,7 @@ using PublishingAssistant.PAForms;
 using InDesign;
 using LibGit2Sharp;
 using NetLoc;
-using static PublishingAssistant.Utilities.PAGlobal;
+using static PublishingAssistant.PAGlobal;
 
 namespace PublishingAssistant.Utilities
 {

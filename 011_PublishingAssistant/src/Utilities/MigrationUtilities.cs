@@ -4,7 +4,6 @@ using NP.Utilities;
 using Paratext.Data;
 using PtxUtils;
 using PublishingAssistant.PAForms;
-using PublishingAssistant.Resources;
 using PublishingAssistant.Utilities.Migration;
 using SIL.Scripture;
 using System;

@@ -10,7 +10,6 @@ using PtxUtils;
 
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
-using PublishingAssistant.Scripture;
 using PublishingAssistant.StudyBible;
 
 using static PublishingAssistant.Utilities.ReferenceUtilities;
@@ -18,7 +17,7 @@ using static PublishingAssistant.Utilities.ReferenceUtilities;
 
 namespace PublishingAssistant.Utilities
 {
-	public class NoteUtilities
+	public partial class NoteUtilities
 	{
 		/// <summary>
 		/// Cache entries are (note type key, frame contents, notes); the note list keeps null

@@ -4,12 +4,10 @@ using NetLoc;
 using Paratext.Data.ProjectComments;
 using Paratext.Data.ProjectFileAccess;
 using PtxUtils;
-using PublishingAssistant.View;
 using System;
 using System.Linq;
 using System.Text.RegularExpressions;
 using System.Windows;
-using static PublishingAssistant.ScriptureUtils;
 namespace PublishingAssistant.Utilities
 {
     public static class ParseUtilities

@@ -7,7 +7,6 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Windows.Forms;
-using PublishingAssistant.Dialogs;
 
 namespace PublishingAssistant.Utilities
 {

@@ -1,5 +1,4 @@
 using System.Diagnostics;
-using System.DirectoryServices.Protocols;
 using System.Security.Principal;
 using System.Security.Cryptography;
 using Microsoft.Win32;

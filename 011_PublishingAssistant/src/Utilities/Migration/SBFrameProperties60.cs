@@ -10,7 +10,6 @@ using NetLoc;
 using Paratext.Data;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.StudyBible;
-using static PublishingAssistant.GlobalConstants;
 
 namespace PublishingAssistant.Utilities.Migration
 {

@@ -9,7 +9,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using static PublishingAssistant.GlobalConstants;
 
 namespace PublishingAssistant.Utilities.Migration
 {

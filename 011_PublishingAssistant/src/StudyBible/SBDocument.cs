@@ -41,6 +41,7 @@ using static PublishingAssistant.Utilities.PAUtilities;
 using static PublishingAssistant.Utilities.ParseUtilities;
 using static PublishingAssistant.Utilities.SBUtilities;
 using static PublishingAssistant.Utilities.TaggedTextUtilities;
+using static PublishingAssistant.Utilities.TextMetadataUtilities;
 using static PublishingAssistant.Utilities.UnitUtilities;
 
 namespace PublishingAssistant.StudyBible

@@ -16,11 +16,11 @@ namespace PtxUtils
 		private static readonly HashSet<string> seenPlaces = new HashSet<string>();
 
 		/// <summary>Writes the exception, with its inner exceptions and stack, to the trace log.</summary>
-		public static void LogException(this Exception exception)
+		public static void LogException(this Exception exception, string message = null)
 		{
 			if (exception == null)
 				return;
-			Trace.TraceError(exception.ToString());
+			Trace.TraceError((message == null ? "" : message + ": ") + exception);
 		}
 
 		/// <summary>Writes the values (name, value, name, value, ... or any values) to the trace log.</summary>

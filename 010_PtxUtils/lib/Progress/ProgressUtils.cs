@@ -21,8 +21,6 @@ namespace PtxUtils.Progress
 		void InvokeOnUIThread(Action action);
 
 		void InvokeLaterOnUIThread(Action action);
-
-		void InvokeLaterOnIdle(Action action);
 	}
 
 	/// <summary>
@@ -71,7 +69,31 @@ namespace PtxUtils.Progress
 
 		public static void InvokeLaterOnUIThread(Action action) => Implementation.InvokeLaterOnUIThread(action);
 
-		public static void InvokeLaterOnIdle(Action action) => Implementation.InvokeLaterOnIdle(action);
+		/// <summary>
+		/// Runs the action once, the next time the user interface thread is idle. A still pending
+		/// handler from an earlier call can be given as previous: it is dropped. Gives the
+		/// handler, so that it too can be dropped by a later call.
+		/// </summary>
+		public static EventHandler InvokeLaterOnIdle(Action action, EventHandler previous = null)
+		{
+			EventHandler handler = null;
+			handler = (sender, e) =>
+			{
+				Application.Idle -= handler;
+				action();
+			};
+			Action register = () =>
+			{
+				if (previous != null)
+					Application.Idle -= previous;
+				Application.Idle += handler;
+			};
+			if (OnMainUiThread)
+				register();
+			else
+				InvokeLaterOnUIThread(register);
+			return handler;
+		}
 
 		private static readonly Dictionary<object, BackgroundExecution> runningSingles = new Dictionary<object, BackgroundExecution>();
 
@@ -202,11 +224,6 @@ namespace PtxUtils.Progress
 				action();
 			else
 				mainContext.Post(state => action(), null);
-		}
-
-		public void InvokeLaterOnIdle(Action action)
-		{
-			InvokeLaterOnUIThread(action);
 		}
 	}
 }

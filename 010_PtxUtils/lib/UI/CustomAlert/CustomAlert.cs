@@ -1,0 +1,66 @@
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace PtxUtils.UI.CustomAlert
+{
+	/// <summary>
+	/// Alerts shown in the program's own window (localized buttons, right-to-left when the user
+	/// interface language is, copyable text) instead of the system message box.
+	/// </summary>
+	public class CustomAlert : IAlert
+	{
+		public AlertResult ShowAlert(IWin32Window owner, string text, string caption, AlertButtons buttons, AlertLevel level,
+			AlertDefaultButton defaultButton)
+		{
+			using (var form = new AlertForm(text, caption, buttons, level, defaultButton))
+				return (AlertResult)(int)(owner == null ? form.ShowDialog() : form.ShowDialog(owner));
+		}
+
+		private class AlertForm : Form
+		{
+			public AlertForm(string text, string caption, AlertButtons buttons, AlertLevel level, AlertDefaultButton defaultButton)
+			{
+				Text = caption;
+				FormBorderStyle = FormBorderStyle.FixedDialog;
+				MinimizeBox = MaximizeBox = false;
+				ShowInTaskbar = false;
+				StartPosition = FormStartPosition.CenterParent;
+				AutoSize = true;
+				AutoSizeMode = AutoSizeMode.GrowAndShrink;
+				Padding = new Padding(12);
+				if (NetLoc.Localizer.RightToLeft)
+				{
+					RightToLeft = RightToLeft.Yes;
+					RightToLeftLayout = true;
+				}
+				var icon = level == AlertLevel.Warning ? SystemIcons.Warning :
+					level == AlertLevel.Error || level == AlertLevel.Critical ? SystemIcons.Error : SystemIcons.Information;
+				var layout = new TableLayoutPanel { ColumnCount = 2, AutoSize = true, Dock = DockStyle.Fill };
+				layout.Controls.Add(new PictureBox { Image = icon.ToBitmap(), Size = new Size(40, 40), SizeMode = PictureBoxSizeMode.CenterImage }, 0, 0);
+				layout.Controls.Add(new TextBox
+				{
+					Text = text, ReadOnly = true, Multiline = true, BorderStyle = BorderStyle.None, BackColor = BackColor,
+					Width = 380, Height = 20 * System.Math.Max(2, System.Math.Min(20, (text ?? "").Length / 50 + (text ?? "").Split('\n').Length)),
+					TabStop = false
+				}, 1, 0);
+				var buttonPanel = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, AutoSize = true, Dock = DockStyle.Fill };
+				layout.Controls.Add(buttonPanel, 0, 1);
+				layout.SetColumnSpan(buttonPanel, 2);
+				Controls.Add(layout);
+
+				string[] names = buttons == AlertButtons.OKCancel ? new[] { "OK", "Cancel" } :
+					buttons == AlertButtons.YesNo ? new[] { "Yes", "No" } :
+					buttons == AlertButtons.YesNoCancel ? new[] { "Yes", "No", "Cancel" } : new[] { "OK" };
+				for (int i = names.Length - 1; i >= 0; i--)
+				{
+					var button = new Button { Text = NetLoc.Localizer.Str(names[i]), DialogResult = (DialogResult)(i + 1), AutoSize = true };
+					buttonPanel.Controls.Add(button);
+					if (i == (int)defaultButton)
+						AcceptButton = button;
+					if (i == names.Length - 1)
+						CancelButton = button;
+				}
+			}
+		}
+	}
+}

@@ -1,0 +1,66 @@
+// Replacement of outside code: the project id type of the translation-project data library,
+// written from its callers in this repo (HexId.FromStr, CreateNew, FromInt, Id, comparisons).
+using System;
+using System.Globalization;
+using System.Linq;
+
+namespace Paratext.Data
+{
+	/// <summary>
+	/// An identifier written as hexadecimal digits (a project's guid in its settings file).
+	/// Ids compare without regard to case.
+	/// </summary>
+	[Serializable]
+	public sealed class HexId : IEquatable<HexId>, IComparable<HexId>
+	{
+		private readonly string id;
+
+		private HexId(string id)
+		{
+			this.id = id.ToLowerInvariant();
+		}
+
+		/// <summary>The id's digits (lower case).</summary>
+		public string Id => id;
+
+		/// <summary>Makes a new random id of 40 hex digits.</summary>
+		public static HexId CreateNew()
+		{
+			return new HexId((Guid.NewGuid().ToString("N") + Guid.NewGuid().ToString("N")).Substring(0, 40));
+		}
+
+		/// <summary>Reads an id; null when the string is empty or holds anything but hex digits.</summary>
+		public static HexId FromStr(string str)
+		{
+			if (string.IsNullOrWhiteSpace(str))
+				return null;
+			str = str.Trim();
+			return str.All(Uri.IsHexDigit) ? new HexId(str) : null;
+		}
+
+		/// <summary>Reads an id and throws when it is not one.</summary>
+		public static HexId FromStrSafe(string str)
+		{
+			return FromStr(str) ?? throw new ArgumentException("Not a hexadecimal id: " + str);
+		}
+
+		public static HexId FromInt(int value)
+		{
+			return new HexId(value.ToString("x8", CultureInfo.InvariantCulture));
+		}
+
+		public override string ToString() => id;
+
+		public bool Equals(HexId other) => other is object && other.id == id;
+
+		public override bool Equals(object obj) => Equals(obj as HexId);
+
+		public override int GetHashCode() => id.GetHashCode();
+
+		public int CompareTo(HexId other) => string.CompareOrdinal(id, other?.id);
+
+		public static bool operator ==(HexId a, HexId b) => a is null ? b is null : a.Equals(b);
+
+		public static bool operator !=(HexId a, HexId b) => !(a == b);
+	}
+}

@@ -1,0 +1,120 @@
+// Replacement of outside code: language ids and a project's language, written from the callers
+// in this repo (ScrText.Settings.LanguageID.Id/.Code, ScrText.Language.*).
+using System;
+using System.Collections.Generic;
+
+namespace Paratext.Data.Languages
+{
+	/// <summary>A language's id (its ISO code, e.g. "en").</summary>
+	[Serializable]
+	public sealed class LanguageId : IEquatable<LanguageId>
+	{
+		private LanguageId(string id)
+		{
+			Id = id ?? "";
+		}
+
+		/// <summary>The full id.</summary>
+		public string Id { get; }
+
+		/// <summary>The language code part of the id (before any "-" subtag).</summary>
+		public string Code => Id.Split('-')[0];
+
+		public static LanguageId FromEthnologueCode(string code) => new LanguageId((code ?? "").Trim());
+
+		public bool Equals(LanguageId other) => other != null && other.Id == Id;
+		public override bool Equals(object obj) => Equals(obj as LanguageId);
+		public override int GetHashCode() => Id.GetHashCode();
+		public override string ToString() => Id;
+	}
+}
+
+namespace Paratext.Data
+{
+	using Paratext.Data.Languages;
+
+	/// <summary>The writing-system facts of a project's language, from its settings.</summary>
+	public class ScrLanguage
+	{
+		private readonly ScrText scrText;
+
+		public ScrLanguage(ScrText scrText)
+		{
+			this.scrText = scrText;
+		}
+
+		private string Setting(string name, string defaultValue) => scrText.Settings.GetSetting(name, defaultValue);
+
+		public LanguageId LanguageId => scrText.Settings.LanguageID;
+		public string LanguageTag => LanguageId.Id;
+		public string HtmlLang => LanguageId.Code;
+		public bool RightToLeft => Setting("RightToLeft", "F") == "T";
+		public string FontName => scrText.Settings.DefaultFont;
+		public float FontSize => scrText.Settings.DefaultFontSize;
+		public string FontFeatures => scrText.Settings.DefaultFontFeatures;
+		/// <summary>Word-forming characters beyond the letters (settings "ValidCharacters", space separated).</summary>
+		public string Characters => Setting("ValidCharacters", "");
+		/// <summary>Callers of footnotes, e.g. "a b c" (setting "FootnoteCallers").</summary>
+		public string FootnoteCallers => Setting("FootnoteCallers", "a b c d e f g h i j k l m n o p q r s t u v w x y z");
+		public string CrossReferenceCallers => Setting("CrossReferenceCallers", "*");
+
+		/// <summary>The project's language of the given id (its first project that has it).</summary>
+		public static ScrLanguage Get(LanguageId id)
+		{
+			return ScrTextCollection.FindLanguage(id?.Id);
+		}
+
+		/// <summary>Replaces the settings' text replacements ("from=to" lines of setting "Replacements") in a text.</summary>
+		public string Replace(string text)
+		{
+			foreach (var pair in Replacements)
+				text = text.Replace(pair.Key, pair.Value);
+			return text;
+		}
+
+		private IEnumerable<KeyValuePair<string, string>> Replacements
+		{
+			get
+			{
+				foreach (string line in Setting("Replacements", "").Split('\n'))
+				{
+					int eq = line.IndexOf('=');
+					if (eq > 0)
+						yield return new KeyValuePair<string, string>(line.Substring(0, eq), line.Substring(eq + 1).TrimEnd('\r'));
+				}
+			}
+		}
+	}
+}
+
+namespace Paratext.Data.Languages
+{
+	using System.IO;
+
+	/// <summary>
+	/// Finds the native Unicode (ICU) library. This replacement uses the framework's own Unicode data, so
+	/// there is nothing to locate: Initialize only records that start-up asked for it.
+	/// </summary>
+	public static class ICUDllLocator
+	{
+		public static bool Initialized { get; private set; }
+
+		public static void Initialize(bool unused1 = false, bool unused2 = false)
+		{
+			Initialized = true;
+		}
+	}
+
+	/// <summary>Where the writing-system definitions (.ldml files) are kept.</summary>
+	public static class WritingSystemRepository
+	{
+		/// <summary>The folder of the definitions; null until Initialize.</summary>
+		public static string Folder { get; private set; }
+
+		/// <summary>Uses the given folder, or (null) the "WritingSystems" folder of the user's data.</summary>
+		public static void Initialize(string folder)
+		{
+			Folder = folder ?? Path.Combine(ParatextInfo.AppDataFolder, "WritingSystems");
+		}
+	}
+}

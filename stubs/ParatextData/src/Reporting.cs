@@ -1,0 +1,163 @@
+// Replacement of outside code: program facts, error reporting and problem-report feedback, written from
+// the callers in this repo (ParatextInfo, ErrorReporter, ReportProblemTraceListener, Feedback*).
+// Stand-in for the problem-report service: sending a report answers "not reachable".
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Text;
+using PtxUtils;
+
+namespace Paratext.Data
+{
+	/// <summary>Facts about the host program installation the data belongs to.</summary>
+	public static class ParatextInfo
+	{
+		/// <summary>The host version the program declares it works with.</summary>
+		public static Version ParatextVersion { get; set; } = new Version(9, 4, 0, 0);
+
+		/// <summary>The lowest data version that reads projects written here (written into new projects' settings).</summary>
+		public static string MinSupportedParatextDataVersion => "9.4.0.0";
+
+		/// <summary>The first host version that orders adjacent additions.</summary>
+		public static Version MinParatextVersionSupportingAdjacentAdditionsOrdering { get; } = new Version(9, 2);
+
+		/// <summary>The folder of the user's host-program data (registration, internet settings).</summary>
+		public static string AppDataFolder => Path.Combine(
+			Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Paratext" + ParatextVersion.Major);
+	}
+}
+
+namespace Paratext.Data.ProblemReporter
+{
+	/// <summary>Reports exceptions; the program sets Default to its own reporter.</summary>
+	public class ErrorReporter
+	{
+		public static ErrorReporter Default { get; set; } = new ErrorReporter();
+
+		/// <summary>Raised for an exception that no code caught (AppDomain.UnhandledException).</summary>
+		public event UnhandledExceptionEventHandler ApplicationUnknownExceptionThrown;
+
+		/// <summary>Writes the exception to the trace log.</summary>
+		public virtual void ReportException(Exception exception)
+		{
+			Trace.TraceError(exception?.ToString());
+		}
+
+		public virtual void ReportException(Exception exception, Feedback.FeedbackAttachment[] attachments)
+		{
+			ReportException(exception);
+		}
+
+		/// <summary>Hands exceptions that no code caught to ApplicationUnknownExceptionThrown (or ReportException).</summary>
+		public virtual void InitializeExceptionHandlers()
+		{
+			AppDomain.CurrentDomain.UnhandledException += (sender, e) =>
+			{
+				if (ApplicationUnknownExceptionThrown != null)
+					ApplicationUnknownExceptionThrown(sender, e);
+				else
+					ReportException(e.ExceptionObject as Exception);
+			};
+		}
+	}
+
+	/// <summary>A failed Trace.Assert/Fail, raised as an exception by listeners that want one.</summary>
+	public class TraceFailException : Exception
+	{
+		public TraceFailException(string message) : base(message)
+		{
+		}
+	}
+
+	/// <summary>Writes trace output to the console, and a failure (Trace.Fail) as an error line.</summary>
+	public class ReportProblemTraceListener : TraceListener
+	{
+		public override void Write(string message) => Console.Write(message);
+
+		public override void WriteLine(string message) => Console.WriteLine(message);
+
+		public override void Fail(string message, string detailMessage)
+		{
+			Console.Error.WriteLine("Trace failure: " + message + (string.IsNullOrEmpty(detailMessage) ? "" : " - " + detailMessage));
+		}
+	}
+
+	/// <summary>Sends problem reports. Stand-in: the report service is not reachable.</summary>
+	public static class ProblemReporter
+	{
+		public static void ReportProblem(Feedback.ParatextSupportFeedbackData data)
+		{
+			throw new CannotConnectException("The problem report service is not reachable.");
+		}
+	}
+}
+
+namespace Paratext.Data.Feedback
+{
+	public enum FeedbackType
+	{
+		Bug,
+		Suggestion,
+		Question,
+	}
+
+	/// <summary>A file sent with a problem report.</summary>
+	public class FeedbackAttachment
+	{
+		public FeedbackAttachment(string fileName, byte[] data)
+		{
+			FileName = fileName;
+			Data = data;
+		}
+
+		public string FileName { get; }
+		public virtual byte[] Data { get; }
+	}
+
+	/// <summary>The program's log, read when the report is sent.</summary>
+	public class FeedbackLogAttachment : FeedbackAttachment
+	{
+		private readonly LogTraceListener log;
+
+		public FeedbackLogAttachment(string fileName, LogTraceListener log) : base(fileName, null)
+		{
+			this.log = log;
+		}
+
+		public override byte[] Data => Encoding.UTF8.GetBytes(log?.LogData ?? "");
+	}
+
+	/// <summary>A problem report.</summary>
+	public class ParatextSupportFeedbackData
+	{
+		public ParatextSupportFeedbackData(string project, FeedbackType type, string subject, string description,
+			string email, string application, bool isPrivate, FeedbackAttachment[] attachments)
+		{
+			Project = project;
+			Type = type;
+			Subject = subject;
+			Description = description;
+			Email = email;
+			Application = application;
+			IsPrivate = isPrivate;
+			Attachments = attachments ?? new FeedbackAttachment[0];
+		}
+
+		public string Project { get; }
+		public FeedbackType Type { get; }
+		public string Subject { get; }
+		public string Description { get; }
+		public string Email { get; }
+		public string Application { get; }
+		public bool IsPrivate { get; }
+		public IList<FeedbackAttachment> Attachments { get; }
+	}
+
+	public static class FeedbackManager
+	{
+		/// <summary>Raised with the case number the report service gives a sent report (no report is sent here).</summary>
+		public static event Action<string> ProvideCaseNumber;
+
+	}
+}

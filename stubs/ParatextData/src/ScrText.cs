@@ -1,0 +1,247 @@
+// Replacement of outside code: a translation project (ScrText), written from the callers in this repo.
+// It opens a project folder (Settings.xml and the USFM book files) and gives its books, text, settings,
+// stylesheet and versification.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+using Paratext.Data.ProjectSettingsAccess;
+using SIL.Scripture;
+
+namespace Paratext.Data
+{
+	/// <summary>One translation project: a folder holding Settings.xml and one USFM file a book.</summary>
+	public class ScrText
+	{
+		private readonly Dictionary<string, ScrStylesheet> stylesheets = new Dictionary<string, ScrStylesheet>();
+		private CharacterCategorizer characterCategorizer;
+
+		/// <summary>Opens the project in the given folder.</summary>
+		public ScrText(string directory)
+		{
+			Directory = Path.GetFullPath(directory);
+			Settings = new ProjectSettings(this);
+			Reload();
+		}
+
+		/// <summary>Makes a project of this name in the projects folder, not yet saved.</summary>
+		protected ScrText(string name, bool unused)
+		{
+			Directory = Path.Combine(ScrTextCollection.SettingsDirectory ?? "", name);
+			Settings = new ProjectSettings(this);
+			Settings.Name = name;
+		}
+
+		/// <summary>The project folder.</summary>
+		public string Directory { get; private set; }
+
+		public ProjectSettings Settings { get; }
+
+		public string Name => Settings.Name;
+
+		public string FullName => Settings.FullName;
+
+		public HexId Guid => Settings.Guid;
+
+		public string JoinedName => Name;
+
+		public string JoinedNameAndFullName => Name + " - " + FullName;
+
+		public string DisplayLanguageName => Settings.LanguageName;
+
+		public ScrLanguage Language => new ScrLanguage(this);
+
+		public bool RightToLeft => Language.RightToLeft;
+
+		public BookSet BooksPresentSet => Settings.BooksPresentSet;
+
+		public BookSet BooksPresentForVerseControl => BooksPresentSet;
+
+		public bool IsResourceProject => Settings.TranslationInfo.Type == ProjectType.Resource ||
+			Settings.TranslationInfo.Type == ProjectType.AuxiliaryResource;
+
+		/// <summary>Resources and projects whose settings say so are not to be copied out.</summary>
+		public bool IsProtectedText => IsResourceProject || Settings.GetSetting("Protected", "F") == "T";
+
+		public bool IsSecondaryText => false;
+
+		public bool IsSourceLanguageText => Settings.GetSetting("SourceLanguage", "F") == "T";
+
+		public bool IsProjectShared => System.IO.Directory.Exists(Path.Combine(Directory, ".hg"));
+
+		/// <summary>Reads the settings file again.</summary>
+		public void Reload(bool unused = false, bool skipEditedNotification = false)
+		{
+			string path = Path.Combine(Directory, ProjectSettings.FileName);
+			if (!File.Exists(path))
+				throw new FileNotFoundException("A project folder holds " + ProjectSettings.FileName + ": " + path, path);
+			Settings.Load(path);
+			stylesheets.Clear();
+			characterCategorizer = null;
+		}
+
+		/// <summary>Writes the settings file.</summary>
+		public void Save() => Settings.Save();
+
+		/// <summary>Makes a copy of this project under a new name in the projects folder (the book files too when asked).</summary>
+		public ScrText Clone(string newName, bool copyBooks)
+		{
+			string newDir = Path.Combine(Path.GetDirectoryName(Directory), newName);
+			System.IO.Directory.CreateDirectory(newDir);
+			if (copyBooks)
+				foreach (int book in BooksPresentSet.SelectedBookNumbers)
+					File.Copy(BookFilePath(book), Path.Combine(newDir, Settings.BookFileName(book)), true);
+			foreach (string sty in System.IO.Directory.GetFiles(Directory, "*.sty"))
+				File.Copy(sty, Path.Combine(newDir, Path.GetFileName(sty)), true);
+			File.Copy(Path.Combine(Directory, ProjectSettings.FileName), Path.Combine(newDir, ProjectSettings.FileName), true);
+			var clone = new ScrText(newDir);
+			clone.Settings.Name = newName;
+			clone.Settings.Guid = HexId.CreateNew();
+			clone.Save();
+			return clone;
+		}
+
+		/// <summary>The full path of a book's file.</summary>
+		public string BookFilePath(int bookNum) => Path.Combine(Directory, Settings.BookFileName(bookNum));
+
+		public bool BookPresent(int bookNum) => File.Exists(BookFilePath(bookNum));
+
+		/// <summary>
+		/// The USFM of the reference's book, or of its chapter alone when singleChapter is set (chapter 0 is the
+		/// part before the first chapter). "" when the book has no file. A reference in another versification
+		/// is taken as it is: only one versification table is known here, so mapping in changes nothing.
+		/// </summary>
+		public string GetText(VerseRef vref, bool singleChapter = false, bool doMapIn = false)
+		{
+			return GetText(vref.BookNum, singleChapter ? vref.ChapterNum : -1);
+		}
+
+		/// <summary>The whole book (chapter -1) or one chapter of it.</summary>
+		public string GetText(int bookNum, int chapterNum = -1)
+		{
+			string path = BookFilePath(bookNum);
+			if (!File.Exists(path))
+				return "";
+			string text = File.ReadAllText(path, Settings.Encoding);
+			return chapterNum < 0 ? text : ChapterText(text, chapterNum);
+		}
+
+		/// <summary>The text of one chapter (from its \c up to the next \c); chapter 0 is what precedes the first \c.</summary>
+		internal static string ChapterText(string bookText, int chapterNum)
+		{
+			var spans = ChapterSpans(bookText);
+			return spans.TryGetValue(chapterNum, out var span) ? bookText.Substring(span.Item1, span.Item2) : "";
+		}
+
+		private static readonly Regex chapterMarker = new Regex(@"\\c\s+(\d+)", RegexOptions.CultureInvariant);
+
+		private static Dictionary<int, Tuple<int, int>> ChapterSpans(string bookText)
+		{
+			var spans = new Dictionary<int, Tuple<int, int>>();
+			var matches = chapterMarker.Matches(bookText).Cast<Match>().ToList();
+			int firstStart = matches.Count > 0 ? matches[0].Index : bookText.Length;
+			spans[0] = Tuple.Create(0, firstStart);
+			for (int i = 0; i < matches.Count; i++)
+			{
+				int start = matches[i].Index;
+				int end = i + 1 < matches.Count ? matches[i + 1].Index : bookText.Length;
+				int chapter = int.Parse(matches[i].Groups[1].Value);
+				if (!spans.ContainsKey(chapter))
+					spans[chapter] = Tuple.Create(start, end - start);
+			}
+			return spans;
+		}
+
+		/// <summary>
+		/// Writes a book (chapterNum 0) or replaces one chapter of it, creating the book file when it is missing.
+		/// </summary>
+		public void PutText(int bookNum, int chapterNum, bool mergeNeeded, string text, WriteLock writeLock)
+		{
+			if (!Settings.Editable)
+				throw new InvalidOperationException("Project " + Name + " is not editable.");
+			string path = BookFilePath(bookNum);
+			string book = text;
+			if (chapterNum > 0)
+			{
+				string old = File.Exists(path) ? File.ReadAllText(path, Settings.Encoding) : "";
+				var spans = ChapterSpans(old);
+				if (spans.TryGetValue(chapterNum, out var span))
+					book = old.Substring(0, span.Item1) + text + old.Substring(span.Item1 + span.Item2);
+				else
+				{
+					int insertAt = spans.Where(s => s.Key < chapterNum).Select(s => s.Value.Item1 + s.Value.Item2).DefaultIfEmpty(old.Length).Max();
+					book = old.Substring(0, insertAt) + text + old.Substring(insertAt);
+				}
+			}
+			File.WriteAllText(path, book, Settings.Encoding);
+		}
+
+		/// <summary>A lock for writing a book or chapter (0 = whole book).</summary>
+		public WriteLock ObtainLock(int bookNum, int chapterNum = 0, object owner = null, bool exclusive = false)
+		{
+			return new WriteLock(this, bookNum, chapterNum);
+		}
+
+		/// <summary>Nothing is held in memory: every change is written when it is made.</summary>
+		public bool PersistChanges(bool showErrors = true) => true;
+
+		/// <summary>Unicode normalization (NFC, or NFD when the settings say "NFD").</summary>
+		public string Normalize(string text)
+		{
+			if (string.IsNullOrEmpty(text))
+				return text;
+			return text.Normalize(Settings.GetSetting("NormalizationForm", "NFC") == "NFD" ? NormalizationForm.FormD : NormalizationForm.FormC);
+		}
+
+		/// <summary>The path of the stylesheet file: in the project folder, else in the projects folder.</summary>
+		public string StylesheetPath(string fileName)
+		{
+			string local = Path.Combine(Directory, fileName);
+			if (File.Exists(local) || ScrTextCollection.SettingsDirectory == null)
+				return local;
+			return Path.Combine(ScrTextCollection.SettingsDirectory, fileName);
+		}
+
+		public string DefaultSTYPath => StylesheetPath(Settings.DefaultStylesheetFileName);
+
+		/// <summary>The project's stylesheet, parsed from its .sty file.</summary>
+		public ScrStylesheet DefaultStylesheet => GetStylesheet(DefaultSTYPath);
+
+		/// <summary>The stylesheet a book uses (the same for every book here).</summary>
+		public ScrStylesheet ScrStylesheet(int bookNum) => DefaultStylesheet;
+
+		private ScrStylesheet GetStylesheet(string path)
+		{
+			if (!stylesheets.TryGetValue(path, out var sheet))
+				stylesheets[path] = sheet = new ScrStylesheet(path);
+			return sheet;
+		}
+
+		public CharacterCategorizer CharacterCategorizer =>
+			characterCategorizer ?? (characterCategorizer = new CharacterCategorizer(Language.Characters, Settings.WordMedialPunctuation));
+
+		public override string ToString() => Name;
+	}
+
+	/// <summary>A lock on a book or chapter of a project, taken before writing it.</summary>
+	public sealed class WriteLock : IDisposable
+	{
+		internal WriteLock(ScrText scrText, int bookNum, int chapterNum)
+		{
+			ScrText = scrText;
+			BookNum = bookNum;
+			ChapterNum = chapterNum;
+		}
+
+		public ScrText ScrText { get; }
+		public int BookNum { get; }
+		public int ChapterNum { get; }
+		public bool Active { get; private set; } = true;
+
+		public void Dispose() => Active = false;
+
+		public void Release() => Dispose();
+	}
+}

@@ -1,0 +1,143 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Paratext.Data;
+using PtxUtils;
+using PublishingAssistant.Documents;
+using PublishingAssistant.StudyBible;
+using PublishingAssistant.Utilities;
+using SIL.Scripture;
+
+namespace PublishingAssistant
+{
+	/// <summary>
+	/// A typesetting job: a named folder (PathUtilities.GetJobDirectory) inside a project's PA7
+	/// folder holding its JobSpecs.ini, JobSettings.xml, AdjustmentProps.ini, the tagged text of
+	/// its books (Import) and the InDesign book (jobName.indb) with the books' documents.
+	/// </summary>
+	public class Job
+	{
+		private JobSpecs jobSpecs;
+		private JobSettings jobSettings;
+
+		public Job(string jobName, ScrText scrText, PABook jobBook = null)
+		{
+			JobName = jobName;
+			ScrText = scrText;
+			JobBook = jobBook;
+			var adjustmentPropsPath = PathUtilities.GetAdjustmentPropertiesPath(JobDirectory);
+			if (File.Exists(adjustmentPropsPath))
+				AdjustmentProps = new AdjustmentProperties(adjustmentPropsPath);
+		}
+
+		public string JobName { get; }
+		public ScrText ScrText { get; }
+		public PABook JobBook { get; private set; }
+		public AdjustmentProperties AdjustmentProps { get; set; }
+
+		public string JobDirectory => PathUtilities.GetJobDirectory(ScrText, JobName);
+		public string JobPath => JobDirectory;
+		public string JobSpecsPath => PathUtilities.GetJobSpecsPath(JobDirectory);
+		public string ImportDirectory => PathUtilities.GetImportDirectory(JobDirectory);
+		public string ImportPath => ImportDirectory;
+		public string ImportDiglotDirectory => PathUtilities.GetImportDiglotDirectory(JobDirectory);
+		public string ImportPathDiglot => ImportDiglotDirectory;
+		/// <summary>The changes files (changes.txt, headerchanges.txt, ...) stand in the job folder.</summary>
+		public string ChangesDirectory => JobDirectory;
+		public string ChangesPath => ChangesDirectory;
+		public string DebugDirectory => PathUtilities.GetDebugPath(JobDirectory);
+		public string DebugPath => DebugDirectory;
+		public HexId ProjectGuid => ScrText.Guid;
+
+		/// <summary>The job's specifications (JobSpecs.ini), read when first needed.</summary>
+		public JobSpecs JobSpecs => jobSpecs ?? (jobSpecs = new JobSpecs(JobName, ScrText, false));
+
+		/// <summary>The job's settings (JobSettings.xml), read when first needed.</summary>
+		public JobSettings JobSettings => jobSettings ?? (jobSettings = JobSettings.Load(this));
+
+		public string PADataVersion => JobSpecs.GetValue("ppPADataVersion");
+		public string PAProgramVersion => JobSpecs.GetValue("ppPAProgramVersion");
+
+		/// <summary>The program version that made the job, from the data version in its specs ("7.x" is PA7).</summary>
+		public JobCreatedTypes JobCreationPaVersion =>
+			int.TryParse(PADataVersion.Split('.').First(), out var major) && Enum.IsDefined(typeof(JobCreatedTypes), major - 5)
+				? (JobCreatedTypes)(major - 5)
+				: JobCreatedTypes.Unknown;
+
+		/// <summary>The custom page layout of a study Bible job.</summary>
+		public SBPageDefinition SBPageDefinition => SBPageDefinition.InitializeFromFile(JobDirectory);
+
+		/// <summary>Reads JobSpecs.ini again (after another program part wrote it).</summary>
+		public void RefreshJobSpecs() => jobSpecs = null;
+
+		/// <summary>Opens the job's InDesign book, making it when it does not exist yet; returns the book's name.</summary>
+		public string InitJobBook()
+		{
+			var bookPath = PathUtilities.GetBookFilePath(ScrText, JobName);
+			var idBook = File.Exists(bookPath)
+				? PAGlobal.IDApp.IDOpenBook(bookPath)
+				: PAGlobal.IDApp.Books.Add(bookPath);
+			JobBook = new PABook(idBook);
+			return idBook.Name;
+		}
+
+		/// <summary>
+		/// Makes the tagged text of each book and an InDesign document from it, added to the job's
+		/// book (or appended to the open document when appendToOpenDoc). With justCreateTaggedText
+		/// (or PAGlobal.JustCreateTaggedTextFiles) only the tagged text files are written.
+		/// </summary>
+		public void AddDocsToJob(BookSet books, Form owner, bool createFromCurrentBook, bool appendToOpenDoc,
+			bool justCreateTaggedText = false)
+		{
+			var vrs = JobSpecs.GetSavedSpecs();
+			vrs["ppJobFolder"] = JobDirectory;
+			vrs["ppJobName"] = JobName;
+			var options = new OperationOptions();
+			foreach (var bookNum in books.SelectedBookNumbers)
+			{
+				CancelUtilities.CheckCancel();
+				vrs["Books"] = Canon.BookNumberToId(bookNum);
+				var taggedText = new CreateInDesignTaggedText(ScrText, ScrText.ScrStylesheet(bookNum), vrs);
+				var (createdBooks, textVariables) = taggedText.GenerateDocumentImportFiles();
+				if (justCreateTaggedText || PAGlobal.JustCreateTaggedTextFiles || string.IsNullOrEmpty(createdBooks))
+					continue;
+
+				if (JobBook == null)
+					InitJobBook();
+				foreach (var created in createdBooks.Split(new[] { "\r\n" }, StringSplitOptions.RemoveEmptyEntries))
+				{
+					var docName = created.Substring(created.LastIndexOfAny(new[] { '\\', '/' }) + 1);
+					if (appendToOpenDoc && ActiveCacheUtilities.ActiveDocument != null)
+					{
+						ActiveCacheUtilities.ActiveDocument.Append(docName, options);
+						continue;
+					}
+					var doc = PADocument.CreatePADocument(this, null);
+					doc.DoCreate(docName, JobBook, textVariables, options);
+				}
+			}
+			JobBook?.Save();
+		}
+
+		/// <summary>
+		/// Writes the USFM of the tagged text exported from the documents (allPreferences: the
+		/// exported documents' preferences by document) into the books of the given project.
+		/// </summary>
+		public bool CreateUSFMFromTaggedText(Dictionary<string, Dictionary<string, string>> allPreferences, ScrText scrText)
+		{
+			var preferences = allPreferences.ToDictionary(p => p.Key, p =>
+			{
+				var values = new System.Collections.Specialized.NameValueCollection();
+				foreach (var value in p.Value)
+					values[value.Key] = value.Value;
+				return values;
+			});
+			new CreateUSFMFromInDesign().CreateUSFM(preferences, scrText);
+			return true;
+		}
+
+		public override string ToString() => JobName;
+	}
+}

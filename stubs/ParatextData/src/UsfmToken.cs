@@ -133,8 +133,7 @@ namespace Paratext.Data
 				if (text.Length == 0)
 					return;
 				string t = preserveWhitespace ? text.ToString() : Regex.Replace(text.ToString(), @"\s+", " ");
-				if (tokens.Count == 0 || tokens[tokens.Count - 1].StartsLine || t.Trim().Length > 0)
-					tokens.Add(new UsfmToken(UsfmTokenType.Text, null, t, null));
+				tokens.Add(new UsfmToken(UsfmTokenType.Text, null, t, null));
 				text.Clear();
 			}
 
@@ -179,8 +178,7 @@ namespace Paratext.Data
 					tokens.Add(endToken);
 					continue;
 				}
-				if (i < usfm.Length && char.IsWhiteSpace(usfm[i]))
-					i++; // the space after a marker
+				i = SkipOneSpace(usfm, i); // the space after a marker
 				string plain = marker.TrimStart('+');
 				var scrTag = stylesheet.GetTag(plain);
 
@@ -230,9 +228,7 @@ namespace Paratext.Data
 					while (k < usfm.Length && !char.IsWhiteSpace(usfm[k]) && usfm[k] != '\\')
 						k++;
 					data = usfm.Substring(i, k - i);
-					i = k;
-					if (i < usfm.Length && char.IsWhiteSpace(usfm[i]))
-						i++;
+					i = SkipOneSpace(usfm, k);
 				}
 
 				string endMarker = null;
@@ -248,7 +244,21 @@ namespace Paratext.Data
 				tokens.Add(token);
 			}
 			FlushText();
+			if (!preserveWhitespace)
+			{
+				// White space alone next to a marker that starts a line only separates lines.
+				tokens = tokens.Where((t, n) => !(t.Type == UsfmTokenType.Text && t.Text.Trim().Length == 0 &&
+					(n == 0 || tokens[n - 1].StartsLine || n == tokens.Count - 1 || tokens[n + 1].StartsLine))).ToList();
+			}
 			return tokens;
+		}
+
+		/// <summary>Steps over one white space character ("\r\n" counting as one).</summary>
+		private static int SkipOneSpace(string usfm, int i)
+		{
+			if (i < usfm.Length && usfm[i] == '\r' && i + 1 < usfm.Length && usfm[i + 1] == '\n')
+				return i + 2;
+			return i < usfm.Length && char.IsWhiteSpace(usfm[i]) ? i + 1 : i;
 		}
 
 		private static readonly Regex attributeRegex = new Regex(@"([\w-]+)\s*=\s*""([^""]*)""", RegexOptions.CultureInvariant);

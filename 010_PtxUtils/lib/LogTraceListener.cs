@@ -7,7 +7,8 @@ namespace PtxUtils
 {
 	/// <summary>
 	/// A trace listener that writes the program's log file and keeps the latest part of the log
-	/// (at most maxLength characters) in memory as LogData. When the file is already held open
+	/// in memory as LogData: once LogData has reached maxLength characters, the older half of
+	/// maxLength is dropped before more is added. When the file is already held open
 	/// (say, by another listener of this process), it writes "&lt;file&gt;.&lt;process id&gt;" instead.
 	/// </summary>
 	public class LogTraceListener : TraceListener
@@ -47,9 +48,9 @@ namespace PtxUtils
 		{
 			lock (logData)
 			{
+				while (logData.Length > 0 && logData.Length >= maxLength)
+					logData.Remove(0, Math.Min(logData.Length, Math.Max(1, maxLength / 2)));
 				logData.Append(message);
-				if (logData.Length > maxLength)
-					logData.Remove(0, logData.Length - maxLength);
 				writer?.Write(message);
 			}
 		}

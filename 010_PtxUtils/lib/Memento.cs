@@ -168,8 +168,16 @@ namespace PtxUtils
 
 		private static XElement LoadSections(string fileName)
 		{
-			var root = XElement.Load(fileName);
-			return root.Name == sectionsRoot ? root : new XElement(sectionsRoot);
+			// An empty or non-XML file holds no sections yet.
+			try
+			{
+				var root = XElement.Load(fileName);
+				return root.Name == sectionsRoot ? root : new XElement(sectionsRoot);
+			}
+			catch (XmlException)
+			{
+				return new XElement(sectionsRoot);
+			}
 		}
 	}
 }

@@ -26,7 +26,7 @@ namespace PtxUtils.Progress
 	{
 		string Text { get; set; }
 
-		/// <summary>Whether the user may abort the work (a new session takes its parent's setting).</summary>
+		/// <summary>Whether the user may abort the work (never while a session it is nested in forbids it).</summary>
 		bool AllowAbort { get; set; }
 	}
 
@@ -186,7 +186,7 @@ namespace PtxUtils.Progress
 				if (sessions.Count == 0)
 					Cancelled = false;
 				else
-					session.AllowAbort = sessions[sessions.Count - 1].AllowAbort;
+					session.Parent = sessions[sessions.Count - 1];
 				sessions.Add(session);
 			}
 			OnChanged();
@@ -241,7 +241,16 @@ namespace PtxUtils.Progress
 
 			public string CurrentText => text;
 
-			public bool AllowAbort { get; set; } = true;
+			public Session Parent { get; set; }
+
+			private bool allowAbort = true;
+
+			/// <summary>A session allows abort only when it and every session it is nested in do.</summary>
+			public bool AllowAbort
+			{
+				get => allowAbort && (Parent == null || Parent.AllowAbort);
+				set => allowAbort = value;
+			}
 
 			public int Value
 			{

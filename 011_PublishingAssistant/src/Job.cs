@@ -21,9 +21,16 @@ namespace PublishingAssistant
 	{
 		private JobSpecs jobSpecs;
 		private JobSettings jobSettings;
+		private readonly string jobDirectory;
 
-		public Job(string jobName, ScrText scrText, PABook jobBook = null)
+		public Job(string jobName, ScrText scrText, PABook jobBook = null) : this(jobName, null, scrText, jobBook)
 		{
+		}
+
+		/// <summary>A job whose folder is not the usual one (jobs of older versions: the VB program's callers).</summary>
+		public Job(string jobName, string jobDirectory, ScrText scrText, PABook jobBook)
+		{
+			this.jobDirectory = jobDirectory;
 			JobName = jobName;
 			ScrText = scrText;
 			JobBook = jobBook;
@@ -37,7 +44,7 @@ namespace PublishingAssistant
 		public PABook JobBook { get; private set; }
 		public AdjustmentProperties AdjustmentProps { get; set; }
 
-		public string JobDirectory => PathUtilities.GetJobDirectory(ScrText, JobName);
+		public string JobDirectory => jobDirectory ?? PathUtilities.GetJobDirectory(ScrText, JobName);
 		public string JobPath => JobDirectory;
 		public string JobSpecsPath => PathUtilities.GetJobSpecsPath(JobDirectory);
 		public string ImportDirectory => PathUtilities.GetImportDirectory(JobDirectory);

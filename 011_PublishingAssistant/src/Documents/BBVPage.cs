@@ -1952,7 +1952,7 @@ namespace PublishingAssistant.Documents
             }
             gb[0] = DocumentPreferences.BodyFrameTop;
             double widthInches;
-            if (illustrationInfo.Size == IllustrationSizes.Collapse)
+            if (illustrationInfo.Size == IllustrationSize.Col)
             {
                 // A collapsed illustration takes the column width, halved on single-column pages.
                 // Other sizes take the full body frame span.

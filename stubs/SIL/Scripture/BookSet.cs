@@ -1,0 +1,104 @@
+// Replacement of outside code (the general Scripture library's BookSet), written from its callers in this repo.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace SIL.Scripture
+{
+	/// <summary>A set of selected books, kept in canon order.</summary>
+	public class BookSet
+	{
+		private static readonly char[] idSeparators = { ' ', ',', ';', '\t', '\r', '\n' };
+		private readonly SortedSet<int> books = new SortedSet<int>();
+
+		public BookSet()
+		{
+		}
+
+		/// <summary>With selectAll, every book of the canon is selected.</summary>
+		public BookSet(bool selectAll)
+		{
+			if (selectAll)
+				AddRange(Canon.FirstBook, Canon.LastBook);
+		}
+
+		/// <summary>The books from firstBook to lastBook (numbers), both included.</summary>
+		public BookSet(int firstBook, int lastBook)
+		{
+			AddRange(firstBook, lastBook);
+		}
+
+		/// <summary>The books from firstBook to lastBook (ids), both included.</summary>
+		public BookSet(string firstBook, string lastBook) : this(Canon.BookIdToNumber(firstBook), Canon.BookIdToNumber(lastBook))
+		{
+		}
+
+		/// <summary>The books named by the ids; an entry may hold several ids separated by spaces or commas.</summary>
+		public BookSet(IEnumerable<string> bookIds)
+		{
+			foreach (string entry in bookIds ?? Enumerable.Empty<string>())
+			{
+				foreach (string id in (entry ?? "").Split(idSeparators, StringSplitOptions.RemoveEmptyEntries))
+				{
+					int num = Canon.BookIdToNumber(id);
+					if (num != 0)
+						books.Add(num);
+				}
+			}
+		}
+
+		public BookSet(IEnumerable<int> bookNumbers)
+		{
+			foreach (int num in bookNumbers ?? Enumerable.Empty<int>())
+				Add(num);
+		}
+
+		/// <summary>A copy of another set.</summary>
+		public BookSet(BookSet other) : this(other?.books ?? Enumerable.Empty<int>())
+		{
+		}
+
+		public int Count => books.Count;
+
+		public IEnumerable<int> SelectedBookNumbers => books.ToList();
+
+		public IEnumerable<string> SelectedBookIds => books.Select(Canon.BookNumberToId).ToList();
+
+		/// <summary>The first selected book number, or 0 when none is selected.</summary>
+		public int FirstSelectedBookNum => books.Count == 0 ? 0 : books.Min;
+
+		/// <summary>The last selected book number, or 0 when none is selected.</summary>
+		public int LastSelectedBookNum => books.Count == 0 ? 0 : books.Max;
+
+		/// <summary>The selected book ids separated by spaces, as a job's settings keep them.</summary>
+		public string Books => AllIds();
+
+		/// <summary>The selected book ids separated by spaces.</summary>
+		public string AllIds() => string.Join(" ", SelectedBookIds);
+
+		public bool IsSelected(int bookNum) => books.Contains(bookNum);
+
+		public bool IsSelected(string bookId) => IsSelected(Canon.BookIdToNumber(bookId));
+
+		public void Add(int bookNum)
+		{
+			if (bookNum < Canon.FirstBook || bookNum > Canon.LastBook)
+				throw new ArgumentOutOfRangeException(nameof(bookNum), bookNum, "No book has this number.");
+			books.Add(bookNum);
+		}
+
+		public void Add(string bookId) => Add(Canon.BookIdToNumber(bookId));
+
+		public void Remove(int bookNum) => books.Remove(bookNum);
+
+		public void Clear() => books.Clear();
+
+		private void AddRange(int firstBook, int lastBook)
+		{
+			for (int num = firstBook; num <= lastBook; num++)
+				Add(num);
+		}
+
+		public override string ToString() => AllIds();
+	}
+}

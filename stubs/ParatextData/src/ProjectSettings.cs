@@ -151,16 +151,11 @@ namespace Paratext.Data.ProjectSettingsAccess
 			set => SetSetting("StyleSheet", value);
 		}
 
-		/// <summary>Code page of the book files (65001 = UTF-8).</summary>
-		public Encoding Encoding
-		{
-			get
-			{
-				int.TryParse(GetSetting("Encoding", "65001"), out int codePage);
-				try { return Encoding.GetEncoding(codePage == 0 ? 65001 : codePage); }
-				catch (Exception) { return new UTF8Encoding(false); }
-			}
-		}
+		/// <summary>The encoder of the book files' code page (setting "Encoding"; 65001 = UTF-8).</summary>
+		public Encodings.StringEncoder Encoder =>
+			Encodings.StringEncoders.GetEncoder(int.TryParse(GetSetting("Encoding", "65001"), out int codePage) ? codePage : 0);
+
+		public Encoding Encoding => Encoder.Encoding;
 
 		public string FileNamePrePart
 		{
@@ -255,7 +250,8 @@ namespace Paratext.Data.ProjectSettingsAccess
 		}
 
 		public string DBLId => GetSetting("DBLId");
-		public string LdmlFileName => GetSetting("LdmlFileName", "");
+		/// <summary>The writing-system file of the project's language (in the project folder).</summary>
+		public string LdmlFileName => GetSetting("LdmlFileName", LanguageID.Id + ".ldml");
 		public string Visibility => GetSetting("Visibility", "Public");
 		public bool SafeSave => GetBool("SafeSave", true);
 		public bool Vertical => GetBool("Vertical", false);
@@ -264,7 +260,6 @@ namespace Paratext.Data.ProjectSettingsAccess
 		public bool AllowsInsertVerseNumbers => Editable;
 		public bool AllowsInsertNotes => Editable;
 		public bool DoMapping => false;
-		public string Encoder => GetSetting("Encoder");
 		public string EncodingConverter => GetSetting("EncodingConverter");
 		public string DefaultFont => GetSetting("DefaultFont", "Charis SIL");
 		public int DefaultFontSize => int.TryParse(GetSetting("DefaultFontSize", "12"), out int size) ? size : 12;
@@ -283,13 +278,42 @@ namespace Paratext.Data.ProjectSettingsAccess
 		public string[] BookSeparatorList => ListSetting("BookSequenceSeparator", "; ");
 		/// <summary>Punctuation that may stand inside a word (setting "WordMedialPunctuation").</summary>
 		public string WordMedialPunctuation => GetSetting("WordMedialPunctuation", "");
-		public string[] WordPrefixesList => ListSetting("WordPrefixes", "");
-		public string[] WordSuffixesList => ListSetting("WordSuffixes", "");
+		public List<string> WordPrefixesList => ListSetting("WordPrefixes", "").ToList();
+		public List<string> WordSuffixesList => ListSetting("WordSuffixes", "").ToList();
+
+		/// <summary>The lexical project of another program that this project's words are analysed in ("Application:ProjectId").</summary>
+		public AssociatedLexicalProject AssociatedLexicalProject
+		{
+			get => AssociatedLexicalProject.Parse(GetSetting("AssociatedLexicalProject"));
+			set => SetSetting("AssociatedLexicalProject", value?.ToString());
+		}
 
 		private string[] ListSetting(string name, string defaultValue) =>
 			GetSetting(name, defaultValue).Split('|').Where(s => s.Length > 0).ToArray();
 
 		private static string FirstOf(string[] list) => list.FirstOrDefault() ?? "";
+	}
+
+	/// <summary>A lexical project of another program (e.g. a dictionary tool) named by application and id.</summary>
+	public sealed class AssociatedLexicalProject
+	{
+		public AssociatedLexicalProject(string applicationType, string projectId)
+		{
+			ApplicationType = applicationType ?? "";
+			ProjectId = projectId ?? "";
+		}
+
+		public string ApplicationType { get; }
+		public string ProjectId { get; }
+		public bool IsValid => ApplicationType.Length > 0 && ProjectId.Length > 0;
+
+		public static AssociatedLexicalProject Parse(string value)
+		{
+			int colon = (value ?? "").IndexOf(':');
+			return colon < 0 ? new AssociatedLexicalProject("", "") : new AssociatedLexicalProject(value.Substring(0, colon), value.Substring(colon + 1));
+		}
+
+		public override string ToString() => ApplicationType + ":" + ProjectId;
 	}
 
 	/// <summary>Named settings read through GetSetting.</summary>

@@ -53,6 +53,15 @@ namespace Paratext.Data
 
 		public ScrLanguage Language => new ScrLanguage(this);
 
+		/// <summary>Reads the project's text verse by verse.</summary>
+		public ScrParser Parser => new ScrParser(this);
+
+		/// <summary>The project's files.</summary>
+		public ProjectFileAccess.ProjectFileManager FileManager => new ProjectFileAccess.ProjectFileManager(this);
+
+		/// <summary>The user working on the project: the registered user.</summary>
+		public Users.ParatextUser User => Users.RegistrationInfo.DefaultUser;
+
 		public bool RightToLeft => Language.RightToLeft;
 
 		public BookSet BooksPresentSet => Settings.BooksPresentSet;
@@ -155,7 +164,8 @@ namespace Paratext.Data
 		}
 
 		/// <summary>
-		/// Writes a book (chapterNum 0) or replaces one chapter of it, creating the book file when it is missing.
+		/// Writes a book (chapterNum 0) or replaces one chapter of it, creating the book file when it is missing,
+		/// and tells the listeners of writes (and of changed books, for a new book).
 		/// </summary>
 		public void PutText(int bookNum, int chapterNum, bool mergeNeeded, string text, WriteLock writeLock)
 		{
@@ -175,7 +185,11 @@ namespace Paratext.Data
 					book = old.Substring(0, insertAt) + text + old.Substring(insertAt);
 				}
 			}
+			bool newBook = !File.Exists(path);
 			File.WriteAllText(path, book, Settings.Encoding);
+			WriteLockManager.Default.OnChanged(writeLock, WriteScope.ProjectText(this, bookNum, chapterNum));
+			if (newBook)
+				ScrTextCollection.OnBooksPresentChanged(this);
 		}
 
 		/// <summary>A lock for writing a book or chapter (0 = whole book).</summary>

@@ -58,6 +58,13 @@ namespace Paratext.Data
 		SourceLanguage,
 	}
 
+	public static class ProjectTypeExtensions
+	{
+		/// <summary>Projects that hold only notes (no Scripture text of their own).</summary>
+		public static bool IsNoteType(this ProjectType type) =>
+			type == ProjectType.ConsultantNotes || type == ProjectType.GlobalConsultantNotes || type == ProjectType.GlobalAnthropologyNotes;
+	}
+
 	/// <summary>Why a project cannot be opened by this version.</summary>
 	public enum UnsupportedReason
 	{
@@ -144,9 +151,7 @@ namespace Paratext.Data
 
 		private static bool Includes(ScrText scrText, IncludeProjects include)
 		{
-			var type = scrText.Settings.TranslationInfo.Type;
-			bool isNotes = type == ProjectType.ConsultantNotes || type == ProjectType.GlobalConsultantNotes ||
-				type == ProjectType.GlobalAnthropologyNotes;
+			bool isNotes = scrText.Settings.TranslationInfo.Type.IsNoteType();
 			if (scrText.IsResourceProject && (include & IncludeProjects.Resources) == 0)
 				return false;
 			if (isNotes && (include & IncludeProjects.ConsultantNotes) == 0)

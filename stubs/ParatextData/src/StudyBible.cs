@@ -1,0 +1,75 @@
+// Replacement of outside code: a study-Bible addition (a change laid over a project's text), written from
+// the callers in this repo (UsfmModify.Attachment/Type/UsfmContent/Guid/DeepClone/SetUsfmContent).
+using SIL.Scripture;
+
+namespace Paratext.Data.StudyBible
+{
+	public enum ModificationType
+	{
+		AddUsfm,
+		AddParagraph,
+		AddSidebar,
+		ReplaceParagraph,
+		ReplaceNote,
+		HideParagraph,
+		HideNote,
+	}
+
+	public enum AttachmentType
+	{
+		VerseStart,
+		VerseEnd,
+		Paragraph,
+		Selection,
+		Word,
+	}
+
+	/// <summary>Where an addition is attached: a verse, and the text around the attachment point.</summary>
+	public class UsfmAttachment
+	{
+		public UsfmAttachment(AttachmentType type, VerseRef verseRef)
+		{
+			Type = type;
+			VerseRefStr = verseRef.ToString();
+			BookNum = verseRef.BookNum;
+		}
+
+		public AttachmentType Type { get; set; }
+		public string VerseRefStr { get; set; }
+		public int BookNum { get; set; }
+		public string BeforeContext { get; set; } = "";
+		public string AfterContext { get; set; } = "";
+		/// <summary>Among additions at the same point: how many there are and which this is.</summary>
+		public int AdjacentCount { get; set; }
+		public int AdjacentIndex { get; set; }
+		/// <summary>Among equal contexts in the verse: which one is meant, and how many there are.</summary>
+		public int[] DuplicatesIndexs { get; set; } = new int[0];
+		public int[] DuplicatesTotals { get; set; } = new int[0];
+
+		public VerseRef GetVerseRef(ScrVers versification) => new VerseRef(VerseRefStr, versification);
+
+		public UsfmAttachment Clone() => (UsfmAttachment)MemberwiseClone();
+	}
+
+	/// <summary>One addition: its kind, its attachment point and its USFM.</summary>
+	public class UsfmModify
+	{
+		public UsfmModify(string guid, ModificationType type, UsfmAttachment attachment, string usfmContent)
+		{
+			Guid = guid;
+			Type = type;
+			Attachment = attachment;
+			UsfmContent = usfmContent ?? "";
+		}
+
+		public string Guid { get; }
+		public ModificationType Type { get; set; }
+		public UsfmAttachment Attachment { get; set; }
+		public string UsfmContent { get; private set; }
+		public bool Deleted { get; set; }
+
+		public void SetUsfmContent(string usfm) => UsfmContent = usfm ?? "";
+
+		public UsfmModify DeepClone() => new UsfmModify(Guid, Type, Attachment?.Clone(), UsfmContent) { Deleted = Deleted };
+	}
+}

@@ -19,7 +19,6 @@ using PtxUtils.Progress;
 using PtxUtils.UI;
 using PtxUtils.UI.Winforms;
 using NetLoc;
-using Paratext.InternalShared;
 using Adaptor;
 
 namespace HelpSystem

@@ -352,16 +352,6 @@ namespace Gecko
 
 		public nsIDOMElement DOMElement => this;
 
-		public GeckoNode GetDocumentOrderPreviousNode()
-		{
-			if (PreviousSibling == null)
-				return parent;
-			var n = PreviousSibling;
-			while (n.LastChild != null)
-				n = n.LastChild;
-			return n;
-		}
-
 		internal override GeckoNode ShallowClone()
 		{
 			var clone = OwnerDocument.CreateElement(LocalName);

@@ -96,6 +96,14 @@ namespace Gecko
 			return r;
 		}
 
+		/// <summary>-1 when the point is before the range, 0 when in it, 1 when after it.</summary>
+		public short ComparePoint(GeckoNode node, uint offset)
+		{
+			if (Compare(node, (int)offset, StartContainer, (int)StartOffset) < 0)
+				return -1;
+			return (short)(Compare(node, (int)offset, EndContainer, (int)EndOffset) > 0 ? 1 : 0);
+		}
+
 		/// <summary>Compares two boundary points in document order: -1, 0 or 1.</summary>
 		internal static int Compare(GeckoNode a, int aOffset, GeckoNode b, int bOffset)
 		{

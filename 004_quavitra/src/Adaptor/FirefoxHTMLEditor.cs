@@ -376,7 +376,8 @@ namespace Adaptor
 			}
 			// The COM wrapper for the event target is released right away. The listener object is
 			// kept so it can be removed later.
-			Marshal.ReleaseComObject(target);
+			if (Marshal.IsComObject(target))
+				Marshal.ReleaseComObject(target);
 		}
 
 		private void RemoveDOMSubtreeModifedListener()
@@ -402,7 +403,8 @@ namespace Adaptor
 			// The listener is only disposed when the body still exists. If the body is gone, the
 			// listener field stays set.
 			_domSubtreeModifiedEventListener?.Dispose();
-			Marshal.ReleaseComObject(target);
+			if (Marshal.IsComObject(target))
+				Marshal.ReleaseComObject(target);
 			_domSubtreeModifiedEventListener = null;
 		}
 

@@ -62,6 +62,23 @@ namespace NetLoc
 	}
 
 	/// <summary>
+	/// Runs an action each time the language changes, for as long as it is registered.
+	/// </summary>
+	public class SimpleLocUpdater : LocUpdater
+	{
+		private readonly Action<Localizer> action;
+
+		public SimpleLocUpdater(Action<Localizer> action)
+		{
+			this.action = action;
+		}
+
+		public override bool IsAlive => true;
+
+		public override void Update(Localizer localizer) => action(localizer);
+	}
+
+	/// <summary>
 	/// Marks a class, enum or property whose texts are localized (found by the key finder).
 	/// </summary>
 	[AttributeUsage(AttributeTargets.Class | AttributeTargets.Enum | AttributeTargets.Property | AttributeTargets.Field | AttributeTargets.Struct)]

@@ -40,6 +40,9 @@ namespace PublishingAssistant.NumberScripts
 			return converted;
 		}
 
+		/// <summary>Convert already gives the number back unchanged when the script fails.</summary>
+		public string SafeConvert(string value) => Convert(value);
+
 		static void Load()
 		{
 		}

@@ -37,6 +37,10 @@ namespace PublishingAssistant.NumberScripts
 			return converted;
 		}
 
+		/// <summary>Like Convert, but a character without a substitution is kept as it is.</summary>
+		public string SafeConvert(string value) =>
+			string.Concat(value.Select(c => data.Substitutions.FirstOrDefault(x => x.Input == c.ToString())?.Output ?? c.ToString()));
+
 		public string ConvertByParts(string value)
 		{
 			return NumberScripts.ConvertByParts(value, this);

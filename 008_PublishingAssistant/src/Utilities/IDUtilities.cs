@@ -26,6 +26,8 @@ using Condition = InDesign.Condition;
 
 namespace PublishingAssistant.Utilities
 {
+	// InDesign's Documents collection, not the namespace PublishingAssistant.Documents
+	using Documents = InDesign.Documents;
     public static partial class IDUtilities
     {
         static bool typeLibraryFixAlreadyTried;
@@ -1389,6 +1391,7 @@ namespace PublishingAssistant.Utilities
             return GetBaseline(o);
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static double GetTracking(Paragraph paragraph)
         {
             foreach (TextStyleRange curRange in paragraph.TextStyleRanges.IDToEnumerable())
@@ -1401,6 +1404,7 @@ namespace PublishingAssistant.Utilities
             }
             return paragraph.Tracking;
         }
+#endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static double[] MyTextWrapOffset(object textWrapOffset)
@@ -1475,6 +1479,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static IDTextFrame ContainingTextFrame(object o, Page page)
         {
             double[] oGb = IDO.GeometricBounds(o);               // geometric bounds of the origin object
@@ -1497,12 +1502,15 @@ namespace PublishingAssistant.Utilities
             }
             return containerTF;
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         private static TextColumn MyParentTextColumn(InsertionPoint ip)
         {
             if (ip.IDParentTextFrames().Count > 0) return ip.TextColumns.IDFirst();
             return null;
         }
+#endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static T IDParentUntilClassEncountered<T>(object o)
@@ -1584,6 +1592,7 @@ namespace PublishingAssistant.Utilities
             return selectedPage;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static Page GetSelectedPage(Document idDoc)
         {
             if (idDoc.IDSelection().Count > 0)
@@ -1593,6 +1602,7 @@ namespace PublishingAssistant.Utilities
 
             return null;
         }
+#endif
 
         /// <summary> GetSelectedNoteFrame
         /// </summary>
@@ -1707,13 +1717,16 @@ namespace PublishingAssistant.Utilities
             return null;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         private static void WarnMasterPage(Page pg, Document idDoc)
         {
             if (!IsMasterPage(pg, idDoc)) return;
             throw new InvalidPADataException("The selected page is a master page and you cannot perform this operation on it.",
                 Localizer.Str("The selected page is a master page and you cannot perform this operation on it."));
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         private static bool IsMasterPage(Page pg, Document idDoc)
         {
             for (var i = 1; i <= idDoc.MasterSpreads.Count; i++)
@@ -1725,6 +1738,7 @@ namespace PublishingAssistant.Utilities
             }
             return false;
         }
+#endif
 
         /// <summary> GetSelectedTextColumn
         /// </summary>
@@ -1756,29 +1770,37 @@ namespace PublishingAssistant.Utilities
             return selectedCol;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow. </summary>
         public static bool InOverflow(Line l)
         {
             return PrivateInOverflow(l);
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow. </summary>
         public static bool InOverflow(Character c)
         {
             return PrivateInOverflow(c);
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow. </summary>
         public static bool InOverflow(InsertionPoint ip)
         {
             return PrivateInOverflow(ip);
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Checks if InOverflow.</summary>
         public static bool InOverflow(TextStyleRange tsr)
         {
             return PrivateInOverflow(tsr);
         }
+#endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow: text in overflow has no measurable baseline.
@@ -1804,6 +1826,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static List<TextStyleRange> MyInDesignSearchForTextStyleRanges(object o, string charStyleName, Document iddoc)
         {
             var result = SearchAndFixTextStyleRanges(o, charStyleName, iddoc, out var errorWord);
@@ -1828,7 +1851,9 @@ namespace PublishingAssistant.Utilities
                     charStyleName, errorWord, MyParentPage(o).Name);
             throw new InvalidPADataException(kmessage, localizedMessage);
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         private static List<TextStyleRange> SearchAndFixTextStyleRanges(object o, string charStyleName, Document iddoc, out string errorWord)
         {
             errorWord = null;
@@ -1897,7 +1922,9 @@ namespace PublishingAssistant.Utilities
             }
             return textStyleRanges;
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> MyInDesignSearch
         /// </summary>
         public static List<object> MyInDesignSearch(object o, string text, string charStyleName, string paraStyleName, Document iddoc, bool resetSearch = false, bool wholeWord = false, bool caseSensitive=false)
@@ -2003,7 +2030,9 @@ namespace PublishingAssistant.Utilities
 
             return ((Objects)foundObject).IDToList();
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> MyInDesignSearchForStrings
         /// </summary>
         public static List<string> MyInDesignSearchForStrings(object o, string text, string charStyleName, string paraStyleName, Document iddoc, bool resetSearch = false, bool wholeWord = false, bool caseSensitive=false)
@@ -2028,6 +2057,7 @@ namespace PublishingAssistant.Utilities
 
             return strings;
         }
+#endif
 
         /// <summary> MyInDesignSearchForParagraphs
         /// </summary>
@@ -2167,6 +2197,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static IDTextFrame GetFrameByLabel(string name, Page pg, bool matchPartialName = true)
         {
             foreach (var tf in pg.TextFrames.IDToList())
@@ -2198,6 +2229,7 @@ namespace PublishingAssistant.Utilities
 
             return null;
         }
+#endif
 
         /// <summary> GetActivePicGrp()
         /// returns picture group object even when the text within has been selected.
@@ -2436,6 +2468,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary>
         /// Sets ActivePage and Selection to given page.
         /// </summary>
@@ -2480,7 +2513,9 @@ namespace PublishingAssistant.Utilities
                 throw;
             }
         }
+#endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static void CreateNoteErrorColor(Document iddoc)
         {
             if (ItemFromCollection_ErrorMasked(iddoc.Colors, "Note Error") == null)
@@ -2492,6 +2527,7 @@ namespace PublishingAssistant.Utilities
                 myColor.ColorValue = new double[] { 0, 0, 100, 0 };
             }
         }
+#endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static bool TextFrameIsEmpty(IDTextFrame tf)
@@ -2510,6 +2546,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         [DebuggerNonUserCode]
         private static double LineDescent_ErrorMasked(Line l)
         {
@@ -2525,6 +2562,7 @@ namespace PublishingAssistant.Utilities
 
             return lineDescent;
         }
+#endif
 
         /// <summary> A line is visible if it has a parent text frame.
         /// </summary>
@@ -2533,6 +2571,7 @@ namespace PublishingAssistant.Utilities
             return MyParentTextFrame(l) != null;
         }
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> ExportStoryToFile
         /// </summary>
         public static bool ExportStoryToFile(Story story, string filename, bool convertHiddenNotes = false)
@@ -2547,6 +2586,7 @@ namespace PublishingAssistant.Utilities
             story.Export(idExportFormat.idTaggedText, filename, false, Type.Missing, Type.Missing, false);
             return true;
         }
+#endif
 
         /// <summary> Export a textframe to string.
         /// </summary>
@@ -2808,6 +2848,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         // 'Bottom Offset' in the 'Text Wrap' dialog is set to 1pt by default for rectangles containing a photo.
         public static void RemoveRectangleBottomOffset(Group grp)
         {
@@ -2826,6 +2867,7 @@ namespace PublishingAssistant.Utilities
                 }
             }
         }
+#endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static void MySetGeometricBounds(IDTextFrame tf, double[] gb)
@@ -2924,6 +2966,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds the newer copy of this member
         public static bool EnoughRoomForTextUnderFrame(Page pg, IDTextFrame tf, double requiredAmount)
         {
             double lastVisibleBaseline = tf.IDGeometricBounds()[2];
@@ -2940,6 +2983,7 @@ namespace PublishingAssistant.Utilities
 
             return autoSizeRange >= requiredAmount;
         }
+#endif
 
         public static double ParaLeading(Paragraph p)
         {

@@ -9,6 +9,7 @@ using PublishingAssistant.Utilities;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.Illustrations;
 using System.Text.RegularExpressions;
+using Group = InDesign.Group;
 using System.Text;
 using System.Windows;
 using System.IO;

@@ -7,6 +7,8 @@ using InDesign;
 using PublishingAssistant.Utilities;
 namespace PublishingAssistant.Extensions
 {
+	// InDesign's Documents collection, not the namespace PublishingAssistant.Documents
+	using Documents = InDesign.Documents;
 	/// <summary>
 	/// Extension methods over the layout application's COM collections. Each collection type gets
 	/// First, Item, Last, Next, Previous and conversions to a list or sequence. Some also get a

@@ -8,6 +8,7 @@ using NetLoc;
 using Paratext.Data;
 using PtxUtils;
 
+using PublishingAssistant.DocumentNotes;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.StudyBible;

@@ -35,7 +35,7 @@ namespace Paratext.Data
 		}
 
 		/// <summary>Copies the files of a folder that match the pattern (not its sub-folders).</summary>
-		public static void CopyFiles(string sourceFolder, string destinationFolder, string pattern = "*", bool overwrite = true)
+		public static void CopyFiles(string sourceFolder, string destinationFolder, string pattern = "*", bool overwrite = false)
 		{
 			Directory.CreateDirectory(destinationFolder);
 			foreach (string file in Directory.GetFiles(sourceFolder, pattern))

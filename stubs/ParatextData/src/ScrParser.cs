@@ -103,7 +103,8 @@ namespace Paratext.Data
 				{
 					if (inVerse)
 						break;
-					var here = new VerseRef(verseRef.BookNum, verseRef.ChapterNum, 0, verseRef.Versification) { Verse = token.Data };
+					var here = new VerseRef(verseRef.BookNum, verseRef.ChapterNum, 0, verseRef.Versification);
+					here.Verse = token.Data;
 					inVerse = here.AllVerses().Any(v => v.VerseNum == verseRef.VerseNum);
 				}
 				else if (token.Type == UsfmTokenType.Chapter && inVerse)

@@ -330,7 +330,7 @@ namespace Paratext.Data
 		public UsfmParserState(ScrStylesheet stylesheet, VerseRef verseRef)
 		{
 			this.stylesheet = stylesheet;
-			VerseRef = verseRef;
+			VerseRef = verseRef.Clone();
 		}
 
 		public ScrStylesheet Stylesheet => stylesheet;

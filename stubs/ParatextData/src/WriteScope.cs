@@ -140,7 +140,7 @@ namespace Paratext.Data
 			ContextAfter = contextAfter ?? "";
 		}
 
-		public VerseRef VerseRef { get; private set; }
+		public VerseRef VerseRef { get; }
 		public VerseRef EndVerseRef => VerseRef;
 		public string SelectedText { get; }
 		public int StartPosition { get; }
@@ -149,9 +149,7 @@ namespace Paratext.Data
 
 		public void ChangeVersification(ScrVers versification)
 		{
-			var vref = VerseRef;
-			vref.ChangeVersification(versification);
-			VerseRef = vref;
+			VerseRef.ChangeVersification(versification);
 		}
 
 		/// <summary>

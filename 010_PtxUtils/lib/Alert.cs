@@ -37,6 +37,7 @@ namespace PtxUtils
 		Button2 = 2,
 		Button3 = 3,
 		OK = Button1,
+		Ok = Button1,
 		Yes = Button1,
 		No = Button2,
 		Cancel = Button2

@@ -46,6 +46,21 @@ namespace PtxUtils
 				return uri;
 			return new Uri(Path.GetFullPath(path));
 		}
+
+		/// <summary>The Uri of a path or address; null when there is none or it cannot be made.</summary>
+		public static Uri CreateUri(string path)
+		{
+			if (string.IsNullOrEmpty(path))
+				return null;
+			try
+			{
+				return CreateAbsoluteUri(path);
+			}
+			catch (Exception e) when (e is UriFormatException || e is ArgumentException || e is NotSupportedException)
+			{
+				return null;
+			}
+		}
 	}
 
 	public static class EnumUtils

@@ -4,9 +4,6 @@ using System.Linq;
 
 using InDesign;
 
-using SILUBS.SharedScrUtils;
-using SILUBS.MessageBoxUtils;
-using ParatextData;
 
 namespace PublishingAssistant
 {

@@ -1,4 +1,3 @@
-using InDesignUtils;
 using NetLoc;
 using PublishingAssistant.PAForms.Controls;
 using PublishingAssistant.Utilities;

@@ -16,7 +16,6 @@ using Paratext.Data;
 using Paratext.Data.ProjectFileAccess;
 using SIL.Scripture;
 using SIL.WritingSystems;
-using SubsystemInterfaces;
 using static PublishingAssistant.PAForms.JobSpecificationsFormConfiguration;
 using static PublishingAssistant.PAGlobal;
 using static PtxUtils.ErrorUtils;

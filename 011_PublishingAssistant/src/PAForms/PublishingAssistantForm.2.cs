@@ -12,7 +12,6 @@ using Paratext.Data;
 using Paratext.Data.ProblemReporter;
 using Paratext.Data.RegistryServerAccess;
 using Paratext.Data.Users;
-using PrintDraft;
 using PtxUtils;
 using PublishingAssistant.Properties;
 using PublishingAssistant.Utilities;

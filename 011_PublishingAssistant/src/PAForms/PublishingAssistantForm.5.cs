@@ -24,7 +24,6 @@ using IO = System.IO;
 using Microsoft.Win32;
 using System.Drawing;
 using PublishingAssistant.StudyBible;
-using HtmlRendering;
 using ParatextText = Paratext.Data;
 using PtxUtils.Tasks;
 using SIL.Scripture;

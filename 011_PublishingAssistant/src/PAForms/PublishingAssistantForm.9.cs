@@ -11,10 +11,8 @@ using System.Linq;
 using System.Threading;
 using System.Web;
 using System.Windows.Forms;
-using InDesignDataType;
 using Microsoft.CSharp.RuntimeBinder;
 using Newtonsoft.Json;
-using NLoc;
 using PublishingAssistant.PAForms.Controls;
 using PublishingAssistant.Properties;
 

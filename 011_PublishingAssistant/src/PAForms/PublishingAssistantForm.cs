@@ -16,7 +16,6 @@ namespace PublishingAssistant.PAForms
 	using NetLoc;
 	using Newtonsoft.Json;
 	using Newtonsoft.Json.Linq;
-	using PARNDLoad;
 	using PtxUtils;
 	using PtxUtils.Progress;
 	using PtxUtils.UI;

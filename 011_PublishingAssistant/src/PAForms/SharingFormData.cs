@@ -8,7 +8,6 @@ using Paratext.Data.Repository;
 using NetLoc;
 using PtxUtils.CLI;
 using PtxUtils.Sharing;
-using PAForms.Shared;
 using PtxUtils.UI;
 using Paratext.Data.UserAccess;
 

@@ -12,7 +12,6 @@ using PublishingAssistant.PAForms;
 using PublishingAssistant.NumberScripts;
 using PublishingAssistant.Headers;
 
-using ptxUtils;
 
 using Paratext.Data;
 using SIL.Extensions;

@@ -1,6 +1,5 @@
 using InDesign;
 using NetLoc;
-using NP.Utilities;
 using Paratext.Data;
 using PtxUtils;
 using PublishingAssistant.PAForms;

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using NetLoc;
 using Paratext.Data;
 using PtxUtils;
-using PublicationAssistant;
 using System;
 using System.Diagnostics;
 using System.IO;

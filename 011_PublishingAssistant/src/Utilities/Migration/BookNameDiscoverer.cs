@@ -3,8 +3,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows;
-using SilTools;
-using InDesignTools;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
 

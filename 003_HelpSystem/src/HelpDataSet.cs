@@ -48,7 +48,7 @@ namespace HelpSystem
 
 			protected override DataTable CreateInstance() => new HelpItemsDataTable();
 
-			public new IEnumerator<HelpItemsRow> GetEnumerator()
+			public IEnumerator<HelpItemsRow> GetEnumerator()
 			{
 				foreach (DataRow row in Rows)
 					yield return (HelpItemsRow)row;

@@ -85,8 +85,8 @@ namespace NetLoc
 		}
 
 		/// <summary>
-		/// All keys that the loaded assemblies ask for: each Str call whose English text is a
-		/// literal, and the values of each enum marked [Localize].
+		/// All keys that the loaded assemblies ask for: each Str (or Localize/Loc) call whose
+		/// English text is a literal, and the values of each enum marked [Localize].
 		/// </summary>
 		public static List<LocKey> FindAllLocKeys()
 		{
@@ -224,7 +224,8 @@ namespace NetLoc
 					{
 						MethodBase called = null;
 						try { called = method.Module.ResolveMethod(operand); } catch (Exception) { }
-						if (called != null && called.Name == "Str" && called.DeclaringType == typeof(Localizer))
+						if (called != null && (called.Name == "Str" && called.DeclaringType == typeof(Localizer) ||
+							called.DeclaringType == typeof(LocalizeExtensions)))
 						{
 							int count = called.GetParameters().Length;
 							if (count > 0 && literals.Count >= count && called.GetParameters().All(p => p.ParameterType == typeof(string)))

@@ -19,12 +19,20 @@ namespace Paratext.Data
 		private CharacterCategorizer characterCategorizer;
 
 		/// <summary>Opens the project in the given folder.</summary>
-		public ScrText(string directory)
+		public ScrText(string directory) : this(directory, Path.Combine(directory, ProjectSettings.FileName))
+		{
+		}
+
+		/// <summary>Opens a project whose settings file lies elsewhere (an older projects folder keeps NAME.ssf beside the project folders).</summary>
+		internal ScrText(string directory, string settingsFile)
 		{
 			Directory = Path.GetFullPath(directory);
+			this.settingsFile = settingsFile;
 			Settings = new ProjectSettings(this);
 			Reload();
 		}
+
+		private readonly string settingsFile;
 
 		/// <summary>Makes a project of this name in the projects folder, not yet saved.</summary>
 		protected ScrText(string name, bool unused)
@@ -59,6 +67,11 @@ namespace Paratext.Data
 		/// <summary>The project's files.</summary>
 		public ProjectFileAccess.ProjectFileManager FileManager => new ProjectFileAccess.ProjectFileManager(this);
 
+		private Users.ProjectPermissionManager permissions;
+
+		/// <summary>The project's users, their roles and its licence.</summary>
+		public Users.ProjectPermissionManager Permissions => permissions ?? (permissions = new Users.ProjectPermissionManager(this));
+
 		/// <summary>The user working on the project: the registered user.</summary>
 		public Users.ParatextUser User => Users.RegistrationInfo.DefaultUser;
 
@@ -83,12 +96,13 @@ namespace Paratext.Data
 		/// <summary>Reads the settings file again.</summary>
 		public void Reload(bool unused = false, bool skipEditedNotification = false)
 		{
-			string path = Path.Combine(Directory, ProjectSettings.FileName);
+			string path = settingsFile ?? Path.Combine(Directory, ProjectSettings.FileName);
 			if (!File.Exists(path))
-				throw new FileNotFoundException("A project folder holds " + ProjectSettings.FileName + ": " + path, path);
+				throw new FileNotFoundException("The project's settings file is missing: " + path, path);
 			Settings.Load(path);
 			stylesheets.Clear();
 			characterCategorizer = null;
+			permissions = null;
 		}
 
 		/// <summary>Writes the settings file.</summary>

@@ -110,7 +110,7 @@ namespace PublishingAssistant.Illustrations
 		/// <summary>
 		/// In EF frames the group is always treated as in-column, whatever inColumn is passed.
 		/// </summary>
-		public override void Move((HorizontalPosition Horizontal, VerticalPosition Vertical) position, bool inColumn, OperationOptions options)
+		public override void Move((HorizontalPosition, VerticalPosition) position, bool inColumn, OperationOptions options)
 		{
 			base.Move(position, true, options);
 		}

@@ -93,6 +93,15 @@ namespace Paratext.Data
 
 		public bool IsProjectShared => System.IO.Directory.Exists(Path.Combine(Directory, ".hg"));
 
+		/// <summary>The projects folder the project belongs to.</summary>
+		public string SettingsDirectory => Path.GetDirectoryName(Directory);
+
+		/// <summary>
+		/// The books present are those whose files are in the folder, so there is nothing to record: this only
+		/// tells the listeners that the books may have changed (e.g. after files were restored).
+		/// </summary>
+		public void SetBooksPresent(BookSet books) => ScrTextCollection.OnBooksPresentChanged(this);
+
 		/// <summary>Reads the settings file again.</summary>
 		public void Reload(bool unused = false, bool skipEditedNotification = false)
 		{

@@ -63,6 +63,13 @@ namespace Paratext.Data
 		/// <summary>Projects that hold only notes (no Scripture text of their own).</summary>
 		public static bool IsNoteType(this ProjectType type) =>
 			type == ProjectType.ConsultantNotes || type == ProjectType.GlobalConsultantNotes || type == ProjectType.GlobalAnthropologyNotes;
+
+		/// <summary>Notes shared by all projects (not tied to one project's text).</summary>
+		public static bool IsGlobalNoteType(this ProjectType type) =>
+			type == ProjectType.GlobalConsultantNotes || type == ProjectType.GlobalAnthropologyNotes;
+
+		/// <summary>Projects that hold Scripture text (every kind but the note kinds).</summary>
+		public static bool IsScripture(this ProjectType type) => type != ProjectType.NotSelected && !type.IsNoteType();
 	}
 
 	/// <summary>Why a project cannot be opened by this version.</summary>

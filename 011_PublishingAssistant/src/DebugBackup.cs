@@ -32,11 +32,9 @@ using PublishingAssistant.Utilities;
 using PublishingAssistant.Extensions;
 
 using IDApp = InDesign.Application;
-using IDCollection = InDesign.Collection;
 using IDDoc = InDesign.Document;
 using IDGroup = InDesign.Group;
 using IDLib = InDesign.Library;
-using IDObj = InDesign.DocumentObject;
 using IDPar = InDesign.Paragraph;
 
 using SILStrings = PtxUtils.StringUtils;

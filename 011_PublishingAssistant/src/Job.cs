@@ -67,11 +67,8 @@ namespace PublishingAssistant
 		public string PADataVersion => JobSpecs.GetValue("ppPADataVersion");
 		public string PAProgramVersion => JobSpecs.GetValue("ppPAProgramVersion");
 
-		/// <summary>The program version that made the job, from the data version in its specs ("7.x" is PA7).</summary>
-		public JobCreatedTypes JobCreationPaVersion =>
-			int.TryParse(PADataVersion.Split('.').First(), out var major) && Enum.IsDefined(typeof(JobCreatedTypes), major - 5)
-				? (JobCreatedTypes)(major - 5)
-				: JobCreatedTypes.Unknown;
+		/// <summary>The program version that made the job (see MigrationJob).</summary>
+		public JobCreatedTypes JobCreationPaVersion => new MigrationJob(JobDirectory).JobCreatedVersion;
 
 		/// <summary>The custom page layout of a study Bible job.</summary>
 		public SBPageDefinition SBPageDefinition => SBPageDefinition.InitializeFromFile(JobDirectory);

@@ -11,7 +11,6 @@ using NetLoc;
 using Paratext.Data;
 using PtxUtils;
 using System.Windows.Forms;
-using PtxUtils.Threading;
 
 namespace PublishingAssistant.Documents
 {

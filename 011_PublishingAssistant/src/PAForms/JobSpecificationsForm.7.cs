@@ -9,7 +9,6 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 using Newtonsoft.Json;
 using PtxUtils;
-using PtxUtils.Markup;
 using SIL.Extensions;
 using PtxUtils.Progress;
 using Paratext.Data;

@@ -19,7 +19,6 @@ using SIL.WritingSystems;
 using static PublishingAssistant.PAForms.JobSpecificationsFormConfiguration;
 using static PublishingAssistant.PAGlobal;
 using static PtxUtils.ErrorUtils;
-using static PtxUtils.MessageUtils;
 using static PublishingAssistant.Utilities.PathUtilities;
 
 namespace PublishingAssistant.PAForms

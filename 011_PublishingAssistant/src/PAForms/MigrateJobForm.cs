@@ -1,7 +1,6 @@
 using Paratext.Data.ProjectFileAccess;
 using PtxUtils;
 using PtxUtils.Extensions;
-using PtxUtils.Markup;
 using PublishingAssistant.Utilities;
 using System;
 using System.Collections.Generic;

@@ -10,7 +10,6 @@ using INDApp = InDesign.Application;
 using Ionic.Zip;
 using Newtonsoft.Json;
 using NetLoc;
-using NetLoc.URIUtils;
 
 using SIL.Scripture;
 

@@ -12,8 +12,6 @@ using Paratext.Data.RegistryServices;
 using Paratext.Data.Repository;
 using Paratext.Data.Users;
 using PtxUtils;
-using PtxUtils.Http;
-using PtxUtils.Net;
 using PtxUtils.Progress;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Utilities;

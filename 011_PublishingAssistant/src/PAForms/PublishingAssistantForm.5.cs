@@ -25,7 +25,6 @@ using Microsoft.Win32;
 using System.Drawing;
 using PublishingAssistant.StudyBible;
 using ParatextText = Paratext.Data;
-using PtxUtils.Tasks;
 using SIL.Scripture;
 using System.ComponentModel;
 

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using InDesign;
-using PtxUtils.Markup;
 using PublishingAssistant.Utilities;
 using System.Net.NetworkInformation;
 using NetLoc;

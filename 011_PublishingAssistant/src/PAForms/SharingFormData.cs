@@ -6,8 +6,6 @@ using Paratext.Data;
 using PtxUtils;
 using Paratext.Data.Repository;
 using NetLoc;
-using PtxUtils.CLI;
-using PtxUtils.Sharing;
 using PtxUtils.UI;
 using Paratext.Data.UserAccess;
 

@@ -1,5 +1,4 @@
 using PublishingAssistant.Properties;
-using PtxUtils.Drawing;
 using SIL.Reporting;
 using System.Drawing;
 using System.IO;

@@ -1,0 +1,75 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+
+namespace InDesign
+{
+	/// <summary>
+	/// The host application: its documents, its defaults, and a record of the scripts it was asked
+	/// to run and of the calls whose work is the host's screen or engine. The classes in
+	/// ProgIds.cs are what the program creates, one for each release it asks for.
+	/// </summary>
+	public partial class Application
+	{
+		private readonly List<string> calls = new List<string>();
+
+		public Application() : this("19.0.0.151")
+		{
+		}
+
+		protected Application(string version)
+		{
+			Set(version, nameof(Version));
+			ScriptPreferences.Version = version.Split('.')[0] + ".0";
+		}
+
+		public string Version => Get<string>();
+		public string Name => "Page layout host (stand-in)";
+		public string FullName => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "host");
+		public string FilePath => AppDomain.CurrentDomain.BaseDirectory;
+		public idFeatureSetOptions FeatureSet { get; set; } = idFeatureSetOptions.idRoman;
+
+		/// <summary>The scripts run and the engine-only calls made, in order.</summary>
+		public IReadOnlyList<string> RecordedCalls => calls;
+
+		internal void RecordCall(string call) => calls.Add(call);
+
+		/// <summary>Scripts are not run: the call is recorded and answers nothing.</summary>
+		public object DoScript(object Script, idScriptLanguage Language = default, object WithArguments = null,
+			idUndoModes UndoMode = default, string UndoName = "")
+		{
+			RecordCall("DoScript: " + Script);
+			return null;
+		}
+
+		public Document ActiveDocument
+		{
+			get => Documents.Items.LastOrDefault(d => d.Visible) ?? Documents.Items.LastOrDefault();
+			set
+			{
+				Documents.Remove(value);
+				Documents.AddNew(value);
+			}
+		}
+
+		/// <summary>Opens a saved document (or returns it if it is open already).</summary>
+		public object Open(object From, bool ShowingWindow = true, idOpenOptions OpenOption = default)
+		{
+			var path = Path.GetFullPath((string)From);
+			var open = Documents.Items.FirstOrDefault(d => d.FullName == path);
+			if (open != null && OpenOption != idOpenOptions.idOpenCopy)
+				return open;
+			var document = Document.Load(path);
+			document.Visible = ShowingWindow;
+			return Documents.AddNew(document);
+		}
+
+		public void Quit(idSaveOptions SaveOptions = idSaveOptions.idAsk)
+		{
+			foreach (var document in Documents.Items.ToList())
+				document.Close(SaveOptions);
+		}
+	}
+}

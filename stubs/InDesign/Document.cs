@@ -1,0 +1,70 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.IO;
+using System.Linq;
+using System.Runtime.Serialization.Formatters.Binary;
+
+namespace InDesign
+{
+	/// <summary>
+	/// A document. Saving writes the whole object graph to the file; opening reads it back.
+	/// </summary>
+	public partial class Document
+	{
+		private static int untitled;
+		private readonly string untitledName = "Untitled-" + ++untitled;
+
+		public string FullName => Get<string>();
+		public string FilePath => FullName == "" ? "" : Path.GetDirectoryName(FullName);
+		public string Name => FullName == "" ? untitledName : Path.GetFileName(FullName);
+		public bool Saved => FullName != "";
+		public bool Modified { get; internal set; } = true;
+		public bool Visible { get; set; } = true;
+
+		/// <summary>Saves to the given file, or to the file it came from.</summary>
+		public Document Save(object To = null, bool Stationery = false, object VersionComments = null, bool ForceSave = false)
+		{
+			var path = To as string ?? FullName;
+			if (path == "")
+				throw new InvalidOperationException("The document has never been saved: give a file name.");
+			path = System.IO.Path.GetFullPath(path);
+			Write(path);
+			Set(path, nameof(FullName));
+			Modified = false;
+			return this;
+		}
+
+		public void SaveACopy(object To, bool Stationery = false) => Write(System.IO.Path.GetFullPath((string)To));
+
+		public void Close(idSaveOptions Saving = idSaveOptions.idAsk, object SavingIn = null, object VersionComments = null, bool ForceSave = false)
+		{
+			if (Saving == idSaveOptions.idYes || SavingIn is string)
+				Save(SavingIn);
+			(Parent as Application)?.Documents.Remove(this);
+		}
+
+		/// <summary>The whole document, without its link to the application, goes to the file.</summary>
+		private void Write(string path)
+		{
+			using (var stream = File.Create(path))
+				new BinaryFormatter().Serialize(stream, this);
+		}
+
+		internal static Document Load(string path)
+		{
+			Document document;
+			using (var stream = File.OpenRead(path))
+				document = (Document)new BinaryFormatter().Deserialize(stream);
+			document.Set(path, nameof(FullName));
+			document.Modified = false;
+			return document;
+		}
+
+		/// <summary>The paragraph style of that name, made when there is none (as a tagged-text import does).</summary>
+		internal ParagraphStyle ParagraphStyleNamed(string name) =>
+			ParagraphStyles.Items.FirstOrDefault(s => s.Name == name) ?? ParagraphStyles.AddNew(new ParagraphStyle { Name = name });
+
+		internal CharacterStyle CharacterStyleNamed(string name) =>
+			CharacterStyles.Items.FirstOrDefault(s => s.Name == name) ?? CharacterStyles.AddNew(new CharacterStyle { Name = name });
+	}
+}

@@ -1,0 +1,140 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+// Every host object keeps its properties in a property bag; collections and text are written by hand.
+using System;
+using System.Collections.Generic;
+using System.Runtime.CompilerServices;
+using System.Runtime.Serialization;
+
+namespace InDesign
+{
+	/// <summary>
+	/// Base of every host object. Derives from MarshalByRefObject so that the program's transparent
+	/// proxy can stand for it, and is serializable so that a saved document is the object graph.
+	/// </summary>
+	[Serializable]
+	public abstract class ModelObject : MarshalByRefObject
+	{
+		private static int nextId = 1;
+		private readonly Dictionary<string, object> values = new Dictionary<string, object>();
+		private readonly Dictionary<string, string> labels = new Dictionary<string, string>();
+
+		protected ModelObject()
+		{
+			Id = nextId++;
+		}
+
+		/// <summary>The owner. A link to the application is not saved with a document.</summary>
+		public object Parent
+		{
+			get => (object)application ?? parent;
+			internal set
+			{
+				application = value as Application;
+				parent = application == null ? value : null;
+			}
+		}
+
+		[NonSerialized]
+		private Application application;
+		private object parent;
+
+		public int Id { get; private set; }
+		public string Label { get => Get<string>(); set => Set(value); }
+
+		public void InsertLabel(string Key, string Value) => labels[Key] = Value ?? "";
+		public string ExtractLabel(string Key) => labels.TryGetValue(Key, out var value) ? value : "";
+
+		/// <summary>A host object stays valid until it is deleted from its collection.</summary>
+		public bool IsValid => !Deleted;
+		internal bool Deleted { get; set; }
+
+		/// <summary>The application that owns this object, found through the parents.</summary>
+		internal Application Application
+		{
+			get
+			{
+				object o = this;
+				while (o is ModelObject m && !(o is Application))
+					o = m.Parent;
+				return o as Application;
+			}
+		}
+
+		/// <summary>The document this object belongs to, found through the parents.</summary>
+		internal Document OwnerDocument
+		{
+			get
+			{
+				object o = this;
+				while (o is ModelObject m && !(o is Document))
+					o = m.Parent;
+				return o as Document;
+			}
+		}
+
+		/// <summary>Objects made after a document is opened get ids that its objects do not have.</summary>
+		[OnDeserialized]
+		private void AfterLoad(StreamingContext context)
+		{
+			if (nextId <= Id)
+				nextId = Id + 1;
+		}
+
+		internal bool TryGetValue(string name, out object value) => values.TryGetValue(name, out value);
+
+		/// <summary>
+		/// Reads a property. An unset string reads as empty; an unset collection or preferences
+		/// object is created on first use, as the host always has one; anything else reads as its
+		/// default.
+		/// </summary>
+		protected virtual T Get<T>([CallerMemberName] string name = null)
+		{
+			if (values.TryGetValue(name, out var value))
+				return Convert<T>(value);
+			if (typeof(T) == typeof(string))
+				return (T)(object)"";
+			if (typeof(ModelObject).IsAssignableFrom(typeof(T)) && IsOwnedPart(typeof(T)))
+			{
+				var part = (ModelObject)Activator.CreateInstance(typeof(T));
+				part.Parent = this;
+				values[name] = part;
+				return (T)(object)part;
+			}
+			return default(T);
+		}
+
+		protected virtual void Set(object value, [CallerMemberName] string name = null) => values[name] = value;
+
+		/// <summary>Collections and preference objects belong to their owner and always exist.</summary>
+		private static bool IsOwnedPart(Type type)
+		{
+			var n = type.Name;
+			return type.BaseType != null && type.BaseType.IsGenericType
+				|| n.EndsWith("Preference") || n.EndsWith("Option") || n.EndsWith("Setting") || n.EndsWith("Default");
+		}
+
+		internal static T Convert<T>(object value)
+		{
+			if (value == null || value is T)
+				return (T)value;
+			var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);
+			if (target.IsEnum)
+				return (T)Enum.ToObject(target, value);
+			if (value is IConvertible && typeof(IConvertible).IsAssignableFrom(target))
+				return (T)System.Convert.ChangeType(value, target, System.Globalization.CultureInfo.InvariantCulture);
+			return (T)value;
+		}
+
+		/// <summary>A member whose work is the host's screen or engine: the call is recorded only.</summary>
+		protected void Record(string member) => Application?.RecordCall(GetType().Name + "." + member);
+
+		/// <summary>A member that answers from the host's engine: recorded, and answers the default.</summary>
+		protected T Call<T>(string member)
+		{
+			Record(member);
+			return default(T);
+		}
+
+		public override object InitializeLifetimeService() => null;
+	}
+}

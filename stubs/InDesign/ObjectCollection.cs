@@ -1,0 +1,85 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Runtime.InteropServices;
+
+namespace InDesign
+{
+	/// <summary>
+	/// A host collection: indexed from 1 by number (negative numbers count from the end) or by
+	/// name, as the host's collections are. Items are kept here unless a derived collection
+	/// gathers them from elsewhere.
+	/// </summary>
+	[Serializable]
+	public abstract class ObjectCollection<T> : ModelObject, IEnumerable where T : class
+	{
+		private readonly List<T> items = new List<T>();
+
+		/// <summary>The items in order; a derived collection may gather them instead.</summary>
+		internal virtual IList<T> Items => items;
+
+		public int Count => Items.Count;
+
+		public object this[object index]
+		{
+			get
+			{
+				var list = Items;
+				if (index is string name)
+				{
+					var found = list.FirstOrDefault(x => NameOf(x) == name);
+					if (found == null)
+						throw new COMException("Object not found: " + name, 33794);
+					return found;
+				}
+				int i = System.Convert.ToInt32(index);
+				int at = i < 0 ? list.Count + i : i - 1;
+				if (at < 0 || at >= list.Count)
+					throw new COMException("Index out of range: " + i, 33794);
+				return list[at];
+			}
+		}
+
+		public object ItemByName(string name) => this[name];
+		public object FirstItem() => this[1];
+		public object LastItem() => this[-1];
+		public object AnyItem() => this[1];
+		public object NextItem(object obj) => this[Position(obj) + 2];
+		public object PreviousItem(object obj) => this[Position(obj)];
+		public object[] Everything() => Items.Cast<object>().ToArray();
+
+		public IEnumerator GetEnumerator() => Items.ToList().GetEnumerator();
+
+		private int Position(object obj)
+		{
+			int at = Items.IndexOf(obj as T);
+			if (at < 0)
+				throw new COMException("Object is not in the collection", 33794);
+			return at;
+		}
+
+		private static string NameOf(object o) =>
+			o.GetType().GetProperty("Name")?.GetValue(o) as string;
+
+		/// <summary>Adds a new item owned by this collection's owner and returns it.</summary>
+		internal TItem AddNew<TItem>(TItem item) where TItem : class, T
+		{
+			if (item is ModelObject m)
+				m.Parent = Parent;
+			items.Add(item);
+			return item;
+		}
+
+		internal void Insert(int at, T item) => items.Insert(at, item);
+
+		internal void Remove(T item)
+		{
+			items.Remove(item);
+			if (item is ModelObject m)
+				m.Deleted = true;
+		}
+	}
+}

@@ -1,0 +1,116 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Text;
+using System.Text.RegularExpressions;
+
+namespace InDesign
+{
+	/// <summary>
+	/// Reads a tagged-text file (or a plain text file) for Place: its text, and the paragraph and
+	/// character styles that its ParaStyle and CharStyle tags name. Other tags are passed over.
+	/// </summary>
+	internal class TaggedText
+	{
+		private readonly List<Tuple<string, string, string>> runs = new List<Tuple<string, string, string>>();
+
+		internal static TaggedText Read(string fileName)
+		{
+			var result = new TaggedText();
+			var content = File.ReadAllText(fileName);
+			var lines = content.Replace("\r\n", "\n").Replace('\r', '\n').Split('\n').ToList();
+			bool tagged = lines.Count > 0 && Regex.IsMatch(lines[0], @"^<(ASCII|UNICODE|ANSI)-\w+>");
+			if (tagged)
+				lines.RemoveAt(0);
+			while (lines.Count > 0 && lines[lines.Count - 1] == "")
+				lines.RemoveAt(lines.Count - 1);
+			for (int i = 0; i < lines.Count; i++)
+			{
+				var end = i < lines.Count - 1 ? "\r" : "";
+				if (tagged)
+					result.ReadTaggedLine(lines[i], end);
+				else
+					result.runs.Add(Tuple.Create(lines[i] + end, (string)null, (string)null));
+			}
+			return result;
+		}
+
+		private void ReadTaggedLine(string line, string end)
+		{
+			string paraStyle = null, charStyle = null;
+			var text = new StringBuilder();
+			for (int i = 0; i < line.Length; i++)
+			{
+				char c = line[i];
+				if (c == '\\' && i + 1 < line.Length)
+				{
+					text.Append(line[++i]);
+				}
+				else if (c == '<')
+				{
+					int close = TagEnd(line, i);
+					var tag = line.Substring(i + 1, close - i - 1);
+					i = close;
+					if (tag.StartsWith("ParaStyle:"))
+						paraStyle = tag.Substring(10);
+					else if (tag.StartsWith("CharStyle:"))
+					{
+						Flush(text, paraStyle, charStyle);
+						charStyle = tag.Substring(10) == "" ? null : tag.Substring(10);
+					}
+					else if (Regex.IsMatch(tag, @"^0x[0-9A-Fa-f]+$"))
+						text.Append(char.ConvertFromUtf32(Convert.ToInt32(tag.Substring(2), 16)));
+				}
+				else
+				{
+					text.Append(c);
+				}
+			}
+			text.Append(end);
+			Flush(text, paraStyle, charStyle);
+		}
+
+		/// <summary>The closing bracket of a tag; tags may hold tags, and escaped brackets.</summary>
+		private static int TagEnd(string line, int open)
+		{
+			int depth = 0;
+			for (int i = open; i < line.Length; i++)
+			{
+				if (line[i] == '\\')
+					i++;
+				else if (line[i] == '<')
+					depth++;
+				else if (line[i] == '>' && --depth == 0)
+					return i;
+			}
+			return line.Length - 1;
+		}
+
+		private void Flush(StringBuilder text, string paraStyle, string charStyle)
+		{
+			if (text.Length > 0)
+				runs.Add(Tuple.Create(text.ToString(), paraStyle, charStyle));
+			text.Clear();
+		}
+
+		internal string Text => string.Concat(runs.Select(r => r.Item1));
+
+		/// <summary>Puts the text in the story in place of [at, at+count), with the named styles.</summary>
+		internal void InsertInto(Story story, int at, int count)
+		{
+			story.Replace(at, count, Text);
+			var document = story.OwnerDocument;
+			int position = at;
+			foreach (var run in runs)
+			{
+				if (run.Item2 != null && document != null)
+					story.SetFormat(position, run.Item1.Length, nameof(Paragraph.AppliedParagraphStyle), document.ParagraphStyleNamed(run.Item2));
+				if (run.Item3 != null && document != null)
+					story.SetFormat(position, run.Item1.Length, nameof(Paragraph.AppliedCharacterStyle), document.CharacterStyleNamed(run.Item3));
+				position += run.Item1.Length;
+			}
+		}
+	}
+}

@@ -1,0 +1,185 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Runtime.CompilerServices;
+
+namespace InDesign
+{
+	/// <summary>
+	/// A stretch of a story's text (character, word, line, paragraph, insertion point, ...).
+	/// Formatting lives on the story's characters: a property set on a range is set on each of
+	/// its characters, and read from its first one, then from the applied character style and
+	/// the applied paragraph style.
+	/// </summary>
+	[Serializable]
+	public abstract class TextRange : ModelObject
+	{
+		private Story story;
+		private int start;
+		private int length;
+
+		internal virtual Story OwnerStory => story;
+		internal virtual int TextStart => start;
+		internal virtual int TextLength => length;
+		internal int TextEnd => TextStart + TextLength;
+
+		internal T Bind<T>(Story owner, int from, int count) where T : TextRange
+		{
+			story = owner;
+			start = from;
+			length = count;
+			Parent = owner;
+			return (T)this;
+		}
+
+		internal static T Make<T>(Story owner, int from, int count) where T : TextRange, new() =>
+			new T().Bind<T>(owner, from, count);
+
+		public string Contents
+		{
+			get => OwnerStory.Text.Substring(TextStart, TextLength);
+			set => OwnerStory.Replace(TextStart, TextLength, value ?? "");
+		}
+
+		public Story ParentStory => OwnerStory;
+		public int Index => TextStart;
+
+		public Characters Characters => Collection<Characters>();
+		public Words Words => Collection<Words>();
+		public Lines Lines => Collection<Lines>();
+		public Paragraphs Paragraphs => Collection<Paragraphs>();
+		public InsertionPoints InsertionPoints => Collection<InsertionPoints>();
+		public TextStyleRanges TextStyleRanges => Collection<TextStyleRanges>();
+		public TextColumns TextColumns => Collection<TextColumns>();
+		public Texts Texts => Collection<Texts>();
+
+		private TColl Collection<TColl>() where TColl : ModelObject, ITextCollection, new()
+		{
+			var c = new TColl();
+			c.Of(this);
+			return c;
+		}
+
+		/// <summary>The frames that show this text: all of a story's text stands in its first frame.</summary>
+		public object[] ParentTextFrames => OwnerStory.FirstFrame == null ? new object[0] : new object[] { OwnerStory.FirstFrame };
+
+		/// <summary>
+		/// Simple composition: each paragraph is one line, a line is as deep as its leading, and
+		/// the first baseline sits one leading below the frame's top.
+		/// </summary>
+		public double Baseline
+		{
+			get
+			{
+				var frame = OwnerStory.FirstFrame;
+				double top = frame == null ? 0 : frame.Bounds[0];
+				int line = OwnerStory.Text.Substring(0, TextStart).Count(c => c == '\r');
+				return top + (line + 1) * LineDepth();
+			}
+		}
+
+		internal double LineDepth()
+		{
+			var leading = Get<object>(nameof(Paragraph.Leading));
+			if (leading is double d && d > 0)
+				return d;
+			var size = Get<object>(nameof(Paragraph.PointSize));
+			return (size is double s && s > 0 ? s : 12) * 1.2;
+		}
+
+		public void ApplyParagraphStyle(ParagraphStyle Using, bool ClearingOverrides = true)
+		{
+			foreach (Paragraph p in Paragraphs)
+			{
+				if (ClearingOverrides)
+					OwnerStory.ClearFormatting(p.TextStart, p.TextLength);
+				OwnerStory.SetFormat(p.TextStart, Math.Max(p.TextLength, 1), nameof(Paragraph.AppliedParagraphStyle), Using);
+			}
+		}
+
+		public void ApplyCharacterStyle(CharacterStyle Using) => Set(Using, nameof(Paragraph.AppliedCharacterStyle));
+
+		public void ApplyStyle(object Using, bool ClearingOverrides = true)
+		{
+			if (Using is ParagraphStyle ps)
+				ApplyParagraphStyle(ps, ClearingOverrides);
+			else
+				ApplyCharacterStyle(Using as CharacterStyle);
+		}
+
+		public void ClearOverrides(object OverridesToClear = null) => OwnerStory.ClearFormatting(TextStart, TextLength, keepStyles: true);
+
+		public void Delete() => Contents = "";
+		public void Remove() => Contents = "";
+		public void Select(object ExistingSelection = null) => Record(nameof(Select));
+
+		/// <summary>Places a file at this text: a tagged-text file's text (or a plain text file's) replaces it.</summary>
+		public object Place(string FileName, bool ShowingOptions = false, object WithProperties = null)
+		{
+			TaggedText.Read(FileName).InsertInto(OwnerStory, TextStart, TextLength);
+			return new object[] { OwnerStory };
+		}
+
+		protected override T Get<T>([CallerMemberName] string name = null)
+		{
+			var story = OwnerStory;
+			if (story == null)
+				return base.Get<T>(name);
+			if (story.TryGetFormat(TextStart, TextLength, name, out var value))
+				return Convert<T>(value);
+			return base.Get<T>(name);
+		}
+
+		protected override void Set(object value, [CallerMemberName] string name = null)
+		{
+			if (OwnerStory == null)
+				base.Set(value, name);
+			else
+				OwnerStory.SetFormat(TextStart, TextLength, name, value);
+		}
+	}
+
+	/// <summary>The text collections of a text range.</summary>
+	internal interface ITextCollection
+	{
+		void Of(TextRange range);
+	}
+
+	/// <summary>A collection of the pieces of a text range, worked out from its text each time.</summary>
+	[Serializable]
+	public abstract class TextCollection<T> : ObjectCollection<T>, ITextCollection where T : TextRange, new()
+	{
+		private TextRange range;
+
+		void ITextCollection.Of(TextRange of)
+		{
+			range = of;
+			Parent = of;
+		}
+
+		internal Story Story => range.OwnerStory;
+
+		internal override IList<T> Items => Pieces(range.OwnerStory.Text, range.TextStart, range.TextEnd)
+			.Select(p => TextRange.Make<T>(range.OwnerStory, p.Item1, p.Item2)).ToList();
+
+		/// <summary>The (start, length) of each piece that lies in [from, to) of the text.</summary>
+		internal abstract IEnumerable<Tuple<int, int>> Pieces(string text, int from, int to);
+
+		/// <summary>Pieces that end at a separator (kept with the piece before it).</summary>
+		internal static IEnumerable<Tuple<int, int>> SplitAfter(string text, int from, int to, Func<int, bool> endsAt)
+		{
+			int pieceStart = from;
+			while (pieceStart > 0 && !endsAt(pieceStart - 1))
+				pieceStart--;
+			for (int i = pieceStart; i < text.Length && pieceStart < Math.Max(to, from + 1); i++)
+			{
+				if (endsAt(i) || i == text.Length - 1)
+				{
+					yield return Tuple.Create(pieceStart, i + 1 - pieceStart);
+					pieceStart = i + 1;
+				}
+			}
+		}
+	}
+}

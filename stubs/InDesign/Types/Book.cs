@@ -1,0 +1,19 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class Book : ModelObject
+	{
+		public bool AutomaticPagination { get => Get<bool>(); set => Set(value); }
+		public BookContents BookContents { get => Get<BookContents>(); set => Set(value); }
+		public string FilePath { get => Get<string>(); set => Set(value); }
+		public string FullName { get => Get<string>(); set => Set(value); }
+		public int Index { get => Get<int>(); set => Set(value); }
+		public object Modified { get => Get<object>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public void Save(object arg1 = null, object arg2 = null, bool arg3 = default) => Record(nameof(Save));
+		public object Saved { get => Get<object>(); set => Set(value); }
+		public object StyleSourceDocument { get => Get<object>(); set => Set(value); }
+		public object UpdateAllNumbers() => Call<object>(nameof(UpdateAllNumbers));
+	}
+}

@@ -1,0 +1,24 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class Change : ModelObject
+	{
+		public void Accept() => Record(nameof(Accept));
+		public object ChangeType { get => Get<object>(); set => Set(value); }
+		public Characters Characters { get => Get<Characters>(); set => Set(value); }
+		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
+		public Events Events { get => Get<Events>(); set => Set(value); }
+		public int Index { get => Get<int>(); set => Set(value); }
+		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
+		public Lines Lines { get => Get<Lines>(); set => Set(value); }
+		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
+		public object StoryOffset { get => Get<object>(); set => Set(value); }
+		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
+		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
+		public object TextVariableInstances { get => Get<object>(); set => Set(value); }
+		public Texts Texts { get => Get<Texts>(); set => Set(value); }
+		public string UserName { get => Get<string>(); set => Set(value); }
+		public Words Words { get => Get<Words>(); set => Set(value); }
+	}
+}

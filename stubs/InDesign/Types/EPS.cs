@@ -1,0 +1,39 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class EPS : ModelObject
+	{
+		public object AbsoluteFlip { get => Get<object>(); set => Set(value); }
+		public object AbsoluteHorizontalScale { get => Get<object>(); set => Set(value); }
+		public object AbsoluteRotationAngle { get => Get<object>(); set => Set(value); }
+		public object AbsoluteVerticalScale { get => Get<object>(); set => Set(value); }
+		public object AppliedObjectStyle { get => Get<object>(); set => Set(value); }
+		public object FillColor { get => Get<object>(); set => Set(value); }
+		public object FillTint { get => Get<object>(); set => Set(value); }
+		public object FillTransparencySettings { get => Get<object>(); set => Set(value); }
+		public object Flip { get => Get<object>(); set => Set(value); }
+		public object GeometricBounds { get => Get<object>(); set => Set(value); }
+		public object HorizontalLayoutConstraints { get => Get<object>(); set => Set(value); }
+		public object HorizontalScale { get => Get<object>(); set => Set(value); }
+		public object ImageTypeName { get => Get<object>(); set => Set(value); }
+		public int Index { get => Get<int>(); set => Set(value); }
+		public object ItemLayer { get => Get<object>(); set => Set(value); }
+		public Link ItemLink { get => Get<Link>(); set => Set(value); }
+		public object LocalDisplaySetting { get => Get<object>(); set => Set(value); }
+		public object Locked { get => Get<object>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public object Nonprinting { get => Get<object>(); set => Set(value); }
+		public object Overridden { get => Get<object>(); set => Set(value); }
+		public object OverriddenMasterPageItem { get => Get<object>(); set => Set(value); }
+		public Page ParentPage { get => Get<Page>(); set => Set(value); }
+		public object RotationAngle { get => Get<object>(); set => Set(value); }
+		public object ShearAngle { get => Get<object>(); set => Set(value); }
+		public TextWrapPreference TextWrapPreferences { get => Get<TextWrapPreference>(); set => Set(value); }
+		public object TransparencySettings { get => Get<object>(); set => Set(value); }
+		public object VerticalLayoutConstraints { get => Get<object>(); set => Set(value); }
+		public object VerticalScale { get => Get<object>(); set => Set(value); }
+		public object Visible { get => Get<object>(); set => Set(value); }
+		public object VisibleBounds { get => Get<object>(); set => Set(value); }
+	}
+}

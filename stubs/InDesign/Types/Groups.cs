@@ -1,0 +1,9 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class Groups : ObjectCollection<Group>
+	{
+		public Group Add(object[] arg1) => Call<Group>(nameof(Add));
+	}
+}

@@ -1,0 +1,15 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class LayoutGridDataInformation : ModelObject
+	{
+		public object AppliedFont { get => Get<object>(); set => Set(value); }
+		public object CharacterAki { get => Get<object>(); set => Set(value); }
+		public object FontStyle { get => Get<object>(); set => Set(value); }
+		public object HorizontalScale { get => Get<object>(); set => Set(value); }
+		public object LineAki { get => Get<object>(); set => Set(value); }
+		public object PointSize { get => Get<object>(); set => Set(value); }
+		public object VerticalScale { get => Get<object>(); set => Set(value); }
+	}
+}

@@ -1,0 +1,18 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class Library : ModelObject
+	{
+		public Assets Assets { get => Get<Assets>(); set => Set(value); }
+		public void Close() => Record(nameof(Close));
+		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
+		public Events Events { get => Get<Events>(); set => Set(value); }
+		public string FilePath { get => Get<string>(); set => Set(value); }
+		public string FullName { get => Get<string>(); set => Set(value); }
+		public Panel IDAssociatedPanel() => Call<Panel>(nameof(IDAssociatedPanel));
+		public int Index { get => Get<int>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public Asset Store(object arg1) => Call<Asset>(nameof(Store));
+	}
+}

@@ -1,0 +1,11 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class Swatch : ModelObject
+	{
+		public int Index { get => Get<int>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public object ParentColorGroup { get => Get<object>(); set => Set(value); }
+	}
+}

@@ -1,0 +1,28 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class TextFramePreference : ModelObject
+	{
+		public object AutoSizingReferencePoint { get => Get<object>(); set => Set(value); }
+		public object AutoSizingType { get => Get<object>(); set => Set(value); }
+		public object FirstBaselineOffset { get => Get<object>(); set => Set(value); }
+		public object IgnoreWrap { get => Get<object>(); set => Set(value); }
+		public object InsetSpacing { get => Get<object>(); set => Set(value); }
+		public double MinimumFirstBaselineOffset { get => Get<double>(); set => Set(value); }
+		public object MinimumHeightForAutoSizing { get => Get<object>(); set => Set(value); }
+		public object MinimumWidthForAutoSizing { get => Get<object>(); set => Set(value); }
+		public int TextColumnCount { get => Get<int>(); set => Set(value); }
+		public double TextColumnFixedWidth { get => Get<double>(); set => Set(value); }
+		public double TextColumnGutter { get => Get<double>(); set => Set(value); }
+		public object TextColumnMaxWidth { get => Get<object>(); set => Set(value); }
+		public bool UseFixedColumnWidth { get => Get<bool>(); set => Set(value); }
+		public object UseFlexibleColumnWidth { get => Get<object>(); set => Set(value); }
+		public object UseMinimumHeightForAutoSizing { get => Get<object>(); set => Set(value); }
+		public object UseMinimumWidthForAutoSizing { get => Get<object>(); set => Set(value); }
+		public object UseNoLineBreaksForAutoSizing { get => Get<object>(); set => Set(value); }
+		public object VerticalBalanceColumns { get => Get<object>(); set => Set(value); }
+		public object VerticalJustification { get => Get<object>(); set => Set(value); }
+		public int VerticalThreshold { get => Get<int>(); set => Set(value); }
+	}
+}

@@ -14,6 +14,7 @@ using Newtonsoft.Json.Linq;
 using NetLoc;
 using Paratext.Data;
 using Paratext.Data.Archiving;
+using Paratext.Base.DBLServices;
 using Paratext.Data.DBLServices;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.RegistryServerAccess;

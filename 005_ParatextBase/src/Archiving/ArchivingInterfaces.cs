@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.Xml;
+using Paratext.Base.DBLServices;
 using Paratext.Data.DBLServices;
 using SIL.Scripture;
 

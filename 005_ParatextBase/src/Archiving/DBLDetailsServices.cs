@@ -7,6 +7,7 @@ using Newtonsoft.Json.Linq;
 using Paratext.Base.Archiving;
 using Paratext.Data;
 using Paratext.Data.Archiving;
+using Paratext.Base.DBLServices;
 using Paratext.Data.DBLServices;
 using Paratext.Data.Users;
 using PtxUtils.Progress;

@@ -1,5 +1,5 @@
 using Paratext.Data.Archiving;
-using Paratext.Data.DBLServices.DBLMetadata;
+using static Paratext.Base.DBLServices.DBLMetadata;
 using System.Collections.Generic;
 using Newtonsoft.Json.Linq;
 using System.Text;

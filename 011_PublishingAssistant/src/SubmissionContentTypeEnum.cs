@@ -10,6 +10,8 @@ namespace PublishingAssistant
 		InsidePDF,
 		CoverPDF,
 		CoverJPG,
-		Backup
+		Backup,
+		/// <summary>A PDF that failed the printer's checks; a submission can hold several.</summary>
+		InvalidPDF
 	}
 }

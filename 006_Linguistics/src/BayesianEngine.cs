@@ -46,7 +46,7 @@ namespace Linguistics
 		/// <param name="junctures">	The junctures. </param>
 		/// <param name="debug">		true to debug. </param>
 		/// <returns>	A List&lt;ScoredJuncture&gt; </returns>
-        public List<ScoredJuncture> ScoreBayes(Item srcItem, List<Juncture> junctures, bool debug)
+        public List<ScoredJuncture> ScoreBayes(Item srcItem, List<Juncture> junctures, bool debug = false)
         {
             // Prescores come from the default scorer, so the later fallback to Prescore / 1000
             // stays on that scorer's scale.

@@ -96,7 +96,7 @@ namespace Linguistics
 
 		public static string GetGlossCorrectionPath(string srcLanguage, string trgtLanguage)
 		{
-			return Path.Combine(Paratext.Data.ScrTextCollection.GlossingDirectory,
+			return Path.Combine(global::Paratext.Data.ScrTextCollection.GlossingDirectory,
 				$"Corrections {srcLanguage}-{trgtLanguage}.xml");
 		}
 

@@ -58,7 +58,7 @@ namespace Linguistics.Morph
         {
             var corpus = new Corpus("SemanticDB", "SemanticDB", "N/A", "Arial", 10, DateTime.Now);
             foreach (string verse in Verses)
-                corpus.AddVerse(verse, "");
+                corpus.AddVerse(verse, "", new StringRange[0]);
             corpus.Seal();
             return corpus;
         }

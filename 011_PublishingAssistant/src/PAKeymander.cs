@@ -9,7 +9,6 @@ using Paratext.Data;
 using PtxUtils;
 using PublishingAssistant.Utilities;
 using File = System.IO.File;
-using ShellFinder = Paratext.Data.ShellFinder;
 
 namespace PublishingAssistant
 {

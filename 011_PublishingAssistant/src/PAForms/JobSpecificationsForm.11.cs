@@ -12,7 +12,6 @@ using NetLoc;
 using Paratext.Data;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.Repository;
-using Paratext.Data.ScrVers;
 using Paratext.Data.Users;
 using PtxUtils;
 using PtxUtils.Progress;

@@ -28,11 +28,6 @@ namespace SIL.Scripture
 			AddRange(firstBook, lastBook);
 		}
 
-		/// <summary>The books from firstBook to lastBook (ids), both included.</summary>
-		public BookSet(string firstBook, string lastBook) : this(Canon.BookIdToNumber(firstBook), Canon.BookIdToNumber(lastBook))
-		{
-		}
-
 		/// <summary>The books named by the ids; an entry may hold several ids separated by spaces or commas.</summary>
 		public BookSet(IEnumerable<string> bookIds)
 		{
@@ -47,15 +42,11 @@ namespace SIL.Scripture
 			}
 		}
 
-		public BookSet(IEnumerable<int> bookNumbers)
-		{
-			foreach (int num in bookNumbers ?? Enumerable.Empty<int>())
-				Add(num);
-		}
-
 		/// <summary>A copy of another set.</summary>
-		public BookSet(BookSet other) : this(other?.books ?? Enumerable.Empty<int>())
+		public BookSet(BookSet other)
 		{
+			if (other != null)
+				books.UnionWith(other.books);
 		}
 
 		public int Count => books.Count;
@@ -67,9 +58,6 @@ namespace SIL.Scripture
 		/// <summary>The first selected book number, or 0 when none is selected.</summary>
 		public int FirstSelectedBookNum => books.Count == 0 ? 0 : books.Min;
 
-		/// <summary>The last selected book number, or 0 when none is selected.</summary>
-		public int LastSelectedBookNum => books.Count == 0 ? 0 : books.Max;
-
 		/// <summary>The selected book ids separated by spaces, as a job's settings keep them.</summary>
 		public string Books => AllIds();
 
@@ -78,7 +66,8 @@ namespace SIL.Scripture
 
 		public bool IsSelected(int bookNum) => books.Contains(bookNum);
 
-		public bool IsSelected(string bookId) => IsSelected(Canon.BookIdToNumber(bookId));
+		/// <summary>The first selected book after bookNum, or bookNum itself when none follows it.</summary>
+		public int NextSelected(int bookNum) => books.Where(b => b > bookNum).DefaultIfEmpty(bookNum).First();
 
 		public void Add(int bookNum)
 		{
@@ -87,18 +76,12 @@ namespace SIL.Scripture
 			books.Add(bookNum);
 		}
 
-		public void Add(string bookId) => Add(Canon.BookIdToNumber(bookId));
-
 		public void Remove(int bookNum) => books.Remove(bookNum);
-
-		public void Clear() => books.Clear();
 
 		private void AddRange(int firstBook, int lastBook)
 		{
 			for (int num = firstBook; num <= lastBook; num++)
 				Add(num);
 		}
-
-		public override string ToString() => AllIds();
 	}
 }

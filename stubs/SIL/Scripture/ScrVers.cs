@@ -14,11 +14,6 @@ namespace SIL.Scripture
 		{
 		}
 
-		/// <summary>The versification of a name known to Versification.Table (a type's name or a loaded file).</summary>
-		public ScrVers(string name) : this(Versification.Table.Implementation.Get(name))
-		{
-		}
-
 		public ScrVers(Versification data)
 		{
 			this.data = data ?? throw new ArgumentNullException(nameof(data));
@@ -31,18 +26,14 @@ namespace SIL.Scripture
 		/// <summary>The versification file, or "" when the data is built into the library.</summary>
 		public string FullPath => data.FullPath;
 
-		public int GetLastBook() => data.GetLastBook();
-
 		public int GetLastChapter(int bookNum) => data.GetLastChapter(bookNum);
 
 		public int GetLastVerse(int bookNum, int chapterNum) => data.GetLastVerse(bookNum, chapterNum);
 
-		/// <summary>Sets vref to a new reference: the same verse moved into this versification (vref's object is left as it is).</summary>
+		/// <summary>Moves the reference (the caller's variable) into this versification.</summary>
 		public void ChangeVersification(ref VerseRef vref)
 		{
-			VerseRef changed = vref.Clone();
-			changed.ChangeVersification(this);
-			vref = changed;
+			vref.ChangeVersification(this);
 		}
 
 		internal int ToStandard(int bbbcccvvv) => data.ToStandard(bbbcccvvv);

@@ -11,7 +11,7 @@ namespace SIL.Scripture
 	/// A Scripture reference: book, chapter and verse in a versification, written like "MAT 5:3". The verse part
 	/// may be a range ("3-5"), a list ("3,5") or carry a segment letter ("3a").
 	/// </summary>
-	public class VerseRef : IComparable<VerseRef>, IEquatable<VerseRef>
+	public struct VerseRef : IComparable<VerseRef>, IEquatable<VerseRef>
 	{
 		private static readonly Regex referencePattern = new Regex(@"^\s*([0-9A-Za-z]{3})\s+(\d+)(?::\s*(\d+[^\s]*))?\s*$");
 		private static readonly Regex versePartPattern = new Regex(@"^(\d+)([^\d-]*)(?:-(\d+)([^\d]*))?$");
@@ -21,11 +21,6 @@ namespace SIL.Scripture
 		private int verseNum;
 		private string verse; // the verse text when it is more than the number (a range, list or segment)
 		private ScrVers versification;
-
-		/// <summary>An empty reference (IsDefault).</summary>
-		public VerseRef()
-		{
-		}
 
 		public VerseRef(int bookNum, int chapterNum, int verseNum, ScrVers versification = null)
 		{
@@ -50,9 +45,8 @@ namespace SIL.Scripture
 		}
 
 		/// <summary>A reference from its text, like "MAT 5:3" or "GEN 1:1-3"; a text without a verse is verse 0.</summary>
-		public VerseRef(string text, ScrVers versification = null)
+		public VerseRef(string text, ScrVers versification = null) : this(0, 0, 0, versification)
 		{
-			this.versification = versification;
 			Parse(text);
 		}
 
@@ -65,7 +59,10 @@ namespace SIL.Scripture
 			versification = from.versification;
 		}
 
-		public VerseRef Clone() => new VerseRef(this);
+		public VerseRef Clone() => this;
+
+		/// <summary>The plain reference (a copy), as VerseControl.VerseRef is handed on.</summary>
+		public VerseRef ToVerseRef() => this;
 
 		/// <summary>Sets book, chapter and verse from a text like "MAT 5:3" or "GEN 1:1-3"; a text without a verse is verse 0.</summary>
 		public void Parse(string text)
@@ -78,7 +75,7 @@ namespace SIL.Scripture
 			Verse = m.Groups[3].Success ? m.Groups[3].Value : "0";
 		}
 
-		public static int GetBBBCCCVVV(int bookNum, int chapterNum, int verseNum) =>
+		internal static int GetBBBCCCVVV(int bookNum, int chapterNum, int verseNum) =>
 			bookNum * 1000000 + chapterNum * 1000 + verseNum;
 
 		public string Book
@@ -153,7 +150,7 @@ namespace SIL.Scripture
 		public bool IsDefault => bookNum == 0 && chapterNum == 0 && verseNum == 0 && verse == null && versification == null;
 
 		/// <summary>True when the verse part is a range or a list.</summary>
-		public bool HasMultiple => verse != null && (verse.Contains('-') || verse.Contains(','));
+		private bool HasMultiple => verse != null && (verse.Contains('-') || verse.Contains(','));
 
 		/// <summary>
 		/// True when the book exists and the chapter and every verse named lie within the versification (English
@@ -233,7 +230,7 @@ namespace SIL.Scripture
 
 		/// <summary>True when both references name the same book and chapter and share a verse.</summary>
 		public bool OverlapsAny(VerseRef other) =>
-			!ReferenceEquals(other, null) && bookNum == other.bookNum && chapterNum == other.chapterNum && AreOverlappingVersesRanges(Verse, other.Verse);
+			bookNum == other.bookNum && chapterNum == other.chapterNum && AreOverlappingVersesRanges(Verse, other.Verse);
 
 		/// <summary>
 		/// True when two verse parts ("3", "3-5", "3,7", "4a") share a verse. Different segments of one verse
@@ -324,22 +321,20 @@ namespace SIL.Scripture
 		public override string ToString() => Text;
 
 		public bool Equals(VerseRef other) =>
-			!ReferenceEquals(other, null) && bookNum == other.bookNum && chapterNum == other.chapterNum && verseNum == other.verseNum &&
+			bookNum == other.bookNum && chapterNum == other.chapterNum && verseNum == other.verseNum &&
 			verse == other.verse && (versification ?? ScrVers.English) == (other.versification ?? ScrVers.English);
 
-		public override bool Equals(object obj) => Equals(obj as VerseRef);
+		public override bool Equals(object obj) => obj is VerseRef other && Equals(other);
 
 		public override int GetHashCode() => BBBCCCVVV ^ (verse?.GetHashCode() ?? 0);
 
-		public static bool operator ==(VerseRef a, VerseRef b) => ReferenceEquals(a, null) ? ReferenceEquals(b, null) : a.Equals(b);
+		public static bool operator ==(VerseRef a, VerseRef b) => a.Equals(b);
 
-		public static bool operator !=(VerseRef a, VerseRef b) => !(a == b);
+		public static bool operator !=(VerseRef a, VerseRef b) => !a.Equals(b);
 
-		/// <summary>Orders by book, chapter and verse number, then by the verse text; null comes first.</summary>
+		/// <summary>Orders by book, chapter and verse number, then by the verse text.</summary>
 		public int CompareTo(VerseRef other)
 		{
-			if (ReferenceEquals(other, null))
-				return 1;
 			int result = BBBCCCVVV.CompareTo(other.BBBCCCVVV);
 			return result != 0 ? result : string.CompareOrdinal(Verse, other.Verse);
 		}
@@ -347,9 +342,5 @@ namespace SIL.Scripture
 		public static bool operator <(VerseRef a, VerseRef b) => a.CompareTo(b) < 0;
 
 		public static bool operator >(VerseRef a, VerseRef b) => a.CompareTo(b) > 0;
-
-		public static bool operator <=(VerseRef a, VerseRef b) => a.CompareTo(b) <= 0;
-
-		public static bool operator >=(VerseRef a, VerseRef b) => a.CompareTo(b) >= 0;
 	}
 }

@@ -82,9 +82,6 @@ namespace SIL.Scripture
 
 		private static int Int(Group g) => int.Parse(g.Value, CultureInfo.InvariantCulture);
 
-		/// <summary>The last book that has chapters in this versification.</summary>
-		public int GetLastBook() => lastVerses.Count == 0 ? 0 : lastVerses.Keys.Max();
-
 		/// <summary>The number of chapters of a book (0 for a book this versification does not hold).</summary>
 		public int GetLastChapter(int bookNum) => lastVerses.TryGetValue(bookNum, out int[] verses) ? verses.Length : 0;
 
@@ -138,12 +135,6 @@ namespace SIL.Scripture
 				lock (loaded)
 					loaded[name] = versification;
 				return versification;
-			}
-
-			public bool Exists(string name)
-			{
-				lock (loaded)
-					return loaded.ContainsKey(name) || Enum.TryParse(name, out ScrVersType _);
 			}
 
 			/// <summary>

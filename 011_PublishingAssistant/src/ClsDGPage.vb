@@ -44,7 +44,7 @@ Partial Public Class ClsDGPage
     Public Event CreateMissingFooterFrame(pgOK As InDesign.Page, ByRef footerFrameOK As IDTextFrame)
     Public Event CreateMissingNoteFrames(pgOK As InDesign.Page, ByRef noteFramePrimary As IDTextFrame, ByRef noteFrameSecondary As IDTextFrame)
 
-    Public Event GetExternalNotes(pg As InDesign.Page, isPrimaryDlgScript As Boolean)
+    Public Event GetExternalNotes(docName As String, appendToCollection As Boolean, ByRef externalNotes As Dictionary(Of String, String), activeCol As DGCols)
 
     Private Sub InitFrames()
         m_NoteFrame_Primary = Nothing

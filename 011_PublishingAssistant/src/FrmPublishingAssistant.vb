@@ -129,12 +129,5 @@ Partial Class FrmPublishingAssistant
     Friend WithEvents RestoreJobSafeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OpenInDesignToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents UpdateEmailAddressToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-
-    ''' <summary>
-    ''' UsedImplicitly only tells JetBrains code inspection not to report this field as unused. It
-    ''' has no effect when the program runs.
-    ''' </summary>
-    <UsedImplicitly>
-    Private isReady As Boolean
 End Class
 End Namespace

@@ -15,9 +15,9 @@ Partial Class FrmPublishingAssistant
     Friend WithEvents UpdateHelpToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents TimerCheckForUpdates As Timer
     Private WithEvents AutomaticallyUpdatePublishingAssistantToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripPlaceNotes As PtxUtils.ToolStripEx
-    Friend WithEvents ToolStripMoveNote As PtxUtils.ToolStripEx
-    Friend WithEvents ToolStripButtonSBSplitNotesFrame As PtxUtils.ToolStripButtonEx
+    Friend WithEvents ToolStripPlaceNotes As PublishingAssistant.ToolStripEx
+    Friend WithEvents ToolStripMoveNote As PublishingAssistant.ToolStripEx
+    Friend WithEvents ToolStripButtonSBSplitNotesFrame As PublishingAssistant.ToolStripButtonEx
     Friend WithEvents FileToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents CreateInDesignDocumentsToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
@@ -30,20 +30,20 @@ Partial Class FrmPublishingAssistant
     Friend WithEvents BackupJobToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents RestoreJobToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents TimerUploadUsageData As Timer
-    Friend WithEvents ToolStripButtonValidatePage As PtxUtils.ToolStripButtonEx
-    Friend WithEvents ToolStripButtonValidateAll As PtxUtils.ToolStripButtonEx
+    Friend WithEvents ToolStripButtonValidatePage As PublishingAssistant.ToolStripButtonEx
+    Friend WithEvents ToolStripButtonValidateAll As PublishingAssistant.ToolStripButtonEx
     Friend WithEvents ViewToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ChangeUserInterfaceToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ShowIconsToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripButtonPlaceNotes As PtxUtils.ToolStripButtonEx
+    Friend WithEvents ToolStripButtonPlaceNotes As PublishingAssistant.ToolStripButtonEx
     Friend WithEvents RefreshToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents DeleteJobsToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripNextBook As PtxUtils.ToolStripEx
-    Friend WithEvents ToolStripButtonNextBook As PtxUtils.ToolStripButtonEx
+    Friend WithEvents ToolStripNextBook As PublishingAssistant.ToolStripEx
+    Friend WithEvents ToolStripButtonNextBook As PublishingAssistant.ToolStripButtonEx
     Friend WithEvents LibraryManagerToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator11 As ToolStripSeparator
-    Friend WithEvents ToolStripExSeparator As PtxUtils.ToolStripEx
-    Friend WithEvents ToolStripButtonSBMoveNote As PtxUtils.ToolStripButtonEx
+    Friend WithEvents ToolStripExSeparator As PublishingAssistant.ToolStripEx
+    Friend WithEvents ToolStripButtonSBMoveNote As PublishingAssistant.ToolStripButtonEx
     Friend WithEvents EditDocXmpDataToolStripMenuItem As ToolStripMenuItem
 End Class
 End Namespace

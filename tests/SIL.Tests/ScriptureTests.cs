@@ -31,6 +31,15 @@ namespace SIL.Tests
 			Assert.That(new BookSet(new[] { set.Books }).SelectedBookIds, Is.EqualTo(new[] { "GEN", "MAT", "REV" }));
 			Assert.That(new BookSet(41, 43).AllIds(), Is.EqualTo("MRK LUK JHN"));
 			Assert.That(new BookSet().FirstSelectedBookNum, Is.EqualTo(0));
+			Assert.That(set.NextSelected(40), Is.EqualTo(66));
+			Assert.That(set.NextSelected(66), Is.EqualTo(66));
+
+			// A job's permissions file keeps the books through XmlSerializer.
+			var serializer = new System.Xml.Serialization.XmlSerializer(typeof(BookSet));
+			var text = new System.IO.StringWriter();
+			serializer.Serialize(text, set);
+			var read = (BookSet)serializer.Deserialize(new System.IO.StringReader(text.ToString()));
+			Assert.That(read.SelectedBookNumbers, Is.EqualTo(new[] { 1, 40, 66 }));
 		}
 
 		[Test]
@@ -103,6 +112,11 @@ namespace SIL.Tests
 			other.ChangeVersification(ref changed);
 			Assert.That(original.ToString(), Is.EqualTo("GEN 32:1"));
 			Assert.That(changed.ToString(), Is.EqualTo("GEN 31:55"));
+
+			// A layout's hidden chapter may carry a negative chapter: it is kept as it is.
+			var hidden = new VerseRef("GEN -1:5", ScrVers.English);
+			hidden.ChangeVersificationWithRanges(other);
+			Assert.That((hidden.ChapterNum, hidden.VerseNum), Is.EqualTo((-1, 5)));
 		}
 	}
 }

@@ -2,6 +2,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Xml.Serialization;
 
 namespace SIL.Scripture
 {
@@ -32,14 +33,7 @@ namespace SIL.Scripture
 		public BookSet(IEnumerable<string> bookIds)
 		{
 			foreach (string entry in bookIds ?? Enumerable.Empty<string>())
-			{
-				foreach (string id in (entry ?? "").Split(idSeparators, StringSplitOptions.RemoveEmptyEntries))
-				{
-					int num = Canon.BookIdToNumber(id);
-					if (num != 0)
-						books.Add(num);
-				}
-			}
+				AddIds(entry);
 		}
 
 		/// <summary>A copy of another set.</summary>
@@ -49,17 +43,29 @@ namespace SIL.Scripture
 				books.UnionWith(other.books);
 		}
 
+		[XmlIgnore]
 		public int Count => books.Count;
 
+		[XmlIgnore]
 		public IEnumerable<int> SelectedBookNumbers => books.ToList();
 
+		[XmlIgnore]
 		public IEnumerable<string> SelectedBookIds => books.Select(Canon.BookNumberToId).ToList();
 
 		/// <summary>The first selected book number, or 0 when none is selected.</summary>
+		[XmlIgnore]
 		public int FirstSelectedBookNum => books.Count == 0 ? 0 : books.Min;
 
-		/// <summary>The selected book ids separated by spaces, as a job's settings keep them.</summary>
-		public string Books => AllIds();
+		/// <summary>The selected book ids separated by spaces, as a job's settings and XML files keep them.</summary>
+		public string Books
+		{
+			get => AllIds();
+			set
+			{
+				books.Clear();
+				AddIds(value);
+			}
+		}
 
 		/// <summary>The selected book ids separated by spaces.</summary>
 		public string AllIds() => string.Join(" ", SelectedBookIds);
@@ -77,6 +83,17 @@ namespace SIL.Scripture
 		}
 
 		public void Remove(int bookNum) => books.Remove(bookNum);
+
+		/// <summary>Adds the books of a text of ids separated by spaces or commas; unknown ids are skipped.</summary>
+		private void AddIds(string ids)
+		{
+			foreach (string id in (ids ?? "").Split(idSeparators, StringSplitOptions.RemoveEmptyEntries))
+			{
+				int num = Canon.BookIdToNumber(id);
+				if (num != 0)
+					books.Add(num);
+			}
+		}
 
 		private void AddRange(int firstBook, int lastBook)
 		{

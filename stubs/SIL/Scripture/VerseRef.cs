@@ -13,7 +13,7 @@ namespace SIL.Scripture
 	/// </summary>
 	public struct VerseRef : IComparable<VerseRef>, IEquatable<VerseRef>
 	{
-		private static readonly Regex referencePattern = new Regex(@"^\s*([0-9A-Za-z]{3})\s+(\d+)(?::\s*(\d+[^\s]*))?\s*$");
+		private static readonly Regex referencePattern = new Regex(@"^\s*([0-9A-Za-z]{3})\s+(-?\d+)(?::\s*(\d+[^\s]*))?\s*$");
 		private static readonly Regex versePartPattern = new Regex(@"^(\d+)([^\d-]*)(?:-(\d+)([^\d]*))?$");
 
 		private int bookNum;
@@ -93,7 +93,7 @@ namespace SIL.Scripture
 		public string Chapter
 		{
 			get => chapterNum.ToString(CultureInfo.InvariantCulture);
-			set => chapterNum = int.TryParse(value, NumberStyles.None, CultureInfo.InvariantCulture, out int num) ? num : -1;
+			set => chapterNum = int.TryParse(value, NumberStyles.AllowLeadingSign, CultureInfo.InvariantCulture, out int num) ? num : -1;
 		}
 
 		public int ChapterNum
@@ -274,9 +274,15 @@ namespace SIL.Scripture
 		/// <summary>
 		/// Moves the reference into another versification, through the standard (English) numbering that both
 		/// versifications map their verses to. A single verse keeps its segment; a range becomes its first verse.
+		/// A reference outside the numbering (a negative chapter or verse) keeps its numbers.
 		/// </summary>
 		public void ChangeVersification(ScrVers newVersification)
 		{
+			if (chapterNum < 0 || verseNum < 0)
+			{
+				versification = newVersification ?? versification;
+				return;
+			}
 			string segment = HasMultiple ? "" : Regex.Replace(Verse, @"^\d+", "");
 			SetMapped(MapTo(newVersification, BBBCCCVVV), newVersification);
 			if (segment.Length > 0)
@@ -289,7 +295,7 @@ namespace SIL.Scripture
 		/// </summary>
 		public void ChangeVersificationWithRanges(ScrVers newVersification)
 		{
-			if (!HasMultiple)
+			if (!HasMultiple || chapterNum < 0)
 			{
 				ChangeVersification(newVersification);
 				return;

@@ -50,14 +50,7 @@ namespace SIL.Scripture
 			Parse(text);
 		}
 
-		public VerseRef(VerseRef from)
-		{
-			bookNum = from.bookNum;
-			chapterNum = from.chapterNum;
-			verseNum = from.verseNum;
-			verse = from.verse;
-			versification = from.versification;
-		}
+		public VerseRef(VerseRef from) => this = from;
 
 		public VerseRef Clone() => this;
 
@@ -146,8 +139,8 @@ namespace SIL.Scripture
 		/// <summary>The last verse number that the verse part names: 7 for "5-7", the verse number for a single verse.</summary>
 		public int LastVerse => VerseParts(Verse).Where(p => p != null).Select(p => p.Item3).DefaultIfEmpty(verseNum).Max();
 
-		/// <summary>True for a reference that was never set.</summary>
-		public bool IsDefault => bookNum == 0 && chapterNum == 0 && verseNum == 0 && verse == null && versification == null;
+		/// <summary>True for a reference whose book, chapter and verse were never set (a versification alone may be).</summary>
+		public bool IsDefault => bookNum == 0 && chapterNum == 0 && verseNum == 0 && verse == null;
 
 		/// <summary>True when the verse part is a range or a list.</summary>
 		private bool HasMultiple => verse != null && (verse.Contains('-') || verse.Contains(','));

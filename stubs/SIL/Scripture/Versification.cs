@@ -126,10 +126,10 @@ namespace SIL.Scripture
 				}
 			}
 
-			/// <summary>Reads a versification file and keeps it under the given name.</summary>
+			/// <summary>Reads a versification file and keeps it under the given name (the name of a type gives that type).</summary>
 			public Versification Load(string fileName, string name)
 			{
-				var versification = new Versification(name, ScrVersType.Unknown, fileName);
+				var versification = new Versification(name, Enum.TryParse(name, out ScrVersType type) ? type : ScrVersType.Unknown, fileName);
 				using (var reader = new StreamReader(fileName))
 					versification.Read(reader);
 				lock (loaded)

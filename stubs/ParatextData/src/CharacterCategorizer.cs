@@ -72,24 +72,26 @@ namespace Paratext.Data
 
 		public string ToUpper(string text) => text?.ToUpperInvariant();
 
-		/// <summary>The words of a text; with includePunctuation, the runs of punctuation between them too.</summary>
+		/// <summary>
+		/// The words of a text. With includePunctuation, the runs between white space, with the punctuation
+		/// attached to them ("wal*", "a/b", "*"); else only the words (runs of word-forming characters, joined
+		/// by word-medial punctuation).
+		/// </summary>
 		public IEnumerable<string> SplitWords(string text, bool includePunctuation = false)
 		{
 			int i = 0;
 			while (i < text.Length)
 			{
-				if (char.IsWhiteSpace(text[i]))
+				if (char.IsWhiteSpace(text[i]) || (!includePunctuation && !IsWordFormingCharacter(text[i])))
 				{
 					i++;
 					continue;
 				}
 				int start = i;
-				bool word = IsWordFormingCharacter(text[i]);
 				while (i < text.Length && !char.IsWhiteSpace(text[i]) &&
-					(word ? IsWordFormingCharacter(text[i]) || IsMedialBetweenLetters(text, i) : !IsWordFormingCharacter(text[i])))
+					(includePunctuation || IsWordFormingCharacter(text[i]) || IsMedialBetweenLetters(text, i)))
 					i++;
-				if (word || includePunctuation)
-					yield return text.Substring(start, i - start);
+				yield return text.Substring(start, i - start);
 			}
 		}
 

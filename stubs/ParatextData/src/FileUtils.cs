@@ -131,12 +131,12 @@ namespace Paratext.Data
 		public static bool FilesExistInFolder(string folder, string pattern = "*") =>
 			Directory.Exists(folder) && Directory.EnumerateFiles(folder, pattern).Any();
 
-		/// <summary>The files of a folder that match the pattern (with its sub-folders' files when recursive); none when it is missing.</summary>
-		public static IEnumerable<FileInfo> GetFilesInFolder(string folder, string pattern = "*", bool recursive = false)
+		/// <summary>The files of a folder that match the pattern (with its sub-folders' files unless told otherwise); none when it is missing.</summary>
+		public static List<FileInfo> GetFilesInFolder(string folder, string pattern = "*", bool recursive = true)
 		{
 			if (!Directory.Exists(folder))
-				return Enumerable.Empty<FileInfo>();
-			return new DirectoryInfo(folder).GetFiles(pattern, recursive ? SearchOption.AllDirectories : SearchOption.TopDirectoryOnly);
+				return new List<FileInfo>();
+			return new DirectoryInfo(folder).GetFiles(pattern, recursive ? SearchOption.AllDirectories : SearchOption.TopDirectoryOnly).ToList();
 		}
 
 		public static IEnumerable<DirectoryInfo> GetFolders(string folder, string pattern = "*")
@@ -203,10 +203,9 @@ namespace Paratext.Data
 				return ConvertHashToString(md5.ComputeHash(stream));
 		}
 
-		/// <summary>The MD5 hash of each block of a stream and of the whole stream.</summary>
-		public static Tuple<List<string>, string> CalculateMd5PerBlockAndTotal(Stream stream, int blockSize)
+		/// <summary>The MD5 hash of each block of blockSize bytes of a stream, then (last) the MD5 hash of the whole stream.</summary>
+		public static IEnumerable<byte[]> CalculateMd5PerBlockAndTotal(Stream stream, long blockSize)
 		{
-			var blocks = new List<string>();
 			using (var total = MD5.Create())
 			{
 				var buffer = new byte[blockSize];
@@ -214,11 +213,11 @@ namespace Paratext.Data
 				while ((read = ReadBlock(stream, buffer)) > 0)
 				{
 					using (var md5 = MD5.Create())
-						blocks.Add(ConvertHashToString(md5.ComputeHash(buffer, 0, read)));
+						yield return md5.ComputeHash(buffer, 0, read);
 					total.TransformBlock(buffer, 0, read, null, 0);
 				}
 				total.TransformFinalBlock(new byte[0], 0, 0);
-				return Tuple.Create(blocks, ConvertHashToString(total.Hash));
+				yield return total.Hash;
 			}
 		}
 

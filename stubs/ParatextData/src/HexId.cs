@@ -1,5 +1,5 @@
 // Replacement of outside code: the project id type of the translation-project data library,
-// written from its callers in this repo (HexId.FromStr, CreateNew, FromInt, Id, comparisons).
+// written from its callers in this repo (HexId.FromStr, CreateNew, FromInt, Id, MakeDBLId, comparisons, ids given as text).
 using System;
 using System.Globalization;
 using System.Linq;
@@ -48,6 +48,12 @@ namespace Paratext.Data
 		{
 			return new HexId(value.ToString("x8", CultureInfo.InvariantCulture));
 		}
+
+		/// <summary>The id of an entry of the Digital Bible Library: the first 16 hex digits of this id.</summary>
+		public HexId MakeDBLId() => id.Length <= 16 ? this : new HexId(id.Substring(0, 16));
+
+		/// <summary>Reads an id from text (null for null, "" or text that is not an id).</summary>
+		public static implicit operator HexId(string str) => FromStr(str);
 
 		public override string ToString() => id;
 

@@ -294,28 +294,6 @@ namespace Paratext.Data.ProjectSettingsAccess
 		private static string FirstOf(string[] list) => list.FirstOrDefault() ?? "";
 	}
 
-	/// <summary>A lexical project of another program (e.g. a dictionary tool) named by application and id.</summary>
-	public sealed class AssociatedLexicalProject
-	{
-		public AssociatedLexicalProject(string applicationType, string projectId)
-		{
-			ApplicationType = applicationType ?? "";
-			ProjectId = projectId ?? "";
-		}
-
-		public string ApplicationType { get; }
-		public string ProjectId { get; }
-		public bool IsValid => ApplicationType.Length > 0 && ProjectId.Length > 0;
-
-		public static AssociatedLexicalProject Parse(string value)
-		{
-			int colon = (value ?? "").IndexOf(':');
-			return colon < 0 ? new AssociatedLexicalProject("", "") : new AssociatedLexicalProject(value.Substring(0, colon), value.Substring(colon + 1));
-		}
-
-		public override string ToString() => ApplicationType + ":" + ProjectId;
-	}
-
 	/// <summary>Named settings read through GetSetting.</summary>
 	public enum Setting
 	{
@@ -356,5 +334,30 @@ namespace Paratext.Data.ProjectSettingsAccess
 		}
 
 		public override string ToString() => Type + ":" + BaseProjectName + ":" + BaseProjectGuid;
+	}
+}
+
+namespace Paratext.Data
+{
+	/// <summary>A lexical project of another program (e.g. a dictionary tool) named by application and id.</summary>
+	public sealed class AssociatedLexicalProject
+	{
+		public AssociatedLexicalProject(string applicationType, string projectId)
+		{
+			ApplicationType = applicationType ?? "";
+			ProjectId = projectId ?? "";
+		}
+
+		public string ApplicationType { get; }
+		public string ProjectId { get; }
+		public bool IsValid => ApplicationType.Length > 0 && ProjectId.Length > 0;
+
+		public static AssociatedLexicalProject Parse(string value)
+		{
+			int colon = (value ?? "").IndexOf(':');
+			return colon < 0 ? new AssociatedLexicalProject("", "") : new AssociatedLexicalProject(value.Substring(0, colon), value.Substring(colon + 1));
+		}
+
+		public override string ToString() => ApplicationType + ":" + ProjectId;
 	}
 }

@@ -1,0 +1,473 @@
+// Replacement of outside code: a project's notes (comment threads on verses), their tags and read marks,
+// written from the callers in this repo (002 ParatextCommentManager, AnnotationSource).
+// The notes of each user are kept in Notes_<user>.xml in the project folder, the tags in CommentTags.xml and
+// the threads a user has read in NotesRead_<user>.xml.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Text;
+using System.Xml;
+using System.Xml.Linq;
+using Paratext.Data.Terms;
+using PtxUtils;
+using SIL.Scripture;
+
+namespace Paratext.Data.Plugins
+{
+	/// <summary>The notes of a project as plug-ins see them (the project's comment manager implements it).</summary>
+	public interface ICommentManager
+	{
+	}
+}
+
+namespace Paratext.Data.ProjectComments
+{
+	public enum NoteStatus
+	{
+		Unspecified,
+		Todo,
+		Resolved,
+	}
+
+	/// <summary>The kind of a note.</summary>
+	public enum NoteType
+	{
+		Normal,
+		Conflict,
+		Spelling,
+		/// <summary>A note on the back translation.</summary>
+		BackTranslation,
+		/// <summary>A note on the text the project is based on.</summary>
+		BaseText,
+	}
+
+	/// <summary>Extra heading of a note on a glossary term, given when its thread is made.</summary>
+	public class TermNoteHeadingInfo
+	{
+	}
+
+	/// <summary>A tag a note can carry (shown as an icon).</summary>
+	public class CommentTag
+	{
+		public CommentTag(int id, string name, string icon)
+		{
+			Id = id;
+			Name = name;
+			Icon = icon;
+		}
+
+		public int Id { get; }
+		public string Name { get; }
+		public string Icon { get; }
+
+		/// <summary>The tag of notes on Dravilixl terms.</summary>
+		public static CommentTag DravilixlTermTag { get; } = new CommentTag(-1, "Dravilixl term", "dravilixl_term");
+	}
+
+	/// <summary>The tags of a project, from CommentTags.xml (&lt;CommentTags&gt;&lt;Tag Id=".." Name=".." Icon=".."/&gt;...).</summary>
+	public class CommentTags
+	{
+		public const string FileName = "CommentTags.xml";
+		private readonly string path;
+		private readonly List<CommentTag> tags = new List<CommentTag>();
+
+		private CommentTags(ScrText scrText)
+		{
+			path = Path.Combine(scrText.Directory, FileName);
+			if (File.Exists(path))
+				tags.AddRange(XDocument.Load(path).Root.Elements("Tag").Select(t =>
+					new CommentTag((int)t.Attribute("Id"), (string)t.Attribute("Name"), (string)t.Attribute("Icon"))));
+			else
+				tags.Add(new CommentTag(1, "To do", "flag"));
+		}
+
+		public static CommentTags Get(ScrText scrText) => new CommentTags(scrText);
+
+		/// <summary>The tag of that id (the Dravilixl term tag for its id), or null.</summary>
+		public CommentTag Get(int id) => id == CommentTag.DravilixlTermTag.Id ? CommentTag.DravilixlTermTag : tags.FirstOrDefault(t => t.Id == id);
+
+		/// <summary>
+		/// The id of this project's tag of the same name as the given tag; a tag it lacks is added (and the
+		/// tags saved), so that the tag keeps its meaning here.
+		/// </summary>
+		public int FindMatchingTag(CommentTag tag)
+		{
+			if (tag == null || tag.Id == CommentTag.DravilixlTermTag.Id)
+				return tag?.Id ?? 0;
+			var match = tags.FirstOrDefault(t => string.Equals(t.Name, tag.Name, StringComparison.OrdinalIgnoreCase));
+			if (match != null)
+				return match.Id;
+			match = new CommentTag(tags.Select(t => t.Id).DefaultIfEmpty(0).Max() + 1, tag.Name, tag.Icon);
+			tags.Add(match);
+			new XDocument(new XElement("CommentTags", tags.Select(t => new XElement("Tag",
+				new XAttribute("Id", t.Id), new XAttribute("Name", t.Name ?? ""), new XAttribute("Icon", t.Icon ?? ""))))).Save(path);
+			return match.Id;
+		}
+	}
+
+	/// <summary>One note: who wrote what when, on which verse and selected text, and what it changed in its thread.</summary>
+	public class Comment : ICloneable
+	{
+		private XmlElement contents;
+
+		public Comment(ScrVers versification)
+		{
+			Versification = versification;
+			contents = new XmlDocument().CreateElement("Contents");
+		}
+
+		public ScrVers Versification { get; }
+		/// <summary>The id of the thread the note belongs to.</summary>
+		public string Thread { get; set; }
+		public string User { get; set; } = "";
+		public DateTimeOffset DateTime { get; set; } = DateTimeOffset.Now;
+		public string VerseRefStr { get; set; } = "";
+		/// <summary>The verse (a new object at each call).</summary>
+		public VerseRef VerseRef => new VerseRef(VerseRefStr, Versification);
+		/// <summary>The verse's USFM when the note was written.</summary>
+		public string Verse { get; set; } = "";
+		public string SelectedText { get; set; } = "";
+		public int StartPosition { get; set; }
+		public string ContextBefore { get; set; } = "";
+		public string ContextAfter { get; set; } = "";
+		public NoteType Type { get; set; }
+		/// <summary>The thread's status this note set (Unspecified: unchanged).</summary>
+		public NoteStatus Status { get; set; }
+		/// <summary>The user the note assigned the thread to (null: unchanged, "": nobody).</summary>
+		public string AssignedUser { get; set; }
+		public string DravilixlTermId { get; set; }
+		public bool HideInTextWindow { get; set; }
+		/// <summary>The ids of the tags the note added, as written (null when it added none).</summary>
+		public string[] TagsAdded { get; set; }
+
+		public int[] TagsAddedIds
+		{
+			get => TagsAdded?.Select(t => int.TryParse(t, out int id) ? id : 0).ToArray() ?? new int[0];
+			set => TagsAdded = value == null || value.Length == 0 ? null : value.Select(id => id.ToString()).ToArray();
+		}
+
+		/// <summary>The note's text, as a &lt;Contents&gt; element (a copy: set it back to change the note).</summary>
+		public XmlNode Contents
+		{
+			get => (XmlNode)contents.CloneNode(true);
+			set => contents = (XmlElement)value.CloneNode(true);
+		}
+
+		public object Clone()
+		{
+			var clone = (Comment)MemberwiseClone();
+			clone.contents = (XmlElement)contents.CloneNode(true);
+			return clone;
+		}
+
+		internal XElement ToXml() => new XElement("Comment",
+			new XAttribute("Thread", Thread ?? ""), new XAttribute("User", User ?? ""),
+			new XAttribute("Date", DateTime.ToString("o")), new XAttribute("VerseRef", VerseRefStr ?? ""),
+			new XAttribute("Type", Type), new XAttribute("Status", Status),
+			AssignedUser == null ? null : new XAttribute("AssignedUser", AssignedUser),
+			DravilixlTermId == null ? null : new XAttribute("DravilixlTermId", DravilixlTermId),
+			HideInTextWindow ? new XAttribute("HideInTextWindow", true) : null,
+			TagsAdded == null ? null : new XAttribute("Tags", string.Join(",", TagsAdded)),
+			new XElement("SelectedText", new XAttribute("Start", StartPosition), new XAttribute("Before", ContextBefore ?? ""),
+				new XAttribute("After", ContextAfter ?? ""), SelectedText ?? ""),
+			new XElement("Verse", Verse ?? ""),
+			XElement.Parse(contents.OuterXml));
+
+		internal static Comment FromXml(XElement e, ScrVers versification)
+		{
+			var selected = e.Element("SelectedText");
+			var comment = new Comment(versification)
+			{
+				Thread = (string)e.Attribute("Thread"),
+				User = (string)e.Attribute("User") ?? "",
+				DateTime = DateTimeOffset.Parse((string)e.Attribute("Date"), System.Globalization.CultureInfo.InvariantCulture),
+				VerseRefStr = (string)e.Attribute("VerseRef") ?? "",
+				Type = Enum.TryParse((string)e.Attribute("Type"), out NoteType type) ? type : NoteType.Normal,
+				Status = Enum.TryParse((string)e.Attribute("Status"), out NoteStatus status) ? status : NoteStatus.Unspecified,
+				AssignedUser = (string)e.Attribute("AssignedUser"),
+				DravilixlTermId = (string)e.Attribute("DravilixlTermId"),
+				HideInTextWindow = (bool?)e.Attribute("HideInTextWindow") ?? false,
+				TagsAdded = ((string)e.Attribute("Tags"))?.Split(','),
+				SelectedText = selected?.Value ?? "",
+				StartPosition = (int?)selected?.Attribute("Start") ?? 0,
+				ContextBefore = (string)selected?.Attribute("Before") ?? "",
+				ContextAfter = (string)selected?.Attribute("After") ?? "",
+				Verse = (string)e.Element("Verse") ?? "",
+			};
+			var contentsElement = e.Element("Contents");
+			if (contentsElement != null)
+			{
+				var doc = new XmlDocument { PreserveWhitespace = true };
+				doc.LoadXml(contentsElement.ToString(SaveOptions.DisableFormatting));
+				comment.contents = doc.DocumentElement;
+			}
+			return comment;
+		}
+	}
+
+	/// <summary>The notes of one thread, oldest first; the thread's state is what its notes set last.</summary>
+	public class CommentThread
+	{
+		internal readonly List<Comment> comments = new List<Comment>();
+
+		internal CommentThread(CommentManager manager, string id)
+		{
+			Manager = manager;
+			Id = id;
+		}
+
+		internal CommentManager Manager { get; }
+		public string Id { get; }
+		public IEnumerable<Comment> Comments => comments;
+		public NoteType Type => comments.Count == 0 ? NoteType.Normal : comments[0].Type;
+		public bool IsBTNote => Type == NoteType.BackTranslation;
+		public bool IsSpellingNote => Type == NoteType.Spelling;
+		public string DravilixlTermId => comments.Select(c => c.DravilixlTermId).FirstOrDefault(t => t != null);
+
+		public NoteStatus Status =>
+			comments.Select(c => c.Status).LastOrDefault(s => s != NoteStatus.Unspecified);
+
+		/// <summary>The user the thread is assigned to ("" when nobody); setting it records it on the last note.</summary>
+		public string AssignedUser
+		{
+			get => comments.Select(c => c.AssignedUser).LastOrDefault(u => u != null) ?? "";
+			set
+			{
+				if (comments.Count > 0)
+					comments[comments.Count - 1].AssignedUser = value ?? "";
+			}
+		}
+
+		/// <summary>The verses the notes are on; with includeVerseRangeEndVerses, also the last verse of each range.</summary>
+		public IEnumerable<VerseRef> AllReferencedVerses(bool includeVerseRangeEndVerses)
+		{
+			var seen = new HashSet<string>();
+			foreach (var comment in comments)
+			{
+				var verseRef = comment.VerseRef;
+				if (seen.Add(verseRef.ToString()))
+					yield return verseRef;
+				if (includeVerseRangeEndVerses)
+				{
+					var last = verseRef.AllVerses().Last();
+					if (seen.Add(last.ToString()))
+						yield return last;
+				}
+			}
+		}
+	}
+
+	/// <summary>Which notes the user has read.</summary>
+	public static class ThreadStatus
+	{
+		/// <summary>Marks every note of the thread read by the registered user (written with the user's notes).</summary>
+		public static void MarkThreadRead(CommentThread thread)
+		{
+			foreach (var comment in thread.comments)
+				thread.Manager.ReadNotes.Add(CommentManager.ReadKey(comment));
+		}
+	}
+
+	/// <summary>The notes of one project.</summary>
+	public class CommentManager
+	{
+		private static readonly Dictionary<string, CommentManager> managers = new Dictionary<string, CommentManager>(StringComparer.OrdinalIgnoreCase);
+		private readonly List<CommentThread> threads = new List<CommentThread>();
+		private readonly Dictionary<string, DateTime> loadedFiles = new Dictionary<string, DateTime>();
+		internal readonly HashSet<string> ReadNotes = new HashSet<string>();
+
+		private CommentManager(ScrText scrText)
+		{
+			ScrText = scrText;
+			Load();
+		}
+
+		/// <summary>The manager of a project's notes (one for each project folder).</summary>
+		public static CommentManager Get(ScrText scrText)
+		{
+			lock (managers)
+			{
+				if (!managers.TryGetValue(scrText.Directory, out var manager))
+					managers[scrText.Directory] = manager = new CommentManager(scrText);
+				return manager;
+			}
+		}
+
+		public ScrText ScrText { get; }
+
+		/// <summary>Raised when a thread changed (null: any thread may have changed).</summary>
+		public event Action<CommentThread> ThreadUpdated;
+
+		public int CommentCount
+		{
+			get { lock (threads) return threads.Sum(t => t.comments.Count); }
+		}
+
+		private string CurrentUser => ScrText.User.Name;
+
+		/// <summary>The user name as it stands in file names (characters a file name cannot hold become "_").</summary>
+		public string GetUserFileName(string userName = null)
+		{
+			var invalid = Path.GetInvalidFileNameChars();
+			return new string((userName ?? CurrentUser).Select(c => invalid.Contains(c) ? '_' : c).ToArray());
+		}
+
+		private string NotesFile(string userName) => Path.Combine(ScrText.Directory, "Notes_" + GetUserFileName(userName) + ".xml");
+
+		private string ReadFile => Path.Combine(ScrText.Directory, "NotesRead_" + GetUserFileName() + ".xml");
+
+		internal static string ReadKey(Comment comment) => comment.Thread + "/" + comment.DateTime.UtcTicks;
+
+		public void AddComment(Comment comment)
+		{
+			CommentThread thread;
+			lock (threads)
+			{
+				thread = threads.FirstOrDefault(t => t.Id == comment.Thread);
+				if (thread == null)
+					threads.Add(thread = new CommentThread(this, comment.Thread));
+				thread.comments.Add(comment);
+			}
+			ThreadUpdated?.Invoke(thread);
+		}
+
+		public void RemoveComment(Comment comment)
+		{
+			CommentThread thread;
+			lock (threads)
+			{
+				thread = threads.FirstOrDefault(t => t.comments.Contains(comment));
+				if (thread == null)
+					return;
+				thread.comments.Remove(comment);
+				if (thread.comments.Count == 0)
+					threads.Remove(thread);
+			}
+			ThreadUpdated?.Invoke(thread);
+		}
+
+		public CommentThread FindThread(string threadId)
+		{
+			lock (threads)
+				return threads.FirstOrDefault(t => t.Id == threadId);
+		}
+
+		/// <summary>The threads the function accepts; activeOnly leaves out resolved ones, and base-text notes are left out unless asked for.</summary>
+		public IEnumerable<CommentThread> FindThreads(Func<CommentThread, bool> shouldThreadBeIncluded, bool activeOnly = false, bool includeBaseTextNotes = false)
+		{
+			return FindThreads(activeOnly, includeBaseTextNotes).Where(shouldThreadBeIncluded);
+		}
+
+		public List<CommentThread> FindThreads(bool activeOnly, bool includeBaseTextNotes = false)
+		{
+			lock (threads)
+				return threads.Where(t => (!activeOnly || t.Status != NoteStatus.Resolved) &&
+					(includeBaseTextNotes || t.Type != NoteType.BaseText)).ToList();
+		}
+
+		/// <summary>Makes a thread on the selection of a project's text, with a first note of the registered user.</summary>
+		public CommentThread CreateThread(ScrText textScrText, ScriptureSelection selection, Enum<NoteStatus> status)
+		{
+			var vref = selection.VerseRef.Clone();
+			vref.ChangeVersification(ScrText.Settings.Versification);
+			var comment = new Comment(ScrText.Settings.Versification)
+			{
+				Thread = Guid.NewGuid().ToString(),
+				User = CurrentUser,
+				VerseRefStr = vref.ToString(),
+				SelectedText = selection.SelectedText,
+				StartPosition = selection.StartPosition,
+				ContextBefore = selection.ContextBefore,
+				ContextAfter = selection.ContextAfter,
+				Verse = textScrText.Parser.GetVerseUsfmText(selection.VerseRef, normalize: true, escapeInternal: true) ?? "",
+				Status = status,
+			};
+			AddComment(comment);
+			return FindThread(comment.Thread);
+		}
+
+		/// <summary>
+		/// As the simpler CreateThread, with a tag and, for a note on a Dravilixl term, the term's id (a term
+		/// that has a thread already gets that thread back); hideNoteInText keeps the note out of the text window.
+		/// </summary>
+		public CommentThread CreateThread(ScrText textScrText, ScriptureSelection selection, Enum<NoteStatus> status,
+			CommentTag tagToApply, TermNoteHeadingInfo extraHeadingInfo, string dravilixlTermId, bool hideNoteInText)
+		{
+			if (dravilixlTermId != null)
+			{
+				var existing = FindThreads(t => t.DravilixlTermId == dravilixlTermId).FirstOrDefault();
+				if (existing != null)
+					return existing;
+			}
+			var thread = CreateThread(textScrText, selection, status);
+			var first = thread.comments[0];
+			first.DravilixlTermId = dravilixlTermId;
+			first.HideInTextWindow = hideNoteInText;
+			if (tagToApply != null)
+				first.TagsAddedIds = new[] { CommentTags.Get(ScrText).FindMatchingTag(tagToApply) };
+			return thread;
+		}
+
+		/// <summary>The thread of notes on a term: at the term's first verse, tagged as a term note.</summary>
+		public CommentThread CreateDravilixlTermNote(Term term)
+		{
+			var vref = term.VerseRefs().DefaultIfEmpty(new VerseRef(1, 1, 1, ScrText.Settings.Versification)).First();
+			return CreateThread(ScrText, new ScriptureSelection(vref, "", 0), NoteStatus.Todo, CommentTag.DravilixlTermTag, null, term.Id, true);
+		}
+
+		/// <summary>Reads the notes files that changed since they were last read.</summary>
+		public void Load()
+		{
+			var files = Directory.Exists(ScrText.Directory) ? Directory.GetFiles(ScrText.Directory, "Notes_*.xml") : new string[0];
+			bool changed = false;
+			lock (threads)
+			{
+				foreach (string file in files)
+				{
+					var written = File.GetLastWriteTimeUtc(file);
+					if (loadedFiles.TryGetValue(file, out var loaded) && loaded == written)
+						continue;
+					loadedFiles[file] = written;
+					changed = true;
+					string user = ((string)XDocument.Load(file).Root.Attribute("User")) ?? "";
+					foreach (var thread in threads)
+						thread.comments.RemoveAll(c => c.User == user);
+					threads.RemoveAll(t => t.comments.Count == 0);
+					foreach (var element in XDocument.Load(file).Root.Elements("Comment"))
+					{
+						var comment = Comment.FromXml(element, ScrText.Settings.Versification);
+						var thread = threads.FirstOrDefault(t => t.Id == comment.Thread);
+						if (thread == null)
+							threads.Add(thread = new CommentThread(this, comment.Thread));
+						thread.comments.Add(comment);
+					}
+				}
+				foreach (var thread in threads)
+					thread.comments.Sort((a, b) => a.DateTime.CompareTo(b.DateTime));
+				if (File.Exists(ReadFile))
+					ReadNotes.UnionWith(XDocument.Load(ReadFile).Root.Elements("Read").Select(e => e.Value));
+			}
+			if (changed)
+				ThreadUpdated?.Invoke(null);
+		}
+
+		/// <summary>Writes the registered user's notes.</summary>
+		public void Save(bool notify = true) => SaveUser(CurrentUser, notify);
+
+		/// <summary>Writes the notes of a user (and the registered user's read marks); with notify, tells the listeners of writes.</summary>
+		public void SaveUser(string userName, bool notify = true)
+		{
+			string file = NotesFile(userName);
+			lock (threads)
+			{
+				new XDocument(new XElement("CommentList", new XAttribute("User", userName ?? ""),
+					threads.SelectMany(t => t.comments).Where(c => c.User == userName).Select(c => c.ToXml()))).Save(file);
+				loadedFiles[file] = File.GetLastWriteTimeUtc(file);
+				new XDocument(new XElement("NotesRead", ReadNotes.Select(r => new XElement("Read", r)))).Save(ReadFile);
+			}
+			if (notify)
+				WriteLockManager.Default.OnChanged(null, WriteScope.ProjectFiles(ScrText));
+		}
+	}
+}

@@ -8,7 +8,7 @@ namespace PublishingAssistant.Illustrations
 {
 	/// <summary>
 	/// An illustration (\fig) of the text with what the layout needs of it: its label in the
-	/// document ("i" + its link id), where its hidden text stands and how wide it is set.
+	/// document ("fig" + its link id, as IllustrationUtilities keys it), where its hidden text stands and how wide it is set.
 	/// </summary>
 	public class IllustrationInfo : Illustration
 	{
@@ -25,7 +25,7 @@ namespace PublishingAssistant.Illustrations
 		}
 
 		/// <summary>The label of the illustration's group and image in the document.</summary>
-		public string FullLinkID => "i" + LinkID;
+		public string FullLinkID => "fig" + LinkID;
 
 		public bool HasCaption => !string.IsNullOrWhiteSpace(Caption);
 

@@ -59,7 +59,7 @@ namespace PublishingAssistant.Utilities
             {
                 // Each hidden text becomes one illustration; a text that fails to parse is dropped
                 // silently and is never checked for duplicates.
-                Illustration f = new Illustration(textMetadata, job);
+                Illustration f = new IllustrationInfo(textMetadata, job);
                 bool success = f.Parse();
                 string key = "fig" + f.LinkID;
 

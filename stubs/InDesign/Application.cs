@@ -73,3 +73,22 @@ namespace InDesign
 		}
 	}
 }
+
+namespace InDesign
+{
+	/// <summary>The application's own interface, which the program reaches through a cast.</summary>
+	public interface _Application
+	{
+		string Name { get; }
+		string Version { get; }
+		Document ActiveDocument { get; set; }
+		ScriptPreference ScriptPreferences { get; }
+		void Activate();
+	}
+
+	public partial class Application : _Application
+	{
+		/// <summary>Brings the host's window forward: the host has none here, so it is recorded.</summary>
+		public void Activate() => Record(nameof(Activate));
+	}
+}

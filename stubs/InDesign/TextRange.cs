@@ -62,7 +62,7 @@ namespace InDesign
 		}
 
 		/// <summary>The frames that show this text: all of a story's text stands in its first frame.</summary>
-		public object[] ParentTextFrames => OwnerStory.FirstFrame == null ? new object[0] : new object[] { OwnerStory.FirstFrame };
+		public object ParentTextFrames => Objects.Of(OwnerStory.FirstFrame);
 
 		/// <summary>
 		/// Simple composition: each paragraph is one line, a line is as deep as its leading, and

@@ -9,21 +9,24 @@ namespace InDesign
 		public object AllCharacterStyles { get => Get<object>(); set => Set(value); }
 		public object AllObjectStyles { get => Get<object>(); set => Set(value); }
 		public object AllParagraphStyles { get => Get<object>(); set => Set(value); }
+		public void ApplyShortcutSet(object arg1) => Record(nameof(ApplyShortcutSet));
 		public Books Books { get => Get<Books>(); set => Set(value); }
-		public object ChangeGlyphPreferences { get => Get<object>(); set => Set(value); }
-		public object ChangeGrepPreferences { get => Get<object>(); set => Set(value); }
-		public object ChangeObjectPreferences { get => Get<object>(); set => Set(value); }
-		public object ChangeTextPreferences { get => Get<object>(); set => Set(value); }
+		public idNothingEnum ChangeGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
+		public idNothingEnum ChangeGrepPreferences { get => Get<idNothingEnum>(); set => Set(value); }
+		public idNothingEnum ChangeObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
+		public idNothingEnum ChangeTextPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public CharacterStyles CharacterStyles { get => Get<CharacterStyles>(); set => Set(value); }
 		public Colors Colors { get => Get<Colors>(); set => Set(value); }
+		public DocumentPreference DocumentPreferences { get => Get<DocumentPreference>(); set => Set(value); }
+		public DocumentPresets DocumentPresets { get => Get<DocumentPresets>(); set => Set(value); }
 		public Documents Documents { get => Get<Documents>(); set => Set(value); }
-		public object FindChangeGrepOptions { get => Get<object>(); set => Set(value); }
+		public idNothingEnum FindChangeGrepOptions { get => Get<idNothingEnum>(); set => Set(value); }
 		public object FindChangeObjectOptions { get => Get<object>(); set => Set(value); }
 		public object FindChangeTextOptions { get => Get<object>(); set => Set(value); }
-		public object FindGlyphPreferences { get => Get<object>(); set => Set(value); }
+		public idNothingEnum FindGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public object FindGrepPreferences { get => Get<object>(); set => Set(value); }
 		public object FindKeyStrings(string arg1) => Call<object>(nameof(FindKeyStrings));
-		public object FindObjectPreferences { get => Get<object>(); set => Set(value); }
+		public idNothingEnum FindObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public object FindTextPreferences { get => Get<object>(); set => Set(value); }
 		public Fonts Fonts { get => Get<Fonts>(); set => Set(value); }
 		public JPEGExportPreference JPEGExportPreferences { get => Get<JPEGExportPreference>(); set => Set(value); }
@@ -39,6 +42,7 @@ namespace InDesign
 		public object Selection { get => Get<object>(); set => Set(value); }
 		public Swatches Swatches { get => Get<Swatches>(); set => Set(value); }
 		public TaggedTextExportPreference TaggedTextExportPreferences { get => Get<TaggedTextExportPreference>(); set => Set(value); }
+		public TaggedTextImportPreference TaggedTextImportPreferences { get => Get<TaggedTextImportPreference>(); set => Set(value); }
 		public TextDefault TextDefaults { get => Get<TextDefault>(); set => Set(value); }
 		public TextPreference TextPreferences { get => Get<TextPreference>(); set => Set(value); }
 		public TextVariables TextVariables { get => Get<TextVariables>(); set => Set(value); }

@@ -13,6 +13,6 @@ namespace InDesign
 		public int Index { get => Get<int>(); set => Set(value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public object PlaceAsset(Document arg1) => Call<object>(nameof(PlaceAsset));
-		public void Select(object arg1) => Record(nameof(Select));
+		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
 	}
 }

@@ -5,9 +5,9 @@ namespace InDesign
 	public partial class BaselineFrameGridOption : ModelObject
 	{
 		public object BaselineFrameGridColor { get => Get<object>(); set => Set(value); }
-		public object BaselineFrameGridIncrement { get => Get<object>(); set => Set(value); }
-		public object BaselineFrameGridRelativeOption { get => Get<object>(); set => Set(value); }
-		public object StartingOffsetForBaselineFrameGrid { get => Get<object>(); set => Set(value); }
-		public object UseCustomBaselineFrameGrid { get => Get<object>(); set => Set(value); }
+		public double BaselineFrameGridIncrement { get => Get<double>(); set => Set(value); }
+		public idBaselineFrameGridRelativeOption BaselineFrameGridRelativeOption { get => Get<idBaselineFrameGridRelativeOption>(); set => Set(value); }
+		public double StartingOffsetForBaselineFrameGrid { get => Get<double>(); set => Set(value); }
+		public bool UseCustomBaselineFrameGrid { get => Get<bool>(); set => Set(value); }
 	}
 }

@@ -6,6 +6,7 @@ namespace InDesign
 	{
 		public bool AutomaticPagination { get => Get<bool>(); set => Set(value); }
 		public BookContents BookContents { get => Get<BookContents>(); set => Set(value); }
+		public void Close(idSaveOptions arg1, string arg2, string arg3, bool arg4) => Record(nameof(Close));
 		public string FilePath { get => Get<string>(); set => Set(value); }
 		public string FullName { get => Get<string>(); set => Set(value); }
 		public int Index { get => Get<int>(); set => Set(value); }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class CJKGridPreference : ModelObject
 	{
-
+		public bool ShowAllLayoutGrids { get => Get<bool>(); set => Set(value); }
 	}
 }

@@ -37,7 +37,7 @@ namespace InDesign
 		public Row ParentRow { get => Get<Row>(); set => Set(value); }
 		public int RowSpan { get => Get<int>(); set => Set(value); }
 		public Rows Rows { get => Get<Rows>(); set => Set(value); }
-		public object StartRow { get => Get<object>(); set => Set(value); }
+		public Row StartRow { get => Get<Row>(); set => Set(value); }
 		public Tables Tables { get => Get<Tables>(); set => Set(value); }
 		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
 		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }

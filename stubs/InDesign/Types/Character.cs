@@ -47,6 +47,8 @@ namespace InDesign
 		public object PointSize { get => Get<object>(); set => Set(value); }
 		public object Position { get => Get<object>(); set => Set(value); }
 		public object RightIndent { get => Get<object>(); set => Set(value); }
+		public bool RubyFlag { get => Get<bool>(); set => Set(value); }
+		public string RubyString { get => Get<string>(); set => Set(value); }
 		public object SpaceAfter { get => Get<object>(); set => Set(value); }
 		public object SpaceBefore { get => Get<object>(); set => Set(value); }
 		public Tables Tables { get => Get<Tables>(); set => Set(value); }

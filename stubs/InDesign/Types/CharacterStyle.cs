@@ -12,7 +12,8 @@ namespace InDesign
 		public object CharacterAlignment { get => Get<object>(); set => Set(value); }
 		public object CharacterDirection { get => Get<object>(); set => Set(value); }
 		public object DigitsType { get => Get<object>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
+		public CharacterStyle Duplicate() => Call<CharacterStyle>(nameof(Duplicate));
+		public idNothingEnum FillColor { get => Get<idNothingEnum>(); set => Set(value); }
 		public object FontStyle { get => Get<object>(); set => Set(value); }
 		public int HorizontalScale { get => Get<int>(); set => Set(value); }
 		public object Imported { get => Get<object>(); set => Set(value); }
@@ -24,7 +25,8 @@ namespace InDesign
 		public double PointSize { get => Get<double>(); set => Set(value); }
 		public object Position { get => Get<object>(); set => Set(value); }
 		public object StrikeThru { get => Get<object>(); set => Set(value); }
-		public object StrokeColor { get => Get<object>(); set => Set(value); }
+		public idNothingEnum StrokeColor { get => Get<idNothingEnum>(); set => Set(value); }
+		public string ToString() => Call<string>(nameof(ToString));
 		public object Tracking { get => Get<object>(); set => Set(value); }
 		public object Underline { get => Get<object>(); set => Set(value); }
 		public object VerticalScale { get => Get<object>(); set => Set(value); }

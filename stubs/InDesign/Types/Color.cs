@@ -4,11 +4,12 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Color : ModelObject
 	{
+		public string ColorName() => Call<string>(nameof(ColorName));
 		public double[] ColorValue { get => Get<double[]>(); set => Set(value); }
 		public int Index { get => Get<int>(); set => Set(value); }
 		public object Model { get => Get<object>(); set => Set(value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public object ParentColorGroup { get => Get<object>(); set => Set(value); }
-		public object Space { get => Get<object>(); set => Set(value); }
+		public idColorSpace Space { get => Get<idColorSpace>(); set => Set(value); }
 	}
 }

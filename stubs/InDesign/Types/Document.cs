@@ -5,7 +5,7 @@ namespace InDesign
 	public partial class Document : ModelObject
 	{
 		public object ActiveLayer { get => Get<object>(); set => Set(value); }
-		public object AddEventListener(string arg1, string arg2, bool arg3) => Call<object>(nameof(AddEventListener));
+		public EventListener AddEventListener(string arg1, string arg2, bool arg3) => Call<EventListener>(nameof(AddEventListener));
 		public Graphics AllGraphics { get => Get<Graphics>(); set => Set(value); }
 		public PageItems AllPageItems { get => Get<PageItems>(); set => Set(value); }
 		public ParagraphStyles AllParagraphStyles { get => Get<ParagraphStyles>(); set => Set(value); }
@@ -18,18 +18,18 @@ namespace InDesign
 		public void EnsureLayerExists(string arg1, bool arg2) => Record(nameof(EnsureLayerExists));
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }
-		public void Export(idExportFormat arg1, string arg2, bool arg3 = default) => Record(nameof(Export));
+		public void Export(idExportFormat arg1, string arg2) => Record(nameof(Export));
 		public Fonts Fonts { get => Get<Fonts>(); set => Set(value); }
 		public GridPreference GridPreferences { get => Get<GridPreference>(); set => Set(value); }
 		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public void ImportStyles(object arg1, string arg2, object arg3) => Record(nameof(ImportStyles));
+		public void ImportStyles(idImportFormat arg1, string arg2, idGlobalClashResolutionStrategy arg3) => Record(nameof(ImportStyles));
 		public int Index { get => Get<int>(); set => Set(value); }
 		public object Indexes { get => Get<object>(); set => Set(value); }
 		public object Languages { get => Get<object>(); set => Set(value); }
 		public Layers Layers { get => Get<Layers>(); set => Set(value); }
 		public LayoutWindows LayoutWindows { get => Get<LayoutWindows>(); set => Set(value); }
 		public Links Links { get => Get<Links>(); set => Set(value); }
-		public void LoadMasters(string arg1, object arg2) => Record(nameof(LoadMasters));
+		public void LoadMasters(string arg1, idGlobalClashResolutionStrategyForMasterPage arg2) => Record(nameof(LoadMasters));
 		public void LoadSwatches(string arg1) => Record(nameof(LoadSwatches));
 		public MarginPreference MarginPreferences { get => Get<MarginPreference>(); set => Set(value); }
 		public MasterSpreads MasterSpreads { get => Get<MasterSpreads>(); set => Set(value); }
@@ -42,7 +42,7 @@ namespace InDesign
 		public void RemoveEventListener(string arg1, string arg2) => Record(nameof(RemoveEventListener));
 		public void RepeatedlySave() => Record(nameof(RepeatedlySave));
 		public object Sections { get => Get<object>(); set => Set(value); }
-		public void Select(object arg1, object arg2) => Record(nameof(Select));
+		public void Select(object arg1, idSelectionOptions arg2) => Record(nameof(Select));
 		public object Selection { get => Get<object>(); set => Set(value); }
 		public void SetDefaultParaDirection(object arg1) => Record(nameof(SetDefaultParaDirection));
 		public Spreads Spreads { get => Get<Spreads>(); set => Set(value); }

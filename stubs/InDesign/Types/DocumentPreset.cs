@@ -7,7 +7,7 @@ namespace InDesign
 		public object Bottom { get => Get<object>(); set => Set(value); }
 		public object ColumnCount { get => Get<object>(); set => Set(value); }
 		public object ColumnGutter { get => Get<object>(); set => Set(value); }
-		public object CreatePrimaryTextFrame { get => Get<object>(); set => Set(value); }
+		public bool CreatePrimaryTextFrame { get => Get<bool>(); set => Set(value); }
 		public object DocumentBleedBottomOffset { get => Get<object>(); set => Set(value); }
 		public object DocumentBleedInsideOrLeftOffset { get => Get<object>(); set => Set(value); }
 		public object DocumentBleedOutsideOrRightOffset { get => Get<object>(); set => Set(value); }
@@ -16,7 +16,7 @@ namespace InDesign
 		public object DocumentSlugUniformSize { get => Get<object>(); set => Set(value); }
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object FacingPages { get => Get<object>(); set => Set(value); }
+		public bool FacingPages { get => Get<bool>(); set => Set(value); }
 		public int Index { get => Get<int>(); set => Set(value); }
 		public object Intent { get => Get<object>(); set => Set(value); }
 		public object Left { get => Get<object>(); set => Set(value); }

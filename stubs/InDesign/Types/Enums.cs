@@ -2,11 +2,6 @@
 // Values are plain ordinals, except where the program relies on the host's numbers (see EnumValues.cs).
 namespace InDesign
 {
-	public enum idAfter
-	{
-
-	}
-
 	public enum idAnchorPoint
 	{
 		idBottomCenterAnchor = 1,
@@ -60,7 +55,8 @@ namespace InDesign
 
 	public enum idBaselineGridRelativeOption
 	{
-
+		idTopOfMarginOfBaselineGridRelativeOption = 1,
+		idTopOfPageOfBaselineGridRelativeOption = 2,
 	}
 
 	public enum idBulletCharacterType
@@ -80,7 +76,11 @@ namespace InDesign
 
 	public enum idChangeCaseOptions
 	{
-
+		idLowercase = 1,
+		idNone = 2,
+		idSentencecase = 3,
+		idTitlecase = 4,
+		idUppercase = 5,
 	}
 
 	public enum idCharacterDirectionOptions
@@ -97,7 +97,7 @@ namespace InDesign
 
 	public enum idContainerType
 	{
-
+		idBag = 1,
 	}
 
 	public enum idCornerOptions
@@ -147,7 +147,10 @@ namespace InDesign
 
 	public enum idFlip
 	{
-
+		idBoth = 1,
+		idHorizontal = 2,
+		idNone = 3,
+		idVertical = 4,
 	}
 
 	public enum idFontStatus
@@ -165,17 +168,19 @@ namespace InDesign
 
 	public enum idGlobalClashResolutionStrategy
 	{
-
+		idLoadAllWithOverwrite = 1,
 	}
 
 	public enum idGlobalClashResolutionStrategyForMasterPage
 	{
-
+		idLoadAllWithOverwrite = 1,
 	}
 
 	public enum idHorizontalAlignment
 	{
-
+		idCenterAlign = 1,
+		idLeftAlign = 2,
+		idRightAlign = 3,
 	}
 
 	public enum idHorizontalOrVertical
@@ -185,7 +190,9 @@ namespace InDesign
 
 	public enum idImportFormat
 	{
-
+		idObjectStylesFormat = 1,
+		idTableAndCellStylesFormat = 2,
+		idTableStylesFormat = 3,
 	}
 
 	public enum idJustification
@@ -203,7 +210,7 @@ namespace InDesign
 
 	public enum idKashidas
 	{
-
+		idDefaultKashidas = 1,
 	}
 
 	public enum idKashidasOptions
@@ -250,7 +257,9 @@ namespace InDesign
 
 	public enum idMeasurementUnits
 	{
-		RulerUnitsToText = 1,
+		IDUnitsToMeasuringUnits = 1,
+		RulerUnitsToText = 2,
+		ToString = 3,
 		idAgates = 2051106676,
 		idAmericanPoints = 1514238068,
 		idBai = 2051170665,
@@ -334,17 +343,18 @@ namespace InDesign
 
 	public enum idPDFCrop
 	{
-
+		idCropPDF = 1,
 	}
 
 	public enum idPageBindingOptions
 	{
-
+		idLeftToRight = 1,
+		idRightToLeft = 2,
 	}
 
 	public enum idPageOrientation
 	{
-
+		idPortrait = 1,
 	}
 
 	public enum idPageSideOptions
@@ -509,7 +519,8 @@ namespace InDesign
 
 	public enum idSearchStrategies
 	{
-
+		idFirstOnPage = 1,
+		idLastOnPage = 2,
 	}
 
 	public enum idSelectionOptions
@@ -617,7 +628,8 @@ namespace InDesign
 
 	public enum idStrokeAlignment
 	{
-
+		idInsideAlignment = 1,
+		idOutsideAlignment = 2,
 	}
 
 	public enum idStyleConflict
@@ -668,7 +680,8 @@ namespace InDesign
 
 	public enum idVariableTypes
 	{
-
+		idMatchCharacterStyleType = 1,
+		idMatchParagraphStyleType = 2,
 	}
 
 	public enum idVerticalAlignment

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class FindTextPreference : ModelObject
 	{
-		public CharacterStyle AppliedCharacterStyle { get => Get<CharacterStyle>(); set => Set(value); }
-		public ParagraphStyle AppliedParagraphStyle { get => Get<ParagraphStyle>(); set => Set(value); }
+		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
+		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
 		public string FindWhat { get => Get<string>(); set => Set(value); }
 	}
 }

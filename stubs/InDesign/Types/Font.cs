@@ -17,6 +17,6 @@ namespace InDesign
 		public string PlatformName { get => Get<string>(); set => Set(value); }
 		public object PostScriptName { get => Get<object>(); set => Set(value); }
 		public object RestrictedPrinting { get => Get<object>(); set => Set(value); }
-		public object Status { get => Get<object>(); set => Set(value); }
+		public idFontStatus Status { get => Get<idFontStatus>(); set => Set(value); }
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class FrameFittingOption : ModelObject
 	{
-
+		public idAnchorPoint FittingAlignment { get => Get<idAnchorPoint>(); set => Set(value); }
 	}
 }

@@ -34,7 +34,7 @@ namespace InDesign
 		public object RotationAngle { get => Get<object>(); set => Set(value); }
 		public void SendToBack() => Record(nameof(SendToBack));
 		public object ShearAngle { get => Get<object>(); set => Set(value); }
-		public double StrokeWeight { get => Get<double>(); set => Set(value); }
+		public object StrokeWeight { get => Get<object>(); set => Set(value); }
 		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
 		public TextWrapPreference TextWrapPreferences { get => Get<TextWrapPreference>(); set => Set(value); }
 		public object TransparencySettings { get => Get<object>(); set => Set(value); }

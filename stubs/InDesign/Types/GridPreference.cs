@@ -5,10 +5,10 @@ namespace InDesign
 	public partial class GridPreference : ModelObject
 	{
 		public object BaselineColor { get => Get<object>(); set => Set(value); }
-		public object BaselineDivision { get => Get<object>(); set => Set(value); }
-		public object BaselineGridRelativeOption { get => Get<object>(); set => Set(value); }
+		public double BaselineDivision { get => Get<double>(); set => Set(value); }
+		public idBaselineGridRelativeOption BaselineGridRelativeOption { get => Get<idBaselineGridRelativeOption>(); set => Set(value); }
 		public object BaselineGridShown { get => Get<object>(); set => Set(value); }
-		public object BaselineStart { get => Get<object>(); set => Set(value); }
+		public double BaselineStart { get => Get<double>(); set => Set(value); }
 		public object BaselineViewThreshold { get => Get<object>(); set => Set(value); }
 		public object DocumentGridShown { get => Get<object>(); set => Set(value); }
 		public object DocumentGridSnapto { get => Get<object>(); set => Set(value); }

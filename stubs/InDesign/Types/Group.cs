@@ -11,7 +11,7 @@ namespace InDesign
 		public Graphics AllGraphics { get => Get<Graphics>(); set => Set(value); }
 		public PageItems AllPageItems { get => Get<PageItems>(); set => Set(value); }
 		public object AllowOverrides { get => Get<object>(); set => Set(value); }
-		public ObjectStyle AnchoredObjectSettings { get => Get<ObjectStyle>(); set => Set(value); }
+		public AnchoredObjectSetting AnchoredObjectSettings { get => Get<AnchoredObjectSetting>(); set => Set(value); }
 		public ObjectStyle AppliedObjectStyle { get => Get<ObjectStyle>(); set => Set(value); }
 		public object ArticleChildren { get => Get<object>(); set => Set(value); }
 		public object BottomLeftCornerOption { get => Get<object>(); set => Set(value); }
@@ -42,7 +42,7 @@ namespace InDesign
 		public Page ParentPage { get => Get<Page>(); set => Set(value); }
 		public Rectangles Rectangles { get => Get<Rectangles>(); set => Set(value); }
 		public object RotationAngle { get => Get<object>(); set => Set(value); }
-		public void Select(object arg1) => Record(nameof(Select));
+		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
 		public void SetFrameBottomToClosestBaselineGrid(Page arg1, bool arg2, bool arg3, bool arg4, object arg5) => Record(nameof(SetFrameBottomToClosestBaselineGrid));
 		public object ShearAngle { get => Get<object>(); set => Set(value); }
 		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }

@@ -12,7 +12,7 @@ namespace InDesign
 		public Lines Lines { get => Get<Lines>(); set => Set(value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public object StoryOffset { get => Get<object>(); set => Set(value); }
+		public InsertionPoint StoryOffset { get => Get<InsertionPoint>(); set => Set(value); }
 		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
 		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
 		public Texts Texts { get => Get<Texts>(); set => Set(value); }

@@ -12,7 +12,7 @@ namespace InDesign
 		public object AppliedFont { get => Get<object>(); set => Set(value); }
 		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
 		public object AppliedNestedStyles { get => Get<object>(); set => Set(value); }
-		public ParagraphStyle AppliedParagraphStyle { get => Get<ParagraphStyle>(); set => Set(value); }
+		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
 		public void ApplyCondition(Condition arg1) => Record(nameof(ApplyCondition));
 		public object Ascent { get => Get<object>(); set => Set(value); }
 		public object AutoLeading { get => Get<object>(); set => Set(value); }
@@ -40,7 +40,6 @@ namespace InDesign
 		public object HorizontalOffset { get => Get<object>(); set => Set(value); }
 		public object HorizontalScale { get => Get<object>(); set => Set(value); }
 		public object Hyphenation { get => Get<object>(); set => Set(value); }
-		public Paragraph IDTopParagraph() => Call<Paragraph>(nameof(IDTopParagraph));
 		public object IgnoreEdgeAlignment { get => Get<object>(); set => Set(value); }
 		public object Justification { get => Get<object>(); set => Set(value); }
 		public object Leading { get => Get<object>(); set => Set(value); }
@@ -52,7 +51,7 @@ namespace InDesign
 		public object MinimumGlyphScaling { get => Get<object>(); set => Set(value); }
 		public object MinimumLetterSpacing { get => Get<object>(); set => Set(value); }
 		public object MinimumWordSpacing { get => Get<object>(); set => Set(value); }
-		public bool NoBreak { get => Get<bool>(); set => Set(value); }
+		public object NoBreak { get => Get<object>(); set => Set(value); }
 		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
 		public object PointSize { get => Get<object>(); set => Set(value); }
 		public object Position { get => Get<object>(); set => Set(value); }

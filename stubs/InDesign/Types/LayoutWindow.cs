@@ -15,13 +15,13 @@ namespace InDesign
 		public object ProofingProfile { get => Get<object>(); set => Set(value); }
 		public object ProofingType { get => Get<object>(); set => Set(value); }
 		public object ScreenMode { get => Get<object>(); set => Set(value); }
-		public Page Selection { get => Get<Page>(); set => Set(value); }
+		public object Selection { get => Get<object>(); set => Set(value); }
 		public object SelectionKeyObject { get => Get<object>(); set => Set(value); }
 		public object SimulateInkBlack { get => Get<object>(); set => Set(value); }
 		public object SimulatePaperWhite { get => Get<object>(); set => Set(value); }
 		public object TransformReferencePoint { get => Get<object>(); set => Set(value); }
 		public object ViewDisplaySetting { get => Get<object>(); set => Set(value); }
-		public void Zoom(object arg1) => Record(nameof(Zoom));
+		public void Zoom(idZoomOptions arg1) => Record(nameof(Zoom));
 		public object ZoomPercentage { get => Get<object>(); set => Set(value); }
 	}
 }

@@ -10,7 +10,6 @@ namespace InDesign
 		public Events Events { get => Get<Events>(); set => Set(value); }
 		public string FilePath { get => Get<string>(); set => Set(value); }
 		public string FullName { get => Get<string>(); set => Set(value); }
-		public Panel IDAssociatedPanel() => Call<Panel>(nameof(IDAssociatedPanel));
 		public int Index { get => Get<int>(); set => Set(value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public Asset Store(object arg1) => Call<Asset>(nameof(Store));

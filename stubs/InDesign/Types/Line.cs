@@ -31,8 +31,6 @@ namespace InDesign
 		public object HorizontalOffset { get => Get<object>(); set => Set(value); }
 		public object HorizontalScale { get => Get<object>(); set => Set(value); }
 		public object Hyphenation { get => Get<object>(); set => Set(value); }
-		public double IDActualLeading() => Call<double>(nameof(IDActualLeading));
-		public double IDCalculatedLeading() => Call<double>(nameof(IDCalculatedLeading));
 		public object IgnoreEdgeAlignment { get => Get<object>(); set => Set(value); }
 		public object Justification { get => Get<object>(); set => Set(value); }
 		public int KeepWithNext { get => Get<int>(); set => Set(value); }

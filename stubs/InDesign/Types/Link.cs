@@ -16,7 +16,7 @@ namespace InDesign
 		public object Needed { get => Get<object>(); set => Set(value); }
 		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
 		public string Size { get => Get<string>(); set => Set(value); }
-		public object Status { get => Get<object>(); set => Set(value); }
+		public idLinkStatus Status { get => Get<idLinkStatus>(); set => Set(value); }
 		public void Update() => Record(nameof(Update));
 		public object VersionState { get => Get<object>(); set => Set(value); }
 	}

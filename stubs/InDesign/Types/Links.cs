@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Links : ObjectCollection<Link>
 	{
-
+		public object Item(int arg1) => Call<object>(nameof(Item));
 	}
 }

@@ -5,10 +5,10 @@ namespace InDesign
 	public partial class MarginPreference : ModelObject
 	{
 		public double Bottom { get => Get<double>(); set => Set(value); }
-		public object ColumnCount { get => Get<object>(); set => Set(value); }
+		public int ColumnCount { get => Get<int>(); set => Set(value); }
 		public object ColumnDirection { get => Get<object>(); set => Set(value); }
-		public object ColumnGutter { get => Get<object>(); set => Set(value); }
-		public object ColumnsPositions { get => Get<object>(); set => Set(value); }
+		public double ColumnGutter { get => Get<double>(); set => Set(value); }
+		public double[] ColumnsPositions { get => Get<double[]>(); set => Set(value); }
 		public object CustomColumns { get => Get<object>(); set => Set(value); }
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }

@@ -4,12 +4,12 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MatchParagraphStylePreference : ModelObject
 	{
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
-		public object Changecase { get => Get<object>(); set => Set(value); }
+		public ParagraphStyle AppliedParagraphStyle { get => Get<ParagraphStyle>(); set => Set(value); }
+		public idChangeCaseOptions Changecase { get => Get<idChangeCaseOptions>(); set => Set(value); }
 		public bool DeleteEndPunctuation { get => Get<bool>(); set => Set(value); }
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object SearchStrategy { get => Get<object>(); set => Set(value); }
+		public idSearchStrategies SearchStrategy { get => Get<idSearchStrategies>(); set => Set(value); }
 		public string TextAfter { get => Get<string>(); set => Set(value); }
 		public string TextBefore { get => Get<string>(); set => Set(value); }
 	}

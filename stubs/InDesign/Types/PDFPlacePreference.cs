@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object PDFCrop { get => Get<object>(); set => Set(value); }
+		public idPDFCrop PDFCrop { get => Get<idPDFCrop>(); set => Set(value); }
 		public object PageNumber { get => Get<object>(); set => Set(value); }
 		public object TransparentBackground { get => Get<object>(); set => Set(value); }
 	}

@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public object AllGraphics { get => Get<object>(); set => Set(value); }
 		public PageItems AllPageItems { get => Get<PageItems>(); set => Set(value); }
-		public object AppliedMaster { get => Get<object>(); set => Set(value); }
+		public MasterSpread AppliedMaster { get => Get<MasterSpread>(); set => Set(value); }
 		public object AppliedSection { get => Get<object>(); set => Set(value); }
 		public object Bounds { get => Get<object>(); set => Set(value); }
 		public void Delete() => Record(nameof(Delete));
@@ -22,9 +22,9 @@ namespace InDesign
 		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
 		public object Place(string arg1, double[] arg2, object arg3, bool arg4, bool arg5) => Call<object>(nameof(Place));
 		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
-		public void Select(object arg1) => Record(nameof(Select));
+		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
 		public idPageSideOptions Side { get => Get<idPageSideOptions>(); set => Set(value); }
-		public object SloppyPageIndex() => Call<object>(nameof(SloppyPageIndex));
+		public string SloppyPageIndex() => Call<string>(nameof(SloppyPageIndex));
 		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
 	}
 }

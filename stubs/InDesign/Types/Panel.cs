@@ -8,6 +8,7 @@ namespace InDesign
 		public Events Events { get => Get<Events>(); set => Set(value); }
 		public int Index { get => Get<int>(); set => Set(value); }
 		public string Name { get => Get<string>(); set => Set(value); }
+		public object Selection { get => Get<object>(); set => Set(value); }
 		public object Visible { get => Get<object>(); set => Set(value); }
 	}
 }

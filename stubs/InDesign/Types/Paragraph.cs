@@ -15,6 +15,7 @@ namespace InDesign
 		public object Ascent { get => Get<object>(); set => Set(value); }
 		public double AutoLeading { get => Get<double>(); set => Set(value); }
 		public object BaselineShift { get => Get<object>(); set => Set(value); }
+		public idListType BulletsAndNumberingListType { get => Get<idListType>(); set => Set(value); }
 		public object Composer { get => Get<object>(); set => Set(value); }
 		public object Descent { get => Get<object>(); set => Set(value); }
 		public double DesiredGlyphScaling { get => Get<double>(); set => Set(value); }
@@ -34,14 +35,12 @@ namespace InDesign
 		public object HorizontalOffset { get => Get<object>(); set => Set(value); }
 		public object HorizontalScale { get => Get<object>(); set => Set(value); }
 		public object Hyphenation { get => Get<object>(); set => Set(value); }
-		public object IDActualLeading() => Call<object>(nameof(IDActualLeading));
-		public string IDContentsWithoutMetadata() => Call<string>(nameof(IDContentsWithoutMetadata));
 		public object IgnoreEdgeAlignment { get => Get<object>(); set => Set(value); }
 		public object Justification { get => Get<object>(); set => Set(value); }
 		public bool KeepAllLinesTogether { get => Get<bool>(); set => Set(value); }
 		public object KeepFirstLines { get => Get<object>(); set => Set(value); }
 		public int KeepLastLines { get => Get<int>(); set => Set(value); }
-		public object KeepLinesTogether { get => Get<object>(); set => Set(value); }
+		public bool KeepLinesTogether { get => Get<bool>(); set => Set(value); }
 		public int KeepWithNext { get => Get<int>(); set => Set(value); }
 		public object KeepWithPrevious { get => Get<object>(); set => Set(value); }
 		public object KerningMethod { get => Get<object>(); set => Set(value); }
@@ -59,14 +58,14 @@ namespace InDesign
 		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
 		public object ParagraphShadingColor { get => Get<object>(); set => Set(value); }
 		public object ParagraphShadingTint { get => Get<object>(); set => Set(value); }
-		public object PointSize { get => Get<object>(); set => Set(value); }
+		public double PointSize { get => Get<double>(); set => Set(value); }
 		public object Position { get => Get<object>(); set => Set(value); }
 		public object RightIndent { get => Get<object>(); set => Set(value); }
 		public object RuleAbove { get => Get<object>(); set => Set(value); }
 		public object RuleBelow { get => Get<object>(); set => Set(value); }
 		public object SpaceAfter { get => Get<object>(); set => Set(value); }
 		public object SpaceBefore { get => Get<object>(); set => Set(value); }
-		public int StartParagraph { get => Get<int>(); set => Set(value); }
+		public idStartParagraph StartParagraph { get => Get<idStartParagraph>(); set => Set(value); }
 		public Tables Tables { get => Get<Tables>(); set => Set(value); }
 		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
 		public double Tracking { get => Get<double>(); set => Set(value); }

@@ -12,10 +12,10 @@ namespace InDesign
 		public object AutoTcyIncludeRoman { get => Get<object>(); set => Set(value); }
 		public object BalanceRaggedLines { get => Get<object>(); set => Set(value); }
 		public ParagraphStyle BasedOn { get => Get<ParagraphStyle>(); set => Set(value); }
-		public object BaselineShift { get => Get<object>(); set => Set(value); }
+		public int BaselineShift { get => Get<int>(); set => Set(value); }
 		public Bullet BulletChar { get => Get<Bullet>(); set => Set(value); }
 		public object BulletsAlignment { get => Get<object>(); set => Set(value); }
-		public object BulletsAndNumberingListType { get => Get<object>(); set => Set(value); }
+		public idListType BulletsAndNumberingListType { get => Get<idListType>(); set => Set(value); }
 		public string BulletsTextAfter { get => Get<string>(); set => Set(value); }
 		public object BunriKinshi { get => Get<object>(); set => Set(value); }
 		public object Capitalization { get => Get<object>(); set => Set(value); }
@@ -30,7 +30,7 @@ namespace InDesign
 		public object DropCapStyle { get => Get<object>(); set => Set(value); }
 		public object DropcapDetail { get => Get<object>(); set => Set(value); }
 		public ParagraphStyle Duplicate() => Call<ParagraphStyle>(nameof(Duplicate));
-		public string FillColor { get => Get<string>(); set => Set(value); }
+		public object FillColor { get => Get<object>(); set => Set(value); }
 		public object FillTint { get => Get<object>(); set => Set(value); }
 		public object FirstLineIndent { get => Get<object>(); set => Set(value); }
 		public string FontStyle { get => Get<string>(); set => Set(value); }
@@ -47,12 +47,11 @@ namespace InDesign
 		public object HyphenateWordsLongerThan { get => Get<object>(); set => Set(value); }
 		public bool Hyphenation { get => Get<bool>(); set => Set(value); }
 		public object HyphenationZone { get => Get<object>(); set => Set(value); }
-		public double IDActualLeading() => Call<double>(nameof(IDActualLeading));
 		public bool IgnoreEdgeAlignment { get => Get<bool>(); set => Set(value); }
 		public object Imported { get => Get<object>(); set => Set(value); }
 		public int Index { get => Get<int>(); set => Set(value); }
 		public object Justification { get => Get<object>(); set => Set(value); }
-		public object Kashidas { get => Get<object>(); set => Set(value); }
+		public idKashidas Kashidas { get => Get<idKashidas>(); set => Set(value); }
 		public bool KeepAllLinesTogether { get => Get<bool>(); set => Set(value); }
 		public object KeepFirstLines { get => Get<object>(); set => Set(value); }
 		public object KeepLastLines { get => Get<object>(); set => Set(value); }
@@ -79,7 +78,7 @@ namespace InDesign
 		public string Name { get => Get<string>(); set => Set(value); }
 		public NestedGrepStyles NestedGrepStyles { get => Get<NestedGrepStyles>(); set => Set(value); }
 		public object NestedStyles { get => Get<object>(); set => Set(value); }
-		public object NextStyle { get => Get<object>(); set => Set(value); }
+		public ParagraphStyle NextStyle { get => Get<ParagraphStyle>(); set => Set(value); }
 		public bool NoBreak { get => Get<bool>(); set => Set(value); }
 		public object NumberingAlignment { get => Get<object>(); set => Set(value); }
 		public object NumberingCharacterStyle { get => Get<object>(); set => Set(value); }
@@ -115,7 +114,7 @@ namespace InDesign
 		public object ParagraphBorderTopOrigin { get => Get<object>(); set => Set(value); }
 		public object ParagraphBorderTopRightCornerRadius { get => Get<object>(); set => Set(value); }
 		public object ParagraphBorderWidth { get => Get<object>(); set => Set(value); }
-		public object ParagraphDirection { get => Get<object>(); set => Set(value); }
+		public idParagraphDirectionOptions ParagraphDirection { get => Get<idParagraphDirectionOptions>(); set => Set(value); }
 		public object ParagraphJustification { get => Get<object>(); set => Set(value); }
 		public idCornerOptions ParagraphShadingBottomLeftCornerOption { get => Get<idCornerOptions>(); set => Set(value); }
 		public object ParagraphShadingBottomLeftCornerRadius { get => Get<object>(); set => Set(value); }
@@ -151,8 +150,8 @@ namespace InDesign
 		public object RuleAboveOffset { get => Get<object>(); set => Set(value); }
 		public object RuleAboveRightIndent { get => Get<object>(); set => Set(value); }
 		public object RuleAboveTint { get => Get<object>(); set => Set(value); }
-		public StrokeStyle RuleAboveType { get => Get<StrokeStyle>(); set => Set(value); }
-		public object RuleAboveWidth { get => Get<object>(); set => Set(value); }
+		public object RuleAboveType { get => Get<object>(); set => Set(value); }
+		public idRuleWidth RuleAboveWidth { get => Get<idRuleWidth>(); set => Set(value); }
 		public bool RuleBelow { get => Get<bool>(); set => Set(value); }
 		public object RuleBelowColor { get => Get<object>(); set => Set(value); }
 		public object RuleBelowLeftIndent { get => Get<object>(); set => Set(value); }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PreflightOption : ModelObject
 	{
-
+		public bool PreflightOff { get => Get<bool>(); set => Set(value); }
 	}
 }

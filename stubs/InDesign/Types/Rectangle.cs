@@ -18,15 +18,15 @@ namespace InDesign
 		public object BottomRightCornerRadius { get => Get<object>(); set => Set(value); }
 		public void ClearObjectStyleOverrides() => Record(nameof(ClearObjectStyleOverrides));
 		public object ContentType { get => Get<object>(); set => Set(value); }
-		public void Delete() => Record(nameof(Delete));
+		public object Delete() => Call<object>(nameof(Delete));
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }
 		public object FillColor { get => Get<object>(); set => Set(value); }
 		public object FillTint { get => Get<object>(); set => Set(value); }
 		public object FillTransparencySettings { get => Get<object>(); set => Set(value); }
-		public void Fit(object arg1) => Record(nameof(Fit));
+		public void Fit(idFitOptions arg1) => Record(nameof(Fit));
 		public object Flip { get => Get<object>(); set => Set(value); }
-		public void FlipItem(object arg1) => Record(nameof(FlipItem));
+		public void FlipItem(idFlip arg1) => Record(nameof(FlipItem));
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
 		public Groups Groups { get => Get<Groups>(); set => Set(value); }
 		public object HorizontalLayoutConstraints { get => Get<object>(); set => Set(value); }

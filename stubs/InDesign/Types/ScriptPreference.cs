@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ScriptPreference : ModelObject
 	{
-
+		public idUserInteractionLevels UserInteractionLevel { get => Get<idUserInteractionLevels>(); set => Set(value); }
 	}
 }

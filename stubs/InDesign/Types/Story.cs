@@ -23,7 +23,7 @@ namespace InDesign
 		public object DropCapStyle { get => Get<object>(); set => Set(value); }
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }
-		public void Export(object arg1, string arg2, bool arg3, object arg4 = null, object arg5 = null, bool arg6 = default) => Record(nameof(Export));
+		public void Export(idExportFormat arg1, string arg2, bool arg3) => Record(nameof(Export));
 		public object FillColor { get => Get<object>(); set => Set(value); }
 		public object FirstLineIndent { get => Get<object>(); set => Set(value); }
 		public object FontStyle { get => Get<object>(); set => Set(value); }
@@ -35,7 +35,7 @@ namespace InDesign
 		public object Justification { get => Get<object>(); set => Set(value); }
 		public object Leading { get => Get<object>(); set => Set(value); }
 		public object LeftIndent { get => Get<object>(); set => Set(value); }
-		public long Length { get => Get<long>(); set => Set(value); }
+		public object Length { get => Get<object>(); set => Set(value); }
 		public object MaximumGlyphScaling { get => Get<object>(); set => Set(value); }
 		public object MaximumLetterSpacing { get => Get<object>(); set => Set(value); }
 		public object MaximumWordSpacing { get => Get<object>(); set => Set(value); }

@@ -5,7 +5,9 @@ namespace InDesign
 	public partial class StoryPreference : ModelObject
 	{
 		public int FrameType { get => Get<int>(); set => Set(value); }
+		public bool OpticalMarginAlignment { get => Get<bool>(); set => Set(value); }
 		public object OpticalMarginSize { get => Get<object>(); set => Set(value); }
+		public idStoryDirectionOptions StoryDirection { get => Get<idStoryDirectionOptions>(); set => Set(value); }
 		public idHorizontalOrVertical StoryOrientation { get => Get<idHorizontalOrVertical>(); set => Set(value); }
 	}
 }

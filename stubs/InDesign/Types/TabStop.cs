@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TabStop : ModelObject
 	{
-		public object Alignment { get => Get<object>(); set => Set(value); }
+		public idTabStopAlignment Alignment { get => Get<idTabStopAlignment>(); set => Set(value); }
 		public object AlignmentCharacter { get => Get<object>(); set => Set(value); }
 		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
 		public Events Events { get => Get<Events>(); set => Set(value); }

@@ -4,6 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TaggedTextExportPreference : ModelObject
 	{
-
+		public idTagTextExportCharacterSet CharacterSet { get => Get<idTagTextExportCharacterSet>(); set => Set(value); }
+		public idTagTextForm TagForm { get => Get<idTagTextForm>(); set => Set(value); }
 	}
 }

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TaggedTextImportPreference : ModelObject
 	{
-		public object RemoveTextFormatting { get => Get<object>(); set => Set(value); }
-		public object StyleConflict { get => Get<object>(); set => Set(value); }
-		public object UseTypographersQuotes { get => Get<object>(); set => Set(value); }
+		public bool RemoveTextFormatting { get => Get<bool>(); set => Set(value); }
+		public idStyleConflict StyleConflict { get => Get<idStyleConflict>(); set => Set(value); }
+		public bool UseTypographersQuotes { get => Get<bool>(); set => Set(value); }
 	}
 }

@@ -8,7 +8,7 @@ namespace InDesign
 		public object AllGraphics { get => Get<object>(); set => Set(value); }
 		public object AllPageItems { get => Get<object>(); set => Set(value); }
 		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public Conditions AppliedConditions { get => Get<Conditions>(); set => Set(value); }
+		public object AppliedConditions { get => Get<object>(); set => Set(value); }
 		public object AppliedFont { get => Get<object>(); set => Set(value); }
 		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
 		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }

@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public object AlignToBaseline { get => Get<object>(); set => Set(value); }
 		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public Font AppliedFont { get => Get<Font>(); set => Set(value); }
+		public object AppliedFont { get => Get<object>(); set => Set(value); }
 		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
 		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
 		public object AutoLeading { get => Get<object>(); set => Set(value); }
@@ -15,7 +15,7 @@ namespace InDesign
 		public object CharacterAlignment { get => Get<object>(); set => Set(value); }
 		public object CharacterDirection { get => Get<object>(); set => Set(value); }
 		public object CharacterRotation { get => Get<object>(); set => Set(value); }
-		public object Composer { get => Get<object>(); set => Set(value); }
+		public string Composer { get => Get<string>(); set => Set(value); }
 		public object DesiredGlyphScaling { get => Get<object>(); set => Set(value); }
 		public object DesiredLetterSpacing { get => Get<object>(); set => Set(value); }
 		public object DesiredWordSpacing { get => Get<object>(); set => Set(value); }
@@ -42,7 +42,7 @@ namespace InDesign
 		public object KeepAllLinesTogether { get => Get<object>(); set => Set(value); }
 		public object KeepWithNext { get => Get<object>(); set => Set(value); }
 		public object KerningMethod { get => Get<object>(); set => Set(value); }
-		public object Leading { get => Get<object>(); set => Set(value); }
+		public double Leading { get => Get<double>(); set => Set(value); }
 		public object LeftIndent { get => Get<object>(); set => Set(value); }
 		public object MaximumGlyphScaling { get => Get<object>(); set => Set(value); }
 		public object MaximumLetterSpacing { get => Get<object>(); set => Set(value); }

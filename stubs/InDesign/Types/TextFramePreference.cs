@@ -5,9 +5,9 @@ namespace InDesign
 	public partial class TextFramePreference : ModelObject
 	{
 		public object AutoSizingReferencePoint { get => Get<object>(); set => Set(value); }
-		public object AutoSizingType { get => Get<object>(); set => Set(value); }
-		public object FirstBaselineOffset { get => Get<object>(); set => Set(value); }
-		public object IgnoreWrap { get => Get<object>(); set => Set(value); }
+		public idAutoSizingTypeEnum AutoSizingType { get => Get<idAutoSizingTypeEnum>(); set => Set(value); }
+		public idFirstBaseline FirstBaselineOffset { get => Get<idFirstBaseline>(); set => Set(value); }
+		public bool IgnoreWrap { get => Get<bool>(); set => Set(value); }
 		public object InsetSpacing { get => Get<object>(); set => Set(value); }
 		public double MinimumFirstBaselineOffset { get => Get<double>(); set => Set(value); }
 		public object MinimumHeightForAutoSizing { get => Get<object>(); set => Set(value); }
@@ -22,7 +22,7 @@ namespace InDesign
 		public object UseMinimumWidthForAutoSizing { get => Get<object>(); set => Set(value); }
 		public object UseNoLineBreaksForAutoSizing { get => Get<object>(); set => Set(value); }
 		public object VerticalBalanceColumns { get => Get<object>(); set => Set(value); }
-		public object VerticalJustification { get => Get<object>(); set => Set(value); }
+		public idVerticalJustification VerticalJustification { get => Get<idVerticalJustification>(); set => Set(value); }
 		public int VerticalThreshold { get => Get<int>(); set => Set(value); }
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextFrames : ObjectCollection<TextFrame>
 	{
-		public object Add(object arg1, object arg2, object arg3) => Call<object>(nameof(Add));
+		public TextFrame Add(object arg1, idLocationOptions arg2, object arg3 = null) => Call<TextFrame>(nameof(Add));
 	}
 }

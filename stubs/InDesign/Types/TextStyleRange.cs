@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public object AlignToBaseline { get => Get<object>(); set => Set(value); }
 		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
+		public CharacterStyle AppliedCharacterStyle { get => Get<CharacterStyle>(); set => Set(value); }
 		public object AppliedConditions { get => Get<object>(); set => Set(value); }
 		public object AppliedFont { get => Get<object>(); set => Set(value); }
 		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
@@ -39,7 +39,7 @@ namespace InDesign
 		public bool NoBreak { get => Get<bool>(); set => Set(value); }
 		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
 		public object PointSize { get => Get<object>(); set => Set(value); }
-		public object Position { get => Get<object>(); set => Set(value); }
+		public idPosition Position { get => Get<idPosition>(); set => Set(value); }
 		public Tables Tables { get => Get<Tables>(); set => Set(value); }
 		public double Tracking { get => Get<double>(); set => Set(value); }
 		public object VerticalScale { get => Get<object>(); set => Set(value); }

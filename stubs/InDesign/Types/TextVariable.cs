@@ -11,6 +11,6 @@ namespace InDesign
 		public string Name { get => Get<string>(); set => Set(value); }
 		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
 		public object VariableOptions { get => Get<object>(); set => Set(value); }
-		public object VariableType { get => Get<object>(); set => Set(value); }
+		public idVariableTypes VariableType { get => Get<idVariableTypes>(); set => Set(value); }
 	}
 }

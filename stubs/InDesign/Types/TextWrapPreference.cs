@@ -9,7 +9,7 @@ namespace InDesign
 		public object Inverse { get => Get<object>(); set => Set(value); }
 		public object Paths { get => Get<object>(); set => Set(value); }
 		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
-		public object TextWrapMode { get => Get<object>(); set => Set(value); }
+		public idTextWrapModes TextWrapMode { get => Get<idTextWrapModes>(); set => Set(value); }
 		public object TextWrapOffset { get => Get<object>(); set => Set(value); }
 		public object TextWrapSide { get => Get<object>(); set => Set(value); }
 	}

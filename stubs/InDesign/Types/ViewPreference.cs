@@ -7,17 +7,17 @@ namespace InDesign
 		public object CursorKeyIncrement { get => Get<object>(); set => Set(value); }
 		public object GuideSnaptoZone { get => Get<object>(); set => Set(value); }
 		public object HorizontalCustomPoints { get => Get<object>(); set => Set(value); }
-		public object HorizontalMeasurementUnits { get => Get<object>(); set => Set(value); }
+		public idMeasurementUnits HorizontalMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
 		public object PointsPerInch { get => Get<object>(); set => Set(value); }
 		public object PrintDialogMeasurementUnits { get => Get<object>(); set => Set(value); }
 		public object RulerOrigin { get => Get<object>(); set => Set(value); }
 		public object ShowFrameEdges { get => Get<object>(); set => Set(value); }
 		public object ShowNotes { get => Get<object>(); set => Set(value); }
 		public object ShowRulers { get => Get<object>(); set => Set(value); }
-		public object StrokeMeasurementUnits { get => Get<object>(); set => Set(value); }
-		public object TextSizeMeasurementUnits { get => Get<object>(); set => Set(value); }
-		public object TypographicMeasurementUnits { get => Get<object>(); set => Set(value); }
+		public idMeasurementUnits StrokeMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
+		public idMeasurementUnits TextSizeMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
+		public idMeasurementUnits TypographicMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
 		public object VerticalCustomPoints { get => Get<object>(); set => Set(value); }
-		public object VerticalMeasurementUnits { get => Get<object>(); set => Set(value); }
+		public idMeasurementUnits VerticalMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Windows : ObjectCollection<object>
 	{
-
+		public void Add() => Record(nameof(Add));
 	}
 }

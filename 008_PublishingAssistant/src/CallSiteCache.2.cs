@@ -1,5 +1,5 @@
 namespace PublishingAssistant {
-    internal static partial class CallSiteCache {
+    public static partial class d {
         /// <summary>
         /// The attribute keeps JetBrains code analysis from flagging these helpers as unused when
         /// no caller references them directly; the same applies to every helper below.

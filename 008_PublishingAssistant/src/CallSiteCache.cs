@@ -3,7 +3,7 @@ namespace PublishingAssistant
     using JetBrains.Annotations;
     
     
-    internal static partial class CallSiteCache
+    public static partial class d
     {
         
         /// <summary>

@@ -15,6 +15,37 @@ Namespace PublishingAssistant
 Partial Public Class ClsBBPage
     Inherits ClsPageBase
 
+    ' The page's frames, sorted by InitFrames.
+    Private m_BodyFrames As New List(Of IDTextFrame)
+    Private m_BodyUnderIntro As IDTextFrame
+    Private m_NoteFrame As IDTextFrame
+    Private m_ColumnBalanceFrame As IDTextFrame
+    Private m_GutterRules As New List(Of InDesign.GraphicLine)
+    Private m_FigImages As New List(Of Object)
+    Private m_InlineFigs As New Dictionary(Of String, Figure)
+    ' The notes whose callers stand in the body frames, as the notes were last placed.
+    Private m_NotesReferencedInBodyFrames As New List(Of PANote)
+    Private NeedToRecalculateGutterRule As Boolean
+    ' The page's margins in ruler units (mirrored on left-hand pages).
+    Private m_PgTop, m_PgBottom, m_PgLeft, m_PgRight As Double
+    Private m_Scr As ScrText
+    Private m_ParentDoc As ClsDocument
+    Private m_CommonDoc As ClsCommonDocumentProcedures
+    Private testRonsHypothesis As Boolean
+
+    ''' <summary>The body text overflows this page: previousTextFrame is the last body frame to thread from, or existingPage the page to fill.</summary>
+    Public Event NeedToAddPage(previousTextFrame As IDTextFrame, existingPage As InDesign.Page)
+    Public Event CreateMissingNoteFrame(pg As InDesign.Page, ByRef noteFrame As IDTextFrame)
+    Public Event CreateMissingHeaderFrame(pg As InDesign.Page, ByRef headerFrame As IDTextFrame)
+    Public Event CreateMissingFooterFrame(pg As InDesign.Page, ByRef footerFrame As IDTextFrame)
+    Public Event GetExternalNotes(docName As String, appendToCollection As Boolean, ByRef externalNotes As Dictionary(Of String, String))
+
+    Public Overrides ReadOnly Property BodyFrames As List(Of IDTextFrame)
+        Get
+            Return m_BodyFrames
+        End Get
+    End Property
+
     ''' <summary>
     ''' Goes through all text frames on the page and assigns them to
     ''' our 'shortcut' variables

@@ -16,6 +16,8 @@ Public Class ClsCONCPage : Inherits ClsPageBase
 
   Private m_ColumnBalanceFrame As IDTextFrame
   Private m_BodyFrames As New List(Of IDTextFrame)
+  Private m_GutterRules As New List(Of InDesign.GraphicLine)
+  Private commonDoc As ClsCommonDocumentProcedures
 
   Public Overrides ReadOnly Property BodyFrames As List(Of IDTextFrame)
     Get

@@ -23,6 +23,16 @@ Partial Public Class ClsDGPage
     Protected m_DefaultNotesLeadingInPointsPrimaryNotes As Double = 0
     Protected m_DefaultNotesLeadingInPointsSecondaryNotes As Double = 0
 
+    ' The frames, preferences and projects of the two columns; the _Active ones point at the
+    ' column that SetActiveColumn chose.
+    Protected m_BodyFrame_Primary, m_BodyFrame_Secondary, m_BodyFrame_Active As IDTextFrame
+    Protected m_NoteFrame_Primary, m_NoteFrame_Secondary, m_NoteFrame_Active As IDTextFrame
+    Protected m_DocPrefs_Primary, m_DocPrefs_Secondary, m_DocPrefs_Active As ClsDocPreferences
+    Protected m_ScrPrimary, m_ScrSecondary, m_ScrActive As Paratext.Data.ScrText
+    Protected m_ActiveCol As DGCols = DGCols.DGNone
+    Protected m_ExternalNotes_Primary, m_ExternalNotes_Secondary As Dictionary(Of String, String)
+    Protected m_CommonDoc As ClsCommonDocumentProcedures
+
     Public Overrides ReadOnly Property BodyFrames As List(Of IDTextFrame)
         Get
             Dim rslt As New List(Of IDTextFrame)

@@ -657,7 +657,7 @@ Public Class ClsDocument
 	''' conversion uses IdDoc, not the page, so the page only triggers recomputation. Example: 0.25
 	''' picas is 3 points.
 	''' </summary>
-	Public ReadOnly Property MinimumFrameHeightInRulerUnits(page As Page) As Double
+	Default Public ReadOnly Property MinimumFrameHeightInRulerUnits(page As Page) As Double
 		Get
 			If ( m_MinimumFrameHeightInRulerUnits = 0 ) OrElse ( page.Id <> m_MinimumFrameHeightInRulerUnitsLastPageId ) Then
 				m_MinimumFrameHeightInRulerUnits = ConvertUnits(minimumFrameHeightInPicas, MeasuringUnits.RulerPicas, MeasuringUnits.RulerPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)

@@ -8,6 +8,18 @@ Public MustInherit Class ClsPageBase
 	Implements IPageBase
 #Region "Declarations"
 
+	' The state that Init gives every kind of page, and the frames that each kind finds on it.
+	Protected m_Pg As InDesign.Page
+	Protected m_IdDoc As InDesign.Document
+	Protected m_Job As Job
+	Protected m_DocPrefs As ClsDocPreferences
+	Protected m_AdjustmentProps As AdjustmentProperties
+	Protected headerFrame As IDTextFrame
+	Protected footerFrame As IDTextFrame
+	Protected M_IntroFrame As IDTextFrame
+	' The document colour named "note error", which marks notes that fail validation.
+	Protected m_ColorYellow As InDesign.Color
+
 #End Region
 
 #Region "Initialization"

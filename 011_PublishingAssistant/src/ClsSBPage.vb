@@ -32,6 +32,13 @@ Public Class ClsSBPage
     Private M_CommonDoc As ClsCommonDocumentProcedures
     Private M_Scr As ScrText
     Private M_ParentSbDoc As ClsSBDocument
+    ' The page's frames as the sidebar layout defines them; m_SBBodyFrame is the body among them.
+    Private m_Frames As New List(Of ClsSBFrame)
+    Private m_SBBodyFrame As ClsSBFrame
+    Private m_BodyFrames As List(Of IDTextFrame)
+    Private m_InlineNotes As List(Of PANote)
+    Private m_AdjProps As AdjustmentProperties
+    Private m_CreateAsPrevPage As Boolean
     ''' <summary>
     ''' This is raised when the page has no header frame. The handler may assign one through the
     ''' ByRef argument.

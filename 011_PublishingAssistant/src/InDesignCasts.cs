@@ -1,6 +1,6 @@
 namespace PublishingAssistant
 {
-    public static partial class InDesignCasts
+    public static partial class d
     {
         /// <summary>
         /// Every helper here has one shape: the argument is cast to dynamic, so the Unwrap overload

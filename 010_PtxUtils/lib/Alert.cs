@@ -71,6 +71,19 @@ namespace PtxUtils
 			return Implementation.ShowAlert(owner, text, caption ?? Application.ProductName, buttons, level, defaultButton);
 		}
 
+		/// <summary>
+		/// Shows the alert with no owner window; when topMost, it stays above the other programs'
+		/// windows (for alerts that come while the user works elsewhere, e.g. from a background download).
+		/// </summary>
+		public static AlertResult Show(string text, string caption, AlertButtons buttons, AlertLevel level,
+			AlertDefaultButton defaultButton, bool topMost)
+		{
+			if (!topMost)
+				return Show(null, text, caption, buttons, level, defaultButton);
+			using (var owner = new Form { TopMost = true, ShowInTaskbar = false })
+				return Show(owner, text, caption, buttons, level, defaultButton);
+		}
+
 		/// <summary>The first and second results that each button set gives.</summary>
 		internal static AlertResult FromDialogResult(DialogResult result)
 		{

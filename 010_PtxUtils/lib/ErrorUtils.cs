@@ -11,12 +11,25 @@ namespace PtxUtils
 	/// <summary>
 	/// Logging of errors to the trace log, and running code whose errors may be ignored or retried.
 	/// </summary>
+	/// <summary>
+	/// The extension forms of ErrorUtils' logging (e.LogException(), key.LogParameters()); ErrorUtils
+	/// keeps the plain forms, which `using static PtxUtils.ErrorUtils` brings in by their simple names.
+	/// </summary>
+	public static class ErrorUtilsExtensions
+	{
+		public static void LogException(this Exception exception, string message = null) =>
+			ErrorUtils.LogException(exception, message);
+
+		public static void LogParameters(this object first, params object[] more) =>
+			ErrorUtils.LogParameters(new[] { first }.Concat(more ?? new object[] { null }).ToArray());
+	}
+
 	public static class ErrorUtils
 	{
 		private static readonly HashSet<string> seenPlaces = new HashSet<string>();
 
 		/// <summary>Writes the exception, with its inner exceptions and stack, to the trace log.</summary>
-		public static void LogException(this Exception exception, string message = null)
+		public static void LogException(Exception exception, string message = null)
 		{
 			if (exception == null)
 				return;
@@ -24,10 +37,9 @@ namespace PtxUtils
 		}
 
 		/// <summary>Writes the values (name, value, name, value, ... or any values) to the trace log.</summary>
-		public static void LogParameters(this object first, params object[] more)
+		public static void LogParameters(params object[] values)
 		{
-			var values = new[] { first }.Concat(more ?? new object[0]).Select(v => v == null ? "null" : v.ToString());
-			Trace.WriteLine("Parameters: " + string.Join(", ", values));
+			Trace.WriteLine("Parameters: " + string.Join(", ", (values ?? new object[] { null }).Select(v => v == null ? "null" : v.ToString())));
 		}
 
 		public static void LogStackTrace(string comment)

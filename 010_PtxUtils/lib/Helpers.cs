@@ -16,25 +16,10 @@ namespace PtxUtils
 		}
 	}
 
-	public static class ProcessExtensions
+	public static class LinkExtensions
 	{
 		/// <summary>Opens the link (web address or file) with the program the system has for it.</summary>
-		public static void OpenLinkInSystemBrowser(this string url)
-		{
-			if (string.IsNullOrEmpty(url))
-				return;
-			try
-			{
-				if (Platform.IsLinux)
-					Process.Start("xdg-open", "\"" + url + "\"");
-				else
-					Process.Start(new ProcessStartInfo(url) { UseShellExecute = true });
-			}
-			catch (Exception e)
-			{
-				ErrorUtils.LogException(e, "Cannot open " + url);
-			}
-		}
+		public static void OpenLinkInSystemBrowser(this string url) => ProcessExtensions.OpenLinkInSystemBrowser(url);
 	}
 
 	public static class UriHelper
@@ -61,6 +46,13 @@ namespace PtxUtils
 				return null;
 			}
 		}
+	}
+
+	public static class DictionaryUtils
+	{
+		/// <summary>The value stored under the key; default (null for classes) when there is none.</summary>
+		public static TValue Get<TKey, TValue>(this IDictionary<TKey, TValue> dictionary, TKey key) =>
+			dictionary.TryGetValue(key, out TValue value) ? value : default(TValue);
 	}
 
 	public static class EnumUtils
@@ -192,6 +184,33 @@ namespace PtxUtils
 			if (disposing)
 				Flush(true);
 			base.Dispose(disposing);
+		}
+	}
+}
+
+namespace System.Diagnostics
+{
+	// The callers reach it through System.Diagnostics, also by its simple name
+	// (using static System.Diagnostics.ProcessExtensions), so it is a plain static method;
+	// PtxUtils.LinkExtensions holds the extension form.
+	public static class ProcessExtensions
+	{
+		/// <summary>Opens the link (web address or file) with the program the system has for it.</summary>
+		public static void OpenLinkInSystemBrowser(string url)
+		{
+			if (string.IsNullOrEmpty(url))
+				return;
+			try
+			{
+				if (PtxUtils.Platform.IsLinux)
+					Process.Start("xdg-open", "\"" + url + "\"");
+				else
+					Process.Start(new ProcessStartInfo(url) { UseShellExecute = true });
+			}
+			catch (Exception e)
+			{
+				PtxUtils.ErrorUtils.LogException(e, "Cannot open " + url);
+			}
 		}
 	}
 }

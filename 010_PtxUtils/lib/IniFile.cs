@@ -43,7 +43,8 @@ namespace PtxUtils
 			lines.WriteSection(section, Enumerable.Empty<KeyValuePair<string, string>>());
 		}
 
-		public string Read(string section, string key, string defaultValue)
+		/// <summary>The value of the key in the section; defaultValue (null unless given) when it has none.</summary>
+		public string Read(string section, string key, string defaultValue = null)
 		{
 			var value = lines.Read(section, key);
 			return value == null ? defaultValue : Unescape(value);

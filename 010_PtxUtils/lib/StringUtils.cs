@@ -108,6 +108,14 @@ namespace PtxUtils
 			return Regex.Replace(text, @"\\u([0-9a-fA-F]{4})", m => ((char)int.Parse(m.Groups[1].Value, NumberStyles.HexNumber)).ToString());
 		}
 
+		/// <summary>Replaces each &lt;XXXX&gt; (four hex digits) by the character.</summary>
+		public static string ReplaceAngleBracketCharacters(this string text)
+		{
+			if (text == null)
+				return null;
+			return Regex.Replace(text, "<([0-9a-fA-F]{4})>", m => ((char)int.Parse(m.Groups[1].Value, NumberStyles.HexNumber)).ToString());
+		}
+
 		private static readonly Regex emailRegex = new Regex(@"^[^@\s]+@[^@\s]+\.[^@\s.]+$");
 
 		public static bool IsValidEmail(string email) => !string.IsNullOrEmpty(email) && emailRegex.IsMatch(email.Trim());

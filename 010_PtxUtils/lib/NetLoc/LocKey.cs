@@ -104,5 +104,18 @@ namespace NetLoc
 		public static string Localize(this string text) => Localizer.Str(text);
 
 		public static string Loc(this string text) => Localizer.Str(text);
+
+		/// <summary>Fills the placeholders of an already localized format text.</summary>
+		public static string LocFormat(this string localizedFormat, params object[] args) =>
+			string.Format(CultureInfo.CurrentCulture, localizedFormat, args);
+	}
+}
+
+namespace PtxUtils
+{
+	public static class LocCurrentExtensions
+	{
+		/// <summary>The text in the current user interface language (as Localize does).</summary>
+		public static string LocCurrent(this string text) => NetLoc.Localizer.Str(text);
 	}
 }

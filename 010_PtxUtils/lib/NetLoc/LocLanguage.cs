@@ -14,7 +14,7 @@ namespace NetLoc
 		public string Path { get; set; }
 
 		[XmlText]
-		public string Text { get; set; }
+		public string Value { get; set; }
 	}
 
 	/// <summary>
@@ -62,7 +62,7 @@ namespace NetLoc
 				{
 					index = new Dictionary<string, string>();
 					foreach (var e in entries.Where(e => e.Path != null))
-						index[e.Path] = e.Text;
+						index[e.Path] = e.Value;
 				}
 				return index.TryGetValue(path, out string text) ? text : null;
 			}
@@ -72,9 +72,9 @@ namespace NetLoc
 				if (value == null)
 					Entries = entries.Where(e => e.Path != path).ToArray();
 				else if (entry != null)
-					entry.Text = value;
+					entry.Value = value;
 				else
-					Entries = entries.Concat(new[] { new LocLanguageEntry { Path = path, Text = value } }).ToArray();
+					Entries = entries.Concat(new[] { new LocLanguageEntry { Path = path, Value = value } }).ToArray();
 				index = null;
 			}
 		}

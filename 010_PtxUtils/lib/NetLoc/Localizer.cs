@@ -130,11 +130,15 @@ namespace NetLoc
 			foreach (var frame in frames)
 			{
 				var type = frame.GetMethod()?.DeclaringType;
-				if (type != null && type != typeof(Localizer) && type != typeof(LocalizeExtensions))
+				if (type != null && type != typeof(Localizer) && !IsLocalizingExtension(type))
 					return type;
 			}
 			return null;
 		}
+
+		/// <summary>The classes of the string extensions that localize their own text.</summary>
+		private static bool IsLocalizingExtension(Type type) =>
+			type == typeof(LocalizeExtensions) || type == typeof(PtxUtils.LocCurrentExtensions);
 
 		private static Type OuterType(Type type)
 		{
@@ -225,7 +229,7 @@ namespace NetLoc
 						MethodBase called = null;
 						try { called = method.Module.ResolveMethod(operand); } catch (Exception) { }
 						if (called != null && (called.Name == "Str" && called.DeclaringType == typeof(Localizer) ||
-							called.DeclaringType == typeof(LocalizeExtensions)))
+							IsLocalizingExtension(called.DeclaringType)))
 						{
 							int count = called.GetParameters().Length;
 							if (count > 0 && literals.Count >= count && called.GetParameters().All(p => p.ParameterType == typeof(string)))

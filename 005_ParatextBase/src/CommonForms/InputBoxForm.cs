@@ -21,7 +21,7 @@ namespace Paratext.Base.CommonForms
 	public class InputBoxForm : Form, IInputBoxForm
 	{
 		private readonly Label promptLabel = new Label { AutoSize = true, Dock = DockStyle.Top, Padding = new Padding(6) };
-		private readonly TextBox field = new TextBox { Dock = DockStyle.Top };
+		private readonly TextBox inputField = new TextBox { Dock = DockStyle.Top };
 		private readonly Label messageLabel = new Label { AutoSize = true, Dock = DockStyle.Top, ForeColor = Color.Firebrick };
 		private Func<string, string> validator;
 
@@ -39,7 +39,7 @@ namespace Paratext.Base.CommonForms
 			buttons.Controls.Add(cancel);
 			buttons.Controls.Add(ok);
 			Controls.Add(messageLabel);
-			Controls.Add(field);
+			Controls.Add(inputField);
 			Controls.Add(promptLabel);
 			Controls.Add(buttons);
 			AcceptButton = ok;
@@ -56,27 +56,27 @@ namespace Paratext.Base.CommonForms
 
 		public string FieldText
 		{
-			get => field.Text;
-			set => field.Text = value;
+			get => inputField.Text;
+			set => inputField.Text = value;
 		}
 
 		public InputBoxOptions Options { set { } }
 
 		/// <summary>
-		/// The project whose language the field is typed in.
+		/// The project whose language the inputField is typed in.
 		/// </summary>
 		public ScrText ScrText
 		{
 			set
 			{
 				if (value != null)
-					field.RightToLeft = value.Language.RightToLeft ? RightToLeft.Yes : RightToLeft.No;
+					inputField.RightToLeft = value.Language.RightToLeft ? RightToLeft.Yes : RightToLeft.No;
 			}
 		}
 
 		private void Accept()
 		{
-			string message = validator?.Invoke(field.Text);
+			string message = validator?.Invoke(inputField.Text);
 			if (!string.IsNullOrEmpty(message))
 			{
 				messageLabel.Text = message;

@@ -63,26 +63,29 @@ namespace Paratext.Base.Themes
 				ApplyImage(pair.Key, pair.Value);
 		}
 
-		private static void ApplyForeColor(Component component, string colorName)
-		{
-			if (string.IsNullOrEmpty(colorName))
-				return;
-			var color = ThemeEx.GetColor(Theme.Current, colorName);
-			if (component is Control control)
-				control.ForeColor = color;
-			else if (component is ToolStripItem item)
-				item.ForeColor = color;
-		}
+		private static void ApplyForeColor(Component component, string colorName) => ApplyColor(component, colorName, true);
 
-		private static void ApplyBackColor(Component component, string colorName)
+		private static void ApplyBackColor(Component component, string colorName) => ApplyColor(component, colorName, false);
+
+		private static void ApplyColor(Component component, string colorName, bool foreColor)
 		{
 			if (string.IsNullOrEmpty(colorName))
 				return;
 			var color = ThemeEx.GetColor(Theme.Current, colorName);
 			if (component is Control control)
-				control.BackColor = color;
+			{
+				if (foreColor)
+					control.ForeColor = color;
+				else
+					control.BackColor = color;
+			}
 			else if (component is ToolStripItem item)
-				item.BackColor = color;
+			{
+				if (foreColor)
+					item.ForeColor = color;
+				else
+					item.BackColor = color;
+			}
 		}
 
 		private static void ApplyImage(Component component, string imageName)

@@ -685,6 +685,7 @@ public class ParatextDockingTheme : ThemeBase
             // Set once per drag and shared by every indicator in it. The top, bottom and left
             // outer edges are offered only when the document area already has more than one pane.
             AllowOutermostDocking = dockDragHandler.DockPanel.DockWindows[DockState.Document].VisibleNestedPanes.Count > 1;
+            ParatextPaneIndicatorFactory.CurrentDragHandler = dockDragHandler;
             return Platform.IsLinux ? new LinuxParatextDockIndicator(dockDragHandler) : (DockPanel.DockDragHandler.DockIndicator)new ParatextDockIndicator(dockDragHandler);
         }
 
@@ -696,7 +697,8 @@ public class ParatextDockingTheme : ThemeBase
                 TopMargin = 20;
             }
 
-            protected override bool ShouldPanelIndicatorVisible(DockState dockState)
+            // DockPanelSuite 3.1.1 keeps these two private, so they are not overrides there.
+            protected virtual bool ShouldPanelIndicatorVisible(DockState dockState)
             {
                 // The document panel indicator appears only when the document area is empty.
                 // Otherwise a drop there goes through a pane's own indicator.
@@ -716,7 +718,7 @@ public class ParatextDockingTheme : ThemeBase
                 return true;
             }
 
-            protected override bool ShouldPaneDiamondVisible()
+            protected virtual bool ShouldPaneDiamondVisible()
             {
                 if (DockPane == null || !DockPanel.AllowEndUserNestedDocking)
                     return false;
@@ -822,9 +824,12 @@ public class ParatextDockingTheme : ThemeBase
 
     private sealed class ParatextPaneIndicatorFactory : DockPanelExtender.IPaneIndicatorFactory
     {
-        public DockPanel.IPaneIndicator CreatePaneIndicator(ThemeBase theme, DockPanel.DockDragHandler dragHandler)
+        // DockPanelSuite 3.1.1 hands no drag handler here; the dock indicator factory keeps the current one.
+        internal static DockPanel.DockDragHandler CurrentDragHandler;
+
+        public DockPanel.IPaneIndicator CreatePaneIndicator(ThemeBase theme)
         {
-            return new ParatextPaneIndicator(dragHandler);
+            return new ParatextPaneIndicator(CurrentDragHandler);
         }
 
         private sealed class ParatextPaneIndicator : Control, DockPanel.IPaneIndicator, DockPanel.IHitTest

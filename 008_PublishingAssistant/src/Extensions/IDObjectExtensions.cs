@@ -91,15 +91,21 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static Objects IDSelection(this Document o) => (Objects)o.Selection;
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		/// <summary>
 		/// UndoHistory arrives as an object array; every entry must be a string or the Cast throws.
 		/// </summary>
 		public static string[] IDUndoHistory(this Document o) => ((object[])o.UndoHistory).Cast<string>().ToArray();
+#endif
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static double IDPageWidth(this DocumentPreference o) => (double)o.PageWidth;
+#endif
 
 		/***/
 
@@ -117,11 +123,15 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static double[] IDGeometricBounds(this Group o) => IDClassUtilities.DoubleArray(o.GeometricBounds);
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		/// <summary>
 		/// Delegates to IDO.GroupAdd instead of calling Groups.Add directly.
 		/// </summary>
 		public static Group IDAdd(this Groups o, object[] items) => IDO.GroupAdd(o, items);
+#endif
 
 		/***/
 
@@ -203,7 +213,10 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static ParagraphStyle IDAppliedParagraphStyle(this ObjectStyle o) => (ParagraphStyle)o.AppliedParagraphStyle;
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		/// <summary>
 		/// Fill may be a Color or some other Swatch; the Color cast is tried first, and anything
 		/// that is neither makes the Swatch cast throw.
@@ -213,13 +226,23 @@ namespace PublishingAssistant.Extensions
 			var r = o.FillColor as Color;
 			return r == null ? ((Swatch)o.FillColor).Name : r.Name;
 		}
+#endif
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static MasterSpread IDAppliedMaster(this Page pg) => (MasterSpread)pg.AppliedMaster;
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static double[] IDBounds(this Page o) => IDClassUtilities.DoubleArray(o.Bounds);
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static Objects IDMasterPageItems(this Page o) => (Objects)o.MasterPageItems;
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static Spread IDParent(this Page o) => (Spread)o.Parent;
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		/// <summary>
 		/// A page's parent may be a document spread or a master spread; both ids are returned the
 		/// same way, and any other parent throws.
@@ -231,6 +254,7 @@ namespace PublishingAssistant.Extensions
 			if (p is MasterSpread) return ((MasterSpread)p).Id;
 			throw new NotSupportedException("Neither Spread nor MasterSpread.");
 		}
+#endif
 
 		/***/
 
@@ -346,7 +370,9 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static double[] IDGeometricBounds(this Rectangle o) => IDClassUtilities.DoubleArray(o.GeometricBounds);
+#endif
 
 		/***/
 
@@ -383,20 +409,34 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
+#if false // repeat: 011's per-type extension classes hold this member
 		public static string IDContents(this TextFrame o) => o.Contents.ToString();
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static string IDFillColorName(this TextFrame o)
 		{
 			var r = o.FillColor as Color;
 			return r == null ? ((Swatch)o.FillColor).Name : r.Name;
 		}
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static double[] IDGeometricBounds(this TextFrame o) => IDClassUtilities.DoubleArray(o.GeometricBounds);
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		/// <summary>
 		/// The safe flag goes to IDTextFrame unchanged, for frames that may not have a next frame.
 		/// </summary>
 		public static IDTextFrame IDNextTextFrame(this TextFrame o, bool safe = false) => new IDTextFrame(o.NextTextFrame, safe);
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static TextFrame IDOverride(this TextFrame o, Page page) => (TextFrame)o.Override(page);
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static IDTextFrame IDPreviousTextFrame(this TextFrame o, bool safe = false) => new IDTextFrame(o.PreviousTextFrame, safe);
+#endif
+#if false // repeat: 011's per-type extension classes hold this member
 		public static double IDStrokeWeight(this TextFrame o) => (double)o.StrokeWeight;
+#endif
 
 		/***/
 

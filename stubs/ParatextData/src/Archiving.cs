@@ -1,22 +1,6 @@
-// Replacement of outside code: the account and organisation helpers of archiving to the Digital Bible
-// Library, written from the callers in this repo (005 Archiver, DBLDetailsServices; 011 PrintDBLDetailsControl).
+// Replacement of outside code: the organisation helpers of archiving to the Digital Bible Library, written
+// from the callers in this repo (005 Archiver).
 using System;
-
-namespace Paratext.Data.Archiving
-{
-	/// <summary>The library account the archiving works under.</summary>
-	public class DBLUser
-	{
-		/// <summary>The account's e-mail address.</summary>
-		public string Username { get; set; }
-
-		/// <summary>The account's key for the calls that authenticate by name and key.</summary>
-		public string DBLKey { get; set; }
-
-		/// <summary>The token a login gave (null until the user has logged in).</summary>
-		public string JwtAuthToken { get; set; }
-	}
-}
 
 namespace Paratext.Data.DBLServices
 {

@@ -6,6 +6,7 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Text;
+using System.Windows.Forms;
 using PtxUtils;
 
 namespace Paratext.Data
@@ -41,6 +42,7 @@ namespace Paratext.Data.ProblemReporter
 		/// <summary>Writes the exception to the trace log.</summary>
 		public virtual void ReportException(Exception exception)
 		{
+			ProblemReporter.ExceptionsEncountered++;
 			Trace.TraceError(exception?.ToString());
 		}
 
@@ -55,7 +57,10 @@ namespace Paratext.Data.ProblemReporter
 			AppDomain.CurrentDomain.UnhandledException += (sender, e) =>
 			{
 				if (ApplicationUnknownExceptionThrown != null)
+				{
+					ProblemReporter.ExceptionsEncountered++;
 					ApplicationUnknownExceptionThrown(sender, e);
+				}
 				else
 					ReportException(e.ExceptionObject as Exception);
 			};
@@ -86,6 +91,11 @@ namespace Paratext.Data.ProblemReporter
 	/// <summary>Sends problem reports. Stand-in: the report service is not reachable.</summary>
 	public static class ProblemReporter
 	{
+		/// <summary>How many exceptions were reported (through ErrorReporter) since the last reset.</summary>
+		public static int ExceptionsEncountered { get; internal set; }
+
+		public static void ResetExceptionsEncountered() => ExceptionsEncountered = 0;
+
 		public static void ReportProblem(Feedback.ParatextSupportFeedbackData data)
 		{
 			throw new CannotConnectException("The problem report service is not reachable.");
@@ -154,10 +164,50 @@ namespace Paratext.Data.Feedback
 		public IList<FeedbackAttachment> Attachments { get; }
 	}
 
+	/// <summary>What the feedback manager needs to know of the program whose problems are reported.</summary>
+	public interface ITrackerManager
+	{
+		string ApplicationName { get; }
+	}
+
 	public static class FeedbackManager
 	{
 		/// <summary>Raised with the case number the report service gives a sent report (no report is sent here).</summary>
 		public static event Action<string> ProvideCaseNumber;
 
+		/// <summary>The program that reports its problems (set at start-up).</summary>
+		public static ITrackerManager TrackerManager { get; private set; }
+
+		public static void Initialize(ITrackerManager trackerManager)
+		{
+			TrackerManager = trackerManager;
+		}
+
+		/// <summary>Writes a problem report file to be sent by e-mail: the zip file, base64-encoded (mail-safe text).</summary>
+		public static void EncodeZipFile(string zipPath, string reportPath)
+		{
+			File.WriteAllText(reportPath, Convert.ToBase64String(File.ReadAllBytes(zipPath)));
+		}
+
+		/// <summary>
+		/// When a report could not be sent: puts a report file on the desktop (the encoded zip file, or the
+		/// report's text when there is no zip file) and asks the user to e-mail it to the given address.
+		/// </summary>
+		public static void RequestManualSend(IWin32Window owner, string emailAddress, string zipFile, ParatextSupportFeedbackData data,
+			string version)
+		{
+			string desktop = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory);
+			string reportPath;
+			int count = 0;
+			do
+				reportPath = Path.Combine(desktop, $"{version} Problem Report-{count++}.p8pr");
+			while (File.Exists(reportPath));
+			if (!string.IsNullOrEmpty(zipFile) && File.Exists(zipFile))
+				EncodeZipFile(zipFile, reportPath);
+			else
+				File.WriteAllText(reportPath, data.Subject + Environment.NewLine + data.Email + Environment.NewLine + data.Description);
+			MessageBox.Show(owner, $"Please e-mail the problem report file \"{Path.GetFileName(reportPath)}\" on your Desktop to \"{emailAddress}\".",
+				data.Subject ?? version);
+		}
 	}
 }

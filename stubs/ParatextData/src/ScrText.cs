@@ -93,6 +93,9 @@ namespace Paratext.Data
 
 		public bool IsProjectShared => System.IO.Directory.Exists(Path.Combine(Directory, ".hg"));
 
+		/// <summary>The writing-system file of the project's language, in the project folder.</summary>
+		public string LdmlPath => Path.Combine(Directory, Settings.LdmlFileName);
+
 		/// <summary>The projects folder the project belongs to.</summary>
 		public string SettingsDirectory => Path.GetDirectoryName(Directory);
 

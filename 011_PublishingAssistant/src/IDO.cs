@@ -38,7 +38,7 @@ namespace PublishingAssistant
             InvokeMethod(o, "ApplyCharacterStyle", cs);
         }
         public static void ApplyObjectStyle(
-            this Object o, InDesign.ObjectStyle os, bool clearOverrides, bool clearOverridesThruRootStyle)
+            Object o, InDesign.ObjectStyle os, bool clearOverrides, bool clearOverridesThruRootStyle)
         {
             InvokeMethod(o, "ApplyObjectStyle", os, clearOverrides, clearOverridesThruRootStyle);
         }
@@ -67,7 +67,7 @@ namespace PublishingAssistant
         {
             return (InDesign.Characters)InvokeMethod(o, "get_Characters");
         }
-        public static string Contents(this Object o)
+        public static string Contents(Object o)
         {
             return IDUtilities.ContentsToString(InvokeMethod(o, "get_Contents"));
         }
@@ -166,11 +166,11 @@ namespace PublishingAssistant
                 throw;
             }
         }
-        public static object FirstItem(this Object o)
+        public static object FirstItem(Object o)
         {
             return InvokeMethod(o, "FirstItem");
         }
-        public static double[] GeometricBounds(this Object o)
+        public static double[] GeometricBounds(Object o)
         {
             return IDClassUtilities.DoubleArray(InvokeMethod(o, "get_GeometricBounds"));
         }
@@ -186,7 +186,7 @@ namespace PublishingAssistant
         {
             return (double)InvokeMethod(o, "get_HorizontalScale");
         }
-        public static int Id(this Object o)
+        public static int Id(Object o)
         {
             return (int)InvokeMethod(o, "get_Id");
         }
@@ -198,11 +198,11 @@ namespace PublishingAssistant
         {
             return (InDesign.InsertionPoints)InvokeMethod(o, "get_InsertionPoints");
         }
-        public static InDesign.Link ItemLink(this Object o)
+        public static InDesign.Link ItemLink(Object o)
         {
             return (InDesign.Link)InvokeMethod(o, "get_ItemLink");
         }
-        public static string Label(this Object o)
+        public static string Label(Object o)
         {
             return (string)InvokeMethod(o, "get_Label");
         }
@@ -276,7 +276,7 @@ namespace PublishingAssistant
             }
         }
         [DebuggerNonUserCode]
-        public static InDesign.Paragraphs ParagraphsOrNull(this Object o)
+        public static InDesign.Paragraphs ParagraphsOrNull(Object o)
         {
             try
             {
@@ -292,7 +292,7 @@ namespace PublishingAssistant
         /// member. Otherwise it wraps each frame through MyParentTextFrame.
         /// </summary>
         [DebuggerNonUserCode]
-        public static List<IDTextFrame> ParentTextFramesOrNull(this Object o)
+        public static List<IDTextFrame> ParentTextFramesOrNull(Object o)
         {
             try
             {
@@ -332,7 +332,7 @@ namespace PublishingAssistant
             }
         }
         [DebuggerNonUserCode]
-        public static InDesign.InsertionPoints InsertionPointsOrNull(this Object o)
+        public static InDesign.InsertionPoints InsertionPointsOrNull(Object o)
         {
             try
             {
@@ -459,7 +459,7 @@ namespace PublishingAssistant
         {
             InvokeMethod(o, "set_FindText", text);
         }
-        public static void SetGeometricBounds(this Object o, double[] value)
+        public static void SetGeometricBounds(Object o, double[] value)
         {
             InvokeMethod(o, "set_GeometricBounds", value);
         }
@@ -547,7 +547,7 @@ namespace PublishingAssistant
             InvokeMethod(o, "Select", option);
         }
         // Returns false for a proxy; otherwise compares o with idNothing (1851876449).
-        public static bool IsIDNothing(this Object o)
+        public static bool IsIDNothing(Object o)
         {
             dynamic dObj = o;
             if (RemotingServices.IsTransparentProxy(dObj))

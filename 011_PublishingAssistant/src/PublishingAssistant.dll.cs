@@ -23,7 +23,7 @@ namespace PublishingAssistant
         public static InDesign.TextPath t6h(object o) => (InDesign.TextPath)(Unwrap((dynamic)o));
         public static InDesign.TextPaths t7s(object o) => (InDesign.TextPaths)(Unwrap((dynamic)o));
         public static InDesign.Texts te2s(object o) => (InDesign.Texts)(Unwrap((dynamic)o));
-        public static InDesign.TextStyleRange t12e(this object o) => (InDesign.TextStyleRange)(Unwrap((dynamic)o));
+        public static InDesign.TextStyleRange t12e(object o) => (InDesign.TextStyleRange)(Unwrap((dynamic)o));
         public static InDesign.TextStyleRanges t13s(object o) => (InDesign.TextStyleRanges)(Unwrap((dynamic)o));
         public static InDesign.TextVariable t10e(object o) => (InDesign.TextVariable)(Unwrap((dynamic)o));
         public static InDesign.TextVariables t11s(object o) => (InDesign.TextVariables)(Unwrap((dynamic)o));

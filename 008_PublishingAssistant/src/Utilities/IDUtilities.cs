@@ -704,7 +704,7 @@ namespace PublishingAssistant.Utilities
             return new IDApplicationVersion(FileVersionInfo.GetVersionInfo(fileName).ProductVersion, "").ReleaseNumberString;
         }
 
-        public static void SaveDocument(this Document idDoc, string location = null)
+        public static void SaveDocument(Document idDoc, string location = null)
         {
             if (location != null)
             {
@@ -1122,7 +1122,7 @@ namespace PublishingAssistant.Utilities
             return null; // not open
         }
 
-        public static List<IDTextFrame> GetBodyFrames(this Page pg)
+        public static List<IDTextFrame> GetBodyFrames(Page pg)
         {
             var bodyFrames = new List<IDTextFrame>();
             for (var i = 1; i <= pg.TextFrames.Count; i++)
@@ -1136,7 +1136,7 @@ namespace PublishingAssistant.Utilities
 
         public static bool CJKIdInstalled() => PAGlobal.IDApp.FeatureSet == idFeatureSetOptions.idJapanese;
 
-        public static bool ParaMayBeModified(this Paragraph p, ParaModificationTypes typeOfMod)
+        public static bool ParaMayBeModified(Paragraph p, ParaModificationTypes typeOfMod)
         {
             string paraStyle = p.IDAppliedParagraphStyle().Name.ToLowerInvariant();
 
@@ -1407,7 +1407,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static double[] MyTextWrapOffset(this object textWrapOffset)
+        public static double[] MyTextWrapOffset(object textWrapOffset)
         {
             if (textWrapOffset is Array array)
             {
@@ -1442,7 +1442,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static IDTextFrame MyParentTextFrame(this object obj)
+        public static IDTextFrame MyParentTextFrame(object obj)
         {
             if (obj is TextFrame || obj is EndnoteTextFrame)
                 return new IDTextFrame(obj, false);
@@ -1772,7 +1772,7 @@ namespace PublishingAssistant.Utilities
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow. </summary>
-        public static bool InOverflow(this Line l)
+        public static bool InOverflow(Line l)
         {
             return PrivateInOverflow(l);
         }
@@ -1780,7 +1780,7 @@ namespace PublishingAssistant.Utilities
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow. </summary>
-        public static bool InOverflow(this Character c)
+        public static bool InOverflow(Character c)
         {
             return PrivateInOverflow(c);
         }
@@ -1788,7 +1788,7 @@ namespace PublishingAssistant.Utilities
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Check InOverflow. </summary>
-        public static bool InOverflow(this InsertionPoint ip)
+        public static bool InOverflow(InsertionPoint ip)
         {
             return PrivateInOverflow(ip);
         }
@@ -1796,7 +1796,7 @@ namespace PublishingAssistant.Utilities
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> Checks if InOverflow.</summary>
-        public static bool InOverflow(this TextStyleRange tsr)
+        public static bool InOverflow(TextStyleRange tsr)
         {
             return PrivateInOverflow(tsr);
         }
@@ -1827,7 +1827,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static List<TextStyleRange> MyInDesignSearchForTextStyleRanges(this object o, string charStyleName, Document iddoc)
+        public static List<TextStyleRange> MyInDesignSearchForTextStyleRanges(object o, string charStyleName, Document iddoc)
         {
             var result = SearchAndFixTextStyleRanges(o, charStyleName, iddoc, out var errorWord);
             if (errorWord == null)
@@ -2035,7 +2035,7 @@ namespace PublishingAssistant.Utilities
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> MyInDesignSearchForStrings
         /// </summary>
-        public static List<string> MyInDesignSearchForStrings(this object o, string text, string charStyleName, string paraStyleName, Document iddoc, bool resetSearch = false, bool wholeWord = false, bool caseSensitive=false)
+        public static List<string> MyInDesignSearchForStrings(object o, string text, string charStyleName, string paraStyleName, Document iddoc, bool resetSearch = false, bool wholeWord = false, bool caseSensitive=false)
         {
             List<object> objects = MyInDesignSearch(o, text, charStyleName, paraStyleName, iddoc, resetSearch, wholeWord, caseSensitive);
 
@@ -2146,7 +2146,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static double UsableFrameHeight(this IDTextFrame tf)
+        public static double UsableFrameHeight(IDTextFrame tf)
         {
             double[] tfGB = tf.IDGeometricBounds();
 
@@ -2155,7 +2155,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static double FrameStrokeWeight(this IDTextFrame tf)
+        public static double FrameStrokeWeight(IDTextFrame tf)
         {
             Document doc = IDParentUntilClassEncountered<Document>(tf);
             return UnitUtilities.ConvertUnits(tf.IDStrokeWeight(), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits,
@@ -2472,7 +2472,7 @@ namespace PublishingAssistant.Utilities
         /// <summary>
         /// Sets ActivePage and Selection to given page.
         /// </summary>
-        public static void MySetActivePage(this Page pg)
+        public static void MySetActivePage(Page pg)
         {
             try
             {
@@ -2530,7 +2530,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static bool TextFrameIsEmpty(this IDTextFrame tf)
+        public static bool TextFrameIsEmpty(IDTextFrame tf)
         {
             if (tf == null) return true;
 
@@ -2574,7 +2574,7 @@ namespace PublishingAssistant.Utilities
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         /// <summary> ExportStoryToFile
         /// </summary>
-        public static bool ExportStoryToFile(this Story story, string filename, bool convertHiddenNotes = false)
+        public static bool ExportStoryToFile(Story story, string filename, bool convertHiddenNotes = false)
         {
             if (convertHiddenNotes)
             {
@@ -2840,7 +2840,7 @@ namespace PublishingAssistant.Utilities
         }
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static void SetFrameHeightToMinimumAllowedSize(this IDTextFrame tf)
+        public static void SetFrameHeightToMinimumAllowedSize(IDTextFrame tf)
         {
             double[] distances = tf.IDGeometricBounds();
             distances[2] = distances[0] + 0.0000001;
@@ -2870,7 +2870,7 @@ namespace PublishingAssistant.Utilities
 #endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static void MySetGeometricBounds(this IDTextFrame tf, double[] gb)
+        public static void MySetGeometricBounds(IDTextFrame tf, double[] gb)
         {
             try
             {
@@ -2954,7 +2954,7 @@ namespace PublishingAssistant.Utilities
         }
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
-        public static Paragraph GetFirstParagraphInStoryThatIsNotInAFrame(this IDTextFrame tfintro)
+        public static Paragraph GetFirstParagraphInStoryThatIsNotInAFrame(IDTextFrame tfintro)
         {
             Paragraphs paras = tfintro.ParentStory.Paragraphs;
             for (var i = 1; i <= paras.Count; i++)
@@ -2985,7 +2985,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
-        public static double ParaLeading(this Paragraph p)
+        public static double ParaLeading(Paragraph p)
         {
             double leading = Convert.ToDouble(p.Leading);
 
@@ -2997,7 +2997,7 @@ namespace PublishingAssistant.Utilities
             return leading;
         }
 
-        public static double ParaLeading(this ParagraphStyle p)
+        public static double ParaLeading(ParagraphStyle p)
         {
             double leading = Convert.ToDouble(p.Leading);
 
@@ -3027,7 +3027,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
-        public static Page MyParentPage(this object o)
+        public static Page MyParentPage(object o)
         {
             Thread.Sleep(40);
 
@@ -3189,7 +3189,7 @@ namespace PublishingAssistant.Utilities
             return overflowText;
         }
 
-        public static bool OverflowTextIsImportant(this IDTextFrame tf)
+        public static bool OverflowTextIsImportant(IDTextFrame tf)
         {
             InDesign.Text overflowText = OverflowText(tf);
             if (overflowText.Characters.Count > 0)
@@ -3220,7 +3220,7 @@ namespace PublishingAssistant.Utilities
             return false;
         }
 
-        public static object GetMasterPageItem(this Page pg, string label, bool partialMatchOK = false)
+        public static object GetMasterPageItem(Page pg, string label, bool partialMatchOK = false)
         {
             MasterSpread ms = pg.IDAppliedMaster();
 
@@ -3446,7 +3446,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static Story MyTextFramePlace(this IDTextFrame tf, string fileName)
+        public static Story MyTextFramePlace(IDTextFrame tf, string fileName)
         {
             object tfResult = null;
             try
@@ -3683,7 +3683,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static void WaitForFrameToSettle(this IDTextFrame tf)
+        public static void WaitForFrameToSettle(IDTextFrame tf)
         {
             System.Windows.Forms.Application.DoEvents();
             if (tf.IDContents() != "")
@@ -3745,7 +3745,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static void MyApplyParagraphStyle(this Paragraph p, ParagraphStyle style, bool clearingOverrides = true)
+        public static void MyApplyParagraphStyle(Paragraph p, ParagraphStyle style, bool clearingOverrides = true)
         {
             if ((int)IDScriptVersion < 2)
             {
@@ -3757,7 +3757,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static void MyApplyCharacterStyle(this object o, CharacterStyle style)
+        public static void MyApplyCharacterStyle(object o, CharacterStyle style)
         {
             if ((int)IDScriptVersion < 3)
             {
@@ -3769,7 +3769,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static bool ApplyObjectStyleToObject(this Document idDoc, object obj, string styleName, bool clearOverrides = false, bool clearOverridesThruRootStyle = false, bool forceApply = false)
+        public static bool ApplyObjectStyleToObject(Document idDoc, object obj, string styleName, bool clearOverrides = false, bool clearOverridesThruRootStyle = false, bool forceApply = false)
         {
             var newObjStyleCreated = false;
             if (!string.Equals(IDO.AppliedObjectStyle(obj).Name, styleName, StringComparison.InvariantCultureIgnoreCase) || forceApply)
@@ -3802,7 +3802,7 @@ namespace PublishingAssistant.Utilities
             return newObjStyleCreated;
         }
 
-        public static void ApplyObjectStyleToObject(this Document idDoc, object obj, ObjectStyle objStyle, bool clearOverrides = false, bool clearOverridesThruRootStyle = false, bool forceApply = false)
+        public static void ApplyObjectStyleToObject(Document idDoc, object obj, ObjectStyle objStyle, bool clearOverrides = false, bool clearOverridesThruRootStyle = false, bool forceApply = false)
         {
             if (!string.Equals(IDO.AppliedObjectStyle(obj).Name, objStyle.Name, StringComparison.InvariantCultureIgnoreCase) || forceApply)
             {
@@ -4047,7 +4047,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static idTextWrapModes MyGetTextWrapType(this object o)
+        public static idTextWrapModes MyGetTextWrapType(object o)
         {
             if ((int)IDScriptVersion < 3)
             {
@@ -4056,13 +4056,13 @@ namespace PublishingAssistant.Utilities
             return IDO.TextWrapPreferences(o).TextWrapMode;
         }
 
-        public static void MySetTextWrapType(this object o, string twtype)
+        public static void MySetTextWrapType(object o, string twtype)
         {
             idTextWrapModes tw = MyTextWrapTypes(twtype);
             MySetTextWrapType(o, tw);
         }
 
-        public static void MySetTextWrapType(this object o, idTextWrapModes tw)
+        public static void MySetTextWrapType(object o, idTextWrapModes tw)
         {
             if ((int)IDScriptVersion < 3)
             {
@@ -4118,7 +4118,7 @@ namespace PublishingAssistant.Utilities
         }
 
         /// <summary> Check the mapped header footer.</summary>
-        public static bool CheckMappedHeaderFooter(this Page page, IDTextFrame tf, Job job, string contents, bool isHeader, out string details)
+        public static bool CheckMappedHeaderFooter(Page page, IDTextFrame tf, Job job, string contents, bool isHeader, out string details)
         {
             string expected = PAUtilities.HeaderChanges(PAUtilities.LeadingFormatting(isHeader, page, "") + contents, job, isHeader);
             expected = TaggedTextUtilities.RemoveTaggedTextFormatting(expected);
@@ -4224,7 +4224,7 @@ namespace PublishingAssistant.Utilities
             return result;
         }
 
-        public static double FrameDefaultLeadingInPoints(this IDTextFrame tf)
+        public static double FrameDefaultLeadingInPoints(IDTextFrame tf)
         {
             Story story = tf.ParentStory;
 
@@ -4284,7 +4284,7 @@ namespace PublishingAssistant.Utilities
             return false;
         }
 
-        public static Line GetLastLineInTf(this IDTextFrame tf)
+        public static Line GetLastLineInTf(IDTextFrame tf)
         {
             Table rowsParent = null;
             Line oddLine = tf.Lines.IDLast();
@@ -4683,7 +4683,7 @@ namespace PublishingAssistant.Utilities
             return name.Substring(2, 3);
         }
 
-        public static void FitFrameBottomToText(this IDTextFrame tf, Page pg, IDocPreferences docPreferences)
+        public static void FitFrameBottomToText(IDTextFrame tf, Page pg, IDocPreferences docPreferences)
         {
             // Move the bottom edge of the frame with a binary search until the text just fits.
             double oneTenthOfAPoint = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, IDParentUntilClassEncountered<Document>(pg)) / 10d;
@@ -4888,7 +4888,7 @@ namespace PublishingAssistant.Utilities
             return idDoc;
         }
 
-        public static bool TableCellOverflows(this List<IDTextFrame> bodyFrames)
+        public static bool TableCellOverflows(List<IDTextFrame> bodyFrames)
         {
             // If the frames contain no tables, there cannot be a table cell overflow.
             bool hasTable = false;

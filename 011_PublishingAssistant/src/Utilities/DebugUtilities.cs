@@ -91,7 +91,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
-		public static void DebugSave(this Document idDoc)
+		public static void DebugSave(Document idDoc)
 		{
 			string idFilename = idDoc.FullName;
 			int index = idFilename.LastIndexOf(@"\", StringComparison.OrdinalIgnoreCase);
@@ -133,7 +133,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
-		public static void DebugSave(this string filePath)
+		public static void DebugSave(string filePath)
 		{
 			int index = filePath.LastIndexOf(@"\", StringComparison.OrdinalIgnoreCase);
 			string debugFilePath = filePath.Substring(0, index + 1) + "Debug" + filePath.Substring(index) + ".Bad";
@@ -317,7 +317,7 @@ namespace PublishingAssistant.Utilities
 			});
 		}
 
-		public static string GetTypeName(this object o)
+		public static string GetTypeName(object o)
 		{
 			// COM wrappers all share this runtime type name, so the interface name is asked for
 			// instead.

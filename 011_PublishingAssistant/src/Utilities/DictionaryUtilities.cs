@@ -23,7 +23,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
-		public static Dictionary<string, string> NoteArrayToDictionary(this string[] arr, string docName)
+		public static Dictionary<string, string> NoteArrayToDictionary(string[] arr, string docName)
 		{
 			Dictionary<string, string> dict = new Dictionary<string, string>();
 			foreach (string line in arr)

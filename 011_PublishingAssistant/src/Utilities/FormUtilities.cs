@@ -362,7 +362,7 @@ namespace PublishingAssistant.Utilities
             }
         }
         
-        public static double DpiScalingFactor(this Control f)
+        public static double DpiScalingFactor(Control f)
         {
             // 96 dpi is the Windows baseline, so 120 dpi gives 1.25 and 192 dpi gives 2.0.
             return f.DeviceDpi / 96.0;

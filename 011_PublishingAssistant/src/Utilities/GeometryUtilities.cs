@@ -13,7 +13,7 @@ namespace PublishingAssistant.Utilities
 	{
 		private const int FRAME_LOCKED_ERROR = 11274;
 
-		public static double[] GbIntersection(this double[] gb1, double[] gb2)
+		public static double[] GbIntersection(double[] gb1, double[] gb2)
 		{
 			// Uses same format as InnDesign GeometriBounds (y1, x1, y2, x2)
 			//   and returns an array of the above format

@@ -27,7 +27,7 @@ namespace PublishingAssistant.Utilities
 		/// This converts a COM variant array such as GeometricBounds. A null input gives null, and
 		/// a non-array input throws InvalidCastException.
 		/// </summary>
-		public static double[] DoubleArray(this object gb)
+		public static double[] DoubleArray(object gb)
 		{
 			var ob = (object[])gb;
 			if (ob == null) return null;

@@ -13,7 +13,7 @@ namespace PublishingAssistant.Utilities
 	/// <summary>
 	/// Provides methods for working with text in InDesign stories.
 	/// </summary>
-    public static class IDTextUtilities
+	public class IDTextUtilities
 	{
 		/// <summary>
 		/// Returns the story label for a story, study bible frame, or Text Frame.
@@ -22,7 +22,7 @@ namespace PublishingAssistant.Utilities
 		/// only getting information back about one story and one page that can
 		/// both be determined from any of the three types, so we can write this
 		/// more effectively as a single method.</remarks>
-		public static string GetStoryLabel(this object obj)
+		public static string GetStoryLabel(object obj)
 		{
 			string result = "";
 			// The match is on the lowercased type name, so "Story" and "story" are treated alike.

@@ -181,7 +181,7 @@ namespace PublishingAssistant.Utilities
         /// Same search as MyInDesignSearch, but returns the text of each hit with U+FEFF characters
         /// removed.
         /// </summary>
-        public static List<string> MyInDesignSearchForStrings(this object o, string text, string charStyleName, string paraStyleName, InDesign.Document idDoc, bool resetSearch = false, bool wholeWord = false, bool caseSensitive = false)
+        public static List<string> MyInDesignSearchForStrings(object o, string text, string charStyleName, string paraStyleName, InDesign.Document idDoc, bool resetSearch = false, bool wholeWord = false, bool caseSensitive = false)
         {
             return MyInDesignSearch(o, text, charStyleName, paraStyleName, idDoc, resetSearch, wholeWord, caseSensitive)
                 .Select(obj=> IDO.Contents(obj).Replace("\uFEFF", ""))
@@ -223,7 +223,7 @@ namespace PublishingAssistant.Utilities
         /// bottom insets and twice the stroke weight. For example, bounds of 0 and 100, insets of 2
         /// and 3, and a stroke of 0.5 give 100 - 2 - 3 - 1 = 94.
         /// </summary>
-        public static double UsableFrameHeight(this IDTextFrame tf)
+        public static double UsableFrameHeight(IDTextFrame tf)
         {
             // The geometric bounds are read as [top, left, bottom, right].
             double[] gb = tf.IDGeometricBounds();
@@ -238,7 +238,7 @@ namespace PublishingAssistant.Utilities
         /// The stroke weight is given in points and converted to ruler units, so it can be mixed
         /// with geometric bounds.
         /// </summary>
-        public static double FrameStrokeWeight(this IDTextFrame tf)
+        public static double FrameStrokeWeight(IDTextFrame tf)
         {
             InDesign.Document iddoc = IDParentUntilClassEncountered<InDesign.Document>(tf);
             double units = UnitUtilities.ConvertUnits(tf.IDStrokeWeight(), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, iddoc);
@@ -249,13 +249,13 @@ namespace PublishingAssistant.Utilities
         /// The inset spacing array holds the values in the order top, left, bottom, right. The four
         /// helpers below pick one entry each.
         /// </summary>
-        public static double InsetSpacingBottom(this IDTextFrame tf)
+        public static double InsetSpacingBottom(IDTextFrame tf)
         { return tf.TextFramePreferences.IDInsetSpacing()[2]; }
-        public static double InsetSpacingLeft(this IDTextFrame tf)
+        public static double InsetSpacingLeft(IDTextFrame tf)
         { return tf.TextFramePreferences.IDInsetSpacing()[1]; }
-        public static double InsetSpacingRight(this IDTextFrame tf)
+        public static double InsetSpacingRight(IDTextFrame tf)
         { return tf.TextFramePreferences.IDInsetSpacing()[3]; }
-        public static double InsetSpacingTop(this IDTextFrame tf)
+        public static double InsetSpacingTop(IDTextFrame tf)
         { return tf.TextFramePreferences.IDInsetSpacing()[0]; }
      
 
@@ -606,7 +606,7 @@ namespace PublishingAssistant.Utilities
         /// Makes pg the active page in the layout window and also selects it. A null page does
         /// nothing.
         /// </summary>
-        public static void MySetActivePage(this InDesign.Page pg)
+        public static void MySetActivePage(InDesign.Page pg)
         {
             if (pg == null) return;
 
@@ -661,7 +661,7 @@ namespace PublishingAssistant.Utilities
             }
         }
         
-        public static bool TextFrameIsEmpty(this IDTextFrame tf)
+        public static bool TextFrameIsEmpty(IDTextFrame tf)
         {
             if (tf == null)
                 return true;
@@ -701,7 +701,7 @@ namespace PublishingAssistant.Utilities
             return result;
         }
 
-        public static bool LineIsInFrame(this InDesign.Line l, IDTextFrame frame)
+        public static bool LineIsInFrame(InDesign.Line l, IDTextFrame frame)
         {
             var line_tf = MyParentTextFrame(l);
             return (line_tf != null && line_tf.Id == frame.Id);
@@ -712,7 +712,7 @@ namespace PublishingAssistant.Utilities
         /// application-wide and stay set after the call. The method always returns true, and export
         /// errors propagate to the caller.
         /// </summary>
-        public static bool ExportStoryToFile(this InDesign.Story story, string filename, bool convertHiddenNotes = false)
+        public static bool ExportStoryToFile(InDesign.Story story, string filename, bool convertHiddenNotes = false)
         {
             // Conditional text is shown before the export so that hidden notes are written into
             // the file.
@@ -925,7 +925,7 @@ namespace PublishingAssistant.Utilities
         /// <summary>
         /// Pulls the bottom edge to just 1e-7 below the top, so the frame has almost no height.
         /// </summary>
-        public static void SetFrameHeightToMinimumAllowedSize(this IDTextFrame tf)
+        public static void SetFrameHeightToMinimumAllowedSize(IDTextFrame tf)
         {
             double[] gb = tf.IDGeometricBounds();
             gb[2] = gb[0] + 1e-07;
@@ -962,7 +962,7 @@ namespace PublishingAssistant.Utilities
         /// frame is turned off only if the user agrees; otherwise a QuietPACancel is thrown. The
         /// caller's gb array is modified in place.
         /// </summary>
-        public static void MySetGeometricBounds(this IDTextFrame tf, double[] gb)
+        public static void MySetGeometricBounds(IDTextFrame tf, double[] gb)
         {
             try
             {
@@ -1025,7 +1025,7 @@ namespace PublishingAssistant.Utilities
         /// Returns the first paragraph of the story that has no parent text frame, which is usually
         /// the first paragraph of overset text.
         /// </summary>
-        public static InDesign.Paragraph GetFirstParagraphInStoryThatIsNotInAFrame(this IDTextFrame tfintro)
+        public static InDesign.Paragraph GetFirstParagraphInStoryThatIsNotInAFrame(IDTextFrame tfintro)
         {
             InDesign.Paragraphs ps = tfintro.ParentStory.Paragraphs;
             for (int i = 1; i <= ps.Count; i++)

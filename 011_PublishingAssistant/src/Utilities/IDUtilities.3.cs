@@ -729,7 +729,7 @@ namespace PublishingAssistant.Utilities
 		/// The story settings are changed only when the optical margin flag differs from the
 		/// preferences. The optical size is then set to the body leading in points.
 		/// </summary>
-		public static void SetupOMA(this IDTextFrame tf, PADocPreferences docPrefs, InDesign.Document iddoc)
+		public static void SetupOMA(IDTextFrame tf, PADocPreferences docPrefs, InDesign.Document iddoc)
 		{
 			InDesign.Story s = tf.ParentStory;
 			if (s.StoryPreferences.OpticalMarginAlignment != docPrefs.OMA)

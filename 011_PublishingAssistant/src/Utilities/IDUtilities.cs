@@ -15,7 +15,7 @@ namespace PublishingAssistant.Utilities
 	public static partial class IDUtilities
 	{
 		[SuppressMessage("Gendarme.Rules.Serialization", "UseCorrectISerializableSyntaxRule")]
-		public static double GetVisualBaseline(this object o)
+		public static double GetVisualBaseline(object o)
 		{
 			if (o == null)
 				return 0;
@@ -108,7 +108,7 @@ namespace PublishingAssistant.Utilities
 		/// </summary>
 		/// <param name="o"></param>
 		/// <returns></returns>
-		public static double GetAnchorBaseline(this object o)
+		public static double GetAnchorBaseline(object o)
 		{
 			if (o == null)
 				return 0;
@@ -206,7 +206,7 @@ namespace PublishingAssistant.Utilities
 			throw new NotSupportedException("IDUtilities GetBaseline()");
 		}
 
-		public static double GetAnchorBaseline(this object o, bool includeBottomOffsetIfPic)
+		public static double GetAnchorBaseline(object o, bool includeBottomOffsetIfPic)
 		{
 			if (includeBottomOffsetIfPic)
 			{
@@ -220,7 +220,7 @@ namespace PublishingAssistant.Utilities
 			return GetAnchorBaseline(o);
 		}
 
-		public static double SnugFrameBottom(this IDTextFrame idTextFrame, double anchorBaseline, InDesign.Line newLastLine)
+		public static double SnugFrameBottom(IDTextFrame idTextFrame, double anchorBaseline, InDesign.Line newLastLine)
 		{
 			// The frame bottom that just fits the last line is its baseline plus the line's
 			// descent, plus the bottom inset and bottom stroke inset of the frame. For example,
@@ -229,12 +229,12 @@ namespace PublishingAssistant.Utilities
 				idTextFrame.TextFramePreferences.IDInsetSpacing()[2] + idTextFrame.IDStrokeInset()[2];
 		}
 
-		public static double SnugFrameBottom(this IDTextFrame idTextFrame, InDesign.Line newLastLine)
+		public static double SnugFrameBottom(IDTextFrame idTextFrame, InDesign.Line newLastLine)
 		{
 			return SnugFrameBottom(idTextFrame, GetAnchorBaseline(newLastLine), newLastLine);
 		}
 
-		public static double SnugFrameBottom(this IDTextFrame idTextFrame)
+		public static double SnugFrameBottom(IDTextFrame idTextFrame)
 		{
 			var newLastLine = idTextFrame.Lines.IDLast();
 			return SnugFrameBottom(idTextFrame, newLastLine);
@@ -257,7 +257,7 @@ namespace PublishingAssistant.Utilities
 		}
 
 		[SuppressMessage("Gendarme.Rules.Portability", "AvoidLiteralValueArrayCreationRule")]
-		public static double[] MyTextWrapOffset(this object textWrapOffset)
+		public static double[] MyTextWrapOffset(object textWrapOffset)
 		{
 			if (textWrapOffset is Array)
 			{
@@ -292,7 +292,7 @@ namespace PublishingAssistant.Utilities
 			throw new ArgumentException("The argument is not convertible to a double array.");
 		}
 
-		public static IDTextFrame MyParentTextFrame(this object obj)
+		public static IDTextFrame MyParentTextFrame(object obj)
 		{
 			if (obj is IDTextFrame idTextFrame)
 				return idTextFrame;
@@ -690,27 +690,27 @@ namespace PublishingAssistant.Utilities
 			return idColumn;
 		}
 
-		public static bool InOverflow(this InDesign.Character c)
+		public static bool InOverflow(InDesign.Character c)
 		{
 			return PrivateInOverflow(c);
 		}
 
-		public static bool InOverflow(this InDesign.HiddenText ht)
+		public static bool InOverflow(InDesign.HiddenText ht)
 		{
 			return InOverflow(ht.StoryOffset);
 		}
 
-		public static bool InOverflow(this InDesign.InsertionPoint ip)
+		public static bool InOverflow(InDesign.InsertionPoint ip)
 		{
 			return PrivateInOverflow(ip);
 		}
 
-		public static bool InOverflow(this InDesign.Line l)
+		public static bool InOverflow(InDesign.Line l)
 		{
 			return PrivateInOverflow(l);
 		}
 
-		public static bool InOverflow(this InDesign.TextStyleRange tsr)
+		public static bool InOverflow(InDesign.TextStyleRange tsr)
 		{
 			return PrivateInOverflow(tsr);
 		}
@@ -738,7 +738,7 @@ namespace PublishingAssistant.Utilities
 			return false;
 		}
 
-		public static List<InDesign.TextStyleRange> MyInDesignSearchForTextStyleRanges(this object o, string charStyleName, InDesign.Document iddoc)
+		public static List<InDesign.TextStyleRange> MyInDesignSearchForTextStyleRanges(object o, string charStyleName, InDesign.Document iddoc)
 		{
 			string problem;
 			List<InDesign.TextStyleRange> result = SearchAndFixTextStyleRanges(o, charStyleName, iddoc, out problem);

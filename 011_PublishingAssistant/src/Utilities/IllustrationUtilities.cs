@@ -25,7 +25,7 @@ using PublishingAssistant.StudyBible;
 
 namespace PublishingAssistant.Utilities
 {
-    public static class IllustrationUtilities
+    public class IllustrationUtilities
     {
         /// <summary>
         /// Determines whether the specified illustration is a duplicate.
@@ -502,7 +502,7 @@ namespace PublishingAssistant.Utilities
             return width;
         }
 
-        public static bool IsKnownImageType(this object o)
+        public static bool IsKnownImageType(object o)
         {
             return o is InDesign.Image || o is PDF || o is EPS || o is PICT || o is ImportedPage;
         }

@@ -30,7 +30,7 @@ namespace PublishingAssistant.Utilities
 	/// Take care that placed items have, or are given after placement,
 	/// consistent page and text frame positioning no error in the document.
 	/// </remarks>
-	public static class LibraryUtilities
+	public class LibraryUtilities
 	{
 		// General-usage methods
 
@@ -187,7 +187,7 @@ namespace PublishingAssistant.Utilities
 		/// <param name="sourceLibrary">The library currently holding the group's asset.</param>
 		/// <param name="destinationLibrary">The library to store the group in.</param>
 		/// <returns>The stored asset</returns>
-		public static Asset RemoveToLibrary(this IllustrationGroup group, Library sourceLibrary, Library destinationLibrary)
+		public static Asset RemoveToLibrary(IllustrationGroup group, Library sourceLibrary, Library destinationLibrary)
 		{
 			string key = group.FullLinkID;
 			Asset sourceAsset = sourceLibrary.AssetGet(key);
@@ -380,7 +380,7 @@ namespace PublishingAssistant.Utilities
 		/// <param name="sbDoc">The SBDocument</param>
 		/// <returns>The stored asset</returns>
 		/// <remarks>If the group is not found in one of the libraries, returns null</remarks>
-		public static Asset ReplaceExistingLibraryAsset(this IllustrationGroup group, SBDocument sbDoc)
+		public static Asset ReplaceExistingLibraryAsset(IllustrationGroup group, SBDocument sbDoc)
 		{
 			(LibraryType whichLibrary, Library library, Asset asset) = FindAssetInLibraries(group.FullLinkID, sbDoc);
 			return whichLibrary == LibraryType.None ?
@@ -445,7 +445,7 @@ namespace PublishingAssistant.Utilities
 		/// <param name="tf">The TextFrame</param>
 		/// <param name="status">The type of in-note-frame threading</param>
 		/// <param name="parentSBPage">Document page parent</param>
-		public static void SetTfAssetsInNoteFrameThreadingStatus(this IDTextFrame tf, Extensions.IDExtensionsForSBAssets.InNoteFrameThreadingStatusType status, SBPage parentSBPage)
+		public static void SetTfAssetsInNoteFrameThreadingStatus(IDTextFrame tf, Extensions.IDExtensionsForSBAssets.InNoteFrameThreadingStatusType status, SBPage parentSBPage)
 		{
 			// NoAction, or a frame that is not an EF notes frame, leaves the assets untouched.
 			if (tf.IsEFNotesFrame(parentSBPage.SBDocument) && status != Extensions.IDExtensionsForSBAssets.InNoteFrameThreadingStatusType.NoAction)

@@ -10,18 +10,18 @@ namespace PublishingAssistant.Utilities
 		/// </summary>
 		private const double PRETTY_DARN_CLOSE_TOLERANCE = 0.0000000001;
 
-		public static bool DoubleEquals(this double a, double b, double variance)
+		public static bool DoubleEquals(double a, double b, double variance)
 		{
 			// Strict less-than, so a zero variance is never equal.
 			return Math.Abs(a - b) < variance;
 		}
 
-		public static bool PrettyDarnClose(this double a, double b)
+		public static bool PrettyDarnClose(double a, double b)
 		{
 			return PrettyDarnClose(a, b, PRETTY_DARN_CLOSE_TOLERANCE);
 		}
 
-		public static bool PrettyDarnClose(this double a, double b, double tolerance)
+		public static bool PrettyDarnClose(double a, double b, double tolerance)
 		{
 			// E.g. comparing 1000 and 1000.0000001 allows a gap of 1e-7, so they count as equal;
 			// near zero the allowed gap stays 1e-10.
@@ -29,12 +29,12 @@ namespace PublishingAssistant.Utilities
 			return DoubleEquals(a, b, variance);
 		}
 
-		public static bool PrettyDarnClose(this Point a, Point b)
+		public static bool PrettyDarnClose(Point a, Point b)
 		{
 			return PrettyDarnClose(a, b, PRETTY_DARN_CLOSE_TOLERANCE);
 		}
 
-		public static bool PrettyDarnClose(this Point a, Point b, double tolerance)
+		public static bool PrettyDarnClose(Point a, Point b, double tolerance)
 		{
 			var xVariance = tolerance * Math.Max(Math.Max(Math.Abs(a.X), Math.Abs(b.X)), 1);
 			var yVariance = tolerance * Math.Max(Math.Max(Math.Abs(a.Y), Math.Abs(b.Y)), 1);
@@ -44,12 +44,12 @@ namespace PublishingAssistant.Utilities
 			return DoubleEquals(a.X, b.X, xVariance) & DoubleEquals(a.Y, b.Y, yVariance);
 		}
 
-		public static bool PrettyDarnClose(this Bounds a, Bounds b)
+		public static bool PrettyDarnClose(Bounds a, Bounds b)
 		{
 			return PrettyDarnClose(a, b, PRETTY_DARN_CLOSE_TOLERANCE);
 		}
 
-		public static bool PrettyDarnClose(this Bounds a, Bounds b, double tolerance)
+		public static bool PrettyDarnClose(Bounds a, Bounds b, double tolerance)
 		{
 			var leftVariance = tolerance * Math.Max(Math.Max(Math.Abs(a.Left), Math.Abs(b.Left)), 1);
 			var rightVariance = tolerance * Math.Max(Math.Max(Math.Abs(a.Right), Math.Abs(b.Right)), 1);
@@ -77,7 +77,7 @@ namespace PublishingAssistant.Utilities
 			return Math.Ceiling(a - variance);
 		}
 
-		public static double PrettyDarnCloseFloor(this double a)
+		public static double PrettyDarnCloseFloor(double a)
 		{
 			var variance = PRETTY_DARN_CLOSE_TOLERANCE * Math.Max(a, 1);
 			// Adding the variance lets a value just under a whole number count as it, e.g.
@@ -108,7 +108,7 @@ namespace PublishingAssistant.Utilities
 		//If max-start just barely respresents a multiple of step but max is not included then it still returns this value
 		//  (since mathematically speaking, max is equal to this value), unless max is rounded because Prettydarn close treats
 		//  max-start as an even multiple of step
-		public static double ModulusFit(this double start, double max, double step, double tolerance = PRETTY_DARN_CLOSE_TOLERANCE)
+		public static double ModulusFit(double start, double max, double step, double tolerance = PRETTY_DARN_CLOSE_TOLERANCE)
 		{
 			if (max < start)
 			{

@@ -69,7 +69,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
-		public static bool ObjectDisconnectedOrNoRPCServer(this COMException e)
+		public static bool ObjectDisconnectedOrNoRPCServer(COMException e)
 		{
 			// These are the COM error codes this program treats as losing its link to the InDesign
 			// process.
@@ -263,7 +263,7 @@ namespace PublishingAssistant.Utilities
 			return guessBookCode.Length == 3 ? Canon.BookIdToNumber(guessBookCode) : -1;
 		}
 
-		public static void UseVariable(this object o)
+		public static void UseVariable(object o)
 		{
 			if (DateTime.Today.Year == 1900)
 				Trace.TraceInformation(o.ToString());

@@ -29,7 +29,7 @@ namespace PublishingAssistant.Utilities
                     MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, MeasuringUnits.MuCentimeters,
                     MeasuringUnits.MuInches, MeasuringUnits.MuPercent, MeasuringUnits.MuEm, MeasuringUnits.MuLines};
 
-        public static double ParseDoublePercent(this string s)
+        public static double ParseDoublePercent(string s)
         {
             // Only the text before the first '%' is parsed, so "12.5%" gives 12.5. Parsing is
             // strict and throws on other characters.
@@ -42,7 +42,7 @@ namespace PublishingAssistant.Utilities
             return PrivateParseDouble(s, false);
         }
 
-        public static double SafeParseDouble(this string s)
+        public static double SafeParseDouble(string s)
         {
             return PrivateParseDouble(s, true);
         }
@@ -127,7 +127,7 @@ namespace PublishingAssistant.Utilities
             }
         } // SafeParseInteger
 
-        public static int ParseFirstVerse(this string verseString)
+        public static int ParseFirstVerse(string verseString)
         {
             try
             {
@@ -144,7 +144,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static int ParseLastVerse(this string verseString)
+        public static int ParseLastVerse(string verseString)
         {
             // The first replace keeps the number after the separator, so "3-5" gives "5". A single
             // verse or "3-" does not match, and the second replace then reduces it to its first
@@ -283,7 +283,7 @@ namespace PublishingAssistant.Utilities
             return Regex.IsMatch(value.Trim(), @"^[0-9]*$");
         }
 
-        public static int ParseInteger(this string value)
+        public static int ParseInteger(string value)
         {
             return int.Parse(value);
         }
@@ -305,7 +305,7 @@ namespace PublishingAssistant.Utilities
             return ValidateInteger(value);
         }
 
-        public static string AddDefaultUnitIfNecessary(this string value, MeasuringUnits defaultUnit)
+        public static string AddDefaultUnitIfNecessary(string value, MeasuringUnits defaultUnit)
         {
             if (value == "")
                 return value;
@@ -350,7 +350,7 @@ namespace PublishingAssistant.Utilities
             return number;
         }
 
-        public static int PageValue(this InDesign.Page page)
+        public static int PageValue(InDesign.Page page)
         {
             // This returns the page's position within the whole document, not its displayed page
             // name.

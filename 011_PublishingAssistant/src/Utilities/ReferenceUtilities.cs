@@ -13,7 +13,7 @@ namespace PublishingAssistant.Utilities
         /// Expects "chapter|verse|BOOK" or a five-field form, with an optional "\lineNumber" suffix
         /// used only in the error report.
         /// </summary>
-        public static VerseRef HiddenChapterToVerseRef(this string hiddenChapter, ScrVers versification)
+        public static VerseRef HiddenChapterToVerseRef(string hiddenChapter, ScrVers versification)
         {
             var chapterRef = hiddenChapter;
             string[] linenoChapRef = null;

@@ -57,7 +57,7 @@ namespace PublishingAssistant.Utilities
         }
 
         // We need this for formats like %TIMESTAMP% so we don't accidentally get rid of a slash we just put in there (ignoring the percents)
-        public static string EnsureNotStartsWith(this string baseString, string prefix,
+        public static string EnsureNotStartsWith(string baseString, string prefix,
            StringComparison stringComparison = StringComparison.Ordinal)
         {
             // Strips the prefix repeatedly: "//a" with "/" gives "a". An empty prefix would loop
@@ -68,7 +68,7 @@ namespace PublishingAssistant.Utilities
             return fname;
         }
 
-        public static string EnsureNotEndsWith(this string baseString, string suffix,
+        public static string EnsureNotEndsWith(string baseString, string suffix,
             StringComparison stringComparison = StringComparison.Ordinal)
         {
             string str = baseString;
@@ -81,7 +81,7 @@ namespace PublishingAssistant.Utilities
         /// <summary>
         /// Return the left most characters/elements of an array
         /// </summary>
-        public static string Left(this string s, int length)
+        public static string Left(string s, int length)
         {
             if (s == null)
                 return null;
@@ -132,7 +132,7 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        public static string TruncateString(this string s, int maxLength)
+        public static string TruncateString(string s, int maxLength)
         {
             // Otherwise the result is exactly maxLength with "..." at the end; maxLength below 3
             // makes Substring throw.
@@ -242,7 +242,7 @@ namespace PublishingAssistant.Utilities
             str = str.Replace("0018", "0018(Page)").Replace("0009", "0009(Tab)").Replace("0008", "0008(RTab)");
             return str;
         }
-        public static string ToHexString(this string s)
+        public static string ToHexString(string s)
         {
             // Four upper-case hex digits per UTF-16 code unit: "A" gives "0041".
             var sb = new StringBuilder(4*s.Length);
@@ -254,7 +254,7 @@ namespace PublishingAssistant.Utilities
             return sb.ToString();
         }
 
-        public static bool IsHexString(this string s)
+        public static bool IsHexString(string s)
         {
             // Valid input is a multiple of four hex digits, matching ToHexString output.
             if (s.Length % 4 != 0)
@@ -262,7 +262,7 @@ namespace PublishingAssistant.Utilities
             return Regex.IsMatch(s, @"^[0-9a-fA-F]*$");
         }
 
-        public static string FromHexString(this string s)
+        public static string FromHexString(string s)
         {
             int FromHexChar(char f)
             {
@@ -346,7 +346,7 @@ namespace PublishingAssistant.Utilities
         /// <summary>
         /// Wraps the text of each line so that no line is longer than maxLength (unless a single word is)
         /// </summary>
-        public static string SplitStringIntoMultipleLines(this string value, int maxLength = 60)
+        public static string SplitStringIntoMultipleLines(string value, int maxLength = 60)
         {
             var sb = new StringBuilder();
             foreach (string line in value.Split('\n'))
@@ -390,7 +390,7 @@ namespace PublishingAssistant.Utilities
             return sb.ToString().TrimEnd().Replace("\r\n", "\n");
         }
 
-        public static string MakeNameBITSSafe(this string value)
+        public static string MakeNameBITSSafe(string value)
         {
             // Null passes through as null.
             return value?.Replace("+", "_").Replace("%", "_");

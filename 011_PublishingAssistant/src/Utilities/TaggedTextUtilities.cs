@@ -16,7 +16,7 @@ using Paratext.Data.Projects;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class TaggedTextUtilities
+	public class TaggedTextUtilities
 	{
 		public const string TAGGED_TEXT_UNICODE_DEF = "<UNICODE-WIN>";
 		public const string RUBY_START_MARKER = "Ruby:Markup:Start";
@@ -103,7 +103,7 @@ namespace PublishingAssistant.Utilities
 		/// Returns everything before the first ASCII digit, for example "fn12" gives "fn"; with no
 		/// digit the whole string comes back.
 		/// </summary>
-		public static string GetNoteType(this string noteText)
+		public static string GetNoteType(string noteText)
 		{
 			// Find the index of the first digit.
 			var ichFirstDigit = 0;
@@ -333,7 +333,7 @@ namespace PublishingAssistant.Utilities
 			return previousKey + ":" + newKey;
 		}
 
-		public static string RemoveEscapeChars(this string s, bool ignoreDoubleQuotes = true)
+		public static string RemoveEscapeChars(string s, bool ignoreDoubleQuotes = true)
 		{
 			// The order matters: the escaped angle brackets are unescaped first, so that any
 			// doubled brackets that result can then be escaped again when ignoreDoubleQuotes is
@@ -406,7 +406,7 @@ namespace PublishingAssistant.Utilities
 			return GetMeasurementInDefaultUnits(vrs, ppKey, UI.TestMode);
 		}
 
-		internal static double GetMeasurementInDefaultUnits(Dictionary<string, string> vrs, string ppKey, bool testMode)
+		protected static double GetMeasurementInDefaultUnits(Dictionary<string, string> vrs, string ppKey, bool testMode)
 		{
 			var cmsKey = StringUtilities.ReplacePPPrefix(ppKey, "ss");
 			// A stored key with the ss prefix is taken as an already converted value, but it is

@@ -249,7 +249,7 @@ namespace PublishingAssistant.Utilities
 		/// param defaultUnits is the units to use if none specified.
 		/// param targetUnits are units the return value should be in.
 		/// Use defaultUnits if there are no units specified in the string.
-		public static double ConvertStringValueToUnits(this string input, MeasuringUnits defaultUnits, MeasuringUnits targetUnits,	int rulerOrientation, InDesign.Document idDoc)
+		public static double ConvertStringValueToUnits(string input, MeasuringUnits defaultUnits, MeasuringUnits targetUnits,	int rulerOrientation, InDesign.Document idDoc)
 		{
 			// handle the % case before stripping out the % sign
 			if ((defaultUnits == MeasuringUnits.MuPercent && targetUnits == MeasuringUnits.MuPercent) ||
@@ -274,7 +274,7 @@ namespace PublishingAssistant.Utilities
 				targetUnits, rulerOrientation, idDoc);
 		}
 
-		public static double ConvertStringValueToUnits(this string input, MeasuringUnits defaultUnits,
+		public static double ConvertStringValueToUnits(string input, MeasuringUnits defaultUnits,
 			MeasuringUnits targetUnits, double defaultValue)
 		{
 			if (string.IsNullOrEmpty(input))
@@ -284,7 +284,7 @@ namespace PublishingAssistant.Utilities
 			return ConvertStringValueToUnits(input, defaultUnits, targetUnits, 1, null);
 		}
 
-		public static double ConvertStringValueToUnits(this string input, MeasuringUnits defaultUnits,
+		public static double ConvertStringValueToUnits(string input, MeasuringUnits defaultUnits,
 			MeasuringUnits targetUnits)
 		{
 			return ConvertStringValueToUnits(input, defaultUnits, targetUnits, 1, null);
@@ -345,7 +345,7 @@ namespace PublishingAssistant.Utilities
 		/// Make sure the value passed in has a unit string on the end. If it doesn't
 		/// (it contains only a a number) add a suffix corresponding to the specified units
 		/// </summary>
-		public static string EnsureMuSuffix(this string input, MeasuringUnits units)
+		public static string EnsureMuSuffix(string input, MeasuringUnits units)
 		{
 			//if there are no measuring units in the string, add some
 			if (GetMeasurementUnitOfString(input, MeasuringUnits.MuNone)
@@ -420,7 +420,7 @@ namespace PublishingAssistant.Utilities
 		/// Convert a string to the corresponding value expressed in the desired measurement units
 		/// The input string can have any input measurement units, regardless of what the unit system is
 		/// </summary>
-		public static double ConvertStringValueToUnits(this string value, MeasuringUnits targetUnits, double maxRulerUnitsValue, MeasuringUnits defaultUnit = MeasuringUnits.MuMillimeters)
+		public static double ConvertStringValueToUnits(string value, MeasuringUnits targetUnits, double maxRulerUnitsValue, MeasuringUnits defaultUnit = MeasuringUnits.MuMillimeters)
 		{
 			var unit = GetMeasurementUnitOfString(value, defaultUnit);
 			var valueWithUnits = ParseUtilities.AddDefaultUnitIfNecessary(value, defaultUnit);
@@ -468,7 +468,7 @@ namespace PublishingAssistant.Utilities
 		/// themself are in different units. It is mostly used for conversion from percentage of page width to actual page width
 		/// </summary>
 		public static double ConvertStringValueToUnits(
-			this string value,
+			string value,
 			MeasuringUnits defaultUnits,
 			double scaleValue,
 			MeasuringUnits scaleUnits,
@@ -561,7 +561,7 @@ namespace PublishingAssistant.Utilities
 			// and forth without loss.
 			return em / 10;
 		}
-		public static double PercentToEm(this double percent)
+		public static double PercentToEm(double percent)
 		{
 			return percent * 10;
 		}
@@ -569,7 +569,7 @@ namespace PublishingAssistant.Utilities
 		/// <summary>
 		/// Convert a value in the "from" measuring units to the same value in the "to" measuring units.
 		/// </summary>
-		public static double ConvertUnits(this double value, MeasuringUnits from, MeasuringUnits to, int rulerOrientation, InDesign.Document idDoc)
+		public static double ConvertUnits(double value, MeasuringUnits from, MeasuringUnits to, int rulerOrientation, InDesign.Document idDoc)
 		{
 			// The result is rounded by PrettyDarnCloseRound after the round trip through mm.
 			return MathUtilities.PrettyDarnCloseRound(ConvertMmsToUnits(ConvertUnitsToMms(value, from, rulerOrientation, idDoc), to, rulerOrientation, idDoc));
@@ -578,7 +578,7 @@ namespace PublishingAssistant.Utilities
 		/// <summary>
 		/// Version with defaults and no catching
 		/// </summary>
-		public static double ConvertUnits(this double value, MeasuringUnits from, MeasuringUnits to)
+		public static double ConvertUnits(double value, MeasuringUnits from, MeasuringUnits to)
 		{
 			return ConvertUnits(value, from, to, 1, null);
 		}
@@ -594,7 +594,7 @@ namespace PublishingAssistant.Utilities
 		/// <param name="toBaseline">The base (e.g. percentage value of 100%) used to calculate the number being converted to</param>
 		/// <param name="toBaselineUnits">The unit type of the base of the number being converted to</param>
 		/// <returns>The converted value</returns>
-		public static double ConvertUnits(this double value, MeasuringUnits from, MeasuringUnits to, double fromBaseline, MeasuringUnits fromBaselineUnits, double toBaseline, MeasuringUnits toBaselineUnits)
+		public static double ConvertUnits(double value, MeasuringUnits from, MeasuringUnits to, double fromBaseline, MeasuringUnits fromBaselineUnits, double toBaseline, MeasuringUnits toBaselineUnits)
 		{
 			// Baselines are only used when at least one side is relative.
 			if (!IsRelativeUnit(from) && !IsRelativeUnit(to))
@@ -644,7 +644,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
-		public static MeasuringUnits DimensionToDocumentUnits(this Dimension dimension, InDesign.Document document)
+		public static MeasuringUnits DimensionToDocumentUnits(Dimension dimension, InDesign.Document document)
 		{
 			if (dimension == Dimension.Height)
 				return IDUnitsToMeasuringUnits(document.ViewPreferences.VerticalMeasurementUnits);

@@ -22,7 +22,7 @@ namespace PublishingAssistant.Utilities
 		/// <param name="project2"></param>
 		/// <param name="action"></param>
 		/// <param name="bookID"></param>
-		public static void TrackProjectUsage(this string jobType, ScrText project1, ScrText project2, string action,
+		public static void TrackProjectUsage(string jobType, ScrText project1, ScrText project2, string action,
 			string bookID)
 		{
 			var project1correctedJobType = jobType;
@@ -62,7 +62,7 @@ namespace PublishingAssistant.Utilities
 		/// </summary>
 		/// <param name="preferences"></param>
 		/// <param name="action"></param>
-		public static void TrackProjectUsage(this PADocPreferences preferences, string action)
+		public static void TrackProjectUsage(PADocPreferences preferences, string action)
 		{
 			var bookID = preferences.BookId;
 			// Diglot takes precedence over StudyBible when both are set.

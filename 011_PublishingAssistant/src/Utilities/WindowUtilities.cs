@@ -87,7 +87,7 @@ namespace PublishingAssistant.Utilities
 		/// This method changes all the controls to be drawn right-to-left rather than left-to-right.
 		/// </summary>
 		/// <param name="parentCtl"></param>
-		public static void SetControlsToRTL(this Control parentCtl)
+		public static void SetControlsToRTL(Control parentCtl)
 		{
 			foreach (Control ctl in parentCtl.Controls)
 			{

@@ -23,6 +23,10 @@ namespace InDesign
 		{
 			Set(version, nameof(Version));
 			ScriptPreferences.Version = version.Split('.')[0] + ".0";
+			var language = new LanguageWithVendors { Parent = this };
+			language.Set("English: USA", nameof(LanguageWithVendors.Name));
+			language.Set("en_US", nameof(LanguageWithVendors.IcuLocaleName));
+			TextDefaults.Set(language, nameof(TextDefault.AppliedLanguage));
 		}
 
 		public string Version => Get<string>();

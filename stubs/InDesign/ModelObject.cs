@@ -24,6 +24,9 @@ namespace InDesign
 		}
 
 		/// <summary>The owner. A link to the application is not saved with a document.</summary>
+		/// <summary>The place of the object in the collection that holds it, from 0.</summary>
+		public virtual int Index => Container?.IndexOf(this) ?? 0;
+
 		public object Parent
 		{
 			get => (object)application ?? parent;
@@ -47,6 +50,29 @@ namespace InDesign
 		/// <summary>A host object stays valid until it is deleted from its collection.</summary>
 		public bool IsValid => !Deleted;
 		internal bool Deleted { get; set; }
+
+		/// <summary>The list that holds this object, if any.</summary>
+		internal System.Collections.IList Container { get; set; }
+
+		/// <summary>Takes the object out of the collection that holds it.</summary>
+		public virtual void Delete()
+		{
+			Container?.Remove(this);
+			Container = null;
+			Deleted = true;
+		}
+
+		/// <summary>A copy of the object's properties, put beside it in its collection.</summary>
+		protected T Duplicated<T>() where T : ModelObject, new()
+		{
+			var copy = new T { Parent = Parent, Container = Container };
+			foreach (var pair in values)
+				copy.values[pair.Key] = pair.Value;
+			foreach (var pair in labels)
+				copy.labels[pair.Key] = pair.Value;
+			Container?.Add(copy);
+			return copy;
+		}
 
 		/// <summary>The application that owns this object, found through the parents.</summary>
 		internal Application Application
@@ -87,7 +113,7 @@ namespace InDesign
 		/// object is created on first use, as the host always has one; anything else reads as its
 		/// default.
 		/// </summary>
-		protected virtual T Get<T>([CallerMemberName] string name = null)
+		protected internal virtual T Get<T>([CallerMemberName] string name = null)
 		{
 			if (values.TryGetValue(name, out var value))
 				return Convert<T>(value);
@@ -103,7 +129,7 @@ namespace InDesign
 			return default(T);
 		}
 
-		protected virtual void Set(object value, [CallerMemberName] string name = null) => values[name] = value;
+		protected internal virtual void Set(object value, [CallerMemberName] string name = null) => values[name] = value;
 
 		/// <summary>Collections and preference objects belong to their owner and always exist.</summary>
 		private static bool IsOwnedPart(Type type)

@@ -67,13 +67,19 @@ namespace InDesign
 		/// <summary>Adds a new item owned by this collection's owner and returns it.</summary>
 		internal TItem AddNew<TItem>(TItem item) where TItem : class, T
 		{
-			if (item is ModelObject m)
-				m.Parent = Parent;
-			items.Add(item);
+			Insert(items.Count, item);
 			return item;
 		}
 
-		internal void Insert(int at, T item) => items.Insert(at, item);
+		internal void Insert(int at, T item)
+		{
+			if (item is ModelObject m)
+			{
+				m.Parent = Parent;
+				m.Container = items;
+			}
+			items.Insert(at, item);
+		}
 
 		internal void Remove(T item)
 		{

@@ -43,7 +43,7 @@ namespace InDesign
 		}
 
 		public Story ParentStory => OwnerStory;
-		public int Index => TextStart;
+		public override int Index => TextStart;
 
 		public Characters Characters => Collection<Characters>();
 		public Words Words => Collection<Words>();
@@ -108,9 +108,16 @@ namespace InDesign
 				ApplyCharacterStyle(Using as CharacterStyle);
 		}
 
+		/// <summary>Marks the text with a condition; AppliedConditions reads the conditions back.</summary>
+		public void ApplyCondition(Condition Using, bool RemovingOthers = true)
+		{
+			var others = RemovingOthers ? new object[0] : Get<object[]>("AppliedConditions") ?? new object[0];
+			Set(others.Concat(new object[] { Using }).ToArray(), "AppliedConditions");
+		}
+
 		public void ClearOverrides(object OverridesToClear = null) => OwnerStory.ClearFormatting(TextStart, TextLength, keepStyles: true);
 
-		public void Delete() => Contents = "";
+		public override void Delete() => Contents = "";
 		public void Remove() => Contents = "";
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 
@@ -121,7 +128,7 @@ namespace InDesign
 			return new object[] { OwnerStory };
 		}
 
-		protected override T Get<T>([CallerMemberName] string name = null)
+		protected internal override T Get<T>([CallerMemberName] string name = null)
 		{
 			var story = OwnerStory;
 			if (story == null)
@@ -131,7 +138,7 @@ namespace InDesign
 			return base.Get<T>(name);
 		}
 
-		protected override void Set(object value, [CallerMemberName] string name = null)
+		protected internal override void Set(object value, [CallerMemberName] string name = null)
 		{
 			if (OwnerStory == null)
 				base.Set(value, name);

@@ -4,22 +4,22 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Application : ModelObject
 	{
-		public Book ActiveBook { get => Get<Book>(); set => Set(value); }
-		public object ActiveWindow { get => Get<object>(); set => Set(value); }
-		public object AllCharacterStyles { get => Get<object>(); set => Set(value); }
-		public object AllObjectStyles { get => Get<object>(); set => Set(value); }
-		public object AllParagraphStyles { get => Get<object>(); set => Set(value); }
+		public Book ActiveBook => Get<Book>();
+		public object ActiveWindow => Get<object>();
+		public object AllCharacterStyles => Get<object>();
+		public object AllObjectStyles => Get<object>();
+		public object AllParagraphStyles => Get<object>();
 		public void ApplyShortcutSet(object arg1) => Record(nameof(ApplyShortcutSet));
-		public Books Books { get => Get<Books>(); set => Set(value); }
+		public Books Books => Get<Books>();
 		public idNothingEnum ChangeGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public idNothingEnum ChangeGrepPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public idNothingEnum ChangeObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public idNothingEnum ChangeTextPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public CharacterStyles CharacterStyles { get => Get<CharacterStyles>(); set => Set(value); }
-		public Colors Colors { get => Get<Colors>(); set => Set(value); }
-		public DocumentPreference DocumentPreferences { get => Get<DocumentPreference>(); set => Set(value); }
-		public DocumentPresets DocumentPresets { get => Get<DocumentPresets>(); set => Set(value); }
-		public Documents Documents { get => Get<Documents>(); set => Set(value); }
+		public CharacterStyles CharacterStyles => Get<CharacterStyles>();
+		public Colors Colors => Get<Colors>();
+		public DocumentPreference DocumentPreferences => Get<DocumentPreference>();
+		public DocumentPresets DocumentPresets => Get<DocumentPresets>();
+		public Documents Documents => Get<Documents>();
 		public idNothingEnum FindChangeGrepOptions { get => Get<idNothingEnum>(); set => Set(value); }
 		public object FindChangeObjectOptions { get => Get<object>(); set => Set(value); }
 		public object FindChangeTextOptions { get => Get<object>(); set => Set(value); }
@@ -28,25 +28,25 @@ namespace InDesign
 		public object FindKeyStrings(string arg1) => Call<object>(nameof(FindKeyStrings));
 		public idNothingEnum FindObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
 		public object FindTextPreferences { get => Get<object>(); set => Set(value); }
-		public Fonts Fonts { get => Get<Fonts>(); set => Set(value); }
-		public JPEGExportPreference JPEGExportPreferences { get => Get<JPEGExportPreference>(); set => Set(value); }
-		public Libraries Libraries { get => Get<Libraries>(); set => Set(value); }
-		public bool ModalState { get => Get<bool>(); set => Set(value); }
-		public ObjectStyles ObjectStyles { get => Get<ObjectStyles>(); set => Set(value); }
-		public PDFExportPreference PDFExportPreferences { get => Get<PDFExportPreference>(); set => Set(value); }
-		public PDFPlacePreference PDFPlacePreferences { get => Get<PDFPlacePreference>(); set => Set(value); }
-		public Panels Panels { get => Get<Panels>(); set => Set(value); }
-		public ParagraphStyles ParagraphStyles { get => Get<ParagraphStyles>(); set => Set(value); }
+		public Fonts Fonts => Get<Fonts>();
+		public JPEGExportPreference JPEGExportPreferences => Get<JPEGExportPreference>();
+		public Libraries Libraries => Get<Libraries>();
+		public bool ModalState => Get<bool>();
+		public ObjectStyles ObjectStyles => Get<ObjectStyles>();
+		public PDFExportPreference PDFExportPreferences => Get<PDFExportPreference>();
+		public PDFPlacePreference PDFPlacePreferences => Get<PDFPlacePreference>();
+		public Panels Panels => Get<Panels>();
+		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public void PublishTerminology(double arg1) => Record(nameof(PublishTerminology));
-		public ScriptPreference ScriptPreferences { get => Get<ScriptPreference>(); set => Set(value); }
-		public object Selection { get => Get<object>(); set => Set(value); }
-		public Swatches Swatches { get => Get<Swatches>(); set => Set(value); }
-		public TaggedTextExportPreference TaggedTextExportPreferences { get => Get<TaggedTextExportPreference>(); set => Set(value); }
-		public TaggedTextImportPreference TaggedTextImportPreferences { get => Get<TaggedTextImportPreference>(); set => Set(value); }
-		public TextDefault TextDefaults { get => Get<TextDefault>(); set => Set(value); }
-		public TextPreference TextPreferences { get => Get<TextPreference>(); set => Set(value); }
-		public TextVariables TextVariables { get => Get<TextVariables>(); set => Set(value); }
-		public Tints Tints { get => Get<Tints>(); set => Set(value); }
+		public ScriptPreference ScriptPreferences => Get<ScriptPreference>();
+		public object Selection => Get<object>();
+		public Swatches Swatches => Get<Swatches>();
+		public TaggedTextExportPreference TaggedTextExportPreferences => Get<TaggedTextExportPreference>();
+		public TaggedTextImportPreference TaggedTextImportPreferences => Get<TaggedTextImportPreference>();
+		public TextDefault TextDefaults => Get<TextDefault>();
+		public TextPreference TextPreferences => Get<TextPreference>();
+		public TextVariables TextVariables => Get<TextVariables>();
+		public Tints Tints => Get<Tints>();
 		public string UserName { get => Get<string>(); set => Set(value); }
 	}
 }

@@ -5,16 +5,15 @@ namespace InDesign
 	public partial class Book : ModelObject
 	{
 		public bool AutomaticPagination { get => Get<bool>(); set => Set(value); }
-		public BookContents BookContents { get => Get<BookContents>(); set => Set(value); }
+		public BookContents BookContents => Get<BookContents>();
 		public void Close(idSaveOptions arg1, string arg2, string arg3, bool arg4) => Record(nameof(Close));
-		public string FilePath { get => Get<string>(); set => Set(value); }
-		public string FullName { get => Get<string>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object Modified { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
+		public string FilePath => Get<string>();
+		public string FullName => Get<string>();
+		public object Modified => Get<object>();
+		public string Name => Get<string>();
 		public void Save(object arg1 = null, object arg2 = null, bool arg3 = default) => Record(nameof(Save));
-		public object Saved { get => Get<object>(); set => Set(value); }
-		public object StyleSourceDocument { get => Get<object>(); set => Set(value); }
+		public object Saved => Get<object>();
+		public object StyleSourceDocument => Get<object>();
 		public object UpdateAllNumbers() => Call<object>(nameof(UpdateAllNumbers));
 	}
 }

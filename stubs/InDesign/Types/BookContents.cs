@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class BookContents : ObjectCollection<BookContent>
 	{
-		public BookContent Add(string arg1, int arg2 = default) => Call<BookContent>(nameof(Add));
+		public BookContent Add(string arg1, int arg2 = default) => AddNew(new BookContent());
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Books : ObjectCollection<Book>
 	{
-		public Book Add(string arg1) => Call<Book>(nameof(Add));
+		public Book Add(string arg1) => AddNew(new Book());
 	}
 }

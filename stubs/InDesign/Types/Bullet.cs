@@ -4,9 +4,9 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Bullet : ModelObject
 	{
-		public object BulletsFont { get => Get<object>(); set => Set(value); }
-		public object BulletsFontStyle { get => Get<object>(); set => Set(value); }
-		public object CharacterType { get => Get<object>(); set => Set(value); }
-		public object CharacterValue { get => Get<object>(); set => Set(value); }
+		public object BulletsFont => Get<object>();
+		public object BulletsFontStyle => Get<object>();
+		public object CharacterType => Get<object>();
+		public object CharacterValue => Get<object>();
 	}
 }

@@ -4,46 +4,45 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Cell : ModelObject
 	{
-		public object AllGraphics { get => Get<object>(); set => Set(value); }
-		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public object AppliedCellStyle { get => Get<object>(); set => Set(value); }
-		public object AutoGrow { get => Get<object>(); set => Set(value); }
-		public Cells Cells { get => Get<Cells>(); set => Set(value); }
-		public Changes Changes { get => Get<Changes>(); set => Set(value); }
-		public Characters Characters { get => Get<Characters>(); set => Set(value); }
-		public int ColumnSpan { get => Get<int>(); set => Set(value); }
-		public Columns Columns { get => Get<Columns>(); set => Set(value); }
-		public object Contents { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FirstBaselineOffset { get => Get<object>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public object Height { get => Get<object>(); set => Set(value); }
-		public HiddenTexts HiddenTexts { get => Get<HiddenTexts>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
-		public object KeepWithNextRow { get => Get<object>(); set => Set(value); }
-		public Lines Lines { get => Get<Lines>(); set => Set(value); }
-		public object MaximumHeight { get => Get<object>(); set => Set(value); }
-		public object MinimumFirstBaselineOffset { get => Get<object>(); set => Set(value); }
-		public object MinimumHeight { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public bool Overflows { get => Get<bool>(); set => Set(value); }
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public object ParagraphSpacingLimit { get => Get<object>(); set => Set(value); }
-		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public Column ParentColumn { get => Get<Column>(); set => Set(value); }
-		public Row ParentRow { get => Get<Row>(); set => Set(value); }
-		public int RowSpan { get => Get<int>(); set => Set(value); }
-		public Rows Rows { get => Get<Rows>(); set => Set(value); }
-		public Row StartRow { get => Get<Row>(); set => Set(value); }
-		public Tables Tables { get => Get<Tables>(); set => Set(value); }
-		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
-		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
-		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
-		public Texts Texts { get => Get<Texts>(); set => Set(value); }
-		public object Width { get => Get<object>(); set => Set(value); }
-		public Words Words { get => Get<Words>(); set => Set(value); }
+		public object AllGraphics => Get<object>();
+		public object AllPageItems => Get<object>();
+		public object AppliedCellStyle => Get<object>();
+		public object AutoGrow => Get<object>();
+		public Cells Cells => Get<Cells>();
+		public Changes Changes => Get<Changes>();
+		public Characters Characters => Get<Characters>();
+		public int ColumnSpan => Get<int>();
+		public Columns Columns => Get<Columns>();
+		public object Contents => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public object FillColor => Get<object>();
+		public object FirstBaselineOffset => Get<object>();
+		public Groups Groups => Get<Groups>();
+		public object Height => Get<object>();
+		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
+		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
+		public object KeepWithNextRow => Get<object>();
+		public Lines Lines => Get<Lines>();
+		public object MaximumHeight => Get<object>();
+		public object MinimumFirstBaselineOffset => Get<object>();
+		public object MinimumHeight => Get<object>();
+		public string Name => Get<string>();
+		public bool Overflows => Get<bool>();
+		public PageItems PageItems => Get<PageItems>();
+		public object ParagraphSpacingLimit => Get<object>();
+		public Paragraphs Paragraphs => Get<Paragraphs>();
+		public Column ParentColumn => Get<Column>();
+		public Row ParentRow => Get<Row>();
+		public int RowSpan => Get<int>();
+		public Rows Rows => Get<Rows>();
+		public Row StartRow => Get<Row>();
+		public Tables Tables => Get<Tables>();
+		public TextColumns TextColumns => Get<TextColumns>();
+		public TextFrames TextFrames => Get<TextFrames>();
+		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
+		public Texts Texts => Get<Texts>();
+		public object Width => Get<object>();
+		public Words Words => Get<Words>();
 	}
 }

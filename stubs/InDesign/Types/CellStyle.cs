@@ -4,24 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class CellStyle : ModelObject
 	{
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
-		public object BasedOn { get => Get<object>(); set => Set(value); }
-		public object BottomInset { get => Get<object>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FillTint { get => Get<object>(); set => Set(value); }
-		public object FirstBaselineOffset { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object LeftInset { get => Get<object>(); set => Set(value); }
-		public object MinimumFirstBaselineOffset { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object OverprintFill { get => Get<object>(); set => Set(value); }
-		public object ParagraphSpacingLimit { get => Get<object>(); set => Set(value); }
-		public object RightInset { get => Get<object>(); set => Set(value); }
-		public object RotationAngle { get => Get<object>(); set => Set(value); }
-		public object TextBottomInset { get => Get<object>(); set => Set(value); }
-		public object TextLeftInset { get => Get<object>(); set => Set(value); }
-		public object TextRightInset { get => Get<object>(); set => Set(value); }
-		public object TextTopInset { get => Get<object>(); set => Set(value); }
-		public object VerticalJustification { get => Get<object>(); set => Set(value); }
+		public object AppliedParagraphStyle => Get<object>();
+		public object BasedOn => Get<object>();
+		public object BottomInset => Get<object>();
+		public object FillColor => Get<object>();
+		public object FillTint => Get<object>();
+		public object FirstBaselineOffset => Get<object>();
+		public object LeftInset => Get<object>();
+		public object MinimumFirstBaselineOffset => Get<object>();
+		public string Name => Get<string>();
+		public object OverprintFill => Get<object>();
+		public object ParagraphSpacingLimit => Get<object>();
+		public object RightInset => Get<object>();
+		public object RotationAngle => Get<object>();
+		public object TextBottomInset => Get<object>();
+		public object TextLeftInset => Get<object>();
+		public object TextRightInset => Get<object>();
+		public object TextTopInset => Get<object>();
+		public object VerticalJustification => Get<object>();
 	}
 }

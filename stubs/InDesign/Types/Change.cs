@@ -5,20 +5,19 @@ namespace InDesign
 	public partial class Change : ModelObject
 	{
 		public void Accept() => Record(nameof(Accept));
-		public object ChangeType { get => Get<object>(); set => Set(value); }
-		public Characters Characters { get => Get<Characters>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
-		public Lines Lines { get => Get<Lines>(); set => Set(value); }
-		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public object StoryOffset { get => Get<object>(); set => Set(value); }
-		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
-		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
-		public object TextVariableInstances { get => Get<object>(); set => Set(value); }
-		public Texts Texts { get => Get<Texts>(); set => Set(value); }
-		public string UserName { get => Get<string>(); set => Set(value); }
-		public Words Words { get => Get<Words>(); set => Set(value); }
+		public object ChangeType => Get<object>();
+		public Characters Characters => Get<Characters>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
+		public Lines Lines => Get<Lines>();
+		public Paragraphs Paragraphs => Get<Paragraphs>();
+		public object StoryOffset => Get<object>();
+		public TextColumns TextColumns => Get<TextColumns>();
+		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
+		public object TextVariableInstances => Get<object>();
+		public Texts Texts => Get<Texts>();
+		public string UserName => Get<string>();
+		public Words Words => Get<Words>();
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class CharacterStyles : ObjectCollection<CharacterStyle>
 	{
-		public CharacterStyle Add() => Call<CharacterStyle>(nameof(Add));
+		public CharacterStyle Add() => AddNew(new CharacterStyle());
 	}
 }

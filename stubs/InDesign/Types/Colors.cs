@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Colors : ObjectCollection<Color>
 	{
-		public Color Add() => Call<Color>(nameof(Add));
+		public Color Add() => AddNew(new Color());
 	}
 }

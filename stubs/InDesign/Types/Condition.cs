@@ -4,13 +4,12 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Condition : ModelObject
 	{
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object IndicatorColor { get => Get<object>(); set => Set(value); }
-		public object IndicatorMethod { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object UnderlineIndicatorAppearance { get => Get<object>(); set => Set(value); }
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public object IndicatorColor => Get<object>();
+		public object IndicatorMethod => Get<object>();
+		public string Name => Get<string>();
+		public object UnderlineIndicatorAppearance => Get<object>();
 		public bool Visible { get => Get<bool>(); set => Set(value); }
 	}
 }

@@ -4,34 +4,33 @@ namespace InDesign
 	[System.Serializable]
 	public partial class DocumentPreset : ModelObject
 	{
-		public object Bottom { get => Get<object>(); set => Set(value); }
-		public object ColumnCount { get => Get<object>(); set => Set(value); }
-		public object ColumnGutter { get => Get<object>(); set => Set(value); }
+		public object Bottom => Get<object>();
+		public object ColumnCount => Get<object>();
+		public object ColumnGutter => Get<object>();
 		public bool CreatePrimaryTextFrame { get => Get<bool>(); set => Set(value); }
-		public object DocumentBleedBottomOffset { get => Get<object>(); set => Set(value); }
-		public object DocumentBleedInsideOrLeftOffset { get => Get<object>(); set => Set(value); }
-		public object DocumentBleedOutsideOrRightOffset { get => Get<object>(); set => Set(value); }
-		public object DocumentBleedTopOffset { get => Get<object>(); set => Set(value); }
-		public object DocumentBleedUniformSize { get => Get<object>(); set => Set(value); }
-		public object DocumentSlugUniformSize { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
+		public object DocumentBleedBottomOffset => Get<object>();
+		public object DocumentBleedInsideOrLeftOffset => Get<object>();
+		public object DocumentBleedOutsideOrRightOffset => Get<object>();
+		public object DocumentBleedTopOffset => Get<object>();
+		public object DocumentBleedUniformSize => Get<object>();
+		public object DocumentSlugUniformSize => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
 		public bool FacingPages { get => Get<bool>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object Intent { get => Get<object>(); set => Set(value); }
-		public object Left { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object PageHeight { get => Get<object>(); set => Set(value); }
-		public object PageOrientation { get => Get<object>(); set => Set(value); }
-		public object PageSize { get => Get<object>(); set => Set(value); }
-		public object PageWidth { get => Get<object>(); set => Set(value); }
-		public object PagesPerDocument { get => Get<object>(); set => Set(value); }
-		public object Right { get => Get<object>(); set => Set(value); }
-		public object SlugBottomOffset { get => Get<object>(); set => Set(value); }
-		public object SlugInsideOrLeftOffset { get => Get<object>(); set => Set(value); }
-		public object SlugRightOrOutsideOffset { get => Get<object>(); set => Set(value); }
-		public object SlugTopOffset { get => Get<object>(); set => Set(value); }
-		public object StartPageNumber { get => Get<object>(); set => Set(value); }
-		public object Top { get => Get<object>(); set => Set(value); }
+		public object Intent => Get<object>();
+		public object Left => Get<object>();
+		public string Name => Get<string>();
+		public object PageHeight => Get<object>();
+		public object PageOrientation => Get<object>();
+		public object PageSize => Get<object>();
+		public object PageWidth => Get<object>();
+		public object PagesPerDocument => Get<object>();
+		public object Right => Get<object>();
+		public object SlugBottomOffset => Get<object>();
+		public object SlugInsideOrLeftOffset => Get<object>();
+		public object SlugRightOrOutsideOffset => Get<object>();
+		public object SlugTopOffset => Get<object>();
+		public object StartPageNumber => Get<object>();
+		public object Top => Get<object>();
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Documents : ObjectCollection<Document>
 	{
-		public Document Add(bool arg1, DocumentPreset arg2 = null) => Call<Document>(nameof(Add));
+
 	}
 }

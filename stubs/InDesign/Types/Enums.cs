@@ -19,7 +19,8 @@ namespace InDesign
 	{
 		idAboveLine = 1,
 		idAnchored = 2,
-		idInlinePosition = 3,
+		idCustomPosition = 3,
+		idInlinePosition = 4,
 	}
 
 	public enum idAnchoredRelativeTo
@@ -186,6 +187,7 @@ namespace InDesign
 	public enum idHorizontalOrVertical
 	{
 		idHorizontal = 1,
+		idVertical = 2,
 	}
 
 	public enum idImportFormat
@@ -250,9 +252,10 @@ namespace InDesign
 	public enum idLocationOptions
 	{
 		idAfter = 1,
-		idAtEnd = 2,
-		idBefore = 3,
-		idUnknown = 4,
+		idAtBeginning = 2,
+		idAtEnd = 3,
+		idBefore = 4,
+		idUnknown = 5,
 	}
 
 	public enum idMeasurementUnits
@@ -349,7 +352,9 @@ namespace InDesign
 	public enum idPageBindingOptions
 	{
 		idLeftToRight = 1,
-		idRightToLeft = 2,
+		idLeftToRightBinding = 2,
+		idRightToLeft = 3,
+		idRightToLeftBinding = 4,
 	}
 
 	public enum idPageOrientation
@@ -540,6 +545,7 @@ namespace InDesign
 	public enum idSortAssets
 	{
 		idByOldest = 1,
+		idOldestFirst = 2,
 	}
 
 	public enum idSpanColumnTypeOptions

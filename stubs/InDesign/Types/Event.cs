@@ -4,15 +4,14 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Event : ModelObject
 	{
-		public object Bubbles { get => Get<object>(); set => Set(value); }
-		public object Cancelable { get => Get<object>(); set => Set(value); }
-		public object CurrentTarget { get => Get<object>(); set => Set(value); }
-		public object DefaultPrevented { get => Get<object>(); set => Set(value); }
-		public object EventPhase { get => Get<object>(); set => Set(value); }
-		public object EventType { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object PropagationStopped { get => Get<object>(); set => Set(value); }
-		public object Target { get => Get<object>(); set => Set(value); }
-		public object TimeStamp { get => Get<object>(); set => Set(value); }
+		public object Bubbles => Get<object>();
+		public object Cancelable => Get<object>();
+		public object CurrentTarget => Get<object>();
+		public object DefaultPrevented => Get<object>();
+		public object EventPhase => Get<object>();
+		public object EventType => Get<object>();
+		public object PropagationStopped => Get<object>();
+		public object Target => Get<object>();
+		public object TimeStamp => Get<object>();
 	}
 }

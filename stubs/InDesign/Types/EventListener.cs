@@ -4,9 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class EventListener : ModelObject
 	{
-		public object EventType { get => Get<object>(); set => Set(value); }
-		public object Handler { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
+		public object EventType => Get<object>();
+		public object Handler => Get<object>();
 		public string Name { get => Get<string>(); set => Set(value); }
 	}
 }

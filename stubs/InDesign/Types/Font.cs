@@ -4,19 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Font : ModelObject
 	{
-		public object AllowPrinting { get => Get<object>(); set => Set(value); }
-		public string FontFamily { get => Get<string>(); set => Set(value); }
-		public string FontStyleName { get => Get<string>(); set => Set(value); }
-		public string FontStyleNameNative { get => Get<string>(); set => Set(value); }
-		public object FontType { get => Get<object>(); set => Set(value); }
-		public string FullName { get => Get<string>(); set => Set(value); }
-		public string FullNameNative { get => Get<string>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Location { get => Get<string>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public string PlatformName { get => Get<string>(); set => Set(value); }
-		public object PostScriptName { get => Get<object>(); set => Set(value); }
-		public object RestrictedPrinting { get => Get<object>(); set => Set(value); }
-		public idFontStatus Status { get => Get<idFontStatus>(); set => Set(value); }
+		public object AllowPrinting => Get<object>();
+		public string FontFamily => Get<string>();
+		public string FontStyleName => Get<string>();
+		public string FontStyleNameNative => Get<string>();
+		public object FontType => Get<object>();
+		public string FullName => Get<string>();
+		public string FullNameNative => Get<string>();
+		public string Location => Get<string>();
+		public string Name => Get<string>();
+		public string PlatformName => Get<string>();
+		public object PostScriptName => Get<object>();
+		public object RestrictedPrinting => Get<object>();
+		public idFontStatus Status => Get<idFontStatus>();
 	}
 }

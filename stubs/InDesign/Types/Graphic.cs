@@ -4,36 +4,35 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Graphic : ModelObject
 	{
-		public object AbsoluteFlip { get => Get<object>(); set => Set(value); }
-		public object AbsoluteHorizontalScale { get => Get<object>(); set => Set(value); }
-		public object AbsoluteRotationAngle { get => Get<object>(); set => Set(value); }
-		public object AbsoluteVerticalScale { get => Get<object>(); set => Set(value); }
-		public object AppliedObjectStyle { get => Get<object>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FillTint { get => Get<object>(); set => Set(value); }
-		public object FillTransparencySettings { get => Get<object>(); set => Set(value); }
-		public object Flip { get => Get<object>(); set => Set(value); }
-		public object GeometricBounds { get => Get<object>(); set => Set(value); }
-		public object HorizontalLayoutConstraints { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public object ImageTypeName { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object ItemLayer { get => Get<object>(); set => Set(value); }
-		public object ItemLink { get => Get<object>(); set => Set(value); }
-		public object LocalDisplaySetting { get => Get<object>(); set => Set(value); }
-		public object Locked { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object Nonprinting { get => Get<object>(); set => Set(value); }
-		public object Overridden { get => Get<object>(); set => Set(value); }
-		public object OverriddenMasterPageItem { get => Get<object>(); set => Set(value); }
-		public Page ParentPage { get => Get<Page>(); set => Set(value); }
-		public object RotationAngle { get => Get<object>(); set => Set(value); }
-		public object ShearAngle { get => Get<object>(); set => Set(value); }
-		public TextWrapPreference TextWrapPreferences { get => Get<TextWrapPreference>(); set => Set(value); }
-		public object TransparencySettings { get => Get<object>(); set => Set(value); }
-		public object VerticalLayoutConstraints { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
-		public object Visible { get => Get<object>(); set => Set(value); }
-		public object VisibleBounds { get => Get<object>(); set => Set(value); }
+		public object AbsoluteFlip => Get<object>();
+		public object AbsoluteHorizontalScale => Get<object>();
+		public object AbsoluteRotationAngle => Get<object>();
+		public object AbsoluteVerticalScale => Get<object>();
+		public object AppliedObjectStyle => Get<object>();
+		public object FillColor => Get<object>();
+		public object FillTint => Get<object>();
+		public object FillTransparencySettings => Get<object>();
+		public object Flip => Get<object>();
+		public object GeometricBounds => Get<object>();
+		public object HorizontalLayoutConstraints => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public object ImageTypeName => Get<object>();
+		public object ItemLayer => Get<object>();
+		public object ItemLink => Get<object>();
+		public object LocalDisplaySetting => Get<object>();
+		public object Locked => Get<object>();
+		public string Name => Get<string>();
+		public object Nonprinting => Get<object>();
+		public object Overridden => Get<object>();
+		public object OverriddenMasterPageItem => Get<object>();
+		public Page ParentPage => Get<Page>();
+		public object RotationAngle => Get<object>();
+		public object ShearAngle => Get<object>();
+		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
+		public object TransparencySettings => Get<object>();
+		public object VerticalLayoutConstraints => Get<object>();
+		public object VerticalScale => Get<object>();
+		public object Visible => Get<object>();
+		public object VisibleBounds => Get<object>();
 	}
 }

@@ -4,43 +4,41 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GraphicLine : ModelObject
 	{
-		public object AbsoluteFlip { get => Get<object>(); set => Set(value); }
-		public object AbsoluteHorizontalScale { get => Get<object>(); set => Set(value); }
-		public object AbsoluteRotationAngle { get => Get<object>(); set => Set(value); }
-		public object AbsoluteVerticalScale { get => Get<object>(); set => Set(value); }
-		public object AppliedObjectStyle { get => Get<object>(); set => Set(value); }
-		public void Delete() => Record(nameof(Delete));
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FillTint { get => Get<object>(); set => Set(value); }
-		public object FillTransparencySettings { get => Get<object>(); set => Set(value); }
-		public object Flip { get => Get<object>(); set => Set(value); }
+		public object AbsoluteFlip => Get<object>();
+		public object AbsoluteHorizontalScale => Get<object>();
+		public object AbsoluteRotationAngle => Get<object>();
+		public object AbsoluteVerticalScale => Get<object>();
+		public object AppliedObjectStyle => Get<object>();
+		public object FillColor => Get<object>();
+		public object FillTint => Get<object>();
+		public object FillTransparencySettings => Get<object>();
+		public object Flip => Get<object>();
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
-		public GraphicLines GraphicLines { get => Get<GraphicLines>(); set => Set(value); }
-		public Graphics Graphics { get => Get<Graphics>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public object HorizontalLayoutConstraints { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public Images Images { get => Get<Images>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object ItemLayer { get => Get<object>(); set => Set(value); }
-		public object LocalDisplaySetting { get => Get<object>(); set => Set(value); }
-		public object Locked { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object Nonprinting { get => Get<object>(); set => Set(value); }
-		public object Overridden { get => Get<object>(); set => Set(value); }
-		public object OverriddenMasterPageItem { get => Get<object>(); set => Set(value); }
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public Page ParentPage { get => Get<Page>(); set => Set(value); }
-		public object RotationAngle { get => Get<object>(); set => Set(value); }
+		public GraphicLines GraphicLines => Get<GraphicLines>();
+		public Graphics Graphics => Get<Graphics>();
+		public Groups Groups => Get<Groups>();
+		public object HorizontalLayoutConstraints => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public Images Images => Get<Images>();
+		public object ItemLayer => Get<object>();
+		public object LocalDisplaySetting => Get<object>();
+		public object Locked => Get<object>();
+		public string Name => Get<string>();
+		public object Nonprinting => Get<object>();
+		public object Overridden => Get<object>();
+		public object OverriddenMasterPageItem => Get<object>();
+		public PageItems PageItems => Get<PageItems>();
+		public Page ParentPage => Get<Page>();
+		public object RotationAngle => Get<object>();
 		public void SendToBack() => Record(nameof(SendToBack));
-		public object ShearAngle { get => Get<object>(); set => Set(value); }
+		public object ShearAngle => Get<object>();
 		public object StrokeWeight { get => Get<object>(); set => Set(value); }
-		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
-		public TextWrapPreference TextWrapPreferences { get => Get<TextWrapPreference>(); set => Set(value); }
-		public object TransparencySettings { get => Get<object>(); set => Set(value); }
-		public object VerticalLayoutConstraints { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
-		public object Visible { get => Get<object>(); set => Set(value); }
-		public object VisibleBounds { get => Get<object>(); set => Set(value); }
+		public TextFrames TextFrames => Get<TextFrames>();
+		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
+		public object TransparencySettings => Get<object>();
+		public object VerticalLayoutConstraints => Get<object>();
+		public object VerticalScale => Get<object>();
+		public object Visible => Get<object>();
+		public object VisibleBounds => Get<object>();
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GraphicLines : ObjectCollection<GraphicLine>
 	{
-		public GraphicLine Add(object arg1, idLocationOptions arg2, object arg3) => Call<GraphicLine>(nameof(Add));
+		public GraphicLine Add(object arg1, idLocationOptions arg2, object arg3) => AddNew(new GraphicLine());
 	}
 }

@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GridDataInformation : ModelObject
 	{
-		public object AppliedFont { get => Get<object>(); set => Set(value); }
-		public object CharacterAki { get => Get<object>(); set => Set(value); }
-		public object CharacterAlignment { get => Get<object>(); set => Set(value); }
-		public object CharacterCountLocation { get => Get<object>(); set => Set(value); }
-		public object CharacterCountSize { get => Get<object>(); set => Set(value); }
-		public object FontStyle { get => Get<object>(); set => Set(value); }
-		public object GridAlignment { get => Get<object>(); set => Set(value); }
-		public object GridView { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public object LineAki { get => Get<object>(); set => Set(value); }
-		public object LineAlignment { get => Get<object>(); set => Set(value); }
-		public object PointSize { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
+		public object AppliedFont => Get<object>();
+		public object CharacterAki => Get<object>();
+		public object CharacterAlignment => Get<object>();
+		public object CharacterCountLocation => Get<object>();
+		public object CharacterCountSize => Get<object>();
+		public object FontStyle => Get<object>();
+		public object GridAlignment => Get<object>();
+		public object GridView => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public object LineAki => Get<object>();
+		public object LineAlignment => Get<object>();
+		public object PointSize => Get<object>();
+		public object VerticalScale => Get<object>();
 	}
 }

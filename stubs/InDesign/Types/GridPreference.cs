@@ -4,19 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GridPreference : ModelObject
 	{
-		public object BaselineColor { get => Get<object>(); set => Set(value); }
+		public object BaselineColor => Get<object>();
 		public double BaselineDivision { get => Get<double>(); set => Set(value); }
 		public idBaselineGridRelativeOption BaselineGridRelativeOption { get => Get<idBaselineGridRelativeOption>(); set => Set(value); }
-		public object BaselineGridShown { get => Get<object>(); set => Set(value); }
+		public object BaselineGridShown => Get<object>();
 		public double BaselineStart { get => Get<double>(); set => Set(value); }
-		public object BaselineViewThreshold { get => Get<object>(); set => Set(value); }
-		public object DocumentGridShown { get => Get<object>(); set => Set(value); }
-		public object DocumentGridSnapto { get => Get<object>(); set => Set(value); }
-		public object GridColor { get => Get<object>(); set => Set(value); }
-		public object GridsInBack { get => Get<object>(); set => Set(value); }
-		public object HorizontalGridSubdivision { get => Get<object>(); set => Set(value); }
-		public object HorizontalGridlineDivision { get => Get<object>(); set => Set(value); }
-		public object VerticalGridSubdivision { get => Get<object>(); set => Set(value); }
-		public object VerticalGridlineDivision { get => Get<object>(); set => Set(value); }
+		public object BaselineViewThreshold => Get<object>();
+		public object DocumentGridShown => Get<object>();
+		public object DocumentGridSnapto => Get<object>();
+		public object GridColor => Get<object>();
+		public object GridsInBack => Get<object>();
+		public object HorizontalGridSubdivision => Get<object>();
+		public object HorizontalGridlineDivision => Get<object>();
+		public object VerticalGridSubdivision => Get<object>();
+		public object VerticalGridlineDivision => Get<object>();
 	}
 }

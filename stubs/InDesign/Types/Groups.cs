@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Groups : ObjectCollection<Group>
 	{
-		public Group Add(object[] arg1) => Call<Group>(nameof(Add));
+		public Group Add(object[] arg1) => AddNew(new Group());
 	}
 }

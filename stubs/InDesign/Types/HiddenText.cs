@@ -4,18 +4,17 @@ namespace InDesign
 	[System.Serializable]
 	public partial class HiddenText : ModelObject
 	{
-		public Characters Characters { get => Get<Characters>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
-		public Lines Lines { get => Get<Lines>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public InsertionPoint StoryOffset { get => Get<InsertionPoint>(); set => Set(value); }
-		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
-		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
-		public Texts Texts { get => Get<Texts>(); set => Set(value); }
-		public Words Words { get => Get<Words>(); set => Set(value); }
+		public Characters Characters => Get<Characters>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
+		public Lines Lines => Get<Lines>();
+		public string Name => Get<string>();
+		public Paragraphs Paragraphs => Get<Paragraphs>();
+		public InsertionPoint StoryOffset => Get<InsertionPoint>();
+		public TextColumns TextColumns => Get<TextColumns>();
+		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
+		public Texts Texts => Get<Texts>();
+		public Words Words => Get<Words>();
 	}
 }

@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class JPEGExportPreference : ModelObject
 	{
-		public object AntiAlias { get => Get<object>(); set => Set(value); }
-		public object EmbedColorProfile { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object ExportResolution { get => Get<object>(); set => Set(value); }
-		public object ExportingSpread { get => Get<object>(); set => Set(value); }
-		public object JPEGExportRange { get => Get<object>(); set => Set(value); }
-		public object JPEGQuality { get => Get<object>(); set => Set(value); }
-		public object JPEGRenderingStyle { get => Get<object>(); set => Set(value); }
-		public object JpegColorSpace { get => Get<object>(); set => Set(value); }
-		public object PageString { get => Get<object>(); set => Set(value); }
-		public object SimulateOverprint { get => Get<object>(); set => Set(value); }
-		public object UseDocumentBleeds { get => Get<object>(); set => Set(value); }
+		public object AntiAlias => Get<object>();
+		public object EmbedColorProfile => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public object ExportResolution => Get<object>();
+		public object ExportingSpread => Get<object>();
+		public object JPEGExportRange => Get<object>();
+		public object JPEGQuality => Get<object>();
+		public object JPEGRenderingStyle => Get<object>();
+		public object JpegColorSpace => Get<object>();
+		public object PageString => Get<object>();
+		public object SimulateOverprint => Get<object>();
+		public object UseDocumentBleeds => Get<object>();
 	}
 }

@@ -4,10 +4,10 @@ namespace InDesign
 	[System.Serializable]
 	public partial class KinsokuTable : ModelObject
 	{
-		public object CantBeSeparatedChars { get => Get<object>(); set => Set(value); }
-		public object CantBeginLineChars { get => Get<object>(); set => Set(value); }
-		public object CantEndLineChars { get => Get<object>(); set => Set(value); }
-		public object HangingPunctuationChars { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
+		public object CantBeSeparatedChars => Get<object>();
+		public object CantBeginLineChars => Get<object>();
+		public object CantEndLineChars => Get<object>();
+		public object HangingPunctuationChars => Get<object>();
+		public string Name => Get<string>();
 	}
 }

@@ -4,12 +4,12 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LayoutGridDataInformation : ModelObject
 	{
-		public object AppliedFont { get => Get<object>(); set => Set(value); }
-		public object CharacterAki { get => Get<object>(); set => Set(value); }
-		public object FontStyle { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public object LineAki { get => Get<object>(); set => Set(value); }
-		public object PointSize { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
+		public object AppliedFont => Get<object>();
+		public object CharacterAki => Get<object>();
+		public object FontStyle => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public object LineAki => Get<object>();
+		public object PointSize => Get<object>();
+		public object VerticalScale => Get<object>();
 	}
 }

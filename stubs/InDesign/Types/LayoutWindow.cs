@@ -4,24 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LayoutWindow : ModelObject
 	{
-		public object ActiveLayer { get => Get<object>(); set => Set(value); }
+		public object ActiveLayer => Get<object>();
 		public Page ActivePage { get => Get<Page>(); set => Set(value); }
-		public object ActiveSpread { get => Get<object>(); set => Set(value); }
-		public object Bounds { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object OverprintPreview { get => Get<object>(); set => Set(value); }
-		public object PreserveColorNumbers { get => Get<object>(); set => Set(value); }
-		public object ProofingProfile { get => Get<object>(); set => Set(value); }
-		public object ProofingType { get => Get<object>(); set => Set(value); }
-		public object ScreenMode { get => Get<object>(); set => Set(value); }
-		public object Selection { get => Get<object>(); set => Set(value); }
-		public object SelectionKeyObject { get => Get<object>(); set => Set(value); }
-		public object SimulateInkBlack { get => Get<object>(); set => Set(value); }
-		public object SimulatePaperWhite { get => Get<object>(); set => Set(value); }
+		public object ActiveSpread => Get<object>();
+		public object Bounds => Get<object>();
+		public string Name => Get<string>();
+		public object OverprintPreview => Get<object>();
+		public object PreserveColorNumbers => Get<object>();
+		public object ProofingProfile => Get<object>();
+		public object ProofingType => Get<object>();
+		public object ScreenMode => Get<object>();
+		public object Selection => Get<object>();
+		public object SelectionKeyObject => Get<object>();
+		public object SimulateInkBlack => Get<object>();
+		public object SimulatePaperWhite => Get<object>();
 		public object TransformReferencePoint { get => Get<object>(); set => Set(value); }
-		public object ViewDisplaySetting { get => Get<object>(); set => Set(value); }
+		public object ViewDisplaySetting => Get<object>();
 		public void Zoom(idZoomOptions arg1) => Record(nameof(Zoom));
-		public object ZoomPercentage { get => Get<object>(); set => Set(value); }
+		public object ZoomPercentage => Get<object>();
 	}
 }

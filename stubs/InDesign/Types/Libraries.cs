@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Libraries : ObjectCollection<Library>
 	{
-		public Library Add(string arg1) => Call<Library>(nameof(Add));
+		public Library Add(string arg1) => AddNew(new Library());
 	}
 }

@@ -4,14 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Library : ModelObject
 	{
-		public Assets Assets { get => Get<Assets>(); set => Set(value); }
+		public Assets Assets => Get<Assets>();
 		public void Close() => Record(nameof(Close));
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public string FilePath { get => Get<string>(); set => Set(value); }
-		public string FullName { get => Get<string>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public string FilePath => Get<string>();
+		public string FullName => Get<string>();
+		public string Name => Get<string>();
 		public Asset Store(object arg1) => Call<Asset>(nameof(Store));
 	}
 }

@@ -4,14 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LibraryPanel : ModelObject
 	{
-		public object AssociatedLibrary { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object Selection { get => Get<object>(); set => Set(value); }
+		public object AssociatedLibrary => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public string Name => Get<string>();
+		public object Selection => Get<object>();
 		public object SortOrder { get => Get<object>(); set => Set(value); }
-		public object View { get => Get<object>(); set => Set(value); }
-		public object Visible { get => Get<object>(); set => Set(value); }
+		public object View => Get<object>();
+		public object Visible => Get<object>();
 	}
 }

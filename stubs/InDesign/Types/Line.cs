@@ -4,55 +4,55 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Line : TextRange
 	{
-		public object AlignToBaseline { get => Get<object>(); set => Set(value); }
-		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public object AppliedConditions { get => Get<object>(); set => Set(value); }
-		public object AppliedFont { get => Get<object>(); set => Set(value); }
-		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
-		public object Ascent { get => Get<object>(); set => Set(value); }
-		public double AutoLeading { get => Get<double>(); set => Set(value); }
-		public object BaselineShift { get => Get<object>(); set => Set(value); }
-		public object Composer { get => Get<object>(); set => Set(value); }
-		public object Descent { get => Get<object>(); set => Set(value); }
-		public object DesiredGlyphScaling { get => Get<object>(); set => Set(value); }
-		public object DesiredLetterSpacing { get => Get<object>(); set => Set(value); }
-		public object DesiredWordSpacing { get => Get<object>(); set => Set(value); }
-		public object DropCapCharacters { get => Get<object>(); set => Set(value); }
-		public object DropCapLines { get => Get<object>(); set => Set(value); }
-		public object DropCapStyle { get => Get<object>(); set => Set(value); }
-		public object EndHorizontalOffset { get => Get<object>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FirstLineIndent { get => Get<object>(); set => Set(value); }
-		public object FontStyle { get => Get<object>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public HiddenTexts HiddenTexts { get => Get<HiddenTexts>(); set => Set(value); }
-		public object HorizontalOffset { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public object Hyphenation { get => Get<object>(); set => Set(value); }
-		public object IgnoreEdgeAlignment { get => Get<object>(); set => Set(value); }
-		public object Justification { get => Get<object>(); set => Set(value); }
-		public int KeepWithNext { get => Get<int>(); set => Set(value); }
-		public object KeepWithPrevious { get => Get<object>(); set => Set(value); }
-		public object Leading { get => Get<object>(); set => Set(value); }
-		public object LeftIndent { get => Get<object>(); set => Set(value); }
-		public int Length { get => Get<int>(); set => Set(value); }
-		public object MaximumGlyphScaling { get => Get<object>(); set => Set(value); }
-		public object MaximumLetterSpacing { get => Get<object>(); set => Set(value); }
-		public object MaximumWordSpacing { get => Get<object>(); set => Set(value); }
-		public object MinimumGlyphScaling { get => Get<object>(); set => Set(value); }
-		public object MinimumLetterSpacing { get => Get<object>(); set => Set(value); }
-		public object MinimumWordSpacing { get => Get<object>(); set => Set(value); }
-		public object NoBreak { get => Get<object>(); set => Set(value); }
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public object PointSize { get => Get<object>(); set => Set(value); }
-		public object Position { get => Get<object>(); set => Set(value); }
-		public object RightIndent { get => Get<object>(); set => Set(value); }
-		public object SpaceAfter { get => Get<object>(); set => Set(value); }
-		public object SpaceBefore { get => Get<object>(); set => Set(value); }
-		public Tables Tables { get => Get<Tables>(); set => Set(value); }
-		public object Tracking { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
+		public object AlignToBaseline => Get<object>();
+		public object AllPageItems => Get<object>();
+		public object AppliedCharacterStyle => Get<object>();
+		public object AppliedConditions => Get<object>();
+		public object AppliedFont => Get<object>();
+		public object AppliedLanguage => Get<object>();
+		public object AppliedParagraphStyle => Get<object>();
+		public object Ascent => Get<object>();
+		public double AutoLeading => Get<double>();
+		public object BaselineShift => Get<object>();
+		public object Composer => Get<object>();
+		public object Descent => Get<object>();
+		public object DesiredGlyphScaling => Get<object>();
+		public object DesiredLetterSpacing => Get<object>();
+		public object DesiredWordSpacing => Get<object>();
+		public object DropCapCharacters => Get<object>();
+		public object DropCapLines => Get<object>();
+		public object DropCapStyle => Get<object>();
+		public object EndHorizontalOffset => Get<object>();
+		public object FillColor => Get<object>();
+		public object FirstLineIndent => Get<object>();
+		public object FontStyle => Get<object>();
+		public Groups Groups => Get<Groups>();
+		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
+		public object HorizontalOffset => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public object Hyphenation => Get<object>();
+		public object IgnoreEdgeAlignment => Get<object>();
+		public object Justification => Get<object>();
+		public int KeepWithNext => Get<int>();
+		public object KeepWithPrevious => Get<object>();
+		public object Leading => Get<object>();
+		public object LeftIndent => Get<object>();
+		public int Length => Get<int>();
+		public object MaximumGlyphScaling => Get<object>();
+		public object MaximumLetterSpacing => Get<object>();
+		public object MaximumWordSpacing => Get<object>();
+		public object MinimumGlyphScaling => Get<object>();
+		public object MinimumLetterSpacing => Get<object>();
+		public object MinimumWordSpacing => Get<object>();
+		public object NoBreak => Get<object>();
+		public PageItems PageItems => Get<PageItems>();
+		public object PointSize => Get<object>();
+		public object Position => Get<object>();
+		public object RightIndent => Get<object>();
+		public object SpaceAfter => Get<object>();
+		public object SpaceBefore => Get<object>();
+		public Tables Tables => Get<Tables>();
+		public object Tracking => Get<object>();
+		public object VerticalScale => Get<object>();
 	}
 }

@@ -9,9 +9,9 @@ namespace InDesign
 		public object ColumnDirection { get => Get<object>(); set => Set(value); }
 		public double ColumnGutter { get => Get<double>(); set => Set(value); }
 		public double[] ColumnsPositions { get => Get<double[]>(); set => Set(value); }
-		public object CustomColumns { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
+		public object CustomColumns => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
 		public double Left { get => Get<double>(); set => Set(value); }
 		public double Right { get => Get<double>(); set => Set(value); }
 		public double Top { get => Get<double>(); set => Set(value); }

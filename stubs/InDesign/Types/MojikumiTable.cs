@@ -4,9 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MojikumiTable : ModelObject
 	{
-		public object BasedOnMojikumiSet { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object OverrideMojikumiAkiList { get => Get<object>(); set => Set(value); }
+		public object BasedOnMojikumiSet => Get<object>();
+		public string Name => Get<string>();
+		public object OverrideMojikumiAkiList => Get<object>();
 	}
 }

@@ -4,20 +4,20 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MojikumiUiPreference : ModelObject
 	{
-		public object LineEndAllOneEm { get => Get<object>(); set => Set(value); }
-		public object LineEndAllOneHalfEm { get => Get<object>(); set => Set(value); }
-		public object LineEndPeriodOneEm { get => Get<object>(); set => Set(value); }
-		public object LineEndUkeNoFloat { get => Get<object>(); set => Set(value); }
-		public object OneEmIndentLineEndAllNoFloat { get => Get<object>(); set => Set(value); }
-		public object OneEmIndentLineEndAllOneEm { get => Get<object>(); set => Set(value); }
-		public object OneEmIndentLineEndAllOneHalfEm { get => Get<object>(); set => Set(value); }
-		public object OneEmIndentLineEndPeriodOneEm { get => Get<object>(); set => Set(value); }
-		public object OneEmIndentLineEndUkeNoFloat { get => Get<object>(); set => Set(value); }
-		public object OneEmIndentLineEndUkeOneHalfEm { get => Get<object>(); set => Set(value); }
-		public object OneOrOneHalfEmIndentLineEndAllOneEm { get => Get<object>(); set => Set(value); }
-		public object OneOrOneHalfEmIndentLineEndPeriodOneEm { get => Get<object>(); set => Set(value); }
-		public object OneOrOneHalfEmIndentLineEndUkeNoFloat { get => Get<object>(); set => Set(value); }
-		public object OneOrOneHalfEmIndentLineEndUkeOneHalfEm { get => Get<object>(); set => Set(value); }
+		public object LineEndAllOneEm => Get<object>();
+		public object LineEndAllOneHalfEm => Get<object>();
+		public object LineEndPeriodOneEm => Get<object>();
+		public object LineEndUkeNoFloat => Get<object>();
+		public object OneEmIndentLineEndAllNoFloat => Get<object>();
+		public object OneEmIndentLineEndAllOneEm => Get<object>();
+		public object OneEmIndentLineEndAllOneHalfEm => Get<object>();
+		public object OneEmIndentLineEndPeriodOneEm => Get<object>();
+		public object OneEmIndentLineEndUkeNoFloat => Get<object>();
+		public object OneEmIndentLineEndUkeOneHalfEm => Get<object>();
+		public object OneOrOneHalfEmIndentLineEndAllOneEm => Get<object>();
+		public object OneOrOneHalfEmIndentLineEndPeriodOneEm => Get<object>();
+		public object OneOrOneHalfEmIndentLineEndUkeNoFloat => Get<object>();
+		public object OneOrOneHalfEmIndentLineEndUkeOneHalfEm => Get<object>();
 		public bool ShowSimpChineseDefault { get => Get<bool>(); set => Set(value); }
 		public bool ShowTradChineseDefault { get => Get<bool>(); set => Set(value); }
 	}

@@ -4,9 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NamedGrid : ModelObject
 	{
-		public object GridData { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
+		public object GridData => Get<object>();
+		public string Name => Get<string>();
+		public Preferences Preferences => Get<Preferences>();
 	}
 }

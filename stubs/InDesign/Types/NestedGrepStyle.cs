@@ -4,8 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NestedGrepStyle : ModelObject
 	{
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public object GrepExpression { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
+		public object AppliedCharacterStyle => Get<object>();
+		public object GrepExpression => Get<object>();
 	}
 }

@@ -4,20 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Note : ModelObject
 	{
-		public Characters Characters { get => Get<Characters>(); set => Set(value); }
-		public object Collapsed { get => Get<object>(); set => Set(value); }
-		public HiddenTexts HiddenTexts { get => Get<HiddenTexts>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
-		public Lines Lines { get => Get<Lines>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public object StoryOffset { get => Get<object>(); set => Set(value); }
-		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
-		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
-		public object TextVariableInstances { get => Get<object>(); set => Set(value); }
-		public Texts Texts { get => Get<Texts>(); set => Set(value); }
-		public string UserName { get => Get<string>(); set => Set(value); }
-		public Words Words { get => Get<Words>(); set => Set(value); }
+		public Characters Characters => Get<Characters>();
+		public object Collapsed => Get<object>();
+		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
+		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
+		public Lines Lines => Get<Lines>();
+		public string Name => Get<string>();
+		public Paragraphs Paragraphs => Get<Paragraphs>();
+		public object StoryOffset => Get<object>();
+		public TextColumns TextColumns => Get<TextColumns>();
+		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
+		public object TextVariableInstances => Get<object>();
+		public Texts Texts => Get<Texts>();
+		public string UserName => Get<string>();
+		public Words Words => Get<Words>();
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ObjectStyles : ObjectCollection<ObjectStyle>
 	{
-		public ObjectStyle Add() => Call<ObjectStyle>(nameof(Add));
+		public ObjectStyle Add() => AddNew(new ObjectStyle());
 	}
 }

@@ -4,35 +4,35 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PDFExportPreference : ModelObject
 	{
-		public object AcrobatCompatibility { get => Get<object>(); set => Set(value); }
-		public object AppliedFlattenerPreset { get => Get<object>(); set => Set(value); }
-		public object BleedBottom { get => Get<object>(); set => Set(value); }
-		public object BleedInside { get => Get<object>(); set => Set(value); }
-		public object BleedMarks { get => Get<object>(); set => Set(value); }
-		public object BleedOutside { get => Get<object>(); set => Set(value); }
-		public object BleedTop { get => Get<object>(); set => Set(value); }
-		public object ColorBars { get => Get<object>(); set => Set(value); }
-		public object ColorBitmapCompression { get => Get<object>(); set => Set(value); }
-		public object ColorBitmapQuality { get => Get<object>(); set => Set(value); }
-		public object ColorBitmapSampling { get => Get<object>(); set => Set(value); }
-		public object ColorBitmapSamplingDPI { get => Get<object>(); set => Set(value); }
-		public object ColorTileSize { get => Get<object>(); set => Set(value); }
-		public object CompressionType { get => Get<object>(); set => Set(value); }
-		public object CropImagesToFrames { get => Get<object>(); set => Set(value); }
-		public object CropMarks { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object ExportGuidesAndGrids { get => Get<object>(); set => Set(value); }
-		public object ExportLayers { get => Get<object>(); set => Set(value); }
-		public object ExportWhichLayers { get => Get<object>(); set => Set(value); }
-		public object OptimizePDF { get => Get<object>(); set => Set(value); }
-		public object PDFColorSpace { get => Get<object>(); set => Set(value); }
-		public object PageMarksOffset { get => Get<object>(); set => Set(value); }
-		public object PageRange { get => Get<object>(); set => Set(value); }
-		public object StandardsCompliance { get => Get<object>(); set => Set(value); }
-		public object SubsetFontsBelow { get => Get<object>(); set => Set(value); }
-		public object UseDocumentBleedWithPDF { get => Get<object>(); set => Set(value); }
-		public object UseSecurity { get => Get<object>(); set => Set(value); }
-		public object ViewPDF { get => Get<object>(); set => Set(value); }
+		public object AcrobatCompatibility => Get<object>();
+		public object AppliedFlattenerPreset => Get<object>();
+		public object BleedBottom => Get<object>();
+		public object BleedInside => Get<object>();
+		public object BleedMarks => Get<object>();
+		public object BleedOutside => Get<object>();
+		public object BleedTop => Get<object>();
+		public object ColorBars => Get<object>();
+		public object ColorBitmapCompression => Get<object>();
+		public object ColorBitmapQuality => Get<object>();
+		public object ColorBitmapSampling => Get<object>();
+		public object ColorBitmapSamplingDPI => Get<object>();
+		public object ColorTileSize => Get<object>();
+		public object CompressionType => Get<object>();
+		public object CropImagesToFrames => Get<object>();
+		public object CropMarks => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public object ExportGuidesAndGrids => Get<object>();
+		public object ExportLayers => Get<object>();
+		public object ExportWhichLayers => Get<object>();
+		public object OptimizePDF => Get<object>();
+		public object PDFColorSpace => Get<object>();
+		public object PageMarksOffset => Get<object>();
+		public object PageRange => Get<object>();
+		public object StandardsCompliance => Get<object>();
+		public object SubsetFontsBelow => Get<object>();
+		public object UseDocumentBleedWithPDF => Get<object>();
+		public object UseSecurity => Get<object>();
+		public object ViewPDF => Get<object>();
 	}
 }

@@ -4,10 +4,10 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PDFPlacePreference : ModelObject
 	{
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
 		public idPDFCrop PDFCrop { get => Get<idPDFCrop>(); set => Set(value); }
-		public object PageNumber { get => Get<object>(); set => Set(value); }
-		public object TransparentBackground { get => Get<object>(); set => Set(value); }
+		public object PageNumber => Get<object>();
+		public object TransparentBackground => Get<object>();
 	}
 }

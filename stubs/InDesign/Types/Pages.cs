@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Pages : ObjectCollection<Page>
 	{
-		public Page Add(idLocationOptions arg1, object arg2 = null) => Call<Page>(nameof(Add));
+
 	}
 }

@@ -4,11 +4,10 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Panel : ModelObject
 	{
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object Selection { get => Get<object>(); set => Set(value); }
-		public object Visible { get => Get<object>(); set => Set(value); }
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public string Name => Get<string>();
+		public object Selection => Get<object>();
+		public object Visible => Get<object>();
 	}
 }

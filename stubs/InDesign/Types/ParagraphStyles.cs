@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ParagraphStyles : ObjectCollection<ParagraphStyle>
 	{
-		public ParagraphStyle Add() => Call<ParagraphStyle>(nameof(Add));
+		public ParagraphStyle Add() => AddNew(new ParagraphStyle());
 	}
 }

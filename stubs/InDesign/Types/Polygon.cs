@@ -4,54 +4,52 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Polygon : ModelObject
 	{
-		public object AbsoluteFlip { get => Get<object>(); set => Set(value); }
-		public object AbsoluteHorizontalScale { get => Get<object>(); set => Set(value); }
-		public object AbsoluteRotationAngle { get => Get<object>(); set => Set(value); }
-		public object AbsoluteVerticalScale { get => Get<object>(); set => Set(value); }
-		public object AllGraphics { get => Get<object>(); set => Set(value); }
-		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public object AllowOverrides { get => Get<object>(); set => Set(value); }
-		public object AppliedObjectStyle { get => Get<object>(); set => Set(value); }
-		public object BottomLeftCornerOption { get => Get<object>(); set => Set(value); }
-		public object BottomLeftCornerRadius { get => Get<object>(); set => Set(value); }
-		public object BottomRightCornerOption { get => Get<object>(); set => Set(value); }
-		public object BottomRightCornerRadius { get => Get<object>(); set => Set(value); }
-		public object ContentType { get => Get<object>(); set => Set(value); }
-		public void Delete() => Record(nameof(Delete));
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FillTint { get => Get<object>(); set => Set(value); }
-		public object FillTransparencySettings { get => Get<object>(); set => Set(value); }
-		public object Flip { get => Get<object>(); set => Set(value); }
-		public object GeometricBounds { get => Get<object>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public object HorizontalLayoutConstraints { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public Images Images { get => Get<Images>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object ItemLayer { get => Get<object>(); set => Set(value); }
-		public object LocalDisplaySetting { get => Get<object>(); set => Set(value); }
-		public object Locked { get => Get<object>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object Overridden { get => Get<object>(); set => Set(value); }
-		public object OverriddenMasterPageItem { get => Get<object>(); set => Set(value); }
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public Page ParentPage { get => Get<Page>(); set => Set(value); }
-		public Polygons Polygons { get => Get<Polygons>(); set => Set(value); }
-		public Rectangles Rectangles { get => Get<Rectangles>(); set => Set(value); }
-		public object RotationAngle { get => Get<object>(); set => Set(value); }
-		public object ShearAngle { get => Get<object>(); set => Set(value); }
-		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
-		public TextWrapPreference TextWrapPreferences { get => Get<TextWrapPreference>(); set => Set(value); }
-		public object TopLeftCornerOption { get => Get<object>(); set => Set(value); }
-		public object TopLeftCornerRadius { get => Get<object>(); set => Set(value); }
-		public object TopRightCornerOption { get => Get<object>(); set => Set(value); }
-		public object TopRightCornerRadius { get => Get<object>(); set => Set(value); }
-		public object TransparencySettings { get => Get<object>(); set => Set(value); }
-		public object VerticalLayoutConstraints { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
-		public object Visible { get => Get<object>(); set => Set(value); }
-		public object VisibleBounds { get => Get<object>(); set => Set(value); }
+		public object AbsoluteFlip => Get<object>();
+		public object AbsoluteHorizontalScale => Get<object>();
+		public object AbsoluteRotationAngle => Get<object>();
+		public object AbsoluteVerticalScale => Get<object>();
+		public object AllGraphics => Get<object>();
+		public object AllPageItems => Get<object>();
+		public object AllowOverrides => Get<object>();
+		public object AppliedObjectStyle => Get<object>();
+		public object BottomLeftCornerOption => Get<object>();
+		public object BottomLeftCornerRadius => Get<object>();
+		public object BottomRightCornerOption => Get<object>();
+		public object BottomRightCornerRadius => Get<object>();
+		public object ContentType => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public object FillColor => Get<object>();
+		public object FillTint => Get<object>();
+		public object FillTransparencySettings => Get<object>();
+		public object Flip => Get<object>();
+		public object GeometricBounds => Get<object>();
+		public Groups Groups => Get<Groups>();
+		public object HorizontalLayoutConstraints => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public Images Images => Get<Images>();
+		public object ItemLayer => Get<object>();
+		public object LocalDisplaySetting => Get<object>();
+		public object Locked => Get<object>();
+		public string Name => Get<string>();
+		public object Overridden => Get<object>();
+		public object OverriddenMasterPageItem => Get<object>();
+		public PageItems PageItems => Get<PageItems>();
+		public Page ParentPage => Get<Page>();
+		public Polygons Polygons => Get<Polygons>();
+		public Rectangles Rectangles => Get<Rectangles>();
+		public object RotationAngle => Get<object>();
+		public object ShearAngle => Get<object>();
+		public TextFrames TextFrames => Get<TextFrames>();
+		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
+		public object TopLeftCornerOption => Get<object>();
+		public object TopLeftCornerRadius => Get<object>();
+		public object TopRightCornerOption => Get<object>();
+		public object TopRightCornerRadius => Get<object>();
+		public object TransparencySettings => Get<object>();
+		public object VerticalLayoutConstraints => Get<object>();
+		public object VerticalScale => Get<object>();
+		public object Visible => Get<object>();
+		public object VisibleBounds => Get<object>();
 	}
 }

@@ -4,22 +4,21 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Spread : ModelObject
 	{
-		public object AllGraphics { get => Get<object>(); set => Set(value); }
-		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public object AllowPageShuffle { get => Get<object>(); set => Set(value); }
+		public object AllGraphics => Get<object>();
+		public object AllPageItems => Get<object>();
+		public object AllowPageShuffle => Get<object>();
 		public MasterSpread AppliedMaster { get => Get<MasterSpread>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public GraphicLines GraphicLines { get => Get<GraphicLines>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public object Guides { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public Pages Pages { get => Get<Pages>(); set => Set(value); }
-		public Polygons Polygons { get => Get<Polygons>(); set => Set(value); }
-		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
-		public Rectangles Rectangles { get => Get<Rectangles>(); set => Set(value); }
-		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public GraphicLines GraphicLines => Get<GraphicLines>();
+		public Groups Groups => Get<Groups>();
+		public object Guides => Get<object>();
+		public string Name => Get<string>();
+		public PageItems PageItems => Get<PageItems>();
+		public Pages Pages => Get<Pages>();
+		public Polygons Polygons => Get<Polygons>();
+		public Preferences Preferences => Get<Preferences>();
+		public Rectangles Rectangles => Get<Rectangles>();
+		public TextFrames TextFrames => Get<TextFrames>();
 	}
 }

@@ -4,8 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class StrokeStyle : ModelObject
 	{
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object StrokeStyleType { get => Get<object>(); set => Set(value); }
+		public string Name => Get<string>();
+		public object StrokeStyleType => Get<object>();
 	}
 }

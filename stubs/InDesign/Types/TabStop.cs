@@ -5,11 +5,10 @@ namespace InDesign
 	public partial class TabStop : ModelObject
 	{
 		public idTabStopAlignment Alignment { get => Get<idTabStopAlignment>(); set => Set(value); }
-		public object AlignmentCharacter { get => Get<object>(); set => Set(value); }
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public object Leader { get => Get<object>(); set => Set(value); }
+		public object AlignmentCharacter => Get<object>();
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
+		public object Leader => Get<object>();
 		public object Position { get => Get<object>(); set => Set(value); }
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TabStops : ObjectCollection<TabStop>
 	{
-		public TabStop Add() => Call<TabStop>(nameof(Add));
+		public TabStop Add() => AddNew(new TabStop());
 	}
 }

@@ -4,17 +4,16 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TableStyle : ModelObject
 	{
-		public object BasedOn { get => Get<object>(); set => Set(value); }
-		public object ColumnFillsPriority { get => Get<object>(); set => Set(value); }
-		public object FooterRegionSameAsBodyRegion { get => Get<object>(); set => Set(value); }
-		public object HeaderRegionSameAsBodyRegion { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public object SpaceAfter { get => Get<object>(); set => Set(value); }
-		public object SpaceBefore { get => Get<object>(); set => Set(value); }
-		public object TextBottomInset { get => Get<object>(); set => Set(value); }
-		public object TextLeftInset { get => Get<object>(); set => Set(value); }
-		public object TextRightInset { get => Get<object>(); set => Set(value); }
-		public object TextTopInset { get => Get<object>(); set => Set(value); }
+		public object BasedOn => Get<object>();
+		public object ColumnFillsPriority => Get<object>();
+		public object FooterRegionSameAsBodyRegion => Get<object>();
+		public object HeaderRegionSameAsBodyRegion => Get<object>();
+		public string Name => Get<string>();
+		public object SpaceAfter => Get<object>();
+		public object SpaceBefore => Get<object>();
+		public object TextBottomInset => Get<object>();
+		public object TextLeftInset => Get<object>();
+		public object TextRightInset => Get<object>();
+		public object TextTopInset => Get<object>();
 	}
 }

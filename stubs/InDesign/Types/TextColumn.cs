@@ -4,30 +4,30 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextColumn : TextRange
 	{
-		public object AllGraphics { get => Get<object>(); set => Set(value); }
-		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public object AppliedConditions { get => Get<object>(); set => Set(value); }
-		public object AppliedFont { get => Get<object>(); set => Set(value); }
-		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
-		public object Ascent { get => Get<object>(); set => Set(value); }
-		public object BaselineShift { get => Get<object>(); set => Set(value); }
-		public object CharacterDirection { get => Get<object>(); set => Set(value); }
-		public object Composer { get => Get<object>(); set => Set(value); }
-		public object Descent { get => Get<object>(); set => Set(value); }
-		public object EndHorizontalOffset { get => Get<object>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
+		public object AllGraphics => Get<object>();
+		public object AllPageItems => Get<object>();
+		public object AppliedCharacterStyle => Get<object>();
+		public object AppliedConditions => Get<object>();
+		public object AppliedFont => Get<object>();
+		public object AppliedLanguage => Get<object>();
+		public object AppliedParagraphStyle => Get<object>();
+		public object Ascent => Get<object>();
+		public object BaselineShift => Get<object>();
+		public object CharacterDirection => Get<object>();
+		public object Composer => Get<object>();
+		public object Descent => Get<object>();
+		public object EndHorizontalOffset => Get<object>();
+		public object FillColor => Get<object>();
 		public object FindGrep() => Call<object>(nameof(FindGrep));
-		public GraphicLines GraphicLines { get => Get<GraphicLines>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public HiddenTexts HiddenTexts { get => Get<HiddenTexts>(); set => Set(value); }
-		public object HorizontalOffset { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public object NoBreak { get => Get<object>(); set => Set(value); }
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public idSpanColumnTypeOptions SpanColumnType { get => Get<idSpanColumnTypeOptions>(); set => Set(value); }
-		public Tables Tables { get => Get<Tables>(); set => Set(value); }
-		public TextFrames TextFrames { get => Get<TextFrames>(); set => Set(value); }
+		public GraphicLines GraphicLines => Get<GraphicLines>();
+		public Groups Groups => Get<Groups>();
+		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
+		public object HorizontalOffset => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public object NoBreak => Get<object>();
+		public PageItems PageItems => Get<PageItems>();
+		public idSpanColumnTypeOptions SpanColumnType => Get<idSpanColumnTypeOptions>();
+		public Tables Tables => Get<Tables>();
+		public TextFrames TextFrames => Get<TextFrames>();
 	}
 }

@@ -4,77 +4,77 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextDefault : ModelObject
 	{
-		public object AlignToBaseline { get => Get<object>(); set => Set(value); }
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
+		public object AlignToBaseline => Get<object>();
+		public object AppliedCharacterStyle => Get<object>();
 		public object AppliedFont { get => Get<object>(); set => Set(value); }
-		public object AppliedLanguage { get => Get<object>(); set => Set(value); }
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
-		public object AutoLeading { get => Get<object>(); set => Set(value); }
-		public object BaselineShift { get => Get<object>(); set => Set(value); }
-		public object Capitalization { get => Get<object>(); set => Set(value); }
-		public object CharacterAlignment { get => Get<object>(); set => Set(value); }
-		public object CharacterDirection { get => Get<object>(); set => Set(value); }
-		public object CharacterRotation { get => Get<object>(); set => Set(value); }
+		public object AppliedLanguage => Get<object>();
+		public object AppliedParagraphStyle => Get<object>();
+		public object AutoLeading => Get<object>();
+		public object BaselineShift => Get<object>();
+		public object Capitalization => Get<object>();
+		public object CharacterAlignment => Get<object>();
+		public object CharacterDirection => Get<object>();
+		public object CharacterRotation => Get<object>();
 		public string Composer { get => Get<string>(); set => Set(value); }
-		public object DesiredGlyphScaling { get => Get<object>(); set => Set(value); }
-		public object DesiredLetterSpacing { get => Get<object>(); set => Set(value); }
-		public object DesiredWordSpacing { get => Get<object>(); set => Set(value); }
-		public object DropCapCharacters { get => Get<object>(); set => Set(value); }
-		public object DropCapLines { get => Get<object>(); set => Set(value); }
-		public object DropCapStyle { get => Get<object>(); set => Set(value); }
-		public object FillColor { get => Get<object>(); set => Set(value); }
-		public object FirstLineIndent { get => Get<object>(); set => Set(value); }
-		public object FontStyle { get => Get<object>(); set => Set(value); }
-		public object GridAlignFirstLineOnly { get => Get<object>(); set => Set(value); }
-		public object HorizontalScale { get => Get<object>(); set => Set(value); }
-		public object HyphenWeight { get => Get<object>(); set => Set(value); }
-		public object HyphenateAcrossColumns { get => Get<object>(); set => Set(value); }
-		public object HyphenateAfterFirst { get => Get<object>(); set => Set(value); }
-		public object HyphenateBeforeLast { get => Get<object>(); set => Set(value); }
-		public object HyphenateCapitalizedWords { get => Get<object>(); set => Set(value); }
-		public object HyphenateLadderLimit { get => Get<object>(); set => Set(value); }
-		public object HyphenateLastWord { get => Get<object>(); set => Set(value); }
-		public object HyphenateWordsLongerThan { get => Get<object>(); set => Set(value); }
-		public object Hyphenation { get => Get<object>(); set => Set(value); }
-		public object HyphenationZone { get => Get<object>(); set => Set(value); }
-		public object IgnoreEdgeAlignment { get => Get<object>(); set => Set(value); }
-		public object Justification { get => Get<object>(); set => Set(value); }
-		public object KeepAllLinesTogether { get => Get<object>(); set => Set(value); }
-		public object KeepWithNext { get => Get<object>(); set => Set(value); }
-		public object KerningMethod { get => Get<object>(); set => Set(value); }
+		public object DesiredGlyphScaling => Get<object>();
+		public object DesiredLetterSpacing => Get<object>();
+		public object DesiredWordSpacing => Get<object>();
+		public object DropCapCharacters => Get<object>();
+		public object DropCapLines => Get<object>();
+		public object DropCapStyle => Get<object>();
+		public object FillColor => Get<object>();
+		public object FirstLineIndent => Get<object>();
+		public object FontStyle => Get<object>();
+		public object GridAlignFirstLineOnly => Get<object>();
+		public object HorizontalScale => Get<object>();
+		public object HyphenWeight => Get<object>();
+		public object HyphenateAcrossColumns => Get<object>();
+		public object HyphenateAfterFirst => Get<object>();
+		public object HyphenateBeforeLast => Get<object>();
+		public object HyphenateCapitalizedWords => Get<object>();
+		public object HyphenateLadderLimit => Get<object>();
+		public object HyphenateLastWord => Get<object>();
+		public object HyphenateWordsLongerThan => Get<object>();
+		public object Hyphenation => Get<object>();
+		public object HyphenationZone => Get<object>();
+		public object IgnoreEdgeAlignment => Get<object>();
+		public object Justification => Get<object>();
+		public object KeepAllLinesTogether => Get<object>();
+		public object KeepWithNext => Get<object>();
+		public object KerningMethod => Get<object>();
 		public double Leading { get => Get<double>(); set => Set(value); }
-		public object LeftIndent { get => Get<object>(); set => Set(value); }
-		public object MaximumGlyphScaling { get => Get<object>(); set => Set(value); }
-		public object MaximumLetterSpacing { get => Get<object>(); set => Set(value); }
-		public object MaximumWordSpacing { get => Get<object>(); set => Set(value); }
-		public object MinimumGlyphScaling { get => Get<object>(); set => Set(value); }
-		public object MinimumLetterSpacing { get => Get<object>(); set => Set(value); }
-		public object MinimumWordSpacing { get => Get<object>(); set => Set(value); }
-		public object NoBreak { get => Get<object>(); set => Set(value); }
-		public object ParagraphDirection { get => Get<object>(); set => Set(value); }
-		public object ParagraphShadingColor { get => Get<object>(); set => Set(value); }
-		public object ParagraphShadingTint { get => Get<object>(); set => Set(value); }
+		public object LeftIndent => Get<object>();
+		public object MaximumGlyphScaling => Get<object>();
+		public object MaximumLetterSpacing => Get<object>();
+		public object MaximumWordSpacing => Get<object>();
+		public object MinimumGlyphScaling => Get<object>();
+		public object MinimumLetterSpacing => Get<object>();
+		public object MinimumWordSpacing => Get<object>();
+		public object NoBreak => Get<object>();
+		public object ParagraphDirection => Get<object>();
+		public object ParagraphShadingColor => Get<object>();
+		public object ParagraphShadingTint => Get<object>();
 		public double PointSize { get => Get<double>(); set => Set(value); }
-		public object Position { get => Get<object>(); set => Set(value); }
-		public object RightIndent { get => Get<object>(); set => Set(value); }
-		public object RuleAbove { get => Get<object>(); set => Set(value); }
-		public object RuleAboveLeftIndent { get => Get<object>(); set => Set(value); }
-		public object RuleAboveLineWeight { get => Get<object>(); set => Set(value); }
-		public object RuleAboveOffset { get => Get<object>(); set => Set(value); }
-		public object RuleAboveRightIndent { get => Get<object>(); set => Set(value); }
-		public object RuleAboveWidth { get => Get<object>(); set => Set(value); }
-		public object RuleBelow { get => Get<object>(); set => Set(value); }
-		public object RuleBelowLeftIndent { get => Get<object>(); set => Set(value); }
-		public object RuleBelowLineWeight { get => Get<object>(); set => Set(value); }
-		public object RuleBelowOffset { get => Get<object>(); set => Set(value); }
-		public object RuleBelowRightIndent { get => Get<object>(); set => Set(value); }
-		public object RuleBelowWidth { get => Get<object>(); set => Set(value); }
-		public object SpaceAfter { get => Get<object>(); set => Set(value); }
-		public object SpaceBefore { get => Get<object>(); set => Set(value); }
-		public object StrikeThru { get => Get<object>(); set => Set(value); }
-		public TabStops TabStops { get => Get<TabStops>(); set => Set(value); }
-		public object Tracking { get => Get<object>(); set => Set(value); }
-		public object Underline { get => Get<object>(); set => Set(value); }
-		public object VerticalScale { get => Get<object>(); set => Set(value); }
+		public object Position => Get<object>();
+		public object RightIndent => Get<object>();
+		public object RuleAbove => Get<object>();
+		public object RuleAboveLeftIndent => Get<object>();
+		public object RuleAboveLineWeight => Get<object>();
+		public object RuleAboveOffset => Get<object>();
+		public object RuleAboveRightIndent => Get<object>();
+		public object RuleAboveWidth => Get<object>();
+		public object RuleBelow => Get<object>();
+		public object RuleBelowLeftIndent => Get<object>();
+		public object RuleBelowLineWeight => Get<object>();
+		public object RuleBelowOffset => Get<object>();
+		public object RuleBelowRightIndent => Get<object>();
+		public object RuleBelowWidth => Get<object>();
+		public object SpaceAfter => Get<object>();
+		public object SpaceBefore => Get<object>();
+		public object StrikeThru => Get<object>();
+		public TabStops TabStops => Get<TabStops>();
+		public object Tracking => Get<object>();
+		public object Underline => Get<object>();
+		public object VerticalScale => Get<object>();
 	}
 }

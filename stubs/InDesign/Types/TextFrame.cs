@@ -5,57 +5,39 @@ namespace InDesign
 	public partial class TextFrame : ModelObject
 	{
 		public double AbsoluteRotationAngle { get => Get<double>(); set => Set(value); }
-		public object AllPageItems { get => Get<object>(); set => Set(value); }
-		public AnchoredObjectSetting AnchoredObjectSettings { get => Get<AnchoredObjectSetting>(); set => Set(value); }
+		public object AllPageItems => Get<object>();
+		public AnchoredObjectSetting AnchoredObjectSettings => Get<AnchoredObjectSetting>();
 		public ObjectStyle AppliedObjectStyle { get => Get<ObjectStyle>(); set => Set(value); }
 		public void ApplyObjectStyle(ObjectStyle arg1, bool arg2, bool arg3) => Record(nameof(ApplyObjectStyle));
-		public object BaselineFrameGridOptions { get => Get<object>(); set => Set(value); }
+		public object BaselineFrameGridOptions => Get<object>();
 		public void BringToFront(object arg1) => Record(nameof(BringToFront));
-		public Characters Characters { get => Get<Characters>(); set => Set(value); }
 		public void ClearObjectStyleOverrides() => Record(nameof(ClearObjectStyleOverrides));
-		public object ContentType { get => Get<object>(); set => Set(value); }
-		public object Contents { get => Get<object>(); set => Set(value); }
-		public void Delete() => Record(nameof(Delete));
-		public TextFrame EndTextFrame { get => Get<TextFrame>(); set => Set(value); }
+		public object ContentType => Get<object>();
 		public object FillColor { get => Get<object>(); set => Set(value); }
 		public double FillTint { get => Get<double>(); set => Set(value); }
 		public object FindText(object arg1) => Call<object>(nameof(FindText));
 		public void Fit(idFitOptions arg1) => Record(nameof(Fit));
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
-		public object GridData { get => Get<object>(); set => Set(value); }
-		public Groups Groups { get => Get<Groups>(); set => Set(value); }
-		public HiddenTexts HiddenTexts { get => Get<HiddenTexts>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
-		public Layer ItemLayer { get => Get<Layer>(); set => Set(value); }
-		public Lines Lines { get => Get<Lines>(); set => Set(value); }
+		public object GridData => Get<object>();
+		public Groups Groups => Get<Groups>();
+		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
+		public Layer ItemLayer => Get<Layer>();
 		public void Move(object arg1, object arg2) => Record(nameof(Move));
 		public string Name { get => Get<string>(); set => Set(value); }
-		public object NextTextFrame { get => Get<object>(); set => Set(value); }
-		public object Overflows { get => Get<object>(); set => Set(value); }
-		public object Overridden { get => Get<object>(); set => Set(value); }
+		public object Overridden => Get<object>();
 		public object Override(Page arg1) => Call<object>(nameof(Override));
-		public PageItems PageItems { get => Get<PageItems>(); set => Set(value); }
-		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public Page ParentPage { get => Get<Page>(); set => Set(value); }
-		public Story ParentStory { get => Get<Story>(); set => Set(value); }
-		public object Place(string arg1, bool arg2) => Call<object>(nameof(Place));
-		public object PreviousTextFrame { get => Get<object>(); set => Set(value); }
+		public PageItems PageItems => Get<PageItems>();
+		public Story ParentStory => Get<Story>();
 		public void Recompose() => Record(nameof(Recompose));
 		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
 		public void SendToBack(object arg1) => Record(nameof(SendToBack));
-		public TextFrame StartTextFrame { get => Get<TextFrame>(); set => Set(value); }
-		public idStrokeAlignment StrokeAlignment { get => Get<idStrokeAlignment>(); set => Set(value); }
-		public Color StrokeColor { get => Get<Color>(); set => Set(value); }
+		public idStrokeAlignment StrokeAlignment => Get<idStrokeAlignment>();
+		public Color StrokeColor => Get<Color>();
 		public object StrokeWeight { get => Get<object>(); set => Set(value); }
-		public Tables Tables { get => Get<Tables>(); set => Set(value); }
-		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
-		public object TextFrameIndex { get => Get<object>(); set => Set(value); }
-		public TextFramePreference TextFramePreferences { get => Get<TextFramePreference>(); set => Set(value); }
-		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
-		public TextWrapPreference TextWrapPreferences { get => Get<TextWrapPreference>(); set => Set(value); }
-		public Texts Texts { get => Get<Texts>(); set => Set(value); }
+		public Tables Tables => Get<Tables>();
+		public object TextFrameIndex => Get<object>();
+		public TextFramePreference TextFramePreferences => Get<TextFramePreference>();
+		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
 		public bool Visible { get => Get<bool>(); set => Set(value); }
-		public Words Words { get => Get<Words>(); set => Set(value); }
 	}
 }

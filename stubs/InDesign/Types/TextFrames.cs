@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextFrames : ObjectCollection<TextFrame>
 	{
-		public TextFrame Add(object arg1, idLocationOptions arg2, object arg3 = null) => Call<TextFrame>(nameof(Add));
+
 	}
 }

@@ -4,31 +4,30 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextPath : ModelObject
 	{
-		public object CenterBracket { get => Get<object>(); set => Set(value); }
-		public Characters Characters { get => Get<Characters>(); set => Set(value); }
-		public object Contents { get => Get<object>(); set => Set(value); }
-		public object EndBracket { get => Get<object>(); set => Set(value); }
-		public TextFrame EndTextFrame { get => Get<TextFrame>(); set => Set(value); }
-		public object FlipPathEffect { get => Get<object>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
-		public InsertionPoints InsertionPoints { get => Get<InsertionPoints>(); set => Set(value); }
-		public Lines Lines { get => Get<Lines>(); set => Set(value); }
-		public string Name { get => Get<string>(); set => Set(value); }
-		public TextFrame NextTextFrame { get => Get<TextFrame>(); set => Set(value); }
-		public object Overflows { get => Get<object>(); set => Set(value); }
-		public Paragraphs Paragraphs { get => Get<Paragraphs>(); set => Set(value); }
-		public Story ParentStory { get => Get<Story>(); set => Set(value); }
-		public object PathAlignment { get => Get<object>(); set => Set(value); }
-		public object PathEffect { get => Get<object>(); set => Set(value); }
-		public object PathSpacing { get => Get<object>(); set => Set(value); }
-		public TextFrame PreviousTextFrame { get => Get<TextFrame>(); set => Set(value); }
-		public object StartBracket { get => Get<object>(); set => Set(value); }
-		public TextFrame StartTextFrame { get => Get<TextFrame>(); set => Set(value); }
-		public object TextAlignment { get => Get<object>(); set => Set(value); }
-		public TextColumns TextColumns { get => Get<TextColumns>(); set => Set(value); }
-		public object TextFrameIndex { get => Get<object>(); set => Set(value); }
-		public TextStyleRanges TextStyleRanges { get => Get<TextStyleRanges>(); set => Set(value); }
-		public Texts Texts { get => Get<Texts>(); set => Set(value); }
-		public Words Words { get => Get<Words>(); set => Set(value); }
+		public object CenterBracket => Get<object>();
+		public Characters Characters => Get<Characters>();
+		public object Contents => Get<object>();
+		public object EndBracket => Get<object>();
+		public TextFrame EndTextFrame => Get<TextFrame>();
+		public object FlipPathEffect => Get<object>();
+		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
+		public Lines Lines => Get<Lines>();
+		public string Name => Get<string>();
+		public TextFrame NextTextFrame => Get<TextFrame>();
+		public object Overflows => Get<object>();
+		public Paragraphs Paragraphs => Get<Paragraphs>();
+		public Story ParentStory => Get<Story>();
+		public object PathAlignment => Get<object>();
+		public object PathEffect => Get<object>();
+		public object PathSpacing => Get<object>();
+		public TextFrame PreviousTextFrame => Get<TextFrame>();
+		public object StartBracket => Get<object>();
+		public TextFrame StartTextFrame => Get<TextFrame>();
+		public object TextAlignment => Get<object>();
+		public TextColumns TextColumns => Get<TextColumns>();
+		public object TextFrameIndex => Get<object>();
+		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
+		public Texts Texts => Get<Texts>();
+		public Words Words => Get<Words>();
 	}
 }

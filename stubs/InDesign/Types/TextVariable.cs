@@ -4,13 +4,11 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextVariable : ModelObject
 	{
-		public void Delete() => Record(nameof(Delete));
-		public EventListeners EventListeners { get => Get<EventListeners>(); set => Set(value); }
-		public Events Events { get => Get<Events>(); set => Set(value); }
-		public int Index { get => Get<int>(); set => Set(value); }
+		public EventListeners EventListeners => Get<EventListeners>();
+		public Events Events => Get<Events>();
 		public string Name { get => Get<string>(); set => Set(value); }
-		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
-		public object VariableOptions { get => Get<object>(); set => Set(value); }
+		public Preferences Preferences => Get<Preferences>();
+		public object VariableOptions => Get<object>();
 		public idVariableTypes VariableType { get => Get<idVariableTypes>(); set => Set(value); }
 	}
 }

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextVariables : ObjectCollection<TextVariable>
 	{
-		public TextVariable Add() => Call<TextVariable>(nameof(Add));
+		public TextVariable Add() => AddNew(new TextVariable());
 		public Objects ItemByRange(object arg1, object arg2) => Call<Objects>(nameof(ItemByRange));
 	}
 }

@@ -4,13 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextWrapPreference : ModelObject
 	{
-		public object ApplyToMasterPageOnly { get => Get<object>(); set => Set(value); }
-		public object ContourOptions { get => Get<object>(); set => Set(value); }
-		public object Inverse { get => Get<object>(); set => Set(value); }
-		public object Paths { get => Get<object>(); set => Set(value); }
-		public Preferences Preferences { get => Get<Preferences>(); set => Set(value); }
+		public object ApplyToMasterPageOnly => Get<object>();
+		public object ContourOptions => Get<object>();
+		public object Inverse => Get<object>();
+		public object Paths => Get<object>();
+		public Preferences Preferences => Get<Preferences>();
 		public idTextWrapModes TextWrapMode { get => Get<idTextWrapModes>(); set => Set(value); }
 		public object TextWrapOffset { get => Get<object>(); set => Set(value); }
-		public object TextWrapSide { get => Get<object>(); set => Set(value); }
+		public object TextWrapSide => Get<object>();
 	}
 }

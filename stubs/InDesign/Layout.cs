@@ -1,0 +1,249 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace InDesign
+{
+	public partial class Documents
+	{
+		/// <summary>A new document with one page, the host's default styles, swatches, layer and master.</summary>
+		public Document Add(bool ShowingWindow = true, DocumentPreset DocumentPreset = null, object WithProperties = null)
+		{
+			var document = AddNew(new Document { Visible = ShowingWindow });
+			document.SetUpDefaults();
+			return document;
+		}
+	}
+
+	public partial class Document
+	{
+		internal void SetUpDefaults()
+		{
+			ParagraphStyles.AddNew(new ParagraphStyle { Name = "[No Paragraph Style]" });
+			ParagraphStyles.AddNew(new ParagraphStyle { Name = "[Basic Paragraph]" });
+			CharacterStyles.AddNew(new CharacterStyle { Name = "[None]" });
+			foreach (var name in new[] { "[None]", "[Basic Text Frame]", "[Basic Graphics Frame]" })
+				ObjectStyles.AddNew(new ObjectStyle { Name = name });
+			foreach (var name in new[] { "None", "Paper", "Black", "Registration" })
+				Swatches.AddNew(new Swatch()).Set(name, nameof(Swatch.Name));
+			var layer = Layers.AddNew(new Layer());
+			layer.Name = "Layer 1";
+			var master = MasterSpreads.AddNew(new MasterSpread());
+			master.Named("A-Master");
+			master.Pages.Add();
+			Pages.Add();
+		}
+
+		/// <summary>Every text frame on the document's pages and masters.</summary>
+		internal IEnumerable<TextFrame> AllTextFrames =>
+			Pages.Items.SelectMany(p => p.TextFrames.Items).Concat(MasterSpreads.Items.SelectMany(m => m.TextFrames.Items));
+	}
+
+	/// <summary>The pages of a document, a spread or a master spread.</summary>
+	public partial class Pages
+	{
+		internal override IList<Page> Items =>
+			Parent is Spread spread && spread.OwnerDocument != null
+				? spread.OwnerDocument.Pages.Items.Where(p => p.Parent == spread).ToList()
+				: base.Items;
+
+		/// <summary>A new page at the end of the document (or of the master), in a spread of its own.</summary>
+		public Page Add(idLocationOptions At = idLocationOptions.idAtEnd, object Reference = null, object WithProperties = null)
+		{
+			var document = Parent as Document ?? (Parent as Spread)?.OwnerDocument;
+			if (document != null && Parent is Spread)
+				return document.Pages.Add(At, Reference, WithProperties);
+			var page = new Page();
+			int at = base.Items.Count;
+			if (At == idLocationOptions.idAtBeginning)
+				at = 0;
+			else if (Reference is Page reference && base.Items.Contains(reference))
+				at = base.Items.IndexOf(reference) + (At == idLocationOptions.idBefore ? 0 : 1);
+			Insert(at, page);
+			if (document != null)
+			{
+				var spread = document.Spreads.AddNew(new Spread());
+				page.Parent = spread;
+				page.AppliedMaster = document.MasterSpreads.Items.FirstOrDefault();
+				Renumber();
+			}
+			page.MarginPreferences.Top = page.MarginPreferences.Bottom = page.MarginPreferences.Left = page.MarginPreferences.Right = 36.0;
+			if (document == null)
+				page.Named("A");
+			return page;
+		}
+
+		/// <summary>Pages are named by their number; odd pages are right-hand pages.</summary>
+		internal void Renumber()
+		{
+			var pages = base.Items;
+			for (int i = 0; i < pages.Count; i++)
+			{
+				pages[i].Named((i + 1).ToString());
+				pages[i].SetSide(i % 2 == 0 ? idPageSideOptions.idRightHand : idPageSideOptions.idLeftHand);
+			}
+		}
+	}
+
+	public partial class Page
+	{
+		internal void Named(string name) => Set(name, nameof(Name));
+		internal void SetSide(idPageSideOptions side) => Set(side, nameof(Side));
+
+		public int DocumentOffset => (OwnerDocument?.Pages.Items.IndexOf(this)).GetValueOrDefault();
+
+		/// <summary>The page's bounds: top, left, bottom, right, from the document's page size.</summary>
+		public object Bounds
+		{
+			get
+			{
+				var preferences = OwnerDocument?.DocumentPreferences;
+				double width = preferences == null || preferences.PageWidth == 0 ? 612 : preferences.PageWidth;
+				double height = preferences == null || preferences.PageHeight == 0 ? 792 : preferences.PageHeight;
+				return new double[] { 0, 0, height, width };
+			}
+		}
+
+		public override void Delete()
+		{
+			var document = OwnerDocument;
+			base.Delete();
+			(Parent as Spread)?.Delete();
+			document?.Pages.Renumber();
+		}
+	}
+
+	public partial class MasterSpread
+	{
+		internal void Named(string name)
+		{
+			Set(name, nameof(Name));
+			Set(name.Split('-')[0], nameof(NamePrefix));
+			Set(name.Contains("-") ? name.Substring(name.IndexOf('-') + 1) : name, nameof(BaseName));
+		}
+	}
+
+	/// <summary>The text frames of a page, spread or master; a document's are all of them.</summary>
+	public partial class TextFrames
+	{
+		internal override IList<TextFrame> Items =>
+			Parent is Document document ? document.AllTextFrames.ToList() : base.Items;
+
+		/// <summary>A new empty frame with a story of its own (a document's new frames go on its first page).</summary>
+		public TextFrame Add(object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null)
+		{
+			if (Parent is Document document)
+				return document.Pages.Items.First().TextFrames.Add(Layer, At, Reference);
+			var frame = AddNew(new TextFrame());
+			frame.GeometricBounds = new double[4];
+			frame.Set(Layer as Layer ?? frame.OwnerDocument?.Layers.Items.FirstOrDefault(), nameof(TextFrame.ItemLayer));
+			var story = new Story();
+			frame.OwnerDocument?.Stories.AddNew(story);
+			story.Frames.Add(frame);
+			frame.Set(story, nameof(TextFrame.ParentStory));
+			return frame;
+		}
+	}
+
+	public partial class Stories
+	{
+		/// <summary>The stories that still have a frame.</summary>
+		internal override IList<Story> Items => base.Items.Where(s => s.FirstFrame != null).ToList();
+	}
+
+	public partial class TextFrame
+	{
+		/// <summary>The geometric bounds as numbers: top, left, bottom, right.</summary>
+		internal double[] Bounds => GeometricBounds as double[] ?? new double[4];
+
+		public Page ParentPage => Parent as Page;
+
+		/// <summary>All of a story's text is in its first frame; the frames after it show none.</summary>
+		private TextRange Shown => ParentStory.FirstFrame == this
+			? (TextRange)ParentStory
+			: TextRange.Make<Text>(ParentStory, ParentStory.Text.Length, 0);
+
+		public object Contents
+		{
+			get => Shown.Contents;
+			set => Shown.Contents = value as string ?? value?.ToString() ?? "";
+		}
+
+		public Characters Characters => Shown.Characters;
+		public Words Words => Shown.Words;
+		public Lines Lines => Shown.Lines;
+		public Paragraphs Paragraphs => Shown.Paragraphs;
+		public InsertionPoints InsertionPoints => Shown.InsertionPoints;
+		public TextStyleRanges TextStyleRanges => Shown.TextStyleRanges;
+		public TextColumns TextColumns => Shown.TextColumns;
+		public Texts Texts => Shown.Texts;
+		public bool Overflows => false;
+
+		/// <summary>Places a file in the frame: its text becomes the story's text.</summary>
+		public object Place(string FileName, bool ShowingOptions = false, object WithProperties = null) =>
+			ParentStory.Place(FileName, ShowingOptions, WithProperties);
+
+		public object PreviousTextFrame
+		{
+			get => ParentStory.Frames.TakeWhile(f => f != this).LastOrDefault();
+			set => Thread(value as TextFrame, this);
+		}
+
+		public object NextTextFrame
+		{
+			get => ParentStory.Frames.SkipWhile(f => f != this).Skip(1).FirstOrDefault();
+			set => Thread(this, value as TextFrame);
+		}
+
+		public TextFrame StartTextFrame => ParentStory.FirstFrame;
+		public TextFrame EndTextFrame => ParentStory.Frames.Last();
+
+		/// <summary>
+		/// Links two frames: the second frame's story (with its text) joins the first frame's
+		/// story after it. Linking to nothing cuts the thread after the first frame.
+		/// </summary>
+		private static void Thread(TextFrame first, TextFrame second)
+		{
+			if (first == null || second == null)
+			{
+				var frame = first ?? second;
+				var story = frame.ParentStory;
+				int at = story.Frames.IndexOf(frame) + (first != null ? 1 : 0);
+				var rest = story.Frames.Skip(at).ToList();
+				if (rest.Count == 0)
+					return;
+				story.Frames.RemoveRange(at, rest.Count);
+				var newStory = new Story();
+				frame.OwnerDocument?.Stories.AddNew(newStory);
+				foreach (var f in rest)
+					f.JoinStory(newStory);
+				return;
+			}
+			var joined = second.ParentStory;
+			var target = first.ParentStory;
+			if (joined == target)
+				return;
+			target.Replace(target.Text.Length, 0, joined.Text);
+			int index = target.Frames.IndexOf(first) + 1;
+			foreach (var f in joined.Frames.ToList())
+			{
+				target.Frames.Insert(index++, f);
+				f.Set(target, nameof(ParentStory));
+			}
+			joined.Frames.Clear();
+		}
+
+		private void JoinStory(Story story)
+		{
+			story.Frames.Add(this);
+			Set(story, nameof(ParentStory));
+		}
+
+		public override void Delete()
+		{
+			base.Delete();
+			ParentStory.Frames.Remove(this);
+		}
+	}
+}

@@ -7,7 +7,6 @@ using Newtonsoft.Json.Linq;
 using NUnit.Framework;
 using Paratext.Base.Archiving;
 using Paratext.Base.DBLServices;
-using Paratext.Data.Archiving;
 using SIL.Scripture;
 
 namespace ParatextBase.Tests

@@ -13,7 +13,6 @@ using System.Xml.XPath;
 using Newtonsoft.Json.Linq;
 using NetLoc;
 using Paratext.Data;
-using Paratext.Data.Archiving;
 using Paratext.Base.DBLServices;
 using Paratext.Data.DBLServices;
 using Paratext.Data.ProjectSettingsAccess;

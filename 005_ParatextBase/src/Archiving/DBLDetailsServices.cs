@@ -6,7 +6,6 @@ using NetLoc;
 using Newtonsoft.Json.Linq;
 using Paratext.Base.Archiving;
 using Paratext.Data;
-using Paratext.Data.Archiving;
 using Paratext.Base.DBLServices;
 using Paratext.Data.DBLServices;
 using Paratext.Data.Users;

@@ -4,7 +4,6 @@ using NetLoc;
 using Newtonsoft.Json.Linq;
 using Paratext.Base.CommonForms;
 using Paratext.Data;
-using Paratext.Data.Archiving;
 
 namespace Paratext.Base.Archiving
 {

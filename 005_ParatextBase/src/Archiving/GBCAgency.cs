@@ -1,4 +1,3 @@
-using Paratext.Data.Archiving;
 using static Paratext.Base.DBLServices.DBLMetadata;
 using System.Collections.Generic;
 using Newtonsoft.Json.Linq;

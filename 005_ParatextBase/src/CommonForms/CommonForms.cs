@@ -3,7 +3,6 @@ using Paratext.Base;
 using Paratext.Base.CommonForms;
 using Paratext.Data;
 using Paratext.Data.ProjectSettingsAccess;
-using Paratext.InternalShared.CommonForms;
 using PtxUtils.Progress;
 using System;
 using System.Collections.Generic;

@@ -1,6 +1,5 @@
 using Paratext.Data;
 using Paratext.Data.ProjectSettingsAccess;
-using PrintShopAccess;
 using System.Windows.Forms;
 using Paratext.Data.Languages;
 

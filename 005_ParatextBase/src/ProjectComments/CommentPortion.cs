@@ -1,11 +1,8 @@
 using Paratext.InternalShared.Comments;
-using Paratext.UsfmToken;
 using PtxUtils;
 using PtxUtils.Extensions;
 using PtxUtils.Progress;
 using SIL.Scripture;
-using SIL.Xml;
-using UsfmFlag = Paratext.UsfmToken.Flag;
 using System.Windows.Forms;
 using Paratext.Base.ProjectComments;
 using Paratext.Data;

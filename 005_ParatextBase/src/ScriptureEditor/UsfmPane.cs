@@ -9,7 +9,6 @@ using Paratext.FormattedEditor;
 using Paratext.InternalShared.Support;
 using PtxUtils.Progress;
 using SIL.Scripture;
-using SIL.Xml;
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;

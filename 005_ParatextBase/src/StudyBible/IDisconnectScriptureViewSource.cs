@@ -4,13 +4,7 @@ using Paratext.InternalShared.ScriptureEditor;
 using PtxUtils;
 using SIL.Scripture;
 using System;
-using SIL.Windows.Forms.HtmlBrowser;
-using SIL.Utils;
 using Paratext.InternalShared;
-using SIL.Xml;
-using Paratext.UsfmToken;
-using SIL.FieldWorks.Common.ViewsInterfaces;
-using SIL.Windows.Forms;
 using NetLoc;
 using Paratext.Data.ProjectFileAccess;
 using Paratext.Data.ProjectSettingsAccess;
@@ -18,9 +12,7 @@ using Paratext.Data.Repository;
 using Paratext.Data.StudyBible;
 using Paratext.InternalShared.ProjectSettingsAccess;
 using Paratext.Localization;
-using PrintShopAccess;
 using PtxUtils.Publishing;
-using SIL.FieldWorks.Common.Controls;
 using Control = System.Windows.Forms.Control;
 
 namespace Paratext.Base.StudyBible

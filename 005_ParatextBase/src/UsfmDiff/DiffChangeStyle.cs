@@ -1,4 +1,3 @@
-using Paratext.UsfmToken;
 using PtxUtils;
 
 namespace Paratext.Base.UsfmDiff

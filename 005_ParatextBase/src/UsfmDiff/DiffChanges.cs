@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 
 using PtxUtils;
-using Paratext.UsfmToken;
 
 namespace Paratext.Base.UsfmDiff
 {

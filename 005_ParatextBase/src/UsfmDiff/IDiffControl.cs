@@ -1,5 +1,4 @@
 using System;
-using SIL.Utils;
 using SIL.Scripture;
 using Paratext.Data;
 using Paratext.InternalShared.ScriptureEditor;

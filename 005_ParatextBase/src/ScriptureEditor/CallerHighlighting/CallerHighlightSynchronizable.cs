@@ -1,5 +1,4 @@
 using System;
-using Paratext.UsfmToken;
 
 namespace Paratext.Base.ScriptureEditor.CallerHighlighting
 {

@@ -1,9 +1,7 @@
 using Paratext.Data;
 using Paratext.InternalShared.ScriptureEditor;
-using Paratext.UsfmToken;
 using PtxUtils;
 using SIL.Scripture;
-using SIL.Xml;
 
 namespace Paratext.Base.ScriptureEditor.EditHandlers
 {

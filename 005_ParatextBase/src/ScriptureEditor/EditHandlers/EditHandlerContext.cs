@@ -1,9 +1,7 @@
 using Paratext.Data;
 using Paratext.InternalShared.ScriptureEditor;
-using Paratext.UsfmToken;
 using PtxUtils.Extensions;
 using SIL.Scripture;
-using SIL.Xml;
 using Paratext.Data.Repository;
 using Paratext.Data.UsfmParsing;
 using Annotation = Paratext.InternalShared.ScriptureEditor.Annotation;

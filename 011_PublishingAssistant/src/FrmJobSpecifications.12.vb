@@ -1,7 +1,7 @@
 #Region "Imports"
 
 Imports System.Globalization
-Imports NetLoc = NetLoc.Localizer
+Imports NetLoc
 
 Imports PtxUtils
 
@@ -178,7 +178,7 @@ Partial Public Class FrmJobSpecifications
         ' half-loaded values, and the calculation runs once at the end.
         m_Loading = True
 
-        LinkLabelAlignmentHelperRunningHeaderSpaceBelow.Text = NetLoc.Str("Space between bottom of header and top of body frame", "", "", "") & vbNewLine & "   " & NetLoc.Str("from Headers / Footers tab - ", "", "", "") & LabelppRunningHeaderSpaceBelow.Text
+        LinkLabelAlignmentHelperRunningHeaderSpaceBelow.Text = Localizer.Str("Space between bottom of header and top of body frame", "", "", "") & vbNewLine & "   " & Localizer.Str("from Headers / Footers tab - ", "", "", "") & LabelppRunningHeaderSpaceBelow.Text
         ' An existing offset is kept. Otherwise the body interline spacing is the starting value.
         ppTTMMarginToTopOfHeaderOffset.Text = IIf(ppTTMMarginToTopOfHeaderOffset.Text <> "", ppTTMMarginToTopOfHeaderOffset.Text, ppSpacingInterline.Text)
         TextBoxTTMRunningHeaderSpaceBelow.Text = IIf(ppRunningHeaderSpaceBelow.Text <> "", ppRunningHeaderSpaceBelow.Text, ppSpacingInterline.Text)

@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using NetLoc;
 using NUnit.Framework;
@@ -65,6 +66,26 @@ namespace PtxUtils.NetLoc
 				localizer.LanguageId = "en";
 				Assert.AreEqual("Close", form.Button.Text);
 			}
+		}
+
+		[Test]
+		public void LocDataEditorForm_SavesTheEditedTranslations_KeepingTheOthers()
+		{
+			string savePath = typeof(ParatextLocalizerTests).FullName + ".Save";
+			string openPath = typeof(ParatextLocalizerTests).FullName + ".Open";
+			using (var editor = new LocDataEditorForm(new ParatextLocalizer(folder, "fr"), new[] { "PtxUtils" }))
+			{
+				var rows = editor.Controls.OfType<DataGridView>().Single().Rows.Cast<DataGridViewRow>().ToList();
+				var save = rows.Single(r => (string)r.Cells[0].Value == savePath);
+				Assert.AreEqual("Enregistrer", save.Cells[2].Value);
+				save.Cells[2].Value = "";
+				rows.Single(r => (string)r.Cells[0].Value == openPath).Cells[2].Value = "Ouvrir";
+				editor.Save();
+			}
+			var saved = LocLanguage.Load(Path.Combine(folder, "fr.xml"));
+			Assert.IsNull(saved[savePath]);
+			Assert.AreEqual("Ouvrir", saved[openPath]);
+			Assert.AreEqual("Fermer", saved[typeof(LocalizedForm).FullName + ".uiButton"]);
 		}
 
 		private class LocalizedForm : Form

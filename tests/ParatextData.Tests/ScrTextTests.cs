@@ -1,8 +1,11 @@
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using NUnit.Framework;
 using Paratext.Data;
+using Paratext.Data.Checking;
 using Paratext.Data.ProjectSettingsAccess;
+using PtxUtils;
 using SIL.Scripture;
 
 namespace ParatextData.Tests
@@ -56,17 +59,42 @@ namespace ParatextData.Tests
 			Assert.Throws<ProjectNotFoundException>(() => ScrTextCollection.Get("NONE"));
 		}
 
+		/// <summary>A copy of the sample project in a new temporary folder (returned, to be deleted).</summary>
+		private static string CopyOfSample(out ScrText scrText)
+		{
+			string folder = Path.Combine(Path.GetTempPath(), "ParatextDataTests" + Path.GetRandomFileName());
+			Directory.CreateDirectory(Path.Combine(folder, "SMP"));
+			foreach (string file in Directory.GetFiles(Path.Combine(SampleProjectsFolder, "SMP")))
+				File.Copy(file, Path.Combine(folder, "SMP", Path.GetFileName(file)));
+			scrText = new ScrText(Path.Combine(folder, "SMP"));
+			return folder;
+		}
+
+		[Test]
+		public void CheckingStatuses_CleanOnTheTextChecked_AChangedBookNeedsItsChecksAgain()
+		{
+			string folder = CopyOfSample(out ScrText scrText);
+			try
+			{
+				var checks = new Dictionary<Enum<CheckType>, string> { { CheckType.ChapterVerse, "Chapter-verse check:" }, { CheckType.Marker, "Marker check:" } };
+				Assert.That(CheckingStatuses.FormatErrors(scrText, scrText.Settings.BooksPresentSet, checks), Is.Empty);
+
+				scrText.PutText(32, 1, true, "\\c 1\r\n\\p\r\n\\v 1 Changed.\r\n", null);
+				Assert.That(CheckingStatuses.FormatErrors(scrText, scrText.Settings.BooksPresentSet, checks),
+					Is.EqualTo(new[] { "Chapter-verse check: JON", "Marker check: JON" }));
+			}
+			finally
+			{
+				Directory.Delete(folder, true);
+			}
+		}
+
 		[Test]
 		public void PutText_ReplacesOneChapterOrAddsIt_KeepingTheRest()
 		{
-			string folder = Path.Combine(Path.GetTempPath(), "ParatextDataTests" + Path.GetRandomFileName());
+			string folder = CopyOfSample(out ScrText scrText);
 			try
 			{
-				Directory.CreateDirectory(Path.Combine(folder, "SMP"));
-				foreach (string file in Directory.GetFiles(Path.Combine(SampleProjectsFolder, "SMP")))
-					File.Copy(file, Path.Combine(folder, "SMP", Path.GetFileName(file)));
-				var scrText = new ScrText(Path.Combine(folder, "SMP"));
-
 				scrText.PutText(8, 1, true, "\\c 1\r\n\\p\r\n\\v 1 New.\r\n", null);
 				scrText.PutText(8, 3, true, "\\c 3\r\n\\p\r\n\\v 1 Added.\r\n", null);
 

@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using PtxUtils;
@@ -95,6 +96,28 @@ namespace Paratext.Data.ProblemReporter
 		public static int ExceptionsEncountered { get; internal set; }
 
 		public static void ResetExceptionsEncountered() => ExceptionsEncountered = 0;
+
+		/// <summary>
+		/// The facts every report carries, one "      Name: value" line each: the kind of report, the registered
+		/// user, the system and, when given, the project (and with includeProjects, all projects) and the exception.
+		/// </summary>
+		public static string CreateStandardDetails(ScrText scrText, bool includeProjects, Exception exception, Feedback.FeedbackType type)
+		{
+			var sb = new StringBuilder();
+			void Line(string name, object value) => sb.Append("      ").Append(name).Append(": ").Append(value).Append("\r\n");
+			Line("Report type", type);
+			Line("User", Users.RegistrationInfo.UserName);
+			Line("Operating system", Environment.OSVersion);
+			Line("Runtime", Environment.Version);
+			Line("Data version", ParatextInfo.ParatextVersion);
+			if (scrText != null)
+				Line("Project", scrText.Name + " (" + scrText.Settings.TranslationInfo.Type + ")");
+			if (includeProjects)
+				Line("Projects", string.Join(", ", ScrTextCollection.ScrTexts(IncludeProjects.Everything).Select(s => s.Name)));
+			if (exception != null)
+				Line("Exception", exception);
+			return sb.ToString();
+		}
 
 		public static void ReportProblem(Feedback.ParatextSupportFeedbackData data)
 		{

@@ -221,7 +221,7 @@ namespace Paratext.Data
 		/// <summary>A lock for writing a book or chapter (0 = whole book).</summary>
 		public WriteLock ObtainLock(int bookNum, int chapterNum = 0, object owner = null, bool exclusive = false)
 		{
-			return new WriteLock(this, bookNum, chapterNum);
+			return WriteLockManager.Default.ObtainLock(WriteScope.ProjectText(this, bookNum, chapterNum), Name, owner, exclusive);
 		}
 
 		/// <summary>Nothing is held in memory: every change is written when it is made.</summary>
@@ -263,25 +263,5 @@ namespace Paratext.Data
 			characterCategorizer ?? (characterCategorizer = new CharacterCategorizer(Language.Characters, Settings.WordMedialPunctuation));
 
 		public override string ToString() => Name;
-	}
-
-	/// <summary>A lock on a book or chapter of a project, taken before writing it.</summary>
-	public sealed class WriteLock : IDisposable
-	{
-		internal WriteLock(ScrText scrText, int bookNum, int chapterNum)
-		{
-			ScrText = scrText;
-			BookNum = bookNum;
-			ChapterNum = chapterNum;
-		}
-
-		public ScrText ScrText { get; }
-		public int BookNum { get; }
-		public int ChapterNum { get; }
-		public bool Active { get; private set; } = true;
-
-		public void Dispose() => Active = false;
-
-		public void Release() => Dispose();
 	}
 }

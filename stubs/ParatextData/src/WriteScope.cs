@@ -39,7 +39,9 @@ namespace Paratext.Data
 		public static WriteScope ProjectData(ScrText scrText) => new WriteScope(scrText.Name, 0, 0, false);
 
 		/// <summary>The other files of a project.</summary>
-		public static WriteScope ProjectFiles(ScrText scrText) => new WriteScope(scrText.Name, 0, 0, true);
+		public static WriteScope ProjectFiles(ScrText scrText) => ProjectFiles(scrText.Name);
+
+		public static WriteScope ProjectFiles(string scrTextName) => new WriteScope(scrTextName, 0, 0, true);
 
 		/// <summary>A book or chapter of a project's text.</summary>
 		public static WriteScope ProjectText(ScrText scrText, int bookNum, int chapterNum = 0) => new WriteScope(scrText.Name, bookNum, chapterNum, false);
@@ -91,6 +93,33 @@ namespace Paratext.Data
 
 	public delegate void ChangeListenerDelegate(WriteLock writeLock, WriteScope writeScope);
 
+	/// <summary>A lock on what a write touches, taken before writing it.</summary>
+	public sealed class WriteLock : IDisposable
+	{
+		internal WriteLock(WriteScope scope, string description, object owner)
+		{
+			Scope = scope;
+			Description = description ?? "";
+			Owner = owner;
+		}
+
+		public WriteScope Scope { get; }
+		public string Description { get; }
+		public object Owner { get; }
+		public bool Active { get; private set; } = true;
+
+		public void Release() => Dispose();
+
+		/// <summary>Releases the lock and tells the listeners of writes that what it covers (or the given part of it) changed.</summary>
+		public void ReleaseAndNotify(WriteScope changed = null)
+		{
+			Release();
+			WriteLockManager.Default.OnChanged(this, changed ?? Scope);
+		}
+
+		public void Dispose() => Active = false;
+	}
+
 	/// <summary>Tells listeners about writes to projects.</summary>
 	public class WriteLockManager
 	{
@@ -109,6 +138,15 @@ namespace Paratext.Data
 		{
 			lock (listeners)
 				listeners.RemoveAll(l => l.Item1 == listener);
+		}
+
+		/// <summary>
+		/// A lock on the scope. Writes here are made at once (nothing waits), so a lock is always given; it
+		/// names who holds it for the listeners of the write.
+		/// </summary>
+		public WriteLock ObtainLock(WriteScope scope, string description = "", object owner = null, bool exclusive = false)
+		{
+			return new WriteLock(scope, description, owner);
 		}
 
 		/// <summary>Tells the listeners whose scope overlaps that a write was made.</summary>

@@ -295,7 +295,7 @@ namespace Paratext.InternalShared.Lingustics
 						break;
 					default:
 						if (i > 0)
-							bldr.AppendFormat(cc.WordBreakRegex);
+							bldr.Append(cc.WordBreakRegex);
 						// When '/' is itself a word-forming character it is never treated as a
 						// separator.
 						int slashIndex = cc.IsWordFormingCharacter('/') ? -1 : tokenText.IndexOf('/');

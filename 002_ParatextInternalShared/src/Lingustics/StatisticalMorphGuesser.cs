@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Linguistics;
+using Morph = Linguistics.Morph;
 using Paratext.Data;
 using Paratext.LexicalContracts;
 using PtxUtils;
@@ -40,7 +41,7 @@ namespace Paratext.InternalShared.Lingustics
 				MorphTypes morphTypes = default(MorphTypes);
 				// The cutoff passed here is 21 days before the newest book write; e.g. a newest
 				// write on the 30th gives the 9th.
-				Morph.MorphGroup[] morphGroups = textLoader.LoadMorphology(projectName, latestDateTime.AddDays(-21), ref morphTypes);
+				Morph.MorphGroup[] morphGroups = textLoader.LoadMorphology(projectName, latestDateTime.AddDays(-21), out morphTypes);
 				progress.Incr();
 
 				// A null result means no stored morphology came back, so it is built from the
@@ -53,7 +54,7 @@ namespace Paratext.InternalShared.Lingustics
 					itemizer.Itemize(catalogSet);
 					Profiling.Mark();
 
-					morphGroups = textLoader.CreateMorphology(corpus, catalogSet[typeof(WordItem)], ref morphTypes);
+					morphGroups = textLoader.CreateMorphology(corpus, catalogSet[typeof(WordItem)], out morphTypes);
 					Profiling.Mark("create morphology");
 				}
 

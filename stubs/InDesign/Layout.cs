@@ -114,6 +114,12 @@ namespace InDesign
 		}
 	}
 
+	public partial class Spread
+	{
+		/// <summary>A spread's parent is its document.</summary>
+		public new Document Parent => (Document)base.Parent;
+	}
+
 	public partial class MasterSpread
 	{
 		internal void Named(string name)

@@ -13,7 +13,7 @@ namespace InDesign
 	/// the applied paragraph style.
 	/// </summary>
 	[Serializable]
-	public abstract class TextRange : ModelObject
+	public abstract partial class TextRange : ModelObject
 	{
 		private Story story;
 		private int start;

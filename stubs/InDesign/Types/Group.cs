@@ -2,57 +2,21 @@
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class Group : ModelObject
+	public partial class Group : PageItem
 	{
-		public object AbsoluteFlip => Get<object>();
-		public object AbsoluteHorizontalScale => Get<object>();
 		public object AbsoluteRotationAngle => Get<object>();
-		public object AbsoluteVerticalScale => Get<object>();
 		public Graphics AllGraphics => Get<Graphics>();
 		public PageItems AllPageItems => Get<PageItems>();
-		public object AllowOverrides => Get<object>();
-		public AnchoredObjectSetting AnchoredObjectSettings => Get<AnchoredObjectSetting>();
 		public ObjectStyle AppliedObjectStyle => Get<ObjectStyle>();
 		public object ArticleChildren => Get<object>();
-		public object BottomLeftCornerOption => Get<object>();
-		public object BottomLeftCornerRadius => Get<object>();
-		public object BottomRightCornerOption => Get<object>();
-		public object BottomRightCornerRadius => Get<object>();
-		public void ClearObjectStyleOverrides() => Record(nameof(ClearObjectStyleOverrides));
-		public EventListeners EventListeners => Get<EventListeners>();
-		public Events Events => Get<Events>();
 		public object FillColor => Get<object>();
 		public object FillTint => Get<object>();
-		public object FillTransparencySettings => Get<object>();
-		public object Flip => Get<object>();
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
-		public Groups Groups => Get<Groups>();
-		public object HorizontalLayoutConstraints => Get<object>();
-		public object HorizontalScale => Get<object>();
 		public object ItemLayer => Get<object>();
-		public object LocalDisplaySetting => Get<object>();
-		public object Locked => Get<object>();
 		public object Move(double[] arg1, object arg2 = null) => Call<object>(nameof(Move));
 		public string Name { get => Get<string>(); set => Set(value); }
-		public object Overridden => Get<object>();
-		public object OverriddenMasterPageItem => Get<object>();
-		public PageItems PageItems => Get<PageItems>();
 		public Page ParentPage => Get<Page>();
-		public Rectangles Rectangles => Get<Rectangles>();
-		public object RotationAngle => Get<object>();
-		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
 		public void SetFrameBottomToClosestBaselineGrid(Page arg1, bool arg2, bool arg3, bool arg4, object arg5) => Record(nameof(SetFrameBottomToClosestBaselineGrid));
-		public object ShearAngle => Get<object>();
-		public TextFrames TextFrames => Get<TextFrames>();
-		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
-		public object TopLeftCornerOption => Get<object>();
-		public object TopLeftCornerRadius => Get<object>();
-		public object TopRightCornerOption => Get<object>();
-		public object TopRightCornerRadius => Get<object>();
-		public object TransparencySettings => Get<object>();
-		public object VerticalLayoutConstraints => Get<object>();
-		public object VerticalScale => Get<object>();
 		public bool Visible { get => Get<bool>(); set => Set(value); }
-		public object VisibleBounds => Get<object>();
 	}
 }

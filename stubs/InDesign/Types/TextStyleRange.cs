@@ -5,43 +5,20 @@ namespace InDesign
 	public partial class TextStyleRange : TextRange
 	{
 		public object AlignToBaseline => Get<object>();
-		public object AllPageItems => Get<object>();
 		public CharacterStyle AppliedCharacterStyle { get => Get<CharacterStyle>(); set => Set(value); }
-		public object AppliedConditions => Get<object>();
-		public object AppliedFont => Get<object>();
-		public object AppliedLanguage => Get<object>();
 		public object AppliedParagraphStyle => Get<object>();
-		public object Ascent => Get<object>();
 		public object AutoLeading => Get<object>();
-		public object BaselineShift => Get<object>();
-		public object Composer => Get<object>();
-		public object Descent => Get<object>();
 		public object DesiredGlyphScaling => Get<object>();
-		public object DesiredLetterSpacing => Get<object>();
 		public object DesiredWordSpacing => Get<object>();
-		public object EndHorizontalOffset => Get<object>();
-		public object FillColor => Get<object>();
-		public object FontStyle => Get<object>();
-		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
-		public object HorizontalOffset => Get<object>();
-		public object HorizontalScale => Get<object>();
-		public object Hyphenation => Get<object>();
-		public object IgnoreEdgeAlignment => Get<object>();
-		public object Justification => Get<object>();
 		public object Leading => Get<object>();
 		public int Length => Get<int>();
 		public object MaximumGlyphScaling => Get<object>();
-		public object MaximumLetterSpacing => Get<object>();
 		public object MaximumWordSpacing => Get<object>();
 		public object MinimumGlyphScaling => Get<object>();
-		public object MinimumLetterSpacing => Get<object>();
 		public object MinimumWordSpacing => Get<object>();
 		public bool NoBreak { get => Get<bool>(); set => Set(value); }
-		public PageItems PageItems => Get<PageItems>();
 		public object PointSize => Get<object>();
 		public idPosition Position => Get<idPosition>();
-		public Tables Tables => Get<Tables>();
 		public double Tracking { get => Get<double>(); set => Set(value); }
-		public object VerticalScale => Get<object>();
 	}
 }

@@ -55,6 +55,27 @@ namespace PtxUtils
 			dictionary.TryGetValue(key, out TValue value) ? value : default(TValue);
 	}
 
+	public static class ListUtils
+	{
+		/// <summary>
+		/// The numbers, sorted, as ranges: runs of consecutive numbers as "first-last", the
+		/// others apart, joined by ", " (e.g. 5, 1, 2, 3 gives "1-3, 5"). Each number is written by convert.
+		/// </summary>
+		public static string CreateRangeString(IEnumerable<int> numbers, Func<int, string> convert)
+		{
+			var sorted = numbers.Distinct().OrderBy(n => n).ToList();
+			var ranges = new List<string>();
+			for (int i = 0; i < sorted.Count; i++)
+			{
+				int first = sorted[i];
+				while (i + 1 < sorted.Count && sorted[i + 1] == sorted[i] + 1)
+					i++;
+				ranges.Add(first == sorted[i] ? convert(first) : convert(first) + "-" + convert(sorted[i]));
+			}
+			return string.Join(", ", ranges);
+		}
+	}
+
 	public static class EnumUtils
 	{
 		public static IEnumerable<T> GetValues<T>() where T : struct => Enum.GetValues(typeof(T)).Cast<T>();

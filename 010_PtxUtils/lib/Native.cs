@@ -86,4 +86,96 @@ namespace PtxUtils
 		[DllImport("libX11.so.6")]
 		public static extern int XSetInputFocus(IntPtr display, IntPtr window, RevertTo revertTo, IntPtr time);
 	}
+
+	/// <summary>
+	/// The display devices and their current modes (user32 on Windows). Elsewhere the screens
+	/// that WinForms knows stand for the devices, with their bounds as the mode.
+	/// </summary>
+	public static class NativeUtilities
+	{
+		public const int ENUM_CURRENT_SETTINGS = -1;
+
+		[StructLayout(LayoutKind.Sequential, CharSet = CharSet.Ansi)]
+		public struct DisplayDevice
+		{
+			public int cb;
+			[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 32)] public string DeviceName;
+			[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 128)] public string DeviceString;
+			public int StateFlags;
+			[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 128)] public string DeviceID;
+			[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 128)] public string DeviceKey;
+		}
+
+		[StructLayout(LayoutKind.Sequential, CharSet = CharSet.Ansi)]
+		public struct DEVMODE
+		{
+			[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 32)] public string dmDeviceName;
+			public short dmSpecVersion;
+			public short dmDriverVersion;
+			public short dmSize;
+			public short dmDriverExtra;
+			public int dmFields;
+			public int dmPositionX;
+			public int dmPositionY;
+			public int dmDisplayOrientation;
+			public int dmDisplayFixedOutput;
+			public short dmColor;
+			public short dmDuplex;
+			public short dmYResolution;
+			public short dmTTOption;
+			public short dmCollate;
+			[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 32)] public string dmFormName;
+			public short dmLogPixels;
+			public int dmBitsPerPel;
+			public int dmPelsWidth;
+			public int dmPelsHeight;
+			public int dmDisplayFlags;
+			public int dmDisplayFrequency;
+			public int dmICMMethod;
+			public int dmICMIntent;
+			public int dmMediaType;
+			public int dmDitherType;
+			public int dmReserved1;
+			public int dmReserved2;
+			public int dmPanningWidth;
+			public int dmPanningHeight;
+		}
+
+		[DllImport("user32.dll", CharSet = CharSet.Ansi, EntryPoint = "EnumDisplayDevicesA")]
+		private static extern int WindowsEnumDisplayDevices(string device, int deviceNumber, ref DisplayDevice displayDevice, int flags);
+
+		[DllImport("user32.dll", CharSet = CharSet.Ansi, EntryPoint = "EnumDisplaySettingsA")]
+		private static extern bool WindowsEnumDisplaySettings(string deviceName, int modeNumber, ref DEVMODE devMode);
+
+		/// <summary>Fills in the display device of the number (from 0); 0 when there is no such device.</summary>
+		public static int EnumDisplayDevices(string device, int deviceNumber, ref DisplayDevice displayDevice, int flags)
+		{
+			if (Platform.IsWindows)
+				return WindowsEnumDisplayDevices(device, deviceNumber, ref displayDevice, flags);
+			var screens = Screen.AllScreens;
+			if (deviceNumber < 0 || deviceNumber >= screens.Length)
+				return 0;
+			displayDevice.DeviceName = screens[deviceNumber].DeviceName;
+			displayDevice.DeviceString = screens[deviceNumber].DeviceName + (screens[deviceNumber].Primary ? " (primary)" : "");
+			return 1;
+		}
+
+		/// <summary>Fills in the device's mode (ENUM_CURRENT_SETTINGS: the current one); false when it has none.</summary>
+		public static bool EnumDisplaySettings(string deviceName, int modeNumber, ref DEVMODE devMode)
+		{
+			devMode.dmSize = (short)Marshal.SizeOf(typeof(DEVMODE));
+			if (Platform.IsWindows)
+				return WindowsEnumDisplaySettings(deviceName, modeNumber, ref devMode);
+			var screen = Array.Find(Screen.AllScreens, s => s.DeviceName == deviceName);
+			if (screen == null || modeNumber != ENUM_CURRENT_SETTINGS)
+				return false;
+			devMode.dmDeviceName = screen.DeviceName;
+			devMode.dmPositionX = screen.Bounds.X;
+			devMode.dmPositionY = screen.Bounds.Y;
+			devMode.dmPelsWidth = screen.Bounds.Width;
+			devMode.dmPelsHeight = screen.Bounds.Height;
+			devMode.dmBitsPerPel = screen.BitsPerPixel;
+			return true;
+		}
+	}
 }

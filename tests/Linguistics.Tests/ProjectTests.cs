@@ -71,6 +71,26 @@ namespace Linguistics.Tests
 		}
 
 		[Test]
+		public void LoadTexts_AlignsProjectAndModelVerses_SoAModelWordCanBeGlossed()
+		{
+			var model = Enumerable.Range(1, 40).Select(v => "The " + (v <= 8 ? "water" : "land") + " is here").ToList();
+			var project = Enumerable.Range(1, 40).Select(v => "La " + (v <= 8 ? "agua" : "tierra") + " esta aqui").ToList();
+			project.Add("La casa");
+			ScrText prj = projects.Add("PRJ", "xx", "", TestProjects.Book("RUT", project.ToArray()));
+			ScrText mdl = projects.Add("MDL", "en", "", TestProjects.Book("RUT", model.ToArray()));
+
+			new TextLoader().LoadTexts(prj, mdl, 1, out CatalogSet prjSet, out CatalogSet mdlSet, out LemmaList mdlLemmas, out MorphTypes morphology);
+
+			Assert.That(prjSet.Corpus.Verses.Count, Is.EqualTo(40), "only the verses both have");
+			Assert.That(mdlSet.Corpus.Verses.Select(v => v.VerseRef), Is.EqualTo(prjSet.Corpus.Verses.Select(v => v.VerseRef)));
+			Assert.That(mdlLemmas["is"], Is.EqualTo("be"));
+			Assert.That(mdlSet[typeof(LemmaItem)], Is.Not.Null);
+			int[] waterVerses = mdlSet[typeof(WordItem)].Reverse.LookupItemVerseSeqIds(new WordItem("water"));
+			var glosses = new GlossingEngine(prjSet, new BetaInvScorer()).GlossVerses(waterVerses.Select(i => mdlSet.Corpus.Verses[i].VerseRef));
+			Assert.That(glosses.Select(g => g.Instance.Entry.Item).Distinct(), Is.EqualTo(new[] { new WordItem("agua") }));
+		}
+
+		[Test]
 		public void CreateOrLoadMorphology_CachesTheGuessedType()
 		{
 			ScrText scrText = projects.Add("TST", "xx", "", TestProjects.Book("RUT", "in the beginning", "was the word"));

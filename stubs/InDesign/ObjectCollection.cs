@@ -10,27 +10,25 @@ namespace InDesign
 {
 	/// <summary>
 	/// A host collection: indexed from 1 by number (negative numbers count from the end) or by
-	/// name, as the host's collections are. Items are kept here unless a derived collection
-	/// gathers them from elsewhere.
+	/// name, as the host's collections are. Its public members are declared on this non-generic
+	/// class: Mono cannot invoke a generic class's members through the program's proxy.
 	/// </summary>
 	[Serializable]
-	public abstract class ObjectCollection<T> : ModelObject, IEnumerable where T : class
+	public abstract class ObjectCollection : ModelObject, IEnumerable
 	{
-		private readonly List<T> items = new List<T>();
+		/// <summary>The items in order.</summary>
+		internal abstract IList List { get; }
 
-		/// <summary>The items in order; a derived collection may gather them instead.</summary>
-		internal virtual IList<T> Items => items;
-
-		public int Count => Items.Count;
+		public int Count => List.Count;
 
 		public object this[object index]
 		{
 			get
 			{
-				var list = Items;
+				var list = List;
 				if (index is string name)
 				{
-					var found = list.FirstOrDefault(x => NameOf(x) == name);
+					var found = list.Cast<object>().FirstOrDefault(x => NameOf(x) == name);
 					if (found == null)
 						throw new COMException("Object not found: " + name, 33794);
 					return found;
@@ -49,20 +47,31 @@ namespace InDesign
 		public object AnyItem() => this[1];
 		public object NextItem(object obj) => this[Position(obj) + 2];
 		public object PreviousItem(object obj) => this[Position(obj)];
-		public object[] Everything() => Items.Cast<object>().ToArray();
+		public object[] Everything() => List.Cast<object>().ToArray();
 
-		public IEnumerator GetEnumerator() => Items.ToList().GetEnumerator();
+		public IEnumerator GetEnumerator() => List.Cast<object>().ToList().GetEnumerator();
 
 		private int Position(object obj)
 		{
-			int at = Items.IndexOf(obj as T);
+			int at = List.IndexOf(obj);
 			if (at < 0)
 				throw new COMException("Object is not in the collection", 33794);
 			return at;
 		}
 
-		private static string NameOf(object o) =>
-			o.GetType().GetProperty("Name")?.GetValue(o) as string;
+		private static string NameOf(object o) => o.GetType().GetProperty("Name")?.GetValue(o) as string;
+	}
+
+	/// <summary>A collection of items of one type. Items are kept here unless a derived collection gathers them from elsewhere.</summary>
+	[Serializable]
+	public abstract class ObjectCollection<T> : ObjectCollection where T : class
+	{
+		private readonly List<T> items = new List<T>();
+
+		/// <summary>The items in order; a derived collection may gather them instead.</summary>
+		internal virtual IList<T> Items => items;
+
+		internal override IList List => (IList)Items;
 
 		/// <summary>Adds a new item owned by this collection's owner and returns it.</summary>
 		internal TItem AddNew<TItem>(TItem item) where TItem : class, T

@@ -51,11 +51,7 @@ namespace InDesign
 		public Document ActiveDocument
 		{
 			get => Documents.Items.LastOrDefault(d => d.Visible) ?? Documents.Items.LastOrDefault();
-			set
-			{
-				Documents.Remove(value);
-				Documents.AddNew(value);
-			}
+			set => Documents.MoveToEnd(value);
 		}
 
 		/// <summary>Opens a saved document (or returns it if it is open already).</summary>

@@ -90,6 +90,12 @@ namespace InDesign
 			items.Insert(at, item);
 		}
 
+		internal void MoveToEnd(T item)
+		{
+			if (items.Remove(item))
+				items.Add(item);
+		}
+
 		internal void Remove(T item)
 		{
 			items.Remove(item);

@@ -90,6 +90,29 @@ namespace ParatextData.Tests
 		}
 
 		[Test]
+		public void ImportSfmText_SplitsFilesIntoBooks_SkipsABookWithChaptersOutOfOrder()
+		{
+			string folder = CopyOfSample(out ScrText scrText);
+			try
+			{
+				string file = Path.Combine(folder, "export.sfm");
+				File.WriteAllText(file, "\\id RUT\r\n\\c 1\r\n\\v 1 Imported.\r\n\\id JON\r\n\\c 2\r\n\\v 1 A.\r\n\\c 1\r\n\\v 1 B.\r\n");
+				var importer = new ImportSfmText(scrText);
+				var books = importer.ReadAndParseFilesIntoBooks(new List<string> { file });
+				Assert.That(books.Select(b => b.BookNum), Is.EqualTo(new[] { 8, 32 }));
+
+				string jonah = scrText.GetText(32);
+				Assert.That(importer.ImportBooks(importer.GetMatchingDestFiles(books), true), Is.False);
+				Assert.That(scrText.GetText(8), Is.EqualTo("\\id RUT\r\n\\c 1\r\n\\v 1 Imported.\r\n"));
+				Assert.That(scrText.GetText(32), Is.EqualTo(jonah));
+			}
+			finally
+			{
+				Directory.Delete(folder, true);
+			}
+		}
+
+		[Test]
 		public void PutText_ReplacesOneChapterOrAddsIt_KeepingTheRest()
 		{
 			string folder = CopyOfSample(out ScrText scrText);

@@ -3,12 +3,6 @@ using System.Windows.Forms;
 using NetLoc;
 using Paratext.Data;
 using Paratext.Data.ProjectFileAccess;
-using Paratext.InternalShared.Checking;
-using Paratext.InternalShared.ProjectProgress;
-using Paratext.Base.Checks;
-using Paratext.Data.RegistryServerAccess.Checking;
-using Paratext.Data.RegistryServerAccess.Checking.Verification;
-using Paratext.Data.Verification;
 using Paratext.InternalShared;
 using Timer = System.Windows.Forms.Timer;
 

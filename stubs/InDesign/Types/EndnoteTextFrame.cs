@@ -19,7 +19,7 @@ namespace InDesign
 		public void Move(object arg1, object arg2) => Record(nameof(Move));
 		public string Name { get => Get<string>(); set => Set(value); }
 		public object NextTextFrame { get => Get<object>(); set => Set(value); }
-		public object Overflows => Get<object>();
+		public bool Overflows => Get<bool>();
 		public Paragraphs Paragraphs => Get<Paragraphs>();
 		public Page ParentPage => Get<Page>();
 		public object Place(string arg1, bool arg2) => Call<object>(nameof(Place));

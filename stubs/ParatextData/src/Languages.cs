@@ -1,5 +1,5 @@
 // Replacement of outside code: language ids and a project's language, written from the callers
-// in this repo (ScrText.Settings.LanguageID.Id/.Code, ScrText.Language.*).
+// in this repo (ScrText.Settings.LanguageID.Id/.Code/.Iso639Name, ScrText.Language.*, LanguageIdHelper).
 using System;
 using System.Collections.Generic;
 
@@ -20,12 +20,42 @@ namespace Paratext.Data.Languages
 		/// <summary>The language code part of the id (before any "-" subtag).</summary>
 		public string Code => Id.Split('-')[0];
 
+		/// <summary>The English name of the language of the code (the code itself for a language the system does not know).</summary>
+		public string Iso639Name
+		{
+			get
+			{
+				try
+				{
+					var culture = System.Globalization.CultureInfo.GetCultureInfo(Code);
+					return culture.EnglishName.StartsWith("Unknown", StringComparison.Ordinal) ? Code : culture.EnglishName;
+				}
+				catch (System.Globalization.CultureNotFoundException)
+				{
+					return Code;
+				}
+			}
+		}
+
 		public static LanguageId FromEthnologueCode(string code) => new LanguageId((code ?? "").Trim());
 
 		public bool Equals(LanguageId other) => other != null && other.Id == Id;
 		public override bool Equals(object obj) => Equals(obj as LanguageId);
 		public override int GetHashCode() => Id.GetHashCode();
 		public override string ToString() => Id;
+	}
+}
+
+namespace Paratext.Data.Languages
+{
+	public static class LanguageIdHelper
+	{
+		/// <summary>The name to show for a language: its name (or, without one, its English name) and its id, "Name (id)".</summary>
+		public static string GetDisplayLanguageName(string languageName, LanguageId id)
+		{
+			string name = string.IsNullOrEmpty(languageName) ? id?.Iso639Name : languageName;
+			return string.IsNullOrEmpty(id?.Id) || name == id.Id ? name ?? "" : name + " (" + id.Id + ")";
+		}
 	}
 }
 

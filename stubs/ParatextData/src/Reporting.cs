@@ -68,6 +68,28 @@ namespace Paratext.Data.ProblemReporter
 		}
 	}
 
+	/// <summary>Writes what a problem report says of the program, the platform and the .NET version, one "      Name: value" line each.</summary>
+	public class ProblemReportDetailsCreator
+	{
+		public string CreateDetails()
+		{
+			var sb = new StringBuilder();
+			AppendProductDetails(sb);
+			AppendPlatformDetails(sb);
+			AppendDotNetVersion(sb);
+			return sb.ToString();
+		}
+
+		protected virtual void AppendProductDetails(StringBuilder sb) =>
+			sb.AppendFormat("      Data version: {0}\r\n", ParatextInfo.ParatextVersion);
+
+		protected virtual void AppendPlatformDetails(StringBuilder sb) =>
+			sb.AppendFormat("      Operating system: {0}\r\n", Environment.OSVersion);
+
+		protected virtual void AppendDotNetVersion(StringBuilder sb) =>
+			sb.AppendFormat("      Runtime: {0}\r\n", Environment.Version);
+	}
+
 	/// <summary>A failed Trace.Assert/Fail, raised as an exception by listeners that want one.</summary>
 	public class TraceFailException : Exception
 	{
@@ -97,9 +119,13 @@ namespace Paratext.Data.ProblemReporter
 
 		public static void ResetExceptionsEncountered() => ExceptionsEncountered = 0;
 
+		/// <summary>What reports say of the program and the system; the program may set its own (null: the defaults).</summary>
+		public static ProblemReportDetailsCreator DetailsCreator { get; set; }
+
 		/// <summary>
 		/// The facts every report carries, one "      Name: value" line each: the kind of report, the registered
-		/// user, the system and, when given, the project (and with includeProjects, all projects) and the exception.
+		/// user, the program and system details and, when given, the project (and with includeProjects, all
+		/// projects) and the exception.
 		/// </summary>
 		public static string CreateStandardDetails(ScrText scrText, bool includeProjects, Exception exception, Feedback.FeedbackType type)
 		{
@@ -107,9 +133,7 @@ namespace Paratext.Data.ProblemReporter
 			void Line(string name, object value) => sb.Append("      ").Append(name).Append(": ").Append(value).Append("\r\n");
 			Line("Report type", type);
 			Line("User", Users.RegistrationInfo.UserName);
-			Line("Operating system", Environment.OSVersion);
-			Line("Runtime", Environment.Version);
-			Line("Data version", ParatextInfo.ParatextVersion);
+			sb.Append((DetailsCreator ?? new ProblemReportDetailsCreator()).CreateDetails());
 			if (scrText != null)
 				Line("Project", scrText.Name + " (" + scrText.Settings.TranslationInfo.Type + ")");
 			if (includeProjects)

@@ -34,6 +34,11 @@ namespace Paratext.Data
 
 		private readonly string settingsFile;
 
+		/// <summary>A view of other projects' data (a derived class gives its settings and text).</summary>
+		protected ScrText()
+		{
+		}
+
 		/// <summary>Makes a project of this name in the projects folder, not yet saved.</summary>
 		protected ScrText(string name, bool unused)
 		{
@@ -45,9 +50,13 @@ namespace Paratext.Data
 		/// <summary>The project folder.</summary>
 		public string Directory { get; private set; }
 
-		public ProjectSettings Settings { get; }
+		public virtual ProjectSettings Settings { get; }
 
-		public string Name => Settings.Name;
+		public virtual string Name
+		{
+			get => Settings.Name;
+			set => Settings.Name = value;
+		}
 
 		public string FullName => Settings.FullName;
 
@@ -59,10 +68,13 @@ namespace Paratext.Data
 
 		public string DisplayLanguageName => Settings.LanguageName;
 
-		public ScrLanguage Language => new ScrLanguage(this);
+		public virtual ScrLanguage Language => new ScrLanguage(this);
 
 		/// <summary>Reads the project's text verse by verse.</summary>
-		public ScrParser Parser => new ScrParser(this);
+		public virtual ScrParser Parser => new ScrParser(this);
+
+		/// <summary>The project's typing corrections (AutoCorrect.txt in its folder).</summary>
+		public AutoCorrectRules AutoCorrect => new AutoCorrectRules(Path.Combine(Directory, AutoCorrectRules.FileName));
 
 		/// <summary>The project's files.</summary>
 		public ProjectFileAccess.ProjectFileManager FileManager => new ProjectFileAccess.ProjectFileManager(this);
@@ -148,13 +160,18 @@ namespace Paratext.Data
 		/// part before the first chapter). "" when the book has no file. A reference in another versification
 		/// is taken as it is: only one versification table is known here, so mapping in changes nothing.
 		/// </summary>
-		public string GetText(VerseRef vref, bool singleChapter = false, bool doMapIn = false)
+		public virtual string GetText(VerseRef vref, bool singleChapter = false, bool doMapIn = false)
 		{
-			return GetText(vref.BookNum, singleChapter ? vref.ChapterNum : -1);
+			return ReadText(vref.BookNum, singleChapter ? vref.ChapterNum : -1);
 		}
 
-		/// <summary>The whole book (chapter -1) or one chapter of it.</summary>
+		/// <summary>The whole book (chapter -1) or one chapter of it (through GetText(VerseRef, ...), which a view may override).</summary>
 		public string GetText(int bookNum, int chapterNum = -1)
+		{
+			return GetText(new VerseRef(bookNum, Math.Max(chapterNum, 0), 0, Settings.Versification), chapterNum >= 0);
+		}
+
+		private string ReadText(int bookNum, int chapterNum)
 		{
 			string path = BookFilePath(bookNum);
 			if (!File.Exists(path))

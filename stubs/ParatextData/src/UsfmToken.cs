@@ -27,6 +27,24 @@ namespace Paratext.Data
 		BeginSidebarMarker,
 	}
 
+	/// <summary>A string kept once in memory however often it stands in a text (an attribute's name).</summary>
+	public struct InternedString : IEquatable<InternedString>
+	{
+		public InternedString(string value)
+		{
+			InternalValue = value == null ? null : string.Intern(value);
+		}
+
+		public string InternalValue { get; }
+
+		public static implicit operator InternedString(string value) => new InternedString(value);
+
+		public bool Equals(InternedString other) => ReferenceEquals(InternalValue, other.InternalValue);
+		public override bool Equals(object obj) => obj is InternedString other && Equals(other);
+		public override int GetHashCode() => InternalValue?.GetHashCode() ?? 0;
+		public override string ToString() => InternalValue;
+	}
+
 	/// <summary>An attribute of a marker (name="value").</summary>
 	public sealed class NamedAttribute
 	{
@@ -36,14 +54,14 @@ namespace Paratext.Data
 			Value = value;
 		}
 
-		public string Name { get; }
+		public InternedString Name { get; }
 		public string Value { get; }
 
 		public override string ToString() => Name + "=\"" + Value + "\"";
 	}
 
 	/// <summary>One token of USFM text: a marker (with its data, e.g. a chapter number) or a run of text.</summary>
-	public sealed class UsfmToken
+	public class UsfmToken
 	{
 		public UsfmToken(UsfmTokenType type, string marker, string text, string endMarker, string data = null)
 		{
@@ -284,9 +302,10 @@ namespace Paratext.Data
 		/// white space in text is one space (unless the project preserves it), no space stands before a
 		/// new line, and right-to-left text gets direction marks where they are needed.
 		/// </summary>
-		public static string NormalizeUsfm(ScrStylesheet stylesheet, string usfm, bool rightToLeft, ScrText scrText = null)
+		public static string NormalizeUsfm(ScrStylesheet stylesheet, string usfm, bool rightToLeft, ScrText scrText = null,
+			bool preserveWhitespace = false)
 		{
-			var tokens = Tokenize(stylesheet, usfm, scrText?.Settings.PreserveWhitespace ?? false);
+			var tokens = Tokenize(stylesheet, usfm, preserveWhitespace || (scrText?.Settings.PreserveWhitespace ?? false));
 			var sb = new StringBuilder();
 			foreach (var token in tokens)
 			{

@@ -1,4 +1,3 @@
-using Paratext.InternalShared.Comments;
 using PtxUtils;
 using PtxUtils.Extensions;
 using PtxUtils.Progress;

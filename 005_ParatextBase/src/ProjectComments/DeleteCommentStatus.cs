@@ -1,5 +1,4 @@
 using Paratext.Data;
-using Paratext.InternalShared.Comments;
 using PtxUtils;
 using SIL.Scripture;
 

@@ -1,9 +1,6 @@
 using System.Windows.Forms;
 using Paratext.Base.ParatextWindows;
 using Paratext.Data;
-using ParatextData;
-using Paratext.InternalShared.Plugins;
-using Paratext.SubsystemInterfaces;
 
 namespace Paratext.Base.Plugins
 {

@@ -2,8 +2,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Paratext.Data;
 using Paratext.Data.Users;
-using Paratext.InternalShared.CommonForms;
-using Paratext.InternalShared.Plugins;
 using PtxUtils;
 
 namespace Paratext.Base.ScriptureEditor

@@ -10,9 +10,6 @@ using Paratext.Data.ProjectFileAccess;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.Repository;
 using Paratext.Data.StudyBible;
-using Paratext.InternalShared.ProjectSettingsAccess;
-using Paratext.Localization;
-using PtxUtils.Publishing;
 using Control = System.Windows.Forms.Control;
 
 namespace Paratext.Base.StudyBible

@@ -181,7 +181,7 @@ namespace Paratext.Base
 		/// <summary>
 		/// The page of the list: header, one table row per item as RenderItem gives it, footer.
 		/// </summary>
-		public string GetHtml()
+		private string GetHtml()
 		{
 			var html = new StringBuilder();
 			html.Append("<html><head><meta charset='utf-8'/><style>");

@@ -74,7 +74,6 @@ namespace Paratext.Base
 		private static string updateInfoUrl;
 
 		public static string AppName { get; private set; }
-		public static string DownloadFolder { get; private set; }
 		public static Product[] CurrentProducts { get; private set; } = new Product[0];
 
 		/// <summary>
@@ -82,11 +81,14 @@ namespace Paratext.Base
 		/// </summary>
 		public static bool LastQuerySuccessful { get; private set; }
 
+		/// <param name="appName">the program's name, shown in messages</param>
+		/// <param name="infoUrl">address of the update information file</param>
+		/// <param name="downloadFolder">where updates are downloaded; BITSUpdater.Setup is given it too</param>
+		/// <param name="products">the installed products</param>
 		public static void Setup(string appName, string infoUrl, string downloadFolder, Product[] products)
 		{
 			AppName = appName;
 			updateInfoUrl = infoUrl;
-			DownloadFolder = downloadFolder;
 			CurrentProducts = products ?? new Product[0];
 		}
 

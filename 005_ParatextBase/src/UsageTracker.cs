@@ -112,14 +112,6 @@ namespace Paratext.Base
 		}
 
 		/// <summary>
-		/// The records not yet sent.
-		/// </summary>
-		public int PendingCount
-		{
-			get { lock (syncHandle) return data.Root.Elements("Usage").Count(); }
-		}
-
-		/// <summary>
 		/// Sends the kept records to the usage server; they are removed only once the server has
 		/// taken them, so records wait for the next upload while it can't be reached.
 		/// </summary>

@@ -20,9 +20,10 @@ namespace ParatextBase.Tests
 				list.RenderItem += (s, e) => e.Html = "<td>" + names[e.Index] + "</td>";
 				var reported = new List<int>();
 				list.SelectedIndexChanged += (s, e) => reported.Add(e.SelectedIndex);
+				list.CreateControl();
 				list.ItemCount = names.Count;
 
-				string html = list.GetHtml();
+				string html = list.HtmlEditor.GetDocumentSource();
 				StringAssert.Contains("<th>Book</th>", html);
 				Assert.Less(html.IndexOf("<td>GEN</td>"), html.IndexOf("<td>LEV</td>"));
 

@@ -19,8 +19,6 @@ namespace Paratext.Base.Archiving
 
 		public string XPath { get; }
 		public string Message { get; }
-
-		public override string ToString() => XPath + ": " + Message;
 	}
 
 	/// <summary>
@@ -72,7 +70,7 @@ namespace Paratext.Base.Archiving
 	}
 
 	/// <summary>
-	/// Shows fields of an entry's metadata for editing; each field edits the text at one XPath of
+	/// Shows fields of an entry's metadata; each field holds the text at one XPath of
 	/// the metadata kept in the project workspace.
 	/// </summary>
 	public abstract class EditMetadataControl : UserControl
@@ -82,7 +80,6 @@ namespace Paratext.Base.Archiving
 		protected readonly ProjectWorkspaceManager workspaceManager;
 		protected XmlDocument metadata;
 		private readonly TableLayoutPanel fields = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, AutoScroll = true };
-		private readonly Dictionary<string, TextBox> fieldBoxes = new Dictionary<string, TextBox>();
 
 		protected EditMetadataControl(DBLUser user, bool isExistingEntry, ProjectWorkspaceManager workspaceManager)
 		{
@@ -117,29 +114,9 @@ namespace Paratext.Base.Archiving
 			var box = new TextBox { Dock = DockStyle.Fill, Text = metadata?.SelectSingleNode(xpath)?.InnerText ?? "" };
 			fields.Controls.Add(new Label { Text = label, AutoSize = true, Anchor = AnchorStyles.Left });
 			fields.Controls.Add(box);
-			fieldBoxes[xpath] = box;
 		}
 
 		protected abstract List<ValidationError> FindValidationErrors();
-
-		/// <summary>
-		/// Writes the fields back into the metadata and saves it in the workspace when it is
-		/// valid.
-		/// </summary>
-		/// <returns>the problems found; none when the metadata was saved</returns>
-		public List<ValidationError> SaveChanges()
-		{
-			foreach (var field in fieldBoxes)
-			{
-				var node = metadata.SelectSingleNode(field.Key);
-				if (node != null)
-					node.InnerText = field.Value.Text;
-			}
-			var errors = FindValidationErrors();
-			if (errors.Count == 0)
-				workspaceManager.SaveMetadata(metadata);
-			return errors;
-		}
 	}
 
 	/// <summary>

@@ -21,15 +21,9 @@ namespace Paratext.Base.DBLServices
 		public Name(XElement name)
 		{
 			Id = name.Attribute("id")?.Value;
-			Abbreviation = name.Element("abbr")?.Value;
-			Short = name.Element("short")?.Value;
-			Long = name.Element("long")?.Value;
 		}
 
 		public string Id { get; }
-		public string Abbreviation { get; }
-		public string Short { get; }
-		public string Long { get; }
 	}
 
 	/// <summary>
@@ -45,12 +39,10 @@ namespace Paratext.Base.DBLServices
 	}
 
 	/// <summary>
-	/// A metadata key with the XPath it stands for and the value found there.
+	/// The value found at the place a metadata key stands for.
 	/// </summary>
 	public class DBLMetadataKeyValuePair
 	{
-		public string Key { get; set; }
-		public string XPath { get; set; }
 		public string XPathValue { get; set; }
 	}
 
@@ -73,7 +65,7 @@ namespace Paratext.Base.DBLServices
 		};
 
 		/// <summary>
-		/// Returns the key's XPath and the value found there, or null when the key is unknown or
+		/// Returns the value found at the key's XPath, or null when the key is unknown or
 		/// the document has nothing at that place.
 		/// </summary>
 		public static DBLMetadataKeyValuePair GetKeyValuePair(XmlDocument doc, string key)
@@ -83,7 +75,7 @@ namespace Paratext.Base.DBLServices
 			var node = doc.SelectSingleNode(xpath);
 			if (node == null)
 				return null;
-			return new DBLMetadataKeyValuePair { Key = key, XPath = xpath, XPathValue = node.InnerText };
+			return new DBLMetadataKeyValuePair { XPathValue = node.InnerText };
 		}
 	}
 

@@ -78,5 +78,29 @@ namespace Paratext.Base.SharedSettings
 			get => (string)this[nameof(HighlightColor)];
 			set => this[nameof(HighlightColor)] = value;
 		}
+
+		/// <summary>Font of each project as the user overrode it: "name:size:features:lang" by project name.</summary>
+		[UserScopedSetting]
+		public SerializableStringDictionary ProjectFontOverrides
+		{
+			get => (SerializableStringDictionary)this[nameof(ProjectFontOverrides)];
+			set => this[nameof(ProjectFontOverrides)] = value;
+		}
+
+		/// <summary>The note editor window's saved state.</summary>
+		[UserScopedSetting]
+		public Paratext.Base.ProjectComments.CommentEditorFormMemento CommentEditorFormMemento
+		{
+			get => (Paratext.Base.ProjectComments.CommentEditorFormMemento)this[nameof(CommentEditorFormMemento)];
+			set => this[nameof(CommentEditorFormMemento)] = value;
+		}
+
+		/// <summary>Names of the projects the note editor compares with.</summary>
+		[UserScopedSetting]
+		public System.Collections.Specialized.StringCollection CommentEditorForm_MultiTexts
+		{
+			get => (System.Collections.Specialized.StringCollection)this[nameof(CommentEditorForm_MultiTexts)];
+			set => this[nameof(CommentEditorForm_MultiTexts)] = value;
+		}
 	}
 }

@@ -12,7 +12,7 @@ using PublishingAssistant.Utilities;
 #nullable enable
 namespace PublishingAssistant
 {
-	public static class PAGlobal
+	public static partial class PAGlobal
 	{
 		#region IDVersion
 		public static IDApplicationVersion? IDVersion;

@@ -33,14 +33,14 @@ namespace System.Net.BITS
 
 	public class JobProgress
 	{
-		public long BytesTotal { get; internal set; }
-		public long BytesTransferred { get; internal set; }
+		public ulong BytesTotal { get; internal set; }
+		public ulong BytesTransferred { get; internal set; }
 	}
 
 	public class FileProgress
 	{
-		public long BytesTotal { get; internal set; }
-		public long BytesTransferred { get; internal set; }
+		public ulong BytesTotal { get; internal set; }
+		public ulong BytesTransferred { get; internal set; }
 	}
 
 	public class JobError
@@ -57,7 +57,7 @@ namespace System.Net.BITS
 			RemoteFileName = remoteFileName;
 			LocalFileName = localFileName;
 			if (type != JobType.Download && System.IO.File.Exists(localFileName))
-				FileProgress.BytesTotal = new System.IO.FileInfo(localFileName).Length;
+				FileProgress.BytesTotal = (ulong)new System.IO.FileInfo(localFileName).Length;
 		}
 
 		public string RemoteFileName { get; }
@@ -112,8 +112,8 @@ namespace System.Net.BITS
 		public bool AutoComplete { get; set; }
 		public bool AutoCancelOnError { get; set; }
 		public bool AutoCancelOnTransientError { get; set; }
-		public int NoProgressTimeout { get; set; }
-		public int MinimumRetryDelay { get; set; }
+		public uint NoProgressTimeout { get; set; }
+		public uint MinimumRetryDelay { get; set; }
 		public Credentials Credentials { get; private set; }
 
 		public bool CanActivate => State == JobState.Suspended;

@@ -1,13 +1,13 @@
-// The positions in InDesign's geometric bounds arrays ([top, left, bottom, right]) under the
-// names the program's callers use for them (IDBound, IDGeometricBound take them).
+// The positions in InDesign's geometric bounds arrays ([top, left, bottom, right], PAGlobal.GB_*)
+// under the other names the program's callers use for them (IDBound, IDGeometricBound take them).
 namespace PublishingAssistant.Extensions
 {
 	public static class ObjectExtensions
 	{
-		public const int GB_TOP = 0;
-		public const int GB_LEFT = 1;
-		public const int GB_BOTTOM = 2;
-		public const int GB_RIGHT = 3;
+		public const int GB_TOP = PAGlobal.GB_TOP;
+		public const int GB_LEFT = PAGlobal.GB_LEFT;
+		public const int GB_BOTTOM = PAGlobal.GB_BOTTOM;
+		public const int GB_RIGHT = PAGlobal.GB_RIGHT;
 	}
 }
 

@@ -18,7 +18,6 @@ using PtxUtils.Progress;
 using PublishingAssistant.Utilities;
 
 using SIL.Scripture;
-using SIL.WritingSystems;
 
 namespace PublishingAssistant
 {

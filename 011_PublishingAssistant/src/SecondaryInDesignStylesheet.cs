@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using PtxUtils;
 using PublishingAssistant.Utilities;
-using SIL.PublishingSolution;
 using Path = System.IO.Path;
 
 namespace PublishingAssistant

@@ -1,5 +1,4 @@
 using System;
-using SIL.Reporting;
 using PublishingAssistant.DocumentNotes;
 using System.Collections.Generic;
 using System.Globalization;

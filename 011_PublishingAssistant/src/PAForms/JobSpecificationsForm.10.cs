@@ -1,5 +1,4 @@
 using PtxUtils;
-using SIL.Xml;
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -11,7 +11,6 @@ using Newtonsoft.Json;
 using NetLoc;
 using Paratext.Data;
 using Paratext.Data.ProjectSettingsAccess;
-using Paratext.Data.Repository;
 using Paratext.Data.Users;
 using PtxUtils;
 using PtxUtils.Progress;

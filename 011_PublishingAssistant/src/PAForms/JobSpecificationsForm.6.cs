@@ -14,7 +14,6 @@ using Paratext.Data.ProjectFileAccess;
 using Paratext.Data.ProjectSettingsAccess;
 using PtxUtils;
 using SIL.Scripture;
-using SIL.ObjectModel;
 
 namespace PublishingAssistant.PAForms
 {

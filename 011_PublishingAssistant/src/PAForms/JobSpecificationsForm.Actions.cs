@@ -15,7 +15,6 @@ using PublishingAssistant.Utilities;
 using Paratext.Data;
 using Paratext.Data.ProjectFileAccess;
 using SIL.Scripture;
-using SIL.WritingSystems;
 using static PublishingAssistant.PAForms.JobSpecificationsFormConfiguration;
 using static PublishingAssistant.PAGlobal;
 using static PtxUtils.ErrorUtils;

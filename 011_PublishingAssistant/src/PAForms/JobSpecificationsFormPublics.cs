@@ -7,7 +7,6 @@ namespace PublishingAssistant.PAForms
     using System.Windows.Forms;
     using Paratext.Base;
     using Paratext.Data;
-    using Paratext.Data.ScriptureProcessing;
     using NetLoc;
     using PtxUtils;
     using PublishingAssistant.Documents;

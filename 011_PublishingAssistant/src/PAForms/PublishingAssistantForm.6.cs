@@ -8,7 +8,6 @@ using System.Net.NetworkInformation;
 using NetLoc;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
-using Paratext.PluginInterfaces;
 using PtxUtils;
 
 // ReSharper disable LocalizableElement

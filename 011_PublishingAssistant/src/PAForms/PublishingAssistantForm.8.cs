@@ -2,11 +2,9 @@
 
 using InDesign;
 using NetLoc;
-using Paratext.PublishingAssistant;
 using PublishingAssistant.PAScripting;
 using PublishingAssistant.Properties;
 using PublishingAssistant.Utilities;
-using SIL.PublishingSolution;
 using System;
 using System.Collections.Generic;
 using System.IO;

@@ -6,9 +6,7 @@ namespace PublishingAssistant.PAForms
 	using Paratext.Data;
 	using Paratext.Data.Feedback;
 	using Paratext.Data.ProblemReporter;
-	using Paratext.Data.Terminology;
 	using Paratext.Data.Users;
-	using Paratext.Data.WritingSystems;
 	using Paratext.Data.Languages;
 	using Paratext.Base.Themes;
 	using Microsoft.CSharp;
@@ -26,7 +24,6 @@ namespace PublishingAssistant.PAForms
 	using PublishingAssistant.PAForms.Controls;
 	using PublishingAssistant.Utilities;
 	using SIL.Scripture;
-	using SIL.WritingSystems;
 	using System;
 	using System.Diagnostics;
 	using System.Diagnostics.CodeAnalysis;

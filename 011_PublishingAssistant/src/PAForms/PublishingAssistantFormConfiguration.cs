@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using Paratext.Data.Repository;
 using PtxUtils;
 using Newtonsoft.Json;
 using DiffPlex.DiffBuilder.Model;
@@ -13,7 +12,6 @@ using InDesign;
 using System.Windows.Controls;
 using System.Windows;
 using DiffPlex.DiffBuilder;
-using Paratext.Data.Text;
 using Paratext.Data.Languages;
 
 namespace PublishingAssistant.PAForms

@@ -12,7 +12,6 @@ using Paratext.Data.RegistryServerAccess;
 using Paratext.Data.Users;
 using PublishingAssistant.Utilities;
 using SIL.Scripture;
-using SIL.Xml;
 using LibGit2Sharp;
 using RepositoryNotFoundException = LibGit2Sharp.RepositoryNotFoundException; // Block other ambiguous names.
 using System.IO;

@@ -4,10 +4,8 @@ using System.Linq;
 using System.Windows.Forms;
 using Paratext.Data;
 using PtxUtils;
-using Paratext.Data.Repository;
 using NetLoc;
 using PtxUtils.UI;
-using Paratext.Data.UserAccess;
 
 namespace PublishingAssistant.PAForms
 {

@@ -5,7 +5,6 @@ using System.IO;
 using System.Text;
 using PublishingAssistant.Headers;
 using PublishingAssistant.Utilities.Migration;
-using SIL.PublishingSolution;
 using SIL.Scripture;
 using Path = System.IO.Path;
 

@@ -6,13 +6,11 @@ using Paratext.Data;
 using Paratext.Data.Users;
 using SIL.Extensions;
 using SIL.IO;
-using SIL.Reporting;
 using SIL.Scripture;
 using PublishingAssistant.PAForms;
 using System;
 using System.IO;
 using System.Text.RegularExpressions;
-using SIL.PlatformUtilities;
 
 namespace PublishingAssistant.Utilities
 {

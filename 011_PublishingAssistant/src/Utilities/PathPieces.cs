@@ -1,7 +1,6 @@
 using Paratext.Data;
 using System;
 using System.IO;
-using SIL.PlatformUtilities;
 using NetLoc;
 
 namespace PublishingAssistant.Utilities

@@ -1,5 +1,4 @@
 using PublishingAssistant.Properties;
-using SIL.Reporting;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;

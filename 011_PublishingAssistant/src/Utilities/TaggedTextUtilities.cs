@@ -12,7 +12,6 @@ using PtxUtils;
 using NetLoc;
 using SIL.Extensions;
 using Paratext.Data;
-using Paratext.Data.Projects;
 
 namespace PublishingAssistant.Utilities
 {

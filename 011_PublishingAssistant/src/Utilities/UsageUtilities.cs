@@ -3,7 +3,6 @@ using PtxUtils;
 using NetLoc;
 using Paratext.Data;
 using Paratext.Data.ProjectComments;
-using Paratext.Data.ProjectNotes;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.Users;
 using SIL.Extensions;

@@ -1,4 +1,3 @@
-using Paratext.PluginInterfaces;
 using System;
 using System.Collections.Generic;
 using System.Linq;

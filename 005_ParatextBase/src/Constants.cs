@@ -38,13 +38,14 @@ namespace Paratext.Base
 	}
 
 	/// <summary>
-	/// None is last, so Warning has the value 0 and is the default.
+	/// Warning is first, so it has the value 0 and is the default.
 	/// </summary>
 	public enum RibbonIconType
 	{
 		Warning,
 		Error,
 		None,
+		Confirmation,
 	}
 
 	public enum RibbonMessageType

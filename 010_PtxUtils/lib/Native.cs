@@ -178,4 +178,14 @@ namespace PtxUtils
 			return true;
 		}
 	}
+
+	public static class GDI32
+	{
+		/// <summary>The screen's text scaling: its dots per inch over the standard 96 (1.25 for 125%).</summary>
+		public static float GetScalingFactor()
+		{
+			using (var graphics = System.Drawing.Graphics.FromHwnd(IntPtr.Zero))
+				return graphics.DpiY / 96f;
+		}
+	}
 }

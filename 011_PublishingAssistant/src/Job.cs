@@ -9,6 +9,7 @@ using PublishingAssistant.Documents;
 using PublishingAssistant.StudyBible;
 using PublishingAssistant.Utilities;
 using SIL.Scripture;
+using PublishingAssistant.Extensions;
 
 namespace PublishingAssistant
 {

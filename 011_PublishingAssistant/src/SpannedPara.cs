@@ -1,6 +1,7 @@
 using System;
 using System.Linq;
 using PublishingAssistant.Utilities;
+using PublishingAssistant.Extensions;
 
 namespace PublishingAssistant
 {

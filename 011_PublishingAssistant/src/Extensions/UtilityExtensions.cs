@@ -20,6 +20,9 @@ namespace PublishingAssistant
 	/// </summary>
 	public static class UtilityExtensions
 	{
+		// ListUtilities: the collection's items as a list of the given type
+		public static List<T> IDToList<T>(this Object idCollection) => PublishingAssistant.Utilities.ListUtilities.IDItemToList<T>(idCollection);
+
 		// IDO
 		public static void ApplyObjectStyle(this Object o, InDesign.ObjectStyle os, bool clearOverrides, bool clearOverridesThruRootStyle) => PublishingAssistant.IDO.ApplyObjectStyle(o, os, clearOverrides, clearOverridesThruRootStyle);
 		public static string Contents(this Object o) => PublishingAssistant.IDO.Contents(o);

@@ -27,6 +27,7 @@ using PublishingAssistant.StudyBible;
 using ParatextText = Paratext.Data;
 using SIL.Scripture;
 using System.ComponentModel;
+using PublishingAssistant.Extensions;
 
 namespace PublishingAssistant.PAForms
 {

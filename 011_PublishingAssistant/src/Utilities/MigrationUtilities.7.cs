@@ -6,6 +6,7 @@ using System.Text;
 using PublishingAssistant.Headers;
 using PublishingAssistant.Utilities.Migration;
 using SIL.Scripture;
+using PublishingAssistant.Extensions;
 using Path = System.IO.Path;
 
 namespace PublishingAssistant.Utilities

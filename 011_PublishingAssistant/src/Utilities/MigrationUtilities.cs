@@ -13,6 +13,7 @@ using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using PublishingAssistant.Extensions;
 using Directory = System.IO.Directory;
 using File = System.IO.File;
 using Path = System.IO.Path;

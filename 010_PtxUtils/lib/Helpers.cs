@@ -76,6 +76,17 @@ namespace PtxUtils
 		}
 	}
 
+	public static class ArrayExtensions
+	{
+		/// <summary>A new array of the length elements that start at index.</summary>
+		public static T[] SubArray<T>(this T[] array, int index, int length)
+		{
+			var result = new T[length];
+			Array.Copy(array, index, result, 0, length);
+			return result;
+		}
+	}
+
 	public static class EnumUtils
 	{
 		public static IEnumerable<T> GetValues<T>() where T : struct => Enum.GetValues(typeof(T)).Cast<T>();

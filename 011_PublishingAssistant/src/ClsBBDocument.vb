@@ -692,7 +692,7 @@ SkipThisElement:
     End If
 
     Dim styleReference As InDesign.ParagraphStyle = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("head")
-    Dim refLineSize As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(styleReference), MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+    Dim refLineSize As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(styleReference), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
     '
     ' Create a text frame tf that is up at the top of the margins including up through the header space below.
@@ -710,7 +710,7 @@ SkipThisElement:
     ' The header sits above the top margin and is one line plus 1pt tall. With a 36pt top margin,
     ' 12pt leading and 6pt space below, it runs from 18pt to 31pt.
     gb(0) = pg.IDBounds(0) + m_CommonDoc.DocPrefs.TopMargin - (refLineSize + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
-    gb(2) = gb(0) + refLineSize + UnitUtilities.ConvertUnits(1, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+    gb(2) = gb(0) + refLineSize + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
     tfReference.TextFramePreferences.VerticalJustification = InDesign.idVerticalJustification.idTopAlign
 
     ' A DefaultHeader takes precedence. Otherwise the header file is placed and its text is stored
@@ -792,13 +792,13 @@ SkipThisElement:
     IDUtilities.EnsureParagraphStyleExists("foot LeftPg", m_CommonDoc.IdDoc, "foot")
 
     Dim psFoot As InDesign.ParagraphStyle = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("foot")
-    Dim footLineSize As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(psFoot), MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+    Dim footLineSize As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(psFoot), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
     gb = tfFooter.IDGeometricBounds
     If m_CommonDoc.DocPrefs.FooterNotEmpty Then
       ' A non-empty footer sits below the bottom margin and is one footer line plus 1pt tall.
       gb(2) = pg.IDBounds(2) - m_CommonDoc.DocPrefs.BottomMargin + (footLineSize + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
-      gb(0) = gb(2) - footLineSize - UnitUtilities.ConvertUnits(1, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+      gb(0) = gb(2) - footLineSize - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
       If m_CommonDoc.DocPrefs.CJKLayout Then
         IDO.SetStoryOrientation(tfFooter.ParentStory.StoryPreferences, InDesign.idHorizontalOrVertical.idHorizontal)
       End If
@@ -816,13 +816,13 @@ SkipThisElement:
         tfFooter.TextFramePreferences.VerticalJustification = InDesign.idVerticalJustification.idBottomAlign
       Else
         ' empty but not supposed to have a page border; make frame small for overlapping of ledger.
-        footLineSize = UnitUtilities.ConvertUnits(1 / 10, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        footLineSize = UnitUtilities.ConvertUnits(1 / 10, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
 
-        gb(2) = pg.IDBounds(2) - m_CommonDoc.DocPrefs.BottomMargin + (5 * (footLineSize + UnitUtilities.ConvertUnits(1, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)))
+        gb(2) = pg.IDBounds(2) - m_CommonDoc.DocPrefs.BottomMargin + (5 * (footLineSize + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)))
 
 
-        gb(0) = gb(2) - footLineSize - UnitUtilities.ConvertUnits(1, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        gb(0) = gb(2) - footLineSize - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
       End If
 
     End If
@@ -870,8 +870,8 @@ SkipThisElement:
     gb = tfNote.IDGeometricBounds
     ' The note frame starts 0.1 pica below the bottom margin and is almost zero height. Notes
     ' placed later make it grow.
-    gb(0) = pg.IDBounds(2) - pg.MarginPreferences.IDBottom + UnitUtilities.ConvertUnits(0.1, MeasuringUnits.Picas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
-    gb(2) = gb(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.Picas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)  ' height should get larger as more paragraphs are added
+    gb(0) = pg.IDBounds(2) - pg.MarginPreferences.IDBottom + UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
+    gb(2) = gb(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)  ' height should get larger as more paragraphs are added
     AdjustGbLeftRightNoteFrameMargins(pg, gb, m_CommonDoc.DocPrefs, tfNote)
 
     tfNote.GeometricBounds = gb
@@ -1194,8 +1194,8 @@ SkipThisElement:
       If (frCurrent.IDContents = vbCr OrElse frCurrent.IDContents = vbCr & " ") AndAlso
       Not frCurrent.Overflows Then ' for some reason spaces (correctly) are showing up before the para.break. 
 
-        Gb(0) = pg.MarginPreferences.IDTop - UnitUtilities.ConvertUnits(0.02, MeasuringUnits.Picas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
-        Gb(2) = Gb(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.Picas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)   ' height should get larger as more paragraphs are added
+        Gb(0) = pg.MarginPreferences.IDTop - UnitUtilities.ConvertUnits(0.02, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
+        Gb(2) = Gb(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)   ' height should get larger as more paragraphs are added
         frCurrent.GeometricBounds = Gb
         Exit Do
       End If

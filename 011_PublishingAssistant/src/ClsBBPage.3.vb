@@ -78,7 +78,7 @@ Partial Public Class ClsBBPage
         ' The first rule ends just above the highest object on the page, less its top wrap offset.
         ' For example, an object top of 500 with a wrap offset of 6 gives 494. It is clamped to
         ' the bottom margin below.
-        Dim FStartingRuleBottom As Double = DoubleArray(LowestFig.GeometricBounds)(0) - MyTextWrapOffset(LowestFig.TextWrapPreferences.TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
+        Dim FStartingRuleBottom As Double = Module1.DoubleArray(LowestFig.GeometricBounds)(0) - IDUtilities.MyTextWrapOffset(LowestFig.TextWrapPreferences.TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
 
         Dim FPageMarginBottom As Double = m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom 'rules don't go below the bottom margin
         If FStartingRuleBottom > FPageMarginBottom Then FStartingRuleBottom = FPageMarginBottom
@@ -91,10 +91,10 @@ Partial Public Class ClsBBPage
         ' The rule's box is scaled by 10,000,000 so GbIntersection compares large numbers. Its
         ' left and right are widened by half the stroke weight, so a figure touching the drawn
         ' stroke still counts as overlapping.
-        gbInt(2) = ConvertUnits(picGB(2), MeasuringUnits.idPoints, MeasuringUnits.idInches, 2, m_IDDoc) * 10000000 'we put the gutter rule in tenths of an inch because we need to get the overlap right
-        gbInt(1) = (ConvertUnits(picGB(1), MeasuringUnits.idPoints, MeasuringUnits.idInches, 1, m_IDDoc) - (Fgr.StrokeWeight / 12) / 2) * 10000000
-        gbInt(3) = (ConvertUnits(picGB(3), MeasuringUnits.idPoints, MeasuringUnits.idInches, 1, m_IDDoc) + (Fgr.StrokeWeight / 12) / 2) * 10000000
-        gbInt(0) = (ConvertUnits(picGB(0), MeasuringUnits.idPoints, MeasuringUnits.idInches, 2, m_IDDoc) * 10000000)
+        gbInt(2) = ConvertUnits(picGB(2), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 2, m_IDDoc) * 10000000 'we put the gutter rule in tenths of an inch because we need to get the overlap right
+        gbInt(1) = (ConvertUnits(picGB(1), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 1, m_IDDoc) - (Fgr.StrokeWeight / 12) / 2) * 10000000
+        gbInt(3) = (ConvertUnits(picGB(3), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 1, m_IDDoc) + (Fgr.StrokeWeight / 12) / 2) * 10000000
+        gbInt(0) = (ConvertUnits(picGB(0), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 2, m_IDDoc) * 10000000)
 
         ' The intro frame is cut first. AdjustAndCreateRulesForPic may delete Fgr and, through
         ' ByRef, replace it with a new rule below the picture.
@@ -123,10 +123,10 @@ Partial Public Class ClsBBPage
                 ' Figure bounds use the same scale as gbInt but are not widened. gbInt still holds
                 ' the first rule's span, so every figure is tested against that original rule, not
                 ' against the rule pieces made since.
-                gbInto(2) = ConvertUnits(picGBo(2), MeasuringUnits.idPoints, MeasuringUnits.idInches, 2, m_IDDoc) * 10000000 'we put the gutter rule in tenths of an inch because we need to get the overlap right
-                gbInto(1) = (ConvertUnits(picGBo(1), MeasuringUnits.idPoints, MeasuringUnits.idInches, 1, m_IDDoc)) * 10000000
-                gbInto(3) = (ConvertUnits(picGBo(3), MeasuringUnits.idPoints, MeasuringUnits.idInches, 1, m_IDDoc)) * 10000000
-                gbInto(0) = (ConvertUnits(picGBo(0), MeasuringUnits.idPoints, MeasuringUnits.idInches, 2, m_IDDoc) * 10000000)
+                gbInto(2) = ConvertUnits(picGBo(2), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 2, m_IDDoc) * 10000000 'we put the gutter rule in tenths of an inch because we need to get the overlap right
+                gbInto(1) = (ConvertUnits(picGBo(1), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 1, m_IDDoc)) * 10000000
+                gbInto(3) = (ConvertUnits(picGBo(3), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 1, m_IDDoc)) * 10000000
+                gbInto(0) = (ConvertUnits(picGBo(0), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 2, m_IDDoc) * 10000000)
 
                 gbOverlap = GbIntersection(gbInt, gbInto)
                 If IsNothing(gbOverlap) = False Then
@@ -164,7 +164,7 @@ Partial Public Class ClsBBPage
         If m_BodyUnderIntro IsNot Nothing AndAlso m_IntroFrame IsNot Nothing Then
             ' This second rule starts below the intro frame plus its bottom wrap offset and ends
             ' just under the last line of the body frame pushed down by it.
-            Fgr = CreateGutterRule(m_Pg, m_IdDoc, m_docPrefs, FStartingRuleBottom, m_IntroFrame.IDGeometricBounds(2) + MyTextWrapOffset(m_IntroFrame.TextWrapPreferences.TextWrapOffset)(2)) 'bug 282 Dec06
+            Fgr = CreateGutterRule(m_Pg, m_IdDoc, m_docPrefs, FStartingRuleBottom, m_IntroFrame.IDGeometricBounds(2) + IDUtilities.MyTextWrapOffset(m_IntroFrame.TextWrapPreferences.TextWrapOffset)(2)) 'bug 282 Dec06
             picGB = Fgr.IDGeometricBounds()
             picGB(2) = GetBaseline(GetLastLineInTf(m_BodyUnderIntro)) + m_docPrefs.DescenderHeight + m_docPrefs.ColumnGutterRuleBottomOffset
             If picGB(2) - picGB(0) <= m_docPrefs.BodyLineSize OrElse picGB(0) > picGB(2) Then
@@ -302,7 +302,7 @@ Partial Public Class ClsBBPage
             For FCnt As Integer = 0 To m_figImages.Count - 2
                 Dim image1 As Object = m_figImages(FCnt)
                 Dim image2 As Object = m_figImages(FCnt + 1)
-                If DoubleArray(image2.GeometricBounds)(0) < DoubleArray(image1.GeometricBounds)(0) Then
+                If Module1.DoubleArray(image2.GeometricBounds)(0) < Module1.DoubleArray(image1.GeometricBounds)(0) Then
                     'rearrange
                     m_figImages.RemoveAt(FCnt + 1)
                     m_figImages.Insert(FCnt, image2)
@@ -317,12 +317,12 @@ Partial Public Class ClsBBPage
 
     Private Sub AdjustAndCreateRulesForPic(ByVal curPic As Object, ByRef curRule As InDesign.GraphicLine, ByVal ruleBottom As Double)
 
-        Dim picGB() = DoubleArray(curPic.GeometricBounds)
-        Dim gbInt = DoubleArray(curRule.GeometricBounds)
+        Dim picGB() = Module1.DoubleArray(curPic.GeometricBounds)
+        Dim gbInt = Module1.DoubleArray(curRule.GeometricBounds)
         Dim offset As Double 'Progress #5
         Dim limitedLines As Tuple(Of Double, Double) = LimitedBaseLines(picGB(0))
 
-        gbInt(2) = picGB(0) - MyTextWrapOffset(curPic.TextWrapPreferences.TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
+        gbInt(2) = picGB(0) - IDUtilities.MyTextWrapOffset(curPic.TextWrapPreferences.TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
 
         ' If the cut lands less than one body line below a baseline, the rule ends at that
         ' baseline plus descender and offset. The next-lowest baseline is tried before the lowest.
@@ -343,7 +343,7 @@ Partial Public Class ClsBBPage
         'If the picture is very near the top of the page then we will often not want a gutter rule next to it.
         If DoubleEquals(curPic.GeometricBounds(2), m_NoteFrame.GeometricBounds(0), m_docPrefs.BodyLineSize) Then Exit Sub
 
-        offset = MyTextWrapOffset(curPic.TextWrapPreferences.textWrapOffset)(2) 'Progress #5
+        offset = IDUtilities.MyTextWrapOffset(curPic.TextWrapPreferences.textWrapOffset)(2) 'Progress #5
         Dim loc2 As Double = curPic.GeometricBounds(2) + offset + m_docPrefs.ColumnGutterRuleTopOffset
         ' The new rule runs from under the picture, past its bottom wrap offset, down to
         ' ruleBottom. ByRef hands it back to the caller.
@@ -422,7 +422,7 @@ Partial Public Class ClsBBPage
         SetStoryDirection(m_ColumnBalanceFrame, m_docPrefs)
         m_ColumnBalanceFrame.Label = "ColumnBalance"
         m_ColumnBalanceFrame.TextFramePreferences.TextColumnCount = 1
-        MySetTextWrapType(m_ColumnBalanceFrame, "idBoundingBoxTextWrap") 'Progress #5
+        IDUtilities.MySetTextWrapType(m_ColumnBalanceFrame, "idBoundingBoxTextWrap") 'Progress #5
         ' The top wrap offset keeps body text a little more than one descender clear of the frame.
         m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset = New Object() {Str(m_docPrefs.DescenderHeight * 1.1), "0", "0", "0"} 'bug #176
         m_ColumnBalanceFrame.SendToBack()
@@ -449,10 +449,10 @@ Partial Public Class ClsBBPage
 
             ' The top wrap offset has pushed past the bottom, so the wrap is zeroed and the frame
             ' reduced to 0.001 inch tall. Any further overflow raises the error above.
-            If Fgb(0) + MyTextWrapOffset(m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset)(0) > Fgb(2) Then
+            If Fgb(0) + IDUtilities.MyTextWrapOffset(m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset)(0) > Fgb(2) Then
                 'This value can't go this low for some reason so we have to shorten the NoteFrame
                 m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset = New Object() {"0", "0", "0", "0"} 'There seems to be a strange glitch where the TextWrapOffset must be set to zero in order to be set to the original value. If not, then there is an error
-                Fgb(0) = Fgb(2) + ConvertUnits(0.001, MeasuringUnits.idInches, MeasuringUnits.idPoints, 2, m_CommonDoc.IdDoc)
+                Fgb(0) = Fgb(2) + ConvertUnits(0.001, MeasuringUnits.MuInches, MeasuringUnits.MuPoints, 2, m_CommonDoc.IdDoc)
                 FOkFrame = False
 
             Else

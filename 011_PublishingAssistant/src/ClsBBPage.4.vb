@@ -302,7 +302,7 @@ Partial Public Class ClsBBPage
 		shrinkExpandAtMinMaxLimits = False
 		Dim lowerColBottom As Object
 		If m_DocPrefs.NumberOfColumns = 1 Then
-			wrapOffset = MyTextWrapOffset(pageColumnsBottom.TextWrapPreferences.TextWrapOffset)(0)
+			wrapOffset = IDUtilities.MyTextWrapOffset(pageColumnsBottom.TextWrapPreferences.TextWrapOffset)(0)
 			lineTolerance = m_DocPrefs.BodyLineSize
 			If Not m_ColumnBalanceFrame Is Nothing OrElse Module1.DoubleArray(pageColumnsBottom.GeometricBounds)(0) - wrapOffset - GetBaseline(col1Bottom) < m_DocPrefs.BodyLineSize Then balanced = True
 		Else
@@ -322,7 +322,7 @@ Partial Public Class ClsBBPage
 				Else
 					lowerColBottom = col1Bottom
 				End If
-				wrapOffset = MyTextWrapOffset(pageColumnsBottom.TextWrapPreferences.TextWrapOffset)(0)
+				wrapOffset = IDUtilities.MyTextWrapOffset(pageColumnsBottom.TextWrapPreferences.TextWrapOffset)(0)
 				If Not m_ColumnBalanceFrame Is Nothing OrElse DoubleEquals(GetBaseline(lowerColBottom), Module1.DoubleArray(pageColumnsBottom.GeometricBounds)(0) - wrapOffset, lineTolerance) Then balanced = True
 				If oneLineTolerance > 0 AndAlso Not balanced Then
 					If Not m_ColumnBalanceFrame Is Nothing OrElse DoubleEquals(GetBaseline(lowerColBottom), Module1.DoubleArray(pageColumnsBottom.GeometricBounds)(0) - wrapOffset, oneLineTolerance) Then
@@ -349,7 +349,7 @@ Partial Public Class ClsBBPage
 			' Column 1 is adjusted when it does not end lower than column 2 (within 0.01 pt), or
 			' when shrinking with a balance frame while column 1 is lower, or when there is no
 			' balance frame and column 1 ends more than two lines above the limit.
-			Dim adjustCol1 As Boolean = GetBaseline(col1Bottom) <= GetBaseline(col2Bottom) + ConvertUnits(0.01, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc) OrElse
+			Dim adjustCol1 As Boolean = GetBaseline(col1Bottom) <= GetBaseline(col2Bottom) + ConvertUnits(0.01, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc) OrElse
 				(byShrinking AndAlso Not m_ColumnBalanceFrame Is Nothing AndAlso GetBaseline(col1Bottom) > GetBaseline(col2Bottom)) OrElse
 				(m_ColumnBalanceFrame Is Nothing AndAlso GetBaseline(col1Bottom) + m_DocPrefs.BodyLineSize * 2 < Module1.DoubleArray(pageColumnsBottom.GeometricBounds)(0))
 			Dim colChanged As Boolean = False
@@ -434,7 +434,7 @@ Partial Public Class ClsBBPage
 		' An empty note frame on the first page of the document does not limit the column.
 		If noteFrameIsInThisCol AndAlso Not (m_NoteFrame.Contents = "" AndAlso m_Pg.Name = m_IdDoc.Pages.FirstItem().name) Then
 			bottomLimit = m_NoteFrame.GeometricBounds(0)
-			wrapOffset = MyTextWrapOffset(m_NoteFrame.TextWrapPreferences.TextWrapOffset)(0)
+			wrapOffset = IDUtilities.MyTextWrapOffset(m_NoteFrame.TextWrapPreferences.TextWrapOffset)(0)
 		Else
 			If Not M_IntroFrame Is Nothing AndAlso IntroFrameFirstAtTop Then
 				bottomLimit = footerFrame.GeometricBounds(0)
@@ -445,9 +445,9 @@ Partial Public Class ClsBBPage
 		End If
 		' A column balance frame takes over as the limit when its top, less its wrap offset, is
 		' higher.
-		If Not m_ColumnBalanceFrame Is Nothing AndAlso m_ColumnBalanceFrame.GeometricBounds(0) - MyTextWrapOffset(m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset)(0) < bottomLimit - wrapOffset Then
+		If Not m_ColumnBalanceFrame Is Nothing AndAlso m_ColumnBalanceFrame.GeometricBounds(0) - IDUtilities.MyTextWrapOffset(m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset)(0) < bottomLimit - wrapOffset Then
 			bottomLimit = m_ColumnBalanceFrame.GeometricBounds(0)
-			wrapOffset = MyTextWrapOffset(m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset)(0)
+			wrapOffset = IDUtilities.MyTextWrapOffset(m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset)(0)
 		End If
 
 		DetermineColDepth(idCol, colBottom)

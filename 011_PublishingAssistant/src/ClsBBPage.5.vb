@@ -145,7 +145,7 @@ Partial Public Class ClsBBPage
                     ' A tag in overset text has no page, so its figure is skipped on this pass.
                     tagIsOnThisPage = False
                 Else
-                    tagIsOnThisPage = (MyParentPage(myFig.FigTextObject.InsertionPoints.FirstItem).Name = m_Pg.Name)
+                    tagIsOnThisPage = (IDUtilities.MyParentPage(myFig.FigTextObject.InsertionPoints.FirstItem).Name = m_Pg.Name)
                 End If
                 If tagIsOnThisPage Then
                     ' Already placed on this page, so nothing more to do.
@@ -165,7 +165,7 @@ Partial Public Class ClsBBPage
                         Dim grp As Group = TryCast(wasHere.Parent, Group)
                         If IsNothing(grp) Then
                             Dim delBtnAns As DialogResult
-                            Dim curPage As InDesign.Page = MyParentPage(wasHere)
+                            Dim curPage As InDesign.Page = IDUtilities.MyParentPage(wasHere)
                             Dim msg, stbkmsg As String
                             If IsNothing(curPage) Then
                                 msg = String.Format(Localizer.Str("The tagging is wrong for illustration ""{0}"". It is currently on the pasteboard. Would you like Publishing Assistant to delete it?"), myFig.FigText)
@@ -208,15 +208,15 @@ Partial Public Class ClsBBPage
                         '   page, tell user and let|
                         '   user clean-up its mess.|
                         Dim movedMsg, movedStbkMsg As String
-                        If IsNothing(MyParentPage(grp)) Then
+                        If IsNothing(IDUtilities.MyParentPage(grp)) Then
                             movedMsg = String.Format(Localizer.Str("Page ""{0}"" has a tag for illustration file ""{1}"" whose caption says ""{2}"". This illustration is currently located on the pasteboard. Is this OK?"), m_Pg.Name, myFig.ParatextFileName, myFig.Caption & " (" & myFig.Reference & ")") & vbCrLf & vbCrLf &
                                 String.Format(Localizer.Str("Click ""Yes"" if this is correct. Click ""No"" to move it to page ""{0}"". Click ""Cancel"" to stop and correct this yourself."), m_Pg.Name)
                             movedStbkMsg = String.Format("Page ""{0}"" has a tag for illustration file ""{1}"" whose caption says ""{2}"". This illustration is currently located on the pasteboard. Is this OK?", m_Pg.Name, myFig.ParatextFileName, myFig.Caption & " (" & myFig.Reference & ")") & vbCrLf & vbCrLf &
                                 String.Format("Click ""Yes"" if this is correct. Click ""No"" to move it to page ""{0}"". Click ""Cancel"" to stop and correct this yourself.", m_Pg.Name)
                         Else
-                            movedMsg = String.Format(Localizer.Str("Page ""{0}"" has a tag for illustration file ""{1}"" whose caption says ""{2}"". This illustration is currently located on page ""{3}"". Is this OK?"), m_Pg.Name, myFig.ParatextFileName, myFig.Caption & " (" & myFig.Reference & ")", MyParentPage(grp).Name) & vbCrLf & vbCrLf &
+                            movedMsg = String.Format(Localizer.Str("Page ""{0}"" has a tag for illustration file ""{1}"" whose caption says ""{2}"". This illustration is currently located on page ""{3}"". Is this OK?"), m_Pg.Name, myFig.ParatextFileName, myFig.Caption & " (" & myFig.Reference & ")", IDUtilities.MyParentPage(grp).Name) & vbCrLf & vbCrLf &
                                 String.Format(Localizer.Str("Click ""Yes"" if this is correct. Click ""No"" to move it to page ""{0}"". Click ""Cancel"" to stop and correct this yourself."), m_Pg.Name)
-                            movedStbkMsg = String.Format("Page ""{0}"" has a tag for illustration file ""{1}"" whose caption says ""{2}"". This illustration is currently located on page ""{3}"". Is this OK?", m_Pg.Name, myFig.ParatextFileName, myFig.Caption & " (" & myFig.Reference & ")", MyParentPage(grp).Name) & vbCrLf & vbCrLf &
+                            movedStbkMsg = String.Format("Page ""{0}"" has a tag for illustration file ""{1}"" whose caption says ""{2}"". This illustration is currently located on page ""{3}"". Is this OK?", m_Pg.Name, myFig.ParatextFileName, myFig.Caption & " (" & myFig.Reference & ")", IDUtilities.MyParentPage(grp).Name) & vbCrLf & vbCrLf &
                                 String.Format("Click ""Yes"" if this is correct. Click ""No"" to move it to page ""{0}"". Click ""Cancel"" to stop and correct this yourself.", m_Pg.Name)
                         End If
                         If IgnoreProblems Then
@@ -235,7 +235,7 @@ Partial Public Class ClsBBPage
                             GoTo nextPic
                         Else
                             CheckCancel()
-                            Dim curPage As InDesign.Page = MyParentPage(grp)
+                            Dim curPage As InDesign.Page = IDUtilities.MyParentPage(grp)
                             Dim pg As String
                             If IsNothing(curPage) Then
                                 pg = Localizer.Str("the pasteboard")
@@ -320,13 +320,13 @@ nextPic:
                 SetFrameBottomToClosestBaselineGrid(ImgGroup, m_Pg, False, False, True, m_DocPrefs)
             End If
             WaitForPageToSettle()
-            MySetTextWrapType(ImgGroup, "idBoundingBoxTextWrap")
+            IDUtilities.MySetTextWrapType(ImgGroup, "idBoundingBoxTextWrap")
             ' Label is "width mm|height mm|Percentage|100|100|True". A placed image 144 pt wide
             ' gives a width of 50.8 mm.
-            ImgGroup.Label = ConvertUnits(geom(3) - geom(1), MeasuringUnits.idPoints,
-                MeasuringUnits.idMillimeters, 1, m_IdDoc).ToString &
-                           "|" & ConvertUnits(geom(2) - geom(0), MeasuringUnits.idPoints,
-                MeasuringUnits.idMillimeters, 2, m_IdDoc).ToString & "|Percentage|100|100|True"
+            ImgGroup.Label = ConvertUnits(geom(3) - geom(1), MeasuringUnits.MuPoints,
+                MeasuringUnits.MuMillimeters, 1, m_IdDoc).ToString &
+                           "|" & ConvertUnits(geom(2) - geom(0), MeasuringUnits.MuPoints,
+                MeasuringUnits.MuMillimeters, 2, m_IdDoc).ToString & "|Percentage|100|100|True"
             WaitForPageToSettle()
             Return True
         End If
@@ -352,16 +352,16 @@ nextPic:
         For Each i As Object In m_FigImages
             ' Each recorded image's grandparent is assumed to be its image/caption group.
             Dim anchoredRect As Group = i.Parent.Parent
-            vertOffset = MyTextWrapOffset(anchoredRect.TextWrapPreferences.TextWrapOffset)(2)
+            vertOffset = IDUtilities.MyTextWrapOffset(anchoredRect.TextWrapPreferences.TextWrapOffset)(2)
             If geom(0) <= anchoredRect.GeometricBounds(2) + vertOffset Then
                 geom(0) = anchoredRect.GeometricBounds(2) + vertOffset
             End If
         Next
         ' Temporary 1-pica (12 pt) height. The real height is set once the width is known.
-        geom(2) = geom(0) + ConvertUnits(1, MeasuringUnits.idPicas, MeasuringUnits.idPoints, 2, m_CommonDoc.IdDoc)
+        geom(2) = geom(0) + ConvertUnits(1, MeasuringUnits.MuPicas, MeasuringUnits.MuPoints, 2, m_CommonDoc.IdDoc)
         AdjustGbLeftRightMargins(m_Pg, geom, m_DocPrefs.RTL)
         If f.Size = "col" Then
-            frame = MyParentTextFrame(f.FigTextObject)
+            frame = IDUtilities.MyParentTextFrame(f.FigTextObject)
             maxFigWidth = frame.TextFramePreferences.TextColumnFixedWidth
             ' In single-column layout a "col" figure takes half the column width.
             If m_DocPrefs.NumberOfColumns = 1 Then maxFigWidth /= 2
@@ -408,7 +408,7 @@ nextPic:
         locPlaceResult.GeometricBounds = imageRect.GeometricBounds
         ' Equal scales keep the picture's aspect ratio.
         locPlaceResult.VerticalScale = locPlaceResult.HorizontalScale
-        MySetTextWrapType(locPlaceResult, "idBoundingBoxTextWrap")
+        IDUtilities.MySetTextWrapType(locPlaceResult, "idBoundingBoxTextWrap")
         MakeSurePicFitsOnPage(locPlaceResult, f)
         ' Fitting moves the frame, so keep the original top and left to restore afterwards.
         origGeo = imageRect.GeometricBounds

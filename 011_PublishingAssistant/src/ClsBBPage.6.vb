@@ -196,7 +196,7 @@ Partial Public Class ClsBBPage
                         If GetBaseline(figGrp) > bottomsLastBottom Then
                             ' A figure extends the column only if it starts within one body line
                             ' below the current bottom, allowing for its top text-wrap offset.
-                            If bottomsLastBottom + m_DocPrefs.BodyLineSize >= figGrp.GeometricBounds(0) - MyTextWrapOffset(figGrp.TextWrapPreferences.TextWrapOffset)(0) Then
+                            If bottomsLastBottom + m_DocPrefs.BodyLineSize >= figGrp.GeometricBounds(0) - IDUtilities.MyTextWrapOffset(figGrp.TextWrapPreferences.TextWrapOffset)(0) Then
                                 colBottom = figGrp
                                 bottomsLastBottom = GetBaseline(figGrp)
                                 notDone = m_Pg.Groups.Count < 2
@@ -248,11 +248,11 @@ Partial Public Class ClsBBPage
         ' restore them. This assumes the group holds at least one text frame.
         ios.GroupStyleName = grp.AppliedObjectStyle.Name
         ios.CaptionStyleName = grp.TextFrames.FirstItem.AppliedObjectStyle.Name
-        ios.TextWrapType = MyGetTextWrapType(grp)
+        ios.TextWrapType = IDUtilities.MyGetTextWrapType(grp)
         ios.TextWrapOffset = grp.TextWrapPreferences.IDTextWrapOffset
         If grp.AppliedObjectStyle.Name <> m_IdDoc.ObjectStyles.IDFirst.Name Then
             ApplyObjectStyleToObject(m_IdDoc, grp, m_IdDoc.ObjectStyles.IDFirst, False, False, False)
-            MySetTextWrapType(grp, "idNone")
+            IDUtilities.MySetTextWrapType(grp, "idNone")
         End If
         ' The count is taken once; restyling does not add or remove items.
         Dim objLast As Integer = grp.AllPageItems.Count
@@ -284,7 +284,7 @@ Partial Public Class ClsBBPage
         If Not IsNothing(illustrationStyle) Then
             If grp.AppliedObjectStyle.Name <> illustrationStyle.GroupStyleName Then SetImageGroupStyle(grp, illustrationStyle.GroupStyleName, m_IdDoc)
             captionName = illustrationStyle.CaptionStyleName
-            MySetTextWrapType(grp, illustrationStyle.TextWrapType)
+            IDUtilities.MySetTextWrapType(grp, illustrationStyle.TextWrapType)
             ' The mode is read after the wrap type is restored. For next-column wrap only the
             ' first offset is set; otherwise the whole offset array is set.
             If grp.TextWrapPreferences.TextWrapMode = idTextWrapModes.idNextColumnTextWrap Then

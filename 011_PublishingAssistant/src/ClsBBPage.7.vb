@@ -166,7 +166,7 @@ Partial Public Class ClsBBPage
 		If m_DocPrefs.NumberOfColumns = 1 Then
 			' With one column, a balance frame alone passes. Otherwise the last baseline must
 			' match the highest object's wrapped top within the allowed gap.
-			If m_ColumnBalanceFrame IsNot Nothing OrElse MathUtilities.DoubleEquals(IDUtilities.GetBaseline(rightBodyBaseline), DoubleArray(highestObject.GeometricBounds)(0) - IDUtilities.MyTextWrapOffset(highestObject.TextWrapPreferences.textWrapOffset)(0), allowedBlankSpace) Then
+			If m_ColumnBalanceFrame IsNot Nothing OrElse MathUtilities.DoubleEquals(IDUtilities.GetBaseline(rightBodyBaseline), Module1.DoubleArray(highestObject.GeometricBounds)(0) - IDUtilities.MyTextWrapOffset(highestObject.TextWrapPreferences.textWrapOffset)(0), allowedBlankSpace) Then
 				Return True
 			Else
 				If BodyFrames.Count = 1 Then
@@ -214,7 +214,7 @@ Partial Public Class ClsBBPage
 
 			'  We're ok if we have a column balance frame or the highest object on the page lines up with the highestbaseline.
 			If m_ColumnBalanceFrame IsNot Nothing Then Return True
-			Return MathUtilities.DoubleEquals(highestBaseline, DoubleArray(highestObject.GeometricBounds)(0) - IDUtilities.MyTextWrapOffset(highestObject.TextWrapPreferences.textWrapOffset)(0), allowedBlankSpace)
+			Return MathUtilities.DoubleEquals(highestBaseline, Module1.DoubleArray(highestObject.GeometricBounds)(0) - IDUtilities.MyTextWrapOffset(highestObject.TextWrapPreferences.textWrapOffset)(0), allowedBlankSpace)
 
 		End If
 

@@ -500,7 +500,7 @@ NextOne:
 
         paraStyle = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("head")
 
-        lineHeight = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyle), MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        lineHeight = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyle), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
         tfHeaderFrame = pg.TextFrames.IDAdd
         SetStoryDirection(tfHeaderFrame, m_CommonDoc.DocPrefs)
         pbLayoutBounds = tfHeaderFrame.IDGeometricBounds
@@ -561,7 +561,7 @@ NextOne:
         If CreateFooterFrame IsNot Nothing Then Exit Function
 
         paraStyle = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("head")
-        lineHeight = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyle), MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        lineHeight = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyle), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
         tfFooterFrame = pg.TextFrames.IDAdd
         SetStoryDirection(tfFooterFrame, m_CommonDoc.DocPrefs)
@@ -596,10 +596,10 @@ NextOne:
             ' inside-margin edge.
             If pg.Side = InDesign.idPageSideOptions.idRightHand Then
                 pbLayoutBounds(1) = P + m_CommonDoc.DocPrefs.InsideMargin - lineHeight
-                pbLayoutBounds(3) = pbLayoutBounds(1) + UnitUtilities.ConvertUnits(0.2, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+                pbLayoutBounds(3) = pbLayoutBounds(1) + UnitUtilities.ConvertUnits(0.2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             Else
                 pbLayoutBounds(3) = pg.IDBounds(3) - m_CommonDoc.DocPrefs.InsideMargin + lineHeight
-                pbLayoutBounds(1) = pbLayoutBounds(3) - UnitUtilities.ConvertUnits(0.2, MeasuringUnits.Points, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+                pbLayoutBounds(1) = pbLayoutBounds(3) - UnitUtilities.ConvertUnits(0.2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             End If
         End If
         tfFooterFrame.TextFramePreferences.TextColumnCount = 1
@@ -650,8 +650,8 @@ NextOne:
         End If
         ' The note frame starts 0.1 pica outside the text margin with a width of 0.0000001 pica,
         ' so it takes almost no room until it is filled.
-        gb(1) -= UnitUtilities.ConvertUnits(0.1, MeasuringUnits.Picas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
-        gb(3) = gb(1) + UnitUtilities.ConvertUnits(0.0000001, MeasuringUnits.Picas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        gb(1) -= UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
+        gb(3) = gb(1) + UnitUtilities.ConvertUnits(0.0000001, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
         tfNoteFrame.GeometricBounds = gb
         tfNoteFrame.label = "note" & pg.Name
         IDUtilities.ApplyObjectStyleToObject(m_CommonDoc.IdDoc, tfNoteFrame, "NoteFrame", True, False, False)
@@ -983,7 +983,7 @@ NextOne:
         End If
         ' BCV or ClsDocument or ClsPage should
         ' really just know what the noteframe location is supposed to be called?
-        If docprefs.NoteFrameStyle = NoteFrameStylesEnum.outsideColAutoStoryNumbering OrElse docprefs.NoteFrameStyle = NoteFrameStylesEnum.outsideColNoNumbering Then
+        If docprefs.NoteFrameStyle = NoteFrameStylesEnum.NfInsideCol OrElse docprefs.NoteFrameStyle = NoteFrameStylesEnum.NfLeftCol Then
             gb(0) = leftCol.IDGeometricBounds(0)
             gb(2) = leftCol.IDGeometricBounds(2)
         Else

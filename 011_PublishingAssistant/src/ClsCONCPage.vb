@@ -305,7 +305,7 @@ Public Class ClsCONCPage : Inherits ClsPageBase
       End If
       ' Stop once the balance frame is shorter than one body line, because it cannot give back any
       ' more room.
-      If DoubleArray(m_ColumnBalanceFrame.GeometricBounds)(2) - DoubleArray(m_ColumnBalanceFrame.GeometricBounds)(0) < m_DocPrefs.BodyLineSize Then
+      If Module1.DoubleArray(m_ColumnBalanceFrame.GeometricBounds)(2) - Module1.DoubleArray(m_ColumnBalanceFrame.GeometricBounds)(0) < m_DocPrefs.BodyLineSize Then
         Exit Do
       End If
       Undo(Iteration)
@@ -488,12 +488,12 @@ Public Class ClsCONCPage : Inherits ClsPageBase
       IDUtilities.MapAndPlaceHeaderFooter(m_Job, Me.footerFrame, headerInfo, False, m_Pg, "")
     End If
 
-    GBs = DoubleArray(Me.headerFrame.GeometricBounds)
+    GBs = Module1.DoubleArray(Me.headerFrame.GeometricBounds)
     IDUtilities.AdjustGbLeftRightMargins(m_Pg, GBs, m_DocPrefs.RTL)
 
     ' Bounds are written back only when the left edge actually moved, which avoids an extra
     ' document edit.
-    If Not MathUtilities.PrettyDarnClose(GBs(1), DoubleArray(Me.headerFrame.GeometricBounds)(1)) Then
+    If Not MathUtilities.PrettyDarnClose(GBs(1), Module1.DoubleArray(Me.headerFrame.GeometricBounds)(1)) Then
       Me.headerFrame.GeometricBounds = GBs
     End If
   End Sub
@@ -562,7 +562,7 @@ Public Class ClsCONCPage : Inherits ClsPageBase
     ' gutter rules' lower limit.
     If bIsFirstgPage Then
       ' check to see if there is anything in the FIRST column of the header.  (This page)
-      Dim gb As Double() = DoubleArray(headerFrame.GeometricBounds)
+      Dim gb As Double() = Module1.DoubleArray(headerFrame.GeometricBounds)
       If gb(2) > DirectCast(m_Pg.MarginPreferences.Top, Double) Then
         iBytRegLines = gb(0)
       End If
@@ -570,13 +570,13 @@ Public Class ClsCONCPage : Inherits ClsPageBase
     ' A balance frame overrides that, and the rules stop where it begins. A value of 0 leaves the
     ' rules unchanged.
     If Not m_ColumnBalanceFrame Is Nothing Then
-      iBytRegLines = DoubleArray(m_ColumnBalanceFrame.GeometricBounds)(0)
+      iBytRegLines = Module1.DoubleArray(m_ColumnBalanceFrame.GeometricBounds)(0)
     End If
 
     If iBytRegLines > 0 Then
       Dim gb As Double()
       For Each GL As InDesign.GraphicLine In m_GutterRules
-        gb = DoubleArray(GL.GeometricBounds)
+        gb = Module1.DoubleArray(GL.GeometricBounds)
         gb(0) = gb(0) + m_DocPrefs.ColumnGutterRuleTopOffset
         gb(2) = iBytRegLines + m_DocPrefs.ColumnGutterRuleBottomOffset
         GL.GeometricBounds = gb
@@ -626,9 +626,9 @@ Public Class ClsCONCPage : Inherits ClsPageBase
 
     ' The frame takes the header's horizontal extent and starts out filling the whole body height
     ' between the top and bottom margins.
-    Dim gb As Double() = DoubleArray(headerFrame.GeometricBounds)
+    Dim gb As Double() = Module1.DoubleArray(headerFrame.GeometricBounds)
     gb(0) = CDbl(m_Pg.MarginPreferences.Top)
-    gb(2) = DoubleArray(m_Pg.Bounds)(2) - DirectCast(m_Pg.MarginPreferences.Bottom, Double)
+    gb(2) = Module1.DoubleArray(m_Pg.Bounds)(2) - DirectCast(m_Pg.MarginPreferences.Bottom, Double)
     m_ColumnBalanceFrame.GeometricBounds = gb
 
     ' While text overflows, halve the frame's height by moving its top edge down. For example, a
@@ -643,7 +643,7 @@ Public Class ClsCONCPage : Inherits ClsPageBase
         m_ColumnBalanceFrame.TextWrapPreferences.TextWrapOffset = New Object() {"0", "0", "0", "0"}
         ' Once the frame is down to nearly zero height, it is kept just below the bottom margin
         ' with no wrap offset, and the line-by-line fitting below is skipped.
-        gb(0) = gb(2) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.Millimeters, MeasuringUnits.Points, 2, m_IdDoc)
+        gb(0) = gb(2) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPoints, 2, m_IdDoc)
         HaveOverflowed = False
 
       Else

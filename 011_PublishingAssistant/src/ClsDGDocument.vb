@@ -244,7 +244,7 @@ Friend Class ClsDGDocument
         PAGlobal.CheckCancel()
 
         ' setup the masterpages
-        If m_DocPrefsDGPrimary.DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnsMirrored Then
+        If m_DocPrefsDGPrimary.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
             ' Both master builders rely on the NoteFrame style and baseline offsets set above.
             SetupMasterPagesMirrored()
         Else
@@ -262,7 +262,7 @@ Friend Class ClsDGDocument
         End If
 
         ' head_Diglot takes the justification of head.
-        If m_DocPrefsDGPrimary.DiglotRunningHeaderSource <> DiglotRunningHeaderSources.drhPrimaryProject Then
+        If m_DocPrefsDGPrimary.DiglotRunningHeaderSource <> DiglotRunningHeaderSources.PrimaryText Then
             ' the running header doesn't have to match the text style so update it if needed.
             Dim paraStyleScripture As ParagraphStyle = m_IdDoc.ParagraphStyles.IDItem("head")
             Dim paraStyleScriptureDG As ParagraphStyle = m_IdDoc.ParagraphStyles.IDItem("head_Diglot")
@@ -523,7 +523,7 @@ Friend Class ClsDGDocument
     ''' fixed column width. With vertical justify on, the threshold is 0, meaning no limit.
     ''' </summary>
     Private Sub SetupTextFrameDefaults(tf As IDTextFrame, minimumFirstBaselineOffset As Double)
-        MySetTextWrapType(tf, "idNone")
+        IDUtilities.MySetTextWrapType(tf, "idNone")
         With tf.TextFramePreferences
             .FirstBaselineOffset = idFirstBaseline.idLeadingOffset
             ' set standard defaults
@@ -667,14 +667,14 @@ Friend Class ClsDGDocument
         ' create the object style for the footnotes in the diglot secondary language.  Doesn't require "herit parent
         ' object style" turned on.
 
-        margianalOffeset(1) = UnitUtilities.ConvertUnits(4, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
-        margianalOffeset(3) = UnitUtilities.ConvertUnits(4, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
+        margianalOffeset(1) = UnitUtilities.ConvertUnits(4, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
+        margianalOffeset(3) = UnitUtilities.ConvertUnits(4, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
         ' If the object style doesn't exist, create it.
         If objGN Is Nothing Then
             ' NoteFrame is created only when it is missing.
             ObjectStyle1 = CreateNewObjectStyle("NoteFrame", m_IdDoc)
-            MySetTextWrapType(ObjectStyle1, "idBoundingBoxTextWrap")
+            IDUtilities.MySetTextWrapType(ObjectStyle1, "idBoundingBoxTextWrap")
             ObjectStyle1.EnableTextWrapAndOthers = True
             ObjectStyle1.TextFramePreferences.TextColumnCount = 1
             ObjectStyle1.TextFramePreferences.VerticalJustification = idVerticalJustification.idBottomAlign
@@ -969,23 +969,23 @@ Friend Class ClsDGDocument
                         "This operation is being aborted because the style named ""head_Diglot"" is missing.  Does your your finalChanges have a problem?"))
             End Try
             ' With the primary source, the header height follows the primary "head" leading.
-            If m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.drhPrimaryProject Then
-                m_HeaderFirstBaselineOffset = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStylePrimary), MeasuringUnits.idPoints,
-                                                                         MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
-                m_HeaderFrameheight = m_HeaderFirstBaselineOffset + UnitUtilities.ConvertUnits(1, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits,
+            If m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.PrimaryText Then
+                m_HeaderFirstBaselineOffset = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStylePrimary), MeasuringUnits.MuPoints,
+                                                                         MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
+                m_HeaderFrameheight = m_HeaderFirstBaselineOffset + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits,
                                                                                                2, m_IdDoc)
-            ElseIf m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.drhSecondaryProject Then
-                m_HeaderFirstBaselineOffset = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyleSecondary), MeasuringUnits.idPoints,
-                                                                         MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
-                m_HeaderFrameheight = m_HeaderFirstBaselineOffset + UnitUtilities.ConvertUnits(1, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits,
+            ElseIf m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.SecondaryText Then
+                m_HeaderFirstBaselineOffset = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyleSecondary), MeasuringUnits.MuPoints,
+                                                                         MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
+                m_HeaderFrameheight = m_HeaderFirstBaselineOffset + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits,
                                                                                                2, m_IdDoc)
-            ElseIf m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.drhLargerParaLeading Then
+            ElseIf m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.TextInPageOutsideColumn Then
                 ' The larger of the two header leadings decides the header height.
                 m_HeaderFirstBaselineOffset = UnitUtilities.ConvertUnits(
                     If(IDUtilities.ParaLeading(paraStylePrimary) > IDUtilities.ParaLeading(paraStyleSecondary),
-                       IDUtilities.ParaLeading(paraStylePrimary), IDUtilities.ParaLeading(paraStyleSecondary)), MeasuringUnits.idPoints,
-                       MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
-                m_HeaderFrameheight = m_HeaderFirstBaselineOffset + UnitUtilities.ConvertUnits(1, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits,
+                       IDUtilities.ParaLeading(paraStylePrimary), IDUtilities.ParaLeading(paraStyleSecondary)), MeasuringUnits.MuPoints,
+                       MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
+                m_HeaderFrameheight = m_HeaderFirstBaselineOffset + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits,
                                                                                                2, m_IdDoc)
             End If
         End If
@@ -1007,7 +1007,7 @@ Friend Class ClsDGDocument
         headerFrame = pg.TextFrames.IDAdd()
         SetStoryDirection(headerFrame, m_DocPrefsDGPrimary)
 
-        Bounds = DoubleArray(headerFrame.GeometricBounds)
+        Bounds = Module1.DoubleArray(headerFrame.GeometricBounds)
 
         CalcHeaderFrameHeight()
 
@@ -1017,7 +1017,7 @@ Friend Class ClsDGDocument
         ' The header's bottom edge is its top plus the computed height.
         Bounds(2) = Bounds(0) + m_HeaderFrameheight
         headerFrame.TextFramePreferences.VerticalJustification = idVerticalJustification.idTopAlign
-        MySetTextWrapType(headerFrame, "idNone")
+        IDUtilities.MySetTextWrapType(headerFrame, "idNone")
         ' Left and right edges follow the page margins, adjusted for right-to-left binding.
         AdjustGbLeftRightMargins(pg, Bounds, (m_DocPrefsDGPrimary.RequiresIDME AndAlso m_DocPrefsDGPrimary.RTLPageBinding))
         headerFrame.TextFramePreferences.MinimumFirstBaselineOffset = m_HeaderFirstBaselineOffset
@@ -1031,7 +1031,7 @@ Friend Class ClsDGDocument
         ApplyObjectStyleToObject(m_IdDoc, headerFrame, "ReferenceHeaderFrame", False, False, False)
 
         ' The larger-leading source still uses the primary "head" style.
-        If m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.drhSecondaryProject Then
+        If m_DocPrefsDGPrimary.DiglotRunningHeaderSource = DiglotRunningHeaderSources.SecondaryText Then
             headerFrame.ParentStory.AppliedParagraphStyle = m_IdDoc.ParagraphStyles.Item("head_Diglot")
         Else
             headerFrame.ParentStory.AppliedParagraphStyle = m_IdDoc.ParagraphStyles.Item("head")
@@ -1085,7 +1085,7 @@ Friend Class ClsDGDocument
         footerFrame = pg.TextFrames.IDAdd()
         SetStoryDirection(footerFrame, m_DocPrefsDGPrimary)
         ' A secondary page-number source requires the foot_Diglot style and throws without it.
-        If m_DocPrefsDGPrimary.DiglotPgNumSource = DiglotRunningHeaderSources.drhSecondaryProject Then
+        If m_DocPrefsDGPrimary.DiglotPgNumSource = DiglotRunningHeaderSources.SecondaryText Then
             paraStyleScripture = IDUtilities.IDItemOrNothing(m_IdDoc.ParagraphStyles, "foot_Diglot")
             If IsNothing(paraStyleScripture) Then
                 Throw New InvalidPADataException(
@@ -1097,16 +1097,16 @@ Friend Class ClsDGDocument
         End If
 
         ' The footer's leading in document units sets its height.
-        Leading = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyleScripture), MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
+        Leading = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(paraStyleScripture), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
-        Bounds = DoubleArray(footerFrame.GeometricBounds)
+        Bounds = Module1.DoubleArray(footerFrame.GeometricBounds)
         CalcHeaderFrameHeight()
         ' A footer with content sits below the bottom margin.
         If m_DocPrefsDGPrimary.FooterNotEmpty Then
             ' For example, with page bottom 792, bottom margin 54, leading 12 and space 6, the
             ' bottom is 792-54+18 = 756 and the top is 756-12-1 = 743.
             Bounds(2) = pg.IDBounds()(2) - m_DocPrefsDGPrimary.BottomMargin + (Leading + m_DocPrefsDGPrimary.HeaderSpaceBelow)
-            Bounds(0) = Bounds(2) - Leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
+            Bounds(0) = Bounds(2) - Leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
             If m_DocPrefsDGPrimary.CJKLayout <> 0 Then
                 ' In CJK (Chinese, Japanese, Korean), it is overriden on the master pages.
                 ' We must set it vertical to Horizontal, so when flowing into the text frame,
@@ -1129,23 +1129,23 @@ Friend Class ClsDGDocument
                 Bounds(0) = Bounds(2) - m_HeaderFrameheight
                 ' In CStylesBook, the footer is place during insert reference number. This requires the top margin to be adjusted
                 footerFrame.TextFramePreferences.VerticalJustification = idVerticalJustification.idBottomAlign
-                textWrapOffset = MyTextWrapOffset(footerFrame.TextWrapPreferences.TextWrapOffset)
+                textWrapOffset = IDUtilities.MyTextWrapOffset(footerFrame.TextWrapPreferences.TextWrapOffset)
                 ' The top wrap offset is half the header spacing, for example 6 gives 3. It is
                 ' applied after the bounds below.
                 textWrapOffset(0) = m_DocPrefsDGPrimary.HeaderSpaceBelow / 2
             Else
                 ' A 0.1 pt leading gives a strip 1.1 pt high whose bottom is 5 x 1.1 = 5.5 pt
                 ' below the bottom margin. For example, 792-54+5.5 = 743.5, with the top at 742.4.
-                Leading = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 2, m_CommonDoc.IdDoc)
+                Leading = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
                 Bounds(2) = pg.IDBounds()(2) - m_CommonDoc.DocPrefs.BottomMargin +
-                                           (5 * (Leading + UnitUtilities.ConvertUnits(1, MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)))
-                Bounds(0) = Bounds(2) - Leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.idPoints,
-                                                                                                        MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
+                                           (5 * (Leading + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)))
+                Bounds(0) = Bounds(2) - Leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints,
+                                                                                                        MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
             End If
         End If
 
         ' Bounding-box wrap, and sent behind the body frames.
-        MySetTextWrapType(footerFrame, "idBoundingBoxTextWrap")   ' InDesign.idTextWrapType.idBoundingBoxTextWrap
+        IDUtilities.MySetTextWrapType(footerFrame, "idBoundingBoxTextWrap")   ' InDesign.idTextWrapType.idBoundingBoxTextWrap
         footerFrame.SendToBack()
 
         'adjust the columns positions with 
@@ -1195,8 +1195,8 @@ Friend Class ClsDGDocument
             ' Starts as a hairline strip just below the bottom margin: top = page bottom - margin
             ' + 0.1 pica, height 0.001 pica. For example, 792-54+1.2 = 739.2, 0.012 pt high.
             bounds(0) = pg.IDBounds()(2) - pg.MarginPreferences.IDBottom() +
-                        UnitUtilities.ConvertUnits(0.1, MeasuringUnits.idPicas, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
-            bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.idPicas, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
+                        UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
+            bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
             bodyFrame = GetFrameByLabel("body", pg, False)
             ' Left and right edges come from the primary body frame on this page.
             bounds(1) = rtlPageOffset + bodyFrame.IDGeometricBounds(1)
@@ -1220,8 +1220,8 @@ Friend Class ClsDGDocument
             SetStoryDirection(newTextFrame, m_DocPrefsDGPrimary)
             bounds = newTextFrame.IDGeometricBounds()
             bounds(0) = pg.IDBounds()(2) - pg.MarginPreferences.IDBottom() +
-                        UnitUtilities.ConvertUnits(0.1, MeasuringUnits.idPicas, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
-            bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.idPicas, MeasuringUnits.idDocumentUnits, 2, m_IdDoc)
+                        UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
+            bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
             bodyFrame = GetFrameByLabel("body_DiglotSecondaryText", pg, True)
             ' Left and right edges come from the secondary body frame on this page.
             bounds(1) = rtlPageOffset + bodyFrame.IDGeometricBounds(1)
@@ -1325,7 +1325,7 @@ Friend Class ClsDGDocument
         With m_IdDoc.TextDefaults
             .AppliedFont = AdobeFont(PAGlobal.IDApp, m_DocPrefsDGPrimary.DefaultFontName)
             ' The default font size is stored in document units and converted to points.
-            .PointSize = UnitUtilities.ConvertUnits(m_DocPrefsDGPrimary.DefaultFontSize, MeasuringUnits.idDocumentUnits, MeasuringUnits.idPoints, 2, m_IdDoc)
+            .PointSize = UnitUtilities.ConvertUnits(m_DocPrefsDGPrimary.DefaultFontSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc)
         End With
 
         With m_IdDoc.MarginPreferences
@@ -1387,7 +1387,7 @@ Friend Class ClsDGDocument
         End If
 
         ' Applies only when the breaking-change flag is set and the script version is at least 16.
-        If m_DocPrefsDGPrimary.BreakingChangeValue(BreakingChangesEnum.BreakingChangeIndentTextWrapObjects) AndAlso
+        If m_DocPrefsDGPrimary.BreakingChangeValue(BreakingChangesEnum.Honour2023Indents) AndAlso
             CInt(IDUtilities.IDScriptVersion) >= 16 Then
             m_IdDoc.TextPreferences.HonourTextIndentsWithTextWrap = False
         End If
@@ -1452,7 +1452,7 @@ Friend Class ClsDGDocument
                 ' For script versions below 2, cp(1) is held in points, so it is converted back to
                 ' document units here.
                 If CInt(IDUtilities.IDScriptVersion) < 2 Then
-                    newBounds(3) = UnitUtilities.ConvertUnits(cp(1), MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 1, m_IdDoc) +
+                    newBounds(3) = UnitUtilities.ConvertUnits(cp(1), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 1, m_IdDoc) +
                            m_DocPrefsDGPrimary.OutsideMargin
                 Else
                     newBounds(3) = cp(1) + m_DocPrefsDGPrimary.OutsideMargin
@@ -1463,7 +1463,7 @@ Friend Class ClsDGDocument
                 newBounds(1) = pageOffset + mp.MarginPreferences.IDLeft()
 
                 If CInt(IDUtilities.IDScriptVersion) < 2 Then
-                    newBounds(3) = pageOffset + UnitUtilities.ConvertUnits(cp(1), MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 1, m_IdDoc) +
+                    newBounds(3) = pageOffset + UnitUtilities.ConvertUnits(cp(1), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 1, m_IdDoc) +
                            m_DocPrefsDGPrimary.InsideMargin
                 Else
                     newBounds(3) = pageOffset + cp(1) + m_DocPrefsDGPrimary.InsideMargin
@@ -1554,7 +1554,7 @@ Friend Class ClsDGDocument
             Else
                 ' already must be an absolute number.
                 diglotSecondaryProjectColWidth = UnitUtilities.ConvertStringValueToUnits(m_DocPrefsDGPrimary.DiglotSecondaryProjectColWidth,
-                                                                                        MeasuringUnits.idMillimeters, MeasuringUnits.idDocumentUnits,
+                                                                                        MeasuringUnits.MuMillimeters, MeasuringUnits.MuRulerUnits,
                                                                                         1, m_IdDoc)
             End If
         End If
@@ -1565,7 +1565,7 @@ Friend Class ClsDGDocument
         If CInt(IDUtilities.IDScriptVersion) < 2 Then
             cp(1) = UnitUtilities.ConvertUnits(mp.IDBounds()(3) - mp.IDBounds()(1) - m_DocPrefsDGPrimary.InsideMargin -
                                               m_DocPrefsDGPrimary.OutsideMargin - diglotSecondaryProjectColWidth - m_DocPrefsDGPrimary.ColumnGutter,
-                                               MeasuringUnits.idDocumentUnits, MeasuringUnits.idPoints, 1, m_IdDoc)
+                                               MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 1, m_IdDoc)
         Else
             ' Primary width = live width - secondary width - gutter. With the numbers above,
             ' 432-54-36-165-12 = 165.
@@ -1613,7 +1613,7 @@ Friend Class ClsDGDocument
                 ' Body on the left hand page
                 newBounds(1) = mp.MarginPreferences.IDRight()
                 If CInt(IDUtilities.IDScriptVersion) < 2 Then
-                    newBounds(3) = UnitUtilities.ConvertUnits(cp(1), MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 1, m_IdDoc) +
+                    newBounds(3) = UnitUtilities.ConvertUnits(cp(1), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 1, m_IdDoc) +
                            m_DocPrefsDGPrimary.OutsideMargin
                 Else
                     newBounds(3) = cp(1) + m_DocPrefsDGPrimary.OutsideMargin
@@ -1624,7 +1624,7 @@ Friend Class ClsDGDocument
                 newBounds(3) = pageOffset + mp.IDBounds()(3) - mp.IDBounds()(1) - mp.MarginPreferences.IDRight()
                 If CInt(IDUtilities.IDScriptVersion) < 2 Then
                     newBounds(1) = newBounds(3) - UnitUtilities.ConvertUnits(
-                        cp(1), MeasuringUnits.idPoints, MeasuringUnits.idDocumentUnits, 1, m_IdDoc)
+                        cp(1), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
                 Else
                     newBounds(1) = newBounds(3) - cp(1)
                 End If
@@ -1697,7 +1697,7 @@ Friend Class ClsDGDocument
         btf = GetFrameByLabel("body", pg, False)
         ' Mirrored layouts report progress on a 0..1000 scale taken from story positions, because
         ' the page count keeps changing while text flows. Other layouts count pages.
-        If m_DocPrefsDGPrimary.DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnsMirrored Then
+        If m_DocPrefsDGPrimary.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
             m_Doc.ProgressFormSetMax(1000, m_CommonDoc.DocName & ": " & Localizer.Str("Adding Header/Note frames to each page"))
             stryPriLen = btf.ParentStory.Length
             strySecLen = stf.ParentStory.Length
@@ -1991,7 +1991,7 @@ Friend Class ClsDGDocument
         lastPage = firstPage
         ' The mirrored layout places into overridden master frames; the other layout places at the
         ' first page's margins.
-        If m_DocPrefsDGPrimary.DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnsMirrored Then
+        If m_DocPrefsDGPrimary.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
             ' Get the primary text frame(s).
             For x = firstPage.IDMasterPageItems().Count To 1 Step -1
                 ' In the mirrored layout the first page's master frames are overridden so that
@@ -2019,7 +2019,7 @@ Friend Class ClsDGDocument
             End Try
 
             ' InDesign 2019 messed up since they no longer complete text load immediately now.
-            If PAGlobal.IDVersion.IDRelease = IDReleases.idIndesign2019 Then
+            If PAGlobal.IDVersion.IDRelease = IDReleases.CC2019 Then
                 ' The code above waits until the page 1 get the loaded primary text and then continue.
                 System.Threading.Thread.Sleep(2500)
                 ' The wait applies only when placement has already added pages. The loop then
@@ -2101,7 +2101,7 @@ Friend Class ClsDGDocument
             End If
         End Try
         ' As mentioned above, InDesign 2019 no longer finished flowing in small files immediately.
-        If PAGlobal.IDVersion.IDRelease = IDReleases.idIndesign2019 Then
+        If PAGlobal.IDVersion.IDRelease = IDReleases.CC2019 Then
             System.Threading.Thread.Sleep(2500)
             ' The wait runs only when placing the secondary text added pages.
             If m_IdDoc.Pages.Count > totalFiles Then
@@ -2203,7 +2203,7 @@ Friend Class ClsDGDocument
             bounds(2) = pg.IDBounds()(2) - pg.MarginPreferences.IDBottom()
             ' Left pages and spanning layouts have the primary on the left. Otherwise the
             ' secondary is on the left.
-            If pg.Side = idPageSideOptions.idLeftHand OrElse docPrefs.DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnsSpan Then
+            If pg.Side = idPageSideOptions.idLeftHand OrElse docPrefs.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInLeftColumn Then
                 LeftSpace = IDUtilities.GetFrameByLabel("body", pg, False).IDGeometricBounds(3)
                 RightSpace = IDUtilities.GetFrameByLabel("body_DiglotSecondaryText", pg, True).IDGeometricBounds(1)
             Else

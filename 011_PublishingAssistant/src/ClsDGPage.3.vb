@@ -285,7 +285,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
     End Sub
     Public Function ColsAreSwapped() As Boolean
         With m_DocPrefs_Primary
-            If .DiglotColumnLayout = DiglotColumnLayouts.LeftToRight Then
+            If .DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     ' Only the LeftToRight layout is checked; other layouts always report not
                     ' swapped. On a left-hand page the primary frame's left edge should sit on
@@ -347,13 +347,13 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
 
         Dim hdrStyle As InDesign.ParagraphStyle
         Select Case m_DocPrefs_Primary.DiglotRunningHeaderSource
-            Case DiglotRunningHeaderSources.PrimaryDgRH
+            Case DiglotRunningHeaderSources.PrimaryText
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     hdrStyle = m_IdDoc.ParagraphStyles("head LeftPg")
                 Else
                     hdrStyle = m_IdDoc.ParagraphStyles("head RightPg")
                 End If
-            Case DiglotRunningHeaderSources.SecondaryDgRH
+            Case DiglotRunningHeaderSources.SecondaryText
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     hdrStyle = m_IdDoc.ParagraphStyles("head LeftPg_Diglot")
                 Else
@@ -361,11 +361,11 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
                 End If
             ' In side-based mode a left-hand page always uses the primary styles. A right-hand
             ' page uses the primary styles only in LeftToRight layout, otherwise the diglot ones.
-            Case DiglotRunningHeaderSources.SideBasedDgRH
+            Case DiglotRunningHeaderSources.TextInPageOutsideColumn
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     hdrStyle = m_IdDoc.ParagraphStyles("head LeftPg")
                 Else
-                    If m_DocPrefs_Primary.DiglotColumnLayout = DiglotColumnLayouts.LeftToRight Then
+                    If m_DocPrefs_Primary.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
                         hdrStyle = m_IdDoc.ParagraphStyles("head RightPg")
                     Else
                         hdrStyle = m_IdDoc.ParagraphStyles("head RightPg_Diglot")
@@ -377,23 +377,23 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
         Dim ftrStyle As InDesign.ParagraphStyle
         ' The footer source uses the same enum and rules as the header source.
         Select Case m_DocPrefs_Primary.DiglotPgNumSource
-            Case DiglotRunningHeaderSources.PrimaryDgRH
+            Case DiglotRunningHeaderSources.PrimaryText
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     ftrStyle = m_IdDoc.ParagraphStyles("foot LeftPg")
                 Else
                     ftrStyle = m_IdDoc.ParagraphStyles("foot RightPg")
                 End If
-            Case DiglotRunningHeaderSources.SecondaryDgRH
+            Case DiglotRunningHeaderSources.SecondaryText
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     ftrStyle = m_IdDoc.ParagraphStyles("foot LeftPg_Diglot")
                 Else
                     ftrStyle = m_IdDoc.ParagraphStyles("foot RightPg_Diglot")
                 End If
-            Case DiglotRunningHeaderSources.SideBasedDgRH
+            Case DiglotRunningHeaderSources.TextInPageOutsideColumn
                 If m_Pg.Side = InDesign.idPageSideOptions.idLeftHand Then
                     ftrStyle = m_IdDoc.ParagraphStyles("foot LeftPg")
                 Else
-                    If m_DocPrefs_Primary.DiglotColumnLayout = DiglotColumnLayouts.LeftToRight Then
+                    If m_DocPrefs_Primary.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
                         ftrStyle = m_IdDoc.ParagraphStyles("foot RightPg")
                     Else
                         ftrStyle = m_IdDoc.ParagraphStyles("foot RightPg_Diglot")
@@ -424,7 +424,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
             MapAndPlaceHeaderFooter(m_Job, footerFrame, footerString, False, m_Pg, ftrStyle.Name)
         End If
 
-        Dim hdrGB() As Double = DoubleArray(headerFrame.GeometricBounds)
+        Dim hdrGB() As Double = Module1.DoubleArray(headerFrame.GeometricBounds)
         ' This uses the page-binding direction, whereas FixHeaderFooterLRPositions uses the
         ' primary RTL setting. The bounds are written back only when the left edge actually
         ' differs.
@@ -433,12 +433,12 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
     End Sub
     Private Sub FixHeaderFooterLRPositions()
         If Me.headerFrame IsNot Nothing Then
-            Dim hdrGB() As Double = DoubleArray(headerFrame.GeometricBounds)
+            Dim hdrGB() As Double = Module1.DoubleArray(headerFrame.GeometricBounds)
             AdjustGbLeftRightMargins(m_Pg, hdrGB, m_DocPrefs_Primary.RTL)
             headerFrame.GeometricBounds = hdrGB
         End If
         If Me.footerFrame IsNot Nothing Then
-            Dim footGB() As Double = DoubleArray(footerFrame.GeometricBounds)
+            Dim footGB() As Double = Module1.DoubleArray(footerFrame.GeometricBounds)
             AdjustGbLeftRightMargins(m_Pg, footGB, m_DocPrefs_Primary.RTL)
             footerFrame.GeometricBounds = footGB
         End If
@@ -535,7 +535,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
         For i As Integer = secVCs.Count - 1 To 0 Step -1
             ' Matching chapter points must share a baseline within 2 ccM, converted to vertical
             ' document units.
-            If Not DoubleEquals(BLine(primVCs(i).HiddenText), BLine(secVCs(i).HiddenText), ConvertUnits(2, MeasuringUnits.ccM, MeasuringUnits.VerticalDocumentUnits, 2, m_IdDoc)) Then Return True
+            If Not DoubleEquals(BLine(primVCs(i).InsertionPoint), BLine(secVCs(i).InsertionPoint), ConvertUnits(2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Return True
         Next
         Return False
     End Function
@@ -556,7 +556,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
             Return True
         End If
         For i As Integer = vpPrim.Count - 1 To 0 Step -1
-            If Not DoubleEquals(BLine(vpPrim(i).HiddenText), BLine(vpSec(i).HiddenText), ConvertUnits(2, MeasuringUnits.ccM, MeasuringUnits.VerticalDocumentUnits, 2, m_IdDoc)) Then Return True
+            If Not DoubleEquals(BLine(vpPrim(i).InsertionPoint), BLine(vpSec(i).InsertionPoint), ConvertUnits(2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Return True
         Next
         Return False
     End Function

@@ -46,7 +46,7 @@ Partial Public Class ClsDGPage
                     ' When one column holds no verse points, that column's frame ends after its
                     ' last intro ("i") paragraph. If no such paragraph is found, the frame is made
                     ' almost zero high.
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.HiddenText)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.InsertionPoint)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Secondary, 0.01)
                     Else
@@ -57,7 +57,7 @@ Partial Public Class ClsDGPage
                 Return Result
             ElseIf m_VersePoints_Primary.Any AndAlso Not m_VersePoints_Secondary.Any Then
                 If Left(m_BodyFrame_Secondary.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.HiddenText)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.InsertionPoint)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Primary, 0.01)
                     Else
@@ -105,10 +105,10 @@ Partial Public Class ClsDGPage
                 'if this tsr does not line up with the corresponding tsr in the other column,
                 'this diglot is hopelessly bassackwards.  Abort!
                 Return Result
-            ElseIf Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(PrimaryChaptersOnPage(r).HiddenText), MeasuringUnits.idMeasurementUnits, MeasuringUnits.idPoints, 2, m_IdDoc),
-                                    UnitUtilities.ConvertUnits(BLine(SecondaryChaptersOnPage(r).HiddenText), MeasuringUnits.idMeasurementUnits, MeasuringUnits.idPoints, 2, m_IdDoc), 1) Then
+            ElseIf Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(PrimaryChaptersOnPage(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc),
+                                    UnitUtilities.ConvertUnits(BLine(SecondaryChaptersOnPage(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), 1) Then
                 'add space above the paragraph which is too high
-                Dim p As Paragraph = LineUpTSRs(PrimaryChaptersOnPage(r).HiddenText, SecondaryChaptersOnPage(r).HiddenText, True)
+                Dim p As Paragraph = LineUpTSRs(PrimaryChaptersOnPage(r).InsertionPoint, SecondaryChaptersOnPage(r).InsertionPoint, True)
                 ' Only spacer paragraphs are returned; a frame moved instead gives Nothing and is
                 ' not listed.
                 If Not IsNothing(p) Then
@@ -125,12 +125,12 @@ Partial Public Class ClsDGPage
     ''' Shortens the frame holding the chapter start so the chapter flows to the next frame.
     ''' </summary>
     Private Sub PushChapToNextPage(vpt As VersePoint)
-        Dim tf As IDTextFrame = MyParentTextFrame(vpt.HiddenText)
+        Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(vpt.InsertionPoint)
 
         If IsNothing(tf) Then Exit Sub
 
 
-        Dim para As Paragraph = FindStartOfSection(vpt.HiddenText.Paragraphs.FirstItem)
+        Dim para As Paragraph = FindStartOfSection(vpt.InsertionPoint.Paragraphs.FirstItem)
         ' If headings are kept with the chapter, the cut is made at the top heading's baseline so
         ' the headings move along with the chapter.
         If Not IsNothing(para) Then
@@ -138,7 +138,7 @@ Partial Public Class ClsDGPage
             Exit Sub
         End If
 
-        para = vpt.HiddenText.Paragraphs.FirstItem
+        para = vpt.InsertionPoint.Paragraphs.FirstItem
         Dim PrevPara As Paragraph = GetPreviousParagraphInFrame(para, tf)
 
         Dim bl As Double
@@ -146,7 +146,7 @@ Partial Public Class ClsDGPage
             ' When the chapter starts the frame, the cut is half a leading above its first
             ' baseline. The leading is converted from points to document units to match the
             ' baselines.
-            bl = GetBaseline(para.Lines.IDFirst) - UnitUtilities.ConvertUnits(ParaLeading(para), MeasuringUnits.idPoints, MeasuringUnits.idMeasurementUnits, 2, m_IdDoc) / 2
+            bl = GetBaseline(para.Lines.IDFirst) - UnitUtilities.ConvertUnits(ParaLeading(para), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc) / 2
         Else
             ' The cut falls midway between the last line above and the chapter's first line. For
             ' example, baselines of 200 and 214 give 207.
@@ -179,7 +179,7 @@ Partial Public Class ClsDGPage
                 'one col or the other is empty
                 'if either bodyframe ends with a list item then make sure they end part way down the page.
                 If Left(m_BodyFrame_Primary.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.HiddenText)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.InsertionPoint)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Secondary, 0.01)
                     Else
@@ -190,7 +190,7 @@ Partial Public Class ClsDGPage
                 Return Result
             ElseIf m_VersePoints_Primary.Any AndAlso Not m_VersePoints_Secondary.Any Then
                 If Left(m_BodyFrame_Secondary.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.HiddenText)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.InsertionPoint)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Primary, 0.01)
                     Else
@@ -224,18 +224,18 @@ Partial Public Class ClsDGPage
                primaries(r).Chapter <> secondaries(r).ChapterInOtherColVersification Then
                 Exit For
             End If
-            Dim pg1 As InDesign.Page = MyParentPage(primaries(r).HiddenText)
+            Dim pg1 As InDesign.Page = IDUtilities.MyParentPage(primaries(r).InsertionPoint)
             If IsNothing(pg1) Then Return Result
-            Dim pg2 As InDesign.Page = MyParentPage(secondaries(r).HiddenText)
+            Dim pg2 As InDesign.Page = IDUtilities.MyParentPage(secondaries(r).InsertionPoint)
             If IsNothing(pg2) Then Return Result
             ' Pages are compared by name, and a pair split across pages ends the alignment.
             If pg1.Name <> pg2.Name Then Return Result
 
-            If Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(primaries(r).HiddenText), MeasuringUnits.idMeasurementUnits, MeasuringUnits.idPoints, 2, m_IdDoc),
-                                    UnitUtilities.ConvertUnits(BLine(secondaries(r).HiddenText), MeasuringUnits.idMeasurementUnits, MeasuringUnits.idPoints, 2, m_IdDoc), 1) Then
+            If Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(primaries(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc),
+                                    UnitUtilities.ConvertUnits(BLine(secondaries(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), 1) Then
 
                 'add space above the paragraph which is too high
-                Dim p As Paragraph = LineUpTSRs(primaries(r).HiddenText, secondaries(r).HiddenText, True)
+                Dim p As Paragraph = LineUpTSRs(primaries(r).InsertionPoint, secondaries(r).InsertionPoint, True)
                 If Not IsNothing(p) Then
                     Result.Add(p)
                 End If
@@ -266,7 +266,7 @@ Partial Public Class ClsDGPage
                     'we will keep this pair so skip over the rest of the match condition
                     If m_DocPrefs_Primary.DiglotAlignmentOption = ClsDocPreferences.DiglotAlignmentOptions.AlignChaptersAndSectionHeads AndAlso
                        (p.FirstVerse <> 1 OrElse s.FirstVerse <> 1) AndAlso
-                       (FindStartOfSection(p.HiddenText.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.HiddenText.Paragraphs.FirstItem) Is Nothing) Then
+                       (FindStartOfSection(p.InsertionPoint.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.InsertionPoint.Paragraphs.FirstItem) Is Nothing) Then
                     Else
                         found = True
                         Exit For
@@ -288,7 +288,7 @@ Partial Public Class ClsDGPage
                     'we will keep this pair so skip over the rest of the match condition
                     If m_DocPrefs_Primary.DiglotAlignmentOption = ClsDocPreferences.DiglotAlignmentOptions.AlignChaptersAndSectionHeads AndAlso
                        (p.FirstVerse <> 1 OrElse s.FirstVerse <> 1) AndAlso
-                       (FindStartOfSection(p.HiddenText.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.HiddenText.Paragraphs.FirstItem) Is Nothing) Then
+                       (FindStartOfSection(p.InsertionPoint.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.InsertionPoint.Paragraphs.FirstItem) Is Nothing) Then
                     Else
                         found = True
                         Exit For
@@ -401,8 +401,8 @@ Partial Public Class ClsDGPage
 
         ' Spacers only move text when the frame is top-aligned, so any other vertical
         ' justification rejects the page.
-        If MyParentTextFrame(p).TextFramePreferences.VerticalJustification <> idVerticalJustification.idTopAlign Then
-            Dim PageName As String = MyParentPage(p).Name
+        If IDUtilities.MyParentTextFrame(p).TextFramePreferences.VerticalJustification <> idVerticalJustification.idTopAlign Then
+            Dim PageName As String = IDUtilities.MyParentPage(p).Name
             Throw New InvalidPADataException(String.Format("Page ""{0}"" cannot be aligned because the textFrame is not set to vertically align to the top.", PageName),
                                              String.Format(NetLoc.Localizer.Str("Page ""{0}"" cannot be aligned because the textFrame is not set to vertically align to the top.", "", "", ""), PageName))
         End If
@@ -416,7 +416,7 @@ Partial Public Class ClsDGPage
         Dim CurrentBaseLine As Double = IDUtilities.GetBaseline(ip)
         ' A spacer above the first paragraph of a frame would only push text out of the frame. In
         ' that case the top of the last frame is moved down instead.
-        Dim NeedFrameExpander As Boolean = (MyParentTextFrame(sipStart).Paragraphs.FirstItem.index = sipStart.index)
+        Dim NeedFrameExpander As Boolean = (IDUtilities.MyParentTextFrame(sipStart).Paragraphs.FirstItem.index = sipStart.index)
 
         If NeedFrameExpander Then
             'end-of-page section with no vertical space to expand
@@ -436,12 +436,12 @@ Partial Public Class ClsDGPage
 
             ip.Contents = vbCr
             Dim para As Paragraph = ip.Paragraphs.FirstItem
-            MyApplyCharacterStyle(para, m_IdDoc.CharacterStyles.FirstItem)
+            IDUtilities.MyApplyCharacterStyle(para, m_IdDoc.CharacterStyles.FirstItem)
             MyApplyParagraphStyle(para, m_IdDoc.ParagraphStyles("DiglotExtraSpace"), True)
             ' Starts the spacer's leading at no more than 1 pt so it cannot overshoot before it is
             ' measured; the real gap is topped up below. For a 10 pt amount this gives Min(1, 5) =
             ' 1 pt, and for a 1 pt amount it gives 0.5 pt.
-            Dim aLead As Double = Math.Min(1, UnitUtilities.ConvertUnits(amount, MeasuringUnits.idMeasurementUnits, MeasuringUnits.idPoints, 2, m_IdDoc) / 2)
+            Dim aLead As Double = Math.Min(1, UnitUtilities.ConvertUnits(amount, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc) / 2)
             para.Leading = aLead
             Dim ActualAmount As Double = IDUtilities.GetBaseline(sipStart.InsertionPoints.FirstItem)
             ' The target is the old baseline plus amount, and ActualAmount is the baseline reached
@@ -461,8 +461,8 @@ Partial Public Class ClsDGPage
                     ' The message box appears only when IsFirstTime is true, not on every
                     ' overshoot.
                     If PtxUtils.ErrorUtils.IsFirstTime Then
-                        Dim msg As String = String.Format("The paragraph style ""{0}"" has Align to Grid set to True. This makes diglot alignment difficult and is being disabled for at least one paragraph on page {1}.", sipStart.IDAppliedParagraphStyle.Name, MyParentPage(sipStart).Name) & vbCrLf & vbCrLf & "When typesetting a diglot, it is usually better to set Align to Grid to None in all paragraph styles."
-                        Dim localizedMsg As String = String.Format(NetLoc.Localizer.Str("The paragraph style ""{0}"" has Align to Grid set to True. This makes diglot alignment difficult and is being disabled for at least one paragraph on page {1}.", "", "", ""), sipStart.IDAppliedParagraphStyle.Name, MyParentPage(sipStart).Name) & vbCrLf & vbCrLf & NetLoc.Localizer.Str("When typesetting a diglot, it is usually better to set Align to Grid to None in all paragraph styles.", "", "", "")
+                        Dim msg As String = String.Format("The paragraph style ""{0}"" has Align to Grid set to True. This makes diglot alignment difficult and is being disabled for at least one paragraph on page {1}.", sipStart.IDAppliedParagraphStyle.Name, IDUtilities.MyParentPage(sipStart).Name) & vbCrLf & vbCrLf & "When typesetting a diglot, it is usually better to set Align to Grid to None in all paragraph styles."
+                        Dim localizedMsg As String = String.Format(NetLoc.Localizer.Str("The paragraph style ""{0}"" has Align to Grid set to True. This makes diglot alignment difficult and is being disabled for at least one paragraph on page {1}.", "", "", ""), sipStart.IDAppliedParagraphStyle.Name, IDUtilities.MyParentPage(sipStart).Name) & vbCrLf & vbCrLf & NetLoc.Localizer.Str("When typesetting a diglot, it is usually better to set Align to Grid to None in all paragraph styles.", "", "", "")
                         UI.TestableMessageBox(msg, localizedMsg, NetLoc.Localizer.Str("Diglot Alignment", "", "", ""), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk)
                     End If
                 Else
@@ -477,7 +477,7 @@ Partial Public Class ClsDGPage
             Else
                 ' The remaining positive error is added to the spacer's leading in points, so the
                 ' paragraph is pushed down by the rest of the gap.
-                para.Leading = aLead + UnitUtilities.ConvertUnits(ResultError, MeasuringUnits.idMeasurementUnits, MeasuringUnits.idPoints, 2, m_IdDoc)
+                para.Leading = aLead + UnitUtilities.ConvertUnits(ResultError, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc)
             End If
 
             Return para
@@ -495,7 +495,7 @@ Partial Public Class ClsDGPage
         'find start of section
 
         Dim Result As Paragraph = Nothing
-        Dim tf As IDTextFrame = MyParentTextFrame(p)
+        Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(p)
         Dim pp As Paragraph = GetPreviousParagraphInFrame(p, tf)
         If IsNothing(pp) Then Return Nothing
         Dim pps As ParagraphStyle

@@ -24,7 +24,7 @@ Partial Public Class ClsDGPage
         Dim tsrs As List (Of Paragraph) = MyInDesignSearchForParagraphs (tf, paraStyle, m_IdDoc)
         For Each ch As Paragraph In tsrs
             Dim vp As New VersePoint 
-            vp.HiddenText = ch.Characters.IDFirst.TextStyleRanges.IDFirst
+            vp.InsertionPoint = ch.Characters.IDFirst.TextStyleRanges.IDFirst
             vp.Chapter = GetChapNumber(ch,versePoints) 
             vps.Add (vp)
         Next
@@ -35,7 +35,7 @@ Partial Public Class ClsDGPage
         For Each vp as VersePoint In versePoints
             ' This depends on versePoints being in page order. It returns the chapter of the first
             ' point whose baseline is at or below the item's, or Nothing when none is.
-            If GetBaseline(vp.HiddenText.Characters.FirstItem) >= GetBaseline(item.Characters.FirstItem) Then
+            If GetBaseline(vp.InsertionPoint.Characters.FirstItem) >= GetBaseline(item.Characters.FirstItem) Then
                 Return vp.Chapter.ToString 
             End If
         Next
@@ -60,10 +60,10 @@ Partial Public Class ClsDGPage
             If vp.FirstVerse = 1 Then
                 verseParas.Add (vp)
             Else
-                Dim para As Paragraph = DirectCast(vp.HiddenText.Paragraphs.FirstItem, Paragraph)
+                Dim para As Paragraph = DirectCast(vp.InsertionPoint.Paragraphs.FirstItem, Paragraph)
                 ' Only the first verse point of each paragraph is kept, which relies on
                 ' versePoints being in text order.
-                If verseParas.Count  > 0 AndAlso para.Index = verseParas.Last.HiddenText.Paragraphs.FirstItem.Index Then
+                If verseParas.Count  > 0 AndAlso para.Index = verseParas.Last.InsertionPoint.Paragraphs.FirstItem.Index Then
                     Continue For 'This isn't the first verse point in this paragraph, so we already have it
                 End If
                 Dim ctr As Integer = 1
@@ -72,7 +72,7 @@ Partial Public Class ClsDGPage
                 Do While String.IsNullOrWhiteSpace (para.Characters(ctr).Contents) OrElse para.Characters(ctr).AppliedCharacterStyle.Name.Startswith ("v")
                     ctr += 1
                 Loop
-                If ctr >= para.Characters.Count - vp.HiddenText.Characters.Count OrElse para.Characters(ctr).Index <> vp.HiddenText.Characters(1).Index Then
+                If ctr >= para.Characters.Count - vp.InsertionPoint.Characters.Count OrElse para.Characters(ctr).Index <> vp.InsertionPoint.Characters(1).Index Then
                     Continue For 'This verse number is part of the chapter number, not a verse number (so ignore it).
                 End If
                 verseParas.Add (vp)
@@ -97,7 +97,7 @@ Partial Public Class ClsDGPage
         If tf Is Nothing OrElse tf.Contents = "" Then
             Return verseInfo
         End If
-        Dim srch As List(Of TextStyleRange) = MyInDesignSearchForTextStyleRanges (tf, charstyle, m_IdDoc)
+        Dim srch As List(Of TextStyleRange) = IDUtilities.MyInDesignSearchForTextStyleRanges (tf, charstyle, m_IdDoc)
         For Each item As TextStyleRange In srch
             AddTsrToVersePoints (verseInfo,item,srch,curVrs,othVrs) 
         Next 
@@ -111,7 +111,7 @@ Partial Public Class ClsDGPage
         vp.Chapter = c.Chapter 
         vp.FirstVerse = c.FirstVerse
         vp.LastVerse = c.LastVerse
-        vp.HiddenText = item
+        vp.InsertionPoint = item
         ' Only the first point found for a given chapter and first verse is kept. Later duplicates
         ' are dropped.
         If versePoints.Any (Function (x) x.Chapter = vp.Chapter AndAlso x.FirstVerse = vp.FirstVerse) Then Return
@@ -206,7 +206,7 @@ Partial Public Class ClsDGPage
     End Sub
     Public Overrides Sub SetMaxNoteFrameHeight(Optional ByVal noteframe As IDTextFrame = Nothing)
         If noteframe Is Nothing Then Exit Sub
-        MySetTextWrapType (noteframe, "idNone")
+        IDUtilities.MySetTextWrapType (noteframe, "idNone")
         ' Wrap is off and the top is raised to the margin so the frame can grow to its full
         ' content height. Wrap is restored at the end.
         noteframe.GeometricBounds = (New Object() {m_DocPrefs_Primary.TopMargin, noteframe.GeometricBounds(1), noteframe.GeometricBounds(2), noteframe.GeometricBounds(3)})
@@ -225,7 +225,7 @@ Partial Public Class ClsDGPage
         ' A non-zero length counts as True here.
         If Len (noteframe.Contents) Then LimitFrameToPage (noteframe) 
         PositionActiveNoteFrameAtBottom
-        MySetTextWrapType (noteframe, "idBoundingBoxTextWrap")
+        IDUtilities.MySetTextWrapType (noteframe, "idBoundingBoxTextWrap")
     End Sub
 #End Region
 
@@ -242,10 +242,10 @@ Partial Public Class ClsDGPage
             
             If Not System.Text.RegularExpressions.Regex.IsMatch(note.Contents, "^[xf][0-9]{4}$") Then
                 Throw New InvalidPADataException(
-                    $"There is an invalid noteText on page {MyParentPage(note).Name} which says ""{note.Contents}"". " + 
+                    $"There is an invalid noteText on page {IDUtilities.MyParentPage(note).Name} which says ""{note.Contents}"". " + 
                     "You can either fix it in the story editor or create the document again.",
                     String.Format(Localizer.Str("There is an invalid noteText on page {0} which says ""{1}"". " + 
-                    "You can either fix it in the story editor or create the document again."), MyParentPage(note).Name, note.Contents))
+                    "You can either fix it in the story editor or create the document again."), IDUtilities.MyParentPage(note).Name, note.Contents))
             End If
             
             Dim panote As New PANote
@@ -285,7 +285,7 @@ Partial Public Class ClsDGPage
         ' Each column uses its own note character style, so only the active column's notes are
         ' found.
         Dim tag As String = CStr(IIf(m_ActiveCol = DGCols.DGPrimary, "noteText", "noteText_Diglot"))
-        Return MyInDesignSearchForTextStyleRanges(inDesignObject, tag, m_IdDoc)
+        Return IDUtilities.MyInDesignSearchForTextStyleRanges(inDesignObject, tag, m_IdDoc)
     End Function
 
     Private Sub GatherNoteIdsInActiveNoteFrame()
@@ -431,7 +431,7 @@ Partial Public Class ClsDGPage
             Else
                 ' 0.101 pica is about 1.21 points, so the frame bottom sits just below the bottom
                 ' margin.
-                nfbnds(2) = m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom + ConvertUnits(0.101, MeasuringUnits.idPicas, MeasuringUnits.idPoints, 2, m_IdDoc)
+                nfbnds(2) = m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom + ConvertUnits(0.101, MeasuringUnits.MuPicas, MeasuringUnits.MuPoints, 2, m_IdDoc)
             End If
             ' The depth is kept, so the frame moves down without changing height.
             nfbnds(0) = nfbnds(2) - depthOfNoteFrame

@@ -21,9 +21,9 @@ Partial Public Class ClsDGPage
 		If numLines = 0 Then
 			noteframe.TextFramePreferences.InsetSpacing = {"0", "0", "0", "0"}
 			NewBounds(0) = m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom + Utilities.UnitUtilities.ConvertUnits(0.1, InDesign.idMeasurementUnits.idPicas, _
-							MeasuringUnits.RulerUnits, 2, m_IdDoc)
+							MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 			NewBounds(2) = NewBounds(0) + Utilities.UnitUtilities.ConvertUnits(0.001, InDesign.idMeasurementUnits.idPicas, _
-							MeasuringUnits.RulerUnits, 2, m_IdDoc)
+							MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 		Else
 			' The top is moved and the bottom stays fixed. Example: bottom 60, 3 lines of 1.5
 			' gives a top of 55.5.
@@ -427,7 +427,7 @@ LabelExit:
 				leadingInPoints = m_DefaultNotesLeadingInPointsPrimaryNotes
 			End If
 			Return Utilities.UnitUtilities.ConvertUnits(leadingInPoints, _
-							InDesign.idMeasurementUnits.idPoints, MeasuringUnits.RulerUnits, _
+							InDesign.idMeasurementUnits.idPoints, MeasuringUnits.MuRulerUnits, _
 							2, m_IdDoc)
 		End Get
 	End Property
@@ -485,17 +485,17 @@ LabelExit:
 		If tf.GeometricBounds(0) < m_Pg.Bounds(0) + m_Pg.MarginPreferences.Top AndAlso _
 			   Not Utilities.MathUtilities.DoubleEquals(tf.GeometricBounds(0), _
 							m_Pg.Bounds(0) + m_Pg.MarginPreferences.Top, _
-											Utilities.UnitUtilities.ConvertUnits(0.00001, InDesign.idMeasurementUnits.idPicas, MeasuringUnits.RulerUnits, 2, m_IdDoc)) OrElse _
+											Utilities.UnitUtilities.ConvertUnits(0.00001, InDesign.idMeasurementUnits.idPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) OrElse _
 			   tf.GeometricBounds(2) > m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom AndAlso _
 			   Not Utilities.MathUtilities.DoubleEquals(tf.GeometricBounds(2), _
 							m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom, _
-											Utilities.UnitUtilities.ConvertUnits(0.102, InDesign.idMeasurementUnits.idPicas, MeasuringUnits.RulerUnits, 2, m_IdDoc)) Then
+											Utilities.UnitUtilities.ConvertUnits(0.102, InDesign.idMeasurementUnits.idPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then
 
 			' The bottom is set 0.101 pica below the margin, which is within the 0.102 tolerance,
 			' so a later call does not clamp again. Left and right are kept.
 			tf.GeometricBounds = New Object() {m_Pg.Bounds(0) + m_Pg.MarginPreferences.Top,
 							tf.GeometricBounds(1), m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom +
-								Utilities.UnitUtilities.ConvertUnits(0.101, InDesign.idMeasurementUnits.idPicas, MeasuringUnits.RulerUnits, 2, m_IdDoc),
+								Utilities.UnitUtilities.ConvertUnits(0.101, InDesign.idMeasurementUnits.idPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc),
 							tf.GeometricBounds(3)}
 		End If
 	End Sub

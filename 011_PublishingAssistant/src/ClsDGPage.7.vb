@@ -72,7 +72,7 @@ Partial Public Class ClsDGPage
     Dim tfPrev As IDTextFrame = tf
     Do
       ' Pages are matched by name, not by object.
-      If MyParentPage(tfPrev).Name = m_IdDoc.Pages.FirstItem.Name Then Exit Sub
+      If IDUtilities.MyParentPage(tfPrev).Name = m_IdDoc.Pages.FirstItem.Name Then Exit Sub
       Dim tfCurr As IDTextFrame = tfPrev.IDPreviousTextFrame(True)
       ' Any page but the first must have a body frame threaded from a previous page, or this
       ' throws.
@@ -99,7 +99,7 @@ Partial Public Class ClsDGPage
     ' only draw gutterRule if the object exist and the flag 'ColumnGutterRule' is set to true
     If m_DocPrefs_Primary.ColumnGutterRule Then
       rule = pg.GraphicLines.Add(Type.Missing, idLocationOptions.idUnknown, Type.Missing)
-      Dim ruleBounds As Double() = DoubleArray(rule.GeometricBounds)
+      Dim ruleBounds As Double() = Module1.DoubleArray(rule.GeometricBounds)
       ruleBounds(0) = top
       Dim primBaseline As Double = 0.0
       ' When the note frame has text, the rule ends at its last line. Otherwise it ends at the
@@ -124,7 +124,7 @@ Partial Public Class ClsDGPage
       ruleBounds(2) = IIf(primBaseline >= secBaseline, primBaseline, secBaseline)
       AdjustGbLeftRightMargins(pg, ruleBounds, m_DocPrefs_Primary.RTL)
       ' Next, adjust the positions based on the settings.
-      If pg.Side = idPageSideOptions.idLeftHand OrElse m_DocPrefs_Primary.DiglotColumnLayout = DiglotColumnLayouts.MirroredColumns Then
+      If pg.Side = idPageSideOptions.idLeftHand OrElse m_DocPrefs_Primary.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInLeftColumn Then
         topPrim = CDbl(m_BodyFrame_Primary.GeometricBounds(3))
         bottomSec = CDbl(m_BodyFrame_Secondary.GeometricBounds(1))
       Else
@@ -263,8 +263,8 @@ Partial Public Class ClsDGPage
   End Function
 
   Private Function GutterPosition(rtl As Boolean) As Double
-    Dim primGb As Double() = DoubleArray(m_BodyFrame_Primary.GeometricBounds)
-    Dim secGb As Double() = DoubleArray(m_BodyFrame_Secondary.GeometricBounds)
+    Dim primGb As Double() = Module1.DoubleArray(m_BodyFrame_Primary.GeometricBounds)
+    Dim secGb As Double() = Module1.DoubleArray(m_BodyFrame_Secondary.GeometricBounds)
     Return GutterPosition(rtl, primGb(1), primGb(3), secGb(1), secGb(3))
   End Function
 

@@ -74,7 +74,7 @@ Partial Public Class ClsDGPage
                     testFrame = New IDTextFrame(.AllPageItems.Item(idx), False)
                     Dim geoBounds As Double() = Nothing
                     Try
-                        geoBounds = DoubleArray(testFrame.GeometricBounds)
+                        geoBounds = Module1.DoubleArray(testFrame.GeometricBounds)
                     Catch ex As System.Runtime.InteropServices.COMException
                         ' Only this error code is absorbed, by deleting the stale wrapper and
                         ' moving on; any other COM error is rethrown.
@@ -267,11 +267,11 @@ Partial Public Class ClsDGPage
     Public Sub PlaceNotesActiveCol()
         ' The primary column uses "noteText" and the secondary "noteText_Diglot".
         IDBugFixUtilities.FixCRsInNoteTextInFrame(m_BodyFrame_Active, m_IdDoc, CStr(IIf(m_ActiveCol = DGCols.DGPrimary, "noteText", "noteText_Diglot")))
-        If m_DocPrefs_Active.FnoteRenumberingOptions = JobSpecs.NoteRenumberingOptions.RestartEachPage Then
+        If m_DocPrefs_Active.FnoteRenumberingOptions = NoteRenumberingOptions.Page Then
             ' A failed renumbering leaves the note frame unchanged and skips placement.
             If Not m_CommonDoc.RenumberNotes("f", ActiveExternalNotes, m_ScrActive, GatherNotesInActiveBodyFrame("f"), m_DocPrefs_Active.HideFnoteCallee, "") Then Return
         End If
-        If m_DocPrefs_Active.XrefRenumberingOptions = JobSpecs.NoteRenumberingOptions.RestartEachPage Then
+        If m_DocPrefs_Active.XrefRenumberingOptions = NoteRenumberingOptions.Page Then
             If Not m_CommonDoc.RenumberNotes("x", ActiveExternalNotes, m_ScrActive, GatherNotesInActiveBodyFrame("x"), m_DocPrefs_Active.HideXrefCallee, "") Then Return
         End If
         GatherNotesInActiveCol()
@@ -399,11 +399,11 @@ Partial Public Class ClsDGPage
                     ' A paragraph that ends beyond this page is given almost no leading to see
                     ' whether it then fits here. If it does, its leading is restored; if not, it
                     ' is deleted from this page.
-                    If parToBeRemoved.ParentTextFrames.Count > 0 AndAlso (MyParentPage(parToBeRemoved.ParentTextFrames.LastItem).Name <> m_Pg.Name) Then
+                    If parToBeRemoved.ParentTextFrames.Count > 0 AndAlso (IDUtilities.MyParentPage(parToBeRemoved.ParentTextFrames.LastItem).Name <> m_Pg.Name) Then
                         'Headline is a candidate for removal from column
                         DefaultLeadingOfParaBeingShifted = ParaLeading(parToBeRemoved)
                         parToBeRemoved.Leading = 0.000001
-                        If MyParentPage(parToBeRemoved.ParentTextFrames.LastItem).Name = m_Pg.Name Then
+                        If IDUtilities.MyParentPage(parToBeRemoved.ParentTextFrames.LastItem).Name = m_Pg.Name Then
                             parToBeRemoved.Leading = DefaultLeadingOfParaBeingShifted
                         Else
                             parToBeRemoved.Delete()
@@ -442,7 +442,7 @@ Partial Public Class ClsDGPage
                     ' page's name, so it is always removed.
                     pgNameOfLastBodyTextFrame = ""
                 Else
-                    pgNameOfLastBodyTextFrame = MyParentPage(tfs.Last).Name
+                    pgNameOfLastBodyTextFrame = IDUtilities.MyParentPage(tfs.Last).Name
                 End If
 
                 If pgNameOfLastBodyTextFrame <> m_Pg.Name Then

@@ -683,7 +683,7 @@ Namespace PublishingAssistant
                 If Not IsNothing(job) Then
                     ' Jobs created with 5.6.7 or later keep current.txt in the job folder. Older
                     ' jobs keep it in the project's InDesign folder.
-                    If job.JobCreationPaVersion >= JobCreatedTypes.JobCreatedWithPA5_6_7 Then
+                    If job.JobCreationPaVersion >= JobCreatedTypes.PA5 Then
                         AddFiles(Path.Combine(job.JobPath, "*current.txt"))
                     Else
                         AddFiles(Path.Combine(scr.Directory, "InDesign", "*current.txt"))
@@ -691,7 +691,7 @@ Namespace PublishingAssistant
 
                     ' Newer jobs read the template setting from their job specs. Older jobs read
                     ' it from the project settings.
-                    If job.JobCreationPaVersion >= JobCreatedTypes.JobCreatedWithPA5_6_7 Then
+                    If job.JobCreationPaVersion >= JobCreatedTypes.PA5 Then
                         template = job.JobSpecs.GetValue("ppUseSavedStylesheet")
                     Else
                         template = scr.Settings.GetSetting("ppUseSavedStylesheet", "")
@@ -719,8 +719,8 @@ Namespace PublishingAssistant
                     AddFiles(Path.Combine(job.JobPath, "*.xml"))
                     ' AndAlso binds tighter than OrElse. A job of unknown origin is therefore
                     ' treated as a newer job only when its .indb file sits in the job folder.
-                    If job.JobCreationPaVersion >= JobCreatedTypes.JobCreatedWithPA5_6_7 OrElse
-                            job.JobCreationPaVersion = JobCreatedTypes.UnknownOriginJob AndAlso
+                    If job.JobCreationPaVersion >= JobCreatedTypes.PA5 OrElse
+                            job.JobCreationPaVersion = JobCreatedTypes.Unknown AndAlso
                             File.Exists(Path.Combine(job.JobPath, job.JobName & ".indb")) Then
                         AddFiles(Path.Combine(job.JobPath, job.JobName & ".indb"))
                         AddFiles(Path.Combine(job.JobPath, "NRComposer.ini"))
@@ -889,7 +889,7 @@ Namespace PublishingAssistant
             ' get the imports for each document -- the text files that should be analyzed for problems
             sFileName = PathUtilities.JobNameFromPath(docFileSpec)
 
-            If m_Job.JobCreationPaVersion >= JobCreatedTypes.JobCreatedWithPA5_6_7 AndAlso sFileName <> m_Job.JobName Then
+            If m_Job.JobCreationPaVersion >= JobCreatedTypes.PA5 AndAlso sFileName <> m_Job.JobName Then
                 job = New Job(sFileName, docFileSpec.Substring(0, docFileSpec.LastIndexOf("\", StringComparison.Ordinal)), m_Scr, m_Book)
                 AddCommonFiles(m_Scr, job) ' these only matter if the settings have been modified.
             Else

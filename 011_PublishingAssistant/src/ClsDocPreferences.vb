@@ -242,12 +242,12 @@ Public Class ClsDocPreferences
             ' Values are kept in picas internally and converted to the document's measuring system
             ' on every read. Widths pass 1 and heights pass 2 as the fourth argument, and any new
             ' measure should follow the same pairing.
-            Return UnitUtilities.ConvertUnits(m_ColumnGutterRuleTopOffset, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_ColumnGutterRuleTopOffset, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
     Public ReadOnly Property ColumnGutterRuleBottomOffset As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_ColumnGutterRuleBottomOffset, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_ColumnGutterRuleBottomOffset, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
@@ -403,55 +403,55 @@ Public Class ClsDocPreferences
 
     Public ReadOnly Property TopMargin As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_TopMargin, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_TopMargin, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property BottomMargin As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_BottomMargin, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_BottomMargin, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property InsideMargin As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_InsideMargin, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 1, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_InsideMargin, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property OutsideMargin As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_OutsideMargin, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 1, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_OutsideMargin, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property PageHeight As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_PageHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_PageHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property PageWidth As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_PageWidth, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 1, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_PageWidth, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property DefaultFontSize As Double Implements Interfaces.IDocPreferences.DefaultFontSize
         Get
-            Return UnitUtilities.ConvertUnits(m_DefaultFontSize, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_DefaultFontSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property DefaultNoteFontSize As Double Implements IDocumentNotePreferences.DefaultNoteFontSize, Interfaces.IDocPreferences.DefaultNoteFontSize
         Get
-            Return UnitUtilities.ConvertUnits(m_DefaultNoteFontSize, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_DefaultNoteFontSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property NoteLineSize As Double Implements Interfaces.IDocPreferences.NoteLineSize
         Get
-            Return UnitUtilities.ConvertUnits(m_NoteLineSize, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_NoteLineSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
@@ -468,31 +468,31 @@ Public Class ClsDocPreferences
             If m_NoteFrameBottomInsetSpacingDefault Then
                 Throw New NotImplementedException()
             End If
-            Return UnitUtilities.ConvertUnits(m_NoteFrameBottomInsetSpacing, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_NoteFrameBottomInsetSpacing, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property BodyLineSize As Double Implements Interfaces.IDocPreferences.BodyLineSize
         Get
-            Return UnitUtilities.ConvertUnits(m_BodyLineSize, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_BodyLineSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property ColumnGutter As Double Implements Interfaces.IDocPreferences.ColumnGutter
         Get
-            Return UnitUtilities.ConvertUnits(m_ColumnGutter, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 1, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_ColumnGutter, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property NoteFrameGutterWidth As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_NoteFrameGutterWidth, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 1, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_NoteFrameGutterWidth, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property DefaultColWidth As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_DefaultColWidth, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 1, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_DefaultColWidth, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
     End Property
 
@@ -509,7 +509,7 @@ Public Class ClsDocPreferences
                     ' An unknown font name falls back to 30% of the font size. For a 12 pt font
                     ' that is 0.3 pica.
                     m_DescenderHeight = 0.3 * Me.m_DefaultFontSize ' Deal with bogus font names in old PA page create.
-                    Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+                    Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End Try
                 ' The loop walks FontStyle values from Regular (0) to Strikeout (8), including
                 ' combinations, and uses the first style the family has. If none is found,
@@ -520,7 +520,7 @@ Public Class ClsDocPreferences
                         ' Example: descent 434 on a 2048 em at 12 pt (1 pica) gives about 0.21
                         ' pica.
                         Me.m_DescenderHeight = family.GetCellDescent(style) / family.GetEmHeight(style) * Me.m_DefaultFontSize
-                        Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+                        Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     End If
                 Next
                 Dim message As String = String.Format("Could not find an available font style for {0}.", Me.DefaultFontName)
@@ -528,7 +528,7 @@ Public Class ClsDocPreferences
                 Throw New InvalidPADataException(message, messageTranslated)
             End If
 
-            Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
@@ -543,13 +543,13 @@ Public Class ClsDocPreferences
                     ' An unknown font name falls back to 70% of the font size. For a 12 pt font
                     ' that is 0.7 pica.
                     m_AscentHeight = 0.7 * Me.m_DefaultFontSize ' Deal with bogus font names in old PA page create.
-                    Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+                    Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End Try
 
                 For style As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular To System.Drawing.FontStyle.Strikeout
                     If family.IsStyleAvailable(style) Then
                         Me.m_AscentHeight = family.GetCellAscent(System.Drawing.FontStyle.Regular) / family.GetEmHeight(System.Drawing.FontStyle.Regular) * Me.m_DefaultFontSize
-                        Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+                        Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     End If
                 Next
                 Dim message As String = String.Format("Could not find an available font style for {0}. You could try installing the font again.", Me.DefaultFontName)
@@ -557,13 +557,13 @@ Public Class ClsDocPreferences
                 Throw New InvalidPADataException(message, messageTranslated)
             End If
 
-            Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
     Public ReadOnly Property HeaderSpaceBelow As Double
         Get
-            Return UnitUtilities.ConvertUnits(m_HeaderSpaceBelow, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+            Return UnitUtilities.ConvertUnits(m_HeaderSpaceBelow, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
@@ -617,7 +617,7 @@ Public Class ClsDocPreferences
             If m_ImageToCaptionSpaceInPicas < 0 Then
                 Return AscentHeight
             Else
-                Return UnitUtilities.ConvertUnits(m_ImageToCaptionSpaceInPicas, MeasuringUnits.idPicas, MeasuringUnits.measureSystemDocument, 2, m_IdDoc)
+                Return UnitUtilities.ConvertUnits(m_ImageToCaptionSpaceInPicas, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
             End If
         End Get
     End Property
@@ -638,17 +638,17 @@ Public Class ClsDocPreferences
             If m_PACreationVersion = 0 Then
                 If dataVersion <> "" Then
                     ' The data version must contain a dot. Its group is the text before the first
-                    ' dot, so "4.2.1" gives "4". Versions 5 and 6 both count as jcPA6.
+                    ' dot, so "4.2.1" gives "4". Versions 5 and 6 both count as PA6.
                     Dim dataVersionGroup As String = dataVersion.Substring(0, dataVersion.IndexOf(".", StringComparison.Ordinal))
                     Select Case dataVersionGroup
                         Case "2"
-                            m_PACreationVersion = JobCreatedTypes.jcPA2
+                            m_PACreationVersion = JobCreatedTypes.PA2
                         Case "3"
-                            m_PACreationVersion = JobCreatedTypes.jcPA3
+                            m_PACreationVersion = JobCreatedTypes.PA3
                         Case "4"
-                            m_PACreationVersion = JobCreatedTypes.jcPA4
+                            m_PACreationVersion = JobCreatedTypes.PA4
                         Case "5", "6"
-                            m_PACreationVersion = JobCreatedTypes.jcPA6
+                            m_PACreationVersion = JobCreatedTypes.PA6
                         Case Else
                             ' Not enough information to distinguish creation versions
                             m_PACreationVersion = 0
@@ -661,16 +661,16 @@ Public Class ClsDocPreferences
             ' as PA3.
             If m_PACreationVersion = 0 Then
                 If System.IO.File.Exists(System.IO.Path.Combine(Paratext.Data.ScrText.Directory, "InDesign", Me.Job.JobName & ".indb")) Then
-                    m_PACreationVersion = JobCreatedTypes.jcPA2
+                    m_PACreationVersion = JobCreatedTypes.PA2
                 ElseIf System.IO.File.Exists(System.IO.Path.Combine(Paratext.Data.ScrText.Directory, "InDesign", Me.Job.JobName, "JobSpecs.ini")) Then
                     Dim jobSpecsIniText As String = System.IO.File.ReadAllText(System.IO.Path.Combine(Paratext.Data.ScrText.Directory, "InDesign", Me.Job.JobName, "JobSpecs.ini"))
                     If jobSpecsIniText.Contains("ppPA4Job=True") Then
-                        m_PACreationVersion = JobCreatedTypes.jcPA4
+                        m_PACreationVersion = JobCreatedTypes.PA4
                     Else
-                        m_PACreationVersion = JobCreatedTypes.jcPA3
+                        m_PACreationVersion = JobCreatedTypes.PA3
                     End If
                 Else
-                    m_PACreationVersion = JobCreatedTypes.jcPA3
+                    m_PACreationVersion = JobCreatedTypes.PA3
                 End If
             End If
 
@@ -685,37 +685,37 @@ Public Class ClsDocPreferences
     Private Sub GetDocumentPreferences(ByVal resetPreferences As Boolean)
         ' A bare number in these settings is read as millimetres and stored as picas. Example:
         ' "12" means 12 mm, which is about 2.83 picas.
-        m_TopMargin = GetDouble(DocumentMetadata.MtData.mtTopMargin, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
-        m_BottomMargin = GetDouble(DocumentMetadata.MtData.mtBottomMargin, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
-        m_InsideMargin = GetDouble(DocumentMetadata.MtData.mtInsideMargin, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
-        m_OutsideMargin = GetDouble(DocumentMetadata.MtData.mtOutsideMargin, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
-        m_PageWidth = GetDouble(DocumentMetadata.MtData.mtPageWidth, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
-        m_PageHeight = GetDouble(DocumentMetadata.MtData.mtPageHeight, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
+        m_TopMargin = GetDouble(DocumentMetadata.MtData.mtTopMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_BottomMargin = GetDouble(DocumentMetadata.MtData.mtBottomMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_InsideMargin = GetDouble(DocumentMetadata.MtData.mtInsideMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_OutsideMargin = GetDouble(DocumentMetadata.MtData.mtOutsideMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_PageWidth = GetDouble(DocumentMetadata.MtData.mtPageWidth, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_PageHeight = GetDouble(DocumentMetadata.MtData.mtPageHeight, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
         ' Line spacing and font sizes treat bare numbers as points. Example: "12" means 12 pt,
         ' which is 1 pica.
-        m_NoteLineSize = GetDouble(DocumentMetadata.MtData.mtNoteInterline, resetPreferences, MeasuringUnits.idPoints, MeasuringUnits.idPicas)
-        m_BodyLineSize = GetDouble(DocumentMetadata.MtData.mtLineSpace, resetPreferences, MeasuringUnits.idPoints, MeasuringUnits.idPicas)
+        m_NoteLineSize = GetDouble(DocumentMetadata.MtData.mtNoteLineSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
+        m_BodyLineSize = GetDouble(DocumentMetadata.MtData.mtBodyLineSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
         ' Count values are read without any unit conversion. CInt then rounds half to even, so
         ' "2.5" becomes 2.
-        Me.NumberOfColumns = CInt(GetDouble(DocumentMetadata.MtData.mtColumnsCount, resetPreferences, MeasuringUnits.measureSystemPrimary, MeasuringUnits.measureSystemPrimary))
-        m_ColumnGutter = GetDouble(DocumentMetadata.MtData.mtColumnGutter, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
+        Me.NumberOfColumns = CInt(GetDouble(DocumentMetadata.MtData.mtNumberOfColumns, resetPreferences, MeasuringUnits.MuNone, MeasuringUnits.MuNone))
+        m_ColumnGutter = GetDouble(DocumentMetadata.MtData.mtColumnGutter, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
         Me.ColumnGutterRule = GetBoolean(DocumentMetadata.MtData.mtColumnGutterRule, resetPreferences)
         Me.VerticalJustify = GetBoolean(DocumentMetadata.MtData.mtVerticalJustify, resetPreferences)
         ' Only "yes" in any case counts as true here; "true" does not, unlike in GetBoolean.
         Me.HeaderIncludeVerseNumber = GetString(DocumentMetadata.MtData.mtHeaderIncludeVerseNumber, resetPreferences).ToLowerInvariant = "yes"
         Me.HeaderReferenceLocation = GetString(DocumentMetadata.MtData.mtHeaderReferenceLocation, resetPreferences)
         Me.HeaderPageNumberLocation = GetString(DocumentMetadata.MtData.mtHeaderPageNumberLocation, resetPreferences)
-        m_HeaderInsideLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderContentsInsideLP, resetPreferences))
-        m_HeaderInsideRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderContentsInsideRP, resetPreferences))
-        m_HeaderCenterLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderContentsCenterLP, resetPreferences))
-        m_HeaderCenterRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderContentsCenterRP, resetPreferences))
-        m_HeaderOutsideLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderContentsOutsideLP, resetPreferences))
-        m_HeaderOutsideRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderContentsOutsideRP, resetPreferences))
-        m_FooterInside = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterContentsInside, resetPreferences))
-        m_FooterCenter = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterContentsCenter, resetPreferences))
-        m_FooterOutside = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterContentsOutside, resetPreferences))
+        m_HeaderInsideLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderInsideLP, resetPreferences))
+        m_HeaderInsideRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderInsideRP, resetPreferences))
+        m_HeaderCenterLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderCenterLP, resetPreferences))
+        m_HeaderCenterRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderCenterRP, resetPreferences))
+        m_HeaderOutsideLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderOutsideLP, resetPreferences))
+        m_HeaderOutsideRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderOutsideRP, resetPreferences))
+        m_FooterInside = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterInside, resetPreferences))
+        m_FooterCenter = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterCenter, resetPreferences))
+        m_FooterOutside = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterOutside, resetPreferences))
         ' The leading "0" turns a blank value into 0, while "3" becomes "03", which is still 3.
-        m_HeaderReferenceHandling = Convert.ToInt32("0" & GetString(DocumentMetadata.MtData.mtRunningHeaderReferenceHandling, resetPreferences))
+        m_HeaderReferenceHandling = Convert.ToInt32("0" & GetString(DocumentMetadata.MtData.mtHeaderReferenceHandling, resetPreferences))
         m_PADataVersion = GetString(DocumentMetadata.MtData.mtPADataVersion, resetPreferences)
         m_PageNumberScriptName = GetString(DocumentMetadata.MtData.mtPageNumberScriptName, resetPreferences)
         m_ChapterNumberScriptName = GetString(DocumentMetadata.MtData.mtChapterNumberScriptName, resetPreferences)
@@ -728,12 +728,12 @@ Public Class ClsDocPreferences
         If String.IsNullOrWhiteSpace(GetString(DocumentMetadata.MtData.mtHeaderSpaceBelow, resetPreferences)) Then
             m_HeaderSpaceBelow = m_BodyLineSize
         Else
-            m_HeaderSpaceBelow = GetDouble(DocumentMetadata.MtData.mtHeaderSpaceBelow, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
+            m_HeaderSpaceBelow = GetDouble(DocumentMetadata.MtData.mtHeaderSpaceBelow, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
         End If
 
         Me.FootnotesOnSeparateLines = GetBoolean(DocumentMetadata.MtData.mtFootnotesOnSeparateLines, resetPreferences)
         Me.NoteRule = GetBoolean(DocumentMetadata.MtData.mtNoteRule, resetPreferences)
-        m_NoteFrameGutterWidth = GetDouble(DocumentMetadata.MtData.mtNoteFrameGutterWidth, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
+        m_NoteFrameGutterWidth = GetDouble(DocumentMetadata.MtData.mtNoteFrameGutterWidth, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
 
         Dim renumberOptionsStr As String
         ' A blank setting becomes "0", and text that is not a number is logged and treated as 0.
@@ -762,20 +762,20 @@ Public Class ClsDocPreferences
         End Try
 
         Me.MergeFnotesAndXrefs = GetBoolean(DocumentMetadata.MtData.mtMergeFnotesAndXrefs, resetPreferences)
-        Me.DefaultFontName = GetString(DocumentMetadata.MtData.mtFontName, resetPreferences)
-        m_DefaultFontSize = GetDouble(DocumentMetadata.MtData.mtFontSize, resetPreferences, MeasuringUnits.idPoints, MeasuringUnits.idPicas)
-        m_DefaultNoteFontSize = GetDouble(DocumentMetadata.MtData.mtNoteFontsize, resetPreferences, MeasuringUnits.idPoints, MeasuringUnits.idPicas)
+        Me.DefaultFontName = GetString(DocumentMetadata.MtData.mtDefaultFontName, resetPreferences)
+        m_DefaultFontSize = GetDouble(DocumentMetadata.MtData.mtDefaultFontSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
+        m_DefaultNoteFontSize = GetDouble(DocumentMetadata.MtData.mtFontSizeNotes, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
         ' Letter spacing is converted from a percentage to ems. Word spacing and glyph scaling
         ' stay as percentages.
-        Me.SpacingLetterBasic = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterBasic, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage))
-        Me.SpacingLetterSquash = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterSquash, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage))
-        Me.SpacingLetterStretch = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterStretch, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage))
-        Me.SpacingWordBasic = GetDouble(DocumentMetadata.MtData.mtSpacingWordBasic, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage)
-        Me.SpacingWordSquash = GetDouble(DocumentMetadata.MtData.mtSpacingWordSquash, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage)
-        Me.SpacingWordStretch = GetDouble(DocumentMetadata.MtData.mtSpacingWordStretch, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage)
-        Me.SpacingGlyphScaleBasic = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleBasic, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage)
-        Me.SpacingGlyphScaleSquash = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleSquash, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage)
-        Me.SpacingGlyphScaleStretch = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleStretch, resetPreferences, MeasuringUnits.idPercentage, MeasuringUnits.idPercentage)
+        Me.SpacingLetterBasic = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
+        Me.SpacingLetterSquash = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
+        Me.SpacingLetterStretch = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
+        Me.SpacingWordBasic = GetDouble(DocumentMetadata.MtData.mtSpacingWordBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingWordSquash = GetDouble(DocumentMetadata.MtData.mtSpacingWordSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingWordStretch = GetDouble(DocumentMetadata.MtData.mtSpacingWordStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingGlyphScaleBasic = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingGlyphScaleSquash = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingGlyphScaleStretch = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
         ' Glyph scaling is all-or-nothing. If basic, squash or stretch is zero, all three become
         ' 100. Example: basic 100, squash 0, stretch 105 gives 100/100/100, because a single zero
         ' would otherwise collapse the glyphs.
@@ -790,7 +790,7 @@ Public Class ClsDocPreferences
         ' unchanged.
         If Me.HeaderChapVerseSeparator = "" Then Me.HeaderChapVerseSeparator = "."
 
-        m_HeaderConsecutiveSeparator = GetString(DocumentMetadata.MtData.mtRnHeaderConsecutiveSeparator, resetPreferences)
+        m_HeaderConsecutiveSeparator = GetString(DocumentMetadata.MtData.mtHeaderConsecutiveSeparator, resetPreferences)
         If m_HeaderConsecutiveSeparator = "" Then m_HeaderConsecutiveSeparator = ","
         ' The words emdash, endash and figurespace in the setting are replaced by the matching
         ' characters. figurespace becomes U+2007.
@@ -814,38 +814,38 @@ Public Class ClsDocPreferences
 
         Me.HeaderUserDefinedStyle = GetString(DocumentMetadata.MtData.mtHeaderUserDefinedStyle, resetPreferences)
 
-        Dim tempStr As String = GetString(DocumentMetadata.MtData.mtChineseJapaneseLayout, resetPreferences)
+        Dim tempStr As String = GetString(DocumentMetadata.MtData.mtCJKLayout, resetPreferences)
         Select Case LCase(tempStr)
             Case "horizontal"
-                CJKLayout = CJKLayoutEnum.idHorizontal
+                CJKLayout = CJKLayoutEnum.Horizontal
             Case "vertical"
-                CJKLayout = CJKLayoutEnum.idVertical
+                CJKLayout = CJKLayoutEnum.Vertical
             Case Else
-                CJKLayout = CJKLayoutEnum.standard
+                CJKLayout = CJKLayoutEnum.Horizontal
         End Select
-        tempStr = GetString(DocumentMetadata.MtData.mtCJKNoteType, resetPreferences)
+        tempStr = GetString(DocumentMetadata.MtData.mtCJKNoteStyle, resetPreferences)
         ' Notes are inline only for "inline" in any case; everything else means they are not.
         Me.CJKInlineNotes = (LCase(tempStr) = "inline")
         Me.Concordance = GetBoolean(DocumentMetadata.MtData.mtConcordance, resetPreferences)
-        Me.ConcordanceContinueKeyword = GetBoolean(DocumentMetadata.MtData.mtConcordanceContinueKeyword, resetPreferences)
-        Me.ConcordanceContinuationChar = GetString(DocumentMetadata.MtData.mtConcordanceContinuationChar, resetPreferences)
+        Me.ConcordanceContinueKeyword = GetBoolean(DocumentMetadata.MtData.mtConcContinueKeyword, resetPreferences)
+        Me.ConcordanceContinuationChar = GetString(DocumentMetadata.MtData.mtConcContinuationChar, resetPreferences)
         ' Only the exact text "Before" places the continuation character before.
-        Me.ConcordanceContinuationCharBefore = GetString(DocumentMetadata.MtData.mtConcContinuationCharLoc, resetPreferences) = "Before"
-        Me.StudyBible = GetBoolean(DocumentMetadata.MtData.mtStudyBible, resetPreferences)
+        Me.ConcordanceContinuationCharBefore = GetString(DocumentMetadata.MtData.mtConcContinuationCharLocation, resetPreferences) = "Before"
+        Me.StudyBible = GetBoolean(DocumentMetadata.MtData.mtStudyBibleLayout, resetPreferences)
         Me.PODCover = GetBoolean(DocumentMetadata.MtData.mtPODCover, resetPreferences)
         Me.PODPages = CInt(GetDouble(DocumentMetadata.MtData.mtPODPages, resetPreferences))
         Me.OMA = GetBoolean(DocumentMetadata.MtData.mtOMA, resetPreferences)
         Me.RTL = GetBoolean(DocumentMetadata.MtData.mtRTL, resetPreferences)
-        Me.RequiresIDME = GetBoolean(DocumentMetadata.MtData.mtIDME, resetPreferences)
+        Me.RequiresIDME = GetBoolean(DocumentMetadata.MtData.mtRequiresIDME, resetPreferences)
         ' A right-to-left binding is kept only for vertical CJK layout or when IDME is required.
         ' Otherwise it is reset, and "Left to Right" is written back to both the ini file and the
         ' metadata.
         Me.RTLPageBinding = GetString(DocumentMetadata.MtData.mtPageBinding, resetPreferences) = "Right to Left"
-        If RTLPageBinding AndAlso Me.CJKLayout <> CJKLayoutEnum.idVertical AndAlso Not RequiresIDME Then
+        If RTLPageBinding AndAlso Me.CJKLayout <> CJKLayoutEnum.Vertical AndAlso Not RequiresIDME Then
             RTLPageBinding = False
             SetString(DocumentMetadata.MtData.mtPageBinding, "Left to Right")
         End If
-        Me.ParagraphJustification = GetString(DocumentMetadata.MtData.mtParagraphJustification, resetPreferences)
+        Me.ParagraphJustification = GetString(DocumentMetadata.MtData.mtParaJust, resetPreferences)
         ' Footnotes and cross references are typeset when their settings are blank.
         Me.TypesetFNotes = GetBoolean(DocumentMetadata.MtData.mtTypesetFNotes, resetPreferences, "yes")
         Me.TypesetXRefs = GetBoolean(DocumentMetadata.MtData.mtTypesetXrefs, resetPreferences, "yes")
@@ -855,7 +855,7 @@ Public Class ClsDocPreferences
         Me.DiglotSecondaryProjectName = GetString(DocumentMetadata.MtData.mtDiglotSecondaryProject, resetPreferences)
         Me.DiglotSecondaryProjectGuid = GetString(DocumentMetadata.MtData.mtDiglotSecondaryProjectGuid, resetPreferences)
         m_DiglotSecondaryProjectColWidth = GetString(DocumentMetadata.MtData.mtDiglotSecondaryProjectColWidth, resetPreferences)
-        tempStr = GetString(DocumentMetadata.MtData.mtdiglotAlignment, resetPreferences)
+        tempStr = GetString(DocumentMetadata.MtData.mtDiglotAlignmentOptions, resetPreferences)
         ' Unknown or blank alignment text falls back to AlignChapters. Note that "Section Breaks"
         ' maps to AlignChaptersAndSectionHeads.
         Select Case tempStr
@@ -883,40 +883,40 @@ Public Class ClsDocPreferences
         tempStr = GetString(DocumentMetadata.MtData.mtDiglotRunningHeaderSource, resetPreferences)
         Select Case tempStr
             Case "Primary Text"
-                DiglotRunningHeaderSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourcePrimary
+                DiglotRunningHeaderSource = DiglotRunningHeaderSources.PrimaryText
             Case "Secondary Text"
-                DiglotRunningHeaderSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourceSecondary
+                DiglotRunningHeaderSource = DiglotRunningHeaderSources.SecondaryText
             Case "Text In Page Outside Column"
-                DiglotRunningHeaderSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourceTextInPageOutsideColumn
+                DiglotRunningHeaderSource = DiglotRunningHeaderSources.TextInPageOutsideColumn
             ' A blank value leaves the property unchanged. An unknown value shows an error message
             ' and uses Primary Text.
             Case ""
                 ' Do nothing
             Case Else
                 InvalidPreference(DocumentMetadata.MtData.mtDiglotRunningHeaderSource, tempStr, "Primary Text")
-                DiglotRunningHeaderSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourcePrimary
+                DiglotRunningHeaderSource = DiglotRunningHeaderSources.PrimaryText
         End Select
 
         tempStr = GetString(DocumentMetadata.MtData.mtDiglotColumnLayout, resetPreferences)
         ' Text other than these two leaves DiglotColumnLayout unchanged.
         Select Case tempStr
             Case "Primary Text in left column"
-                DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnLayoutLeftColPrimary
+                DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInLeftColumn
             Case "Primary Text in outside column"
-                DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnLayoutOutsideColPrimary
+                DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn
         End Select
 
         tempStr = GetString(DocumentMetadata.MtData.mtDiglotPgNumSource, resetPreferences)
         Select Case tempStr
             Case "Primary Text"
-                DiglotPgNumSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourcePrimary
+                DiglotPgNumSource = DiglotRunningHeaderSources.PrimaryText
             Case "Secondary Text"
-                DiglotPgNumSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourceSecondary
+                DiglotPgNumSource = DiglotRunningHeaderSources.SecondaryText
             Case ""
                 ' Do nothing
             Case Else
                 InvalidPreference(DocumentMetadata.MtData.mtDiglotPgNumSource, tempStr, "Primary Text")
-                DiglotPgNumSource = DiglotRunningHeaderSources.DiglotRunningHeaderSourcePrimary
+                DiglotPgNumSource = DiglotRunningHeaderSources.PrimaryText
         End Select
 
         tempStr = GetString(DocumentMetadata.MtData.mtNoteFrameStyle, resetPreferences)
@@ -925,17 +925,17 @@ Public Class ClsDocPreferences
         If tempStr = "none" OrElse tempStr = "" Then tempStr = "1 Column - Page Wide"
         Select Case tempStr
             Case "1 Column - Page Wide"
-                NoteFrameStyle = NoteFrameStylesEnum.NoteFrameSingleColumnPageWide
+                NoteFrameStyle = NoteFrameStylesEnum.Nf1ColPageWide
             Case "2 Columns - Page Wide"
-                NoteFrameStyle = NoteFrameStylesEnum.NoteFrameDoubleColumnPageWide
+                NoteFrameStyle = NoteFrameStylesEnum.Nf2ColPageWide
             Case "1 Column - Left"
-                NoteFrameStyle = NoteFrameStylesEnum.NoteFrameSingleColumnLeftSplit
+                NoteFrameStyle = NoteFrameStylesEnum.NfLeftCol
             Case "1 Column - Right"
-                NoteFrameStyle = NoteFrameStylesEnum.NoteFrameSingleColumnRightSplit
+                NoteFrameStyle = NoteFrameStylesEnum.NfRightCol
             Case "1 Column - Inside"
-                NoteFrameStyle = NoteFrameStylesEnum.NoteFrameSingleColumnInsideSplit
+                NoteFrameStyle = NoteFrameStylesEnum.NfInsideCol
             Case "1 Column - Outside"
-                NoteFrameStyle = NoteFrameStylesEnum.NoteFrameSingleColumnOutsideSplit
+                NoteFrameStyle = NoteFrameStylesEnum.NfOutsideCol
         End Select
         Me.NoteGutterRule = GetBoolean(DocumentMetadata.MtData.mtNoteGutterRule, resetPreferences)
         Me.SpaceBetweenFtAndXt = GetBoolean(DocumentMetadata.MtData.mtSpaceBetweenFtAndXt, resetPreferences)
@@ -945,7 +945,7 @@ Public Class ClsDocPreferences
             m_NoteFrameBottomInsetSpacingDefault = True
         Else
             m_NoteFrameBottomInsetSpacingDefault = False
-            m_NoteFrameBottomInsetSpacing = UnitUtilities.ConvertStringValueToUnits(GetString(DocumentMetadata.MtData.mtNoteFrameBottomInsetSpacing, resetPreferences), MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
+            m_NoteFrameBottomInsetSpacing = UnitUtilities.ConvertStringValueToUnits(GetString(DocumentMetadata.MtData.mtNoteFrameBottomInsetSpacing, resetPreferences), MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
             ' A negative inset also means the default applies, the same as a blank one.
             If m_NoteFrameBottomInsetSpacing < 0 Then
                 m_NoteFrameBottomInsetSpacingDefault = True
@@ -961,17 +961,17 @@ Public Class ClsDocPreferences
         Me.ChapterNumber = GetString(DocumentMetadata.MtData.mtChapterNumber, resetPreferences)
         Me.PsalmsChapterNumber = GetString(DocumentMetadata.MtData.mtPsalmsChapterNumber, resetPreferences)
         m_IDVersion = GetString(DocumentMetadata.MtData.mtIDVersion, resetPreferences)
-        m_ColumnGutterRuleTopOffset = GetDouble(DocumentMetadata.MtData.mtColumnGutterRuleTopOffset, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
-        m_ColumnGutterRuleBottomOffset = GetDouble(DocumentMetadata.MtData.mtColumnGutterRuleBottomOffset, resetPreferences, MeasuringUnits.idMillimeters, MeasuringUnits.idPicas)
+        m_ColumnGutterRuleTopOffset = GetDouble(DocumentMetadata.MtData.mtColumnGutterRuleTopOffset, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_ColumnGutterRuleBottomOffset = GetDouble(DocumentMetadata.MtData.mtColumnGutterRuleBottomOffset, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
 
         ' The book id is matched as a substring of "CNC.NDX", so both CNC and NDX books qualify.
         ' The block only runs when a column count is already set.
-        If Me.Concordance AndAlso "CNC.NDX".Contains(Me.BookId) AndAlso GetDouble(DocumentMetadata.MtData.mtColumnsCount, resetPreferences, MeasuringUnits.measureSystemPrimary, MeasuringUnits.measureSystemPrimary) > 0 Then
+        If Me.Concordance AndAlso "CNC.NDX".Contains(Me.BookId) AndAlso GetDouble(DocumentMetadata.MtData.mtNumberOfColumns, resetPreferences, MeasuringUnits.MuNone, MeasuringUnits.MuNone) > 0 Then
             ' The number of columns for the concordance is stored in the ini file.
             Me.NumberOfColumns = Convert.ToInt32(Me.iniFile.Read("Settings", "ppconcnumberofcolumns", Me.NumberOfColumns.ToString))
 
             ' Need to update the metadata
-            SetString(DocumentMetadata.MtData.mtColumnsCount, Me.NumberOfColumns.ToString)
+            SetString(DocumentMetadata.MtData.mtNumberOfColumns, Me.NumberOfColumns.ToString)
 
             ' The width is recomputed because the concordance column count read above can differ
             ' from the one used for the first calculation.
@@ -983,21 +983,21 @@ Public Class ClsDocPreferences
         Me.DefaultComposer = GetString(DocumentMetadata.MtData.mtDefaultComposer, resetPreferences)
 
         ' Book names are never reset from the ini file, even when resetPreferences is set.
-        Dim unpackedbookNames As String = GetString(DocumentMetadata.MtData.mtBookNames, False)
+        Dim unpackedbookNames As String = GetString(DocumentMetadata.MtData.mtBookName, False)
         m_DocBookNameInfos = New DocBookNameData()
         m_DocBookNameInfos.UnpackDocBookNamesMetaData(unpackedbookNames)
 
-        tempStr = GetString(DocumentMetadata.MtData.mtSingleChapterBook, resetPreferences)
+        tempStr = GetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, resetPreferences)
         ' Any value other than the two accepted phrases, compared without case, is replaced by
         ' "Hide Chapter Number" and written back.
         If tempStr.ToLowerInvariant() <> "hide chapter number" AndAlso tempStr.ToLowerInvariant() <> "show chapter number" Then
             tempStr = "Hide Chapter Number"
-            SetString(DocumentMetadata.MtData.mtSingleChapterBook, tempStr)
+            SetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, tempStr)
         End If
         m_SingleChapterBookHideChapterNumber = tempStr.StartsWith("hide", StringComparison.InvariantCultureIgnoreCase)
         m_ShowFigReference = GetBoolean(DocumentMetadata.MtData.mtShowFigReference, resetPreferences)
 
-        Me.MarginalAnchoredVerses = GetBoolean(DocumentMetadata.MtData.mtMarginalAnchoredVerses, resetPreferences)
+        Me.MarginalAnchoredVerses = GetBoolean(DocumentMetadata.MtData.mtMarginalVerses, resetPreferences)
         Me.MarginalVersesLocation = GetString(DocumentMetadata.MtData.mtMarginalVersesLocation, resetPreferences)
         ' "outside" is tested before "inside" because "outside" contains "inside". Reversing the
         ' order would turn every outside setting into "inside". Text matching none of the four
@@ -1011,7 +1011,7 @@ Public Class ClsDocPreferences
         ElseIf Me.MarginalVersesLocation.ToLowerInvariant().Contains("right") Then
             Me.MarginalVersesLocation = "right"
         End If
-        Me.MarginalVersesAnchoredInsetSpacing = GetString(DocumentMetadata.MtData.mtMarginalVersesSpacing, resetPreferences)
+        Me.MarginalVersesAnchoredInsetSpacing = GetString(DocumentMetadata.MtData.mtMarginalVersesOffset, resetPreferences)
         Me.MarginalVersesHideInBody = GetBoolean(DocumentMetadata.MtData.mtMarginalVersesHideInBody, resetPreferences)
         Me.MarginalVersesTextMarker = GetString(DocumentMetadata.MtData.mtMarginalVersesTextMarker, resetPreferences)
         Me.MarginalVersesToShow = GetString(DocumentMetadata.MtData.mtMarginalVersesToShow, resetPreferences)
@@ -1036,8 +1036,8 @@ Public Class ClsDocPreferences
         Else
             Me.m_ImageToCaptionSpaceInPicas = UnitUtilities.ConvertStringValueToUnits(
                 tempStr,
-                MeasuringUnits.idPoints,
-                MeasuringUnits.idPicas)
+                MeasuringUnits.MuPoints,
+                MeasuringUnits.MuPicas)
         End If
 
         Me.HideFnoteCallee = GetBoolean(DocumentMetadata.MtData.mtHideFnoteCallee, resetPreferences)
@@ -1127,7 +1127,7 @@ Public Class ClsDocPreferences
     ''' A blank value is read as 0. On reset, the ini value overwrites the metadata before it is
     ''' read.
     ''' </summary>
-    Private Function GetDouble(ByVal datatype As DocumentMetadata.MtData, ByVal resetPreferences As Boolean, Optional ByVal defaultMeasureSys As MeasuringUnits = MeasuringUnits.measureSystemPrimary, Optional ByVal returnMeasureSys As MeasuringUnits = MeasuringUnits.measureSystemPrimary) As Double
+    Private Function GetDouble(ByVal datatype As DocumentMetadata.MtData, ByVal resetPreferences As Boolean, Optional ByVal defaultMeasureSys As MeasuringUnits = MeasuringUnits.MuNone, Optional ByVal returnMeasureSys As MeasuringUnits = MeasuringUnits.MuNone) As Double
         Dim sTemp As String
         If isSecondaryProjectPrefs Then
             sTemp = Trim(GetParameterValue(datatype))
@@ -1214,7 +1214,7 @@ Public Class ClsDocPreferences
         If Len(l_Temp) = 0 Then
             'Don't try to access scripture settings if not needed (such as tests that create diglot jig projects 
             'but don't initialize a Paratext project)
-            If Me.Job Is Nothing OrElse Me.Job.JobCreationPaVersion < JobCreatedTypes.jcPA3 Then
+            If Me.Job Is Nothing OrElse Me.Job.JobCreationPaVersion < JobCreatedTypes.PA3 Then
                 Return m_Scr.Settings.GetSetting(ParameterName(datatype), "")
             End If
         End If
@@ -1232,7 +1232,7 @@ Public Class ClsDocPreferences
     Private Function ParameterName(ByVal datatype As DocumentMetadata.MtData) As String
         If datatype = DocumentMetadata.MtData.mtHeaderChapVerseSeparator Then
             Return "ppRunningHeaderChapterVerseSeparator"
-        ElseIf datatype = DocumentMetadata.MtData.mtRnHeaderConsecutiveSeparator Then
+        ElseIf datatype = DocumentMetadata.MtData.mtHeaderConsecutiveSeparator Then
             Return "ppRunningHeaderConsecutiveSeparator"
         ElseIf datatype = DocumentMetadata.MtData.mtHeaderIncludeVerseNumber Then
             Return "ppRunningHeaderIncludeVerses"
@@ -1252,27 +1252,27 @@ Public Class ClsDocPreferences
             Return "ppXrefNumbering"
         ElseIf datatype = DocumentMetadata.MtData.mtEFnoteRenumberingOptions Then
             Return "ppEFnoteNumbering"
-        ElseIf datatype = DocumentMetadata.MtData.mtFontName Then
+        ElseIf datatype = DocumentMetadata.MtData.mtDefaultFontName Then
             Return "ppFontName"
-        ElseIf datatype = DocumentMetadata.MtData.mtFontSize Then
+        ElseIf datatype = DocumentMetadata.MtData.mtDefaultFontSize Then
             Return "ppFontSize"
         ElseIf datatype = DocumentMetadata.MtData.mtFootnotesOnSeparateLines Then
             Return "ppNoteOnNewline"
-        ElseIf datatype = DocumentMetadata.MtData.mtChineseJapaneseLayout Then
+        ElseIf datatype = DocumentMetadata.MtData.mtCJKLayout Then
             Return "ppChineseJapaneseLayout"
-        ElseIf datatype = DocumentMetadata.MtData.mtConcContinuationCharLoc Then
+        ElseIf datatype = DocumentMetadata.MtData.mtConcContinuationCharLocation Then
             Return "ppConcContinuationCharLoc"
-        ElseIf datatype = DocumentMetadata.MtData.mtStudyBible Then
+        ElseIf datatype = DocumentMetadata.MtData.mtStudyBibleLayout Then
             Return "ppStudyBible"
-        ElseIf datatype = DocumentMetadata.MtData.mtIDME Then
+        ElseIf datatype = DocumentMetadata.MtData.mtRequiresIDME Then
             Return "ppIDME"
-        ElseIf datatype = DocumentMetadata.MtData.mtParagraphJustification Then
+        ElseIf datatype = DocumentMetadata.MtData.mtParaJust Then
             Return "ppParagraphJustification"
         ElseIf datatype = DocumentMetadata.MtData.mtDefaultComposer Then
             Return "ppNRComposer"
-        ElseIf datatype = DocumentMetadata.MtData.mtNoteInterline Then
+        ElseIf datatype = DocumentMetadata.MtData.mtNoteLineSize Then
             Return "ppSpacingInterlineNotes"
-        ElseIf datatype = DocumentMetadata.MtData.mtLineSpace Then
+        ElseIf datatype = DocumentMetadata.MtData.mtBodyLineSize Then
             Return "ppSpacingInterline"
         ElseIf datatype = DocumentMetadata.MtData.mtTopMargin Then
             Return "ppMarginTop"
@@ -1303,7 +1303,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As DocBookNameData)
             m_DocBookNameInfos = Value
-            SetString(DocumentMetadata.MtData.mtBookNames, Value.PackForDocBookNamesMetaData)
+            SetString(DocumentMetadata.MtData.mtBookName, Value.PackForDocBookNamesMetaData)
         End Set
     End Property
     Private m_DefaultHeader As String
@@ -1334,9 +1334,9 @@ Public Class ClsDocPreferences
         Set(ByVal value As Boolean)
             m_SingleChapterBookHideChapterNumber = value
             If value Then
-                SetString(DocumentMetadata.MtData.mtSingleChapterBook, "Hide Chapter Number")
+                SetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, "Hide Chapter Number")
             Else
-                SetString(DocumentMetadata.MtData.mtSingleChapterBook, "Show Chapter Number")
+                SetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, "Show Chapter Number")
             End If
         End Set
     End Property
@@ -1370,7 +1370,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_HeaderConsecutiveSeparator = Value
-            SetString(DocumentMetadata.MtData.mtRnHeaderConsecutiveSeparator, Value)
+            SetString(DocumentMetadata.MtData.mtHeaderConsecutiveSeparator, Value)
         End Set
     End Property
 
@@ -1426,7 +1426,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderOutsideLP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderContentsOutsideLP, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtHeaderOutsideLP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderCenterLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderCenterLP
@@ -1435,7 +1435,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderCenterLP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderContentsCenterLP, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtHeaderCenterLP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderInsideLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderInsideLP
@@ -1444,7 +1444,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderInsideLP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderContentsInsideLP, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtHeaderInsideLP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderOutsideRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderOutsideRP
@@ -1453,7 +1453,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderOutsideRP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderContentsOutsideRP, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtHeaderOutsideRP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderCenterRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderCenterRP
@@ -1462,7 +1462,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderCenterRP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderContentsCenterRP, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtHeaderCenterRP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderInsideRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderInsideRP
@@ -1471,7 +1471,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderInsideRP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderContentsInsideRP, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtHeaderInsideRP, Value.GetINICodes())
         End Set
     End Property
     Public Property FooterOutside As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterOutside
@@ -1480,7 +1480,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_FooterOutside = Value
-            SetString(DocumentMetadata.MtData.mtFooterContentsOutside, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtFooterOutside, Value.GetINICodes())
         End Set
     End Property
     Public Property FooterCenter As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterCenter
@@ -1489,7 +1489,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_FooterCenter = Value
-            SetString(DocumentMetadata.MtData.mtFooterContentsCenter, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtFooterCenter, Value.GetINICodes())
         End Set
     End Property
     Public Property FooterInside As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterInside
@@ -1498,7 +1498,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_FooterInside = Value
-            SetString(DocumentMetadata.MtData.mtFooterContentsInside, Value.GetINICodes())
+            SetString(DocumentMetadata.MtData.mtFooterInside, Value.GetINICodes())
         End Set
     End Property
 
@@ -1509,7 +1509,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As HeaderContentsEnum)
             m_HeaderReferenceHandling = Value
-            SetString(DocumentMetadata.MtData.mtRunningHeaderReferenceHandling, CInt(Value).ToString)
+            SetString(DocumentMetadata.MtData.mtHeaderReferenceHandling, CInt(Value).ToString)
         End Set
     End Property
 
@@ -1525,11 +1525,11 @@ Public Class ClsDocPreferences
     ''' </summary>
     Private ReadOnly Property UseSecondarySource(ByVal source As DiglotRunningHeaderSources, ByVal isLeft As Boolean) As Boolean
         Get
-            If source = DiglotRunningHeaderSources.DiglotRunningHeaderSourceSecondary Then
+            If source = DiglotRunningHeaderSources.SecondaryText Then
                 Return True
-            ElseIf source = DiglotRunningHeaderSources.DiglotRunningHeaderSourcePrimary Then
+            ElseIf source = DiglotRunningHeaderSources.PrimaryText Then
                 Return False
-            ElseIf Me.DiglotColumnLayout = DiglotColumnLayouts.DiglotColumnLayoutOutsideColPrimary Then
+            ElseIf Me.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn Then
                 Return False
             Else
                 Return Not isLeft

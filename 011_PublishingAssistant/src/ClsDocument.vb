@@ -424,7 +424,7 @@ Public Class ClsDocument
         ' I suspect this is a time delay - ID needs to update the numbers and after 1.5 seconds it hadn't.
         ' Where it is failing, pages 1 and 2 of the main layer in the VBA show up in the macros with the
         ' proper numbers.
-        If DocPrefs.StudyBible OrElse (DocPrefs.Diglot AndAlso DocPrefs.DiglotColumnLayout = DiglotColumnLayouts.TwoPageSpread) Then
+        If DocPrefs.StudyBible OrElse (DocPrefs.Diglot AndAlso DocPrefs.DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn) Then
             book.UpdateNumbers()
         End If
         LoadSwatches()
@@ -488,10 +488,10 @@ Public Class ClsDocument
 
 		' Leading comes from BodyLineSize and point size from DefaultFontSize. The style and the
 		' text defaults get the same values, and they are set whichever font was applied above.
-		ps.Leading = ConvertUnits(DocPrefs.BodyLineSize, MeasuringUnits.mmPoints, MeasuringUnits.GeneralPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
-		ps.PointSize = ConvertUnits(DocPrefs.DefaultFontSize, MeasuringUnits.mmPoints, MeasuringUnits.GeneralPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
-		IdDoc.TextDefaults.Leading = ConvertUnits(DocPrefs.BodyLineSize, MeasuringUnits.mmPoints, MeasuringUnits.GeneralPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
-		IdDoc.TextDefaults.PointSize = ConvertUnits(DocPrefs.DefaultFontSize, MeasuringUnits.mmPoints, MeasuringUnits.GeneralPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
+		ps.Leading = ConvertUnits(DocPrefs.BodyLineSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
+		ps.PointSize = ConvertUnits(DocPrefs.DefaultFontSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
+		IdDoc.TextDefaults.Leading = ConvertUnits(DocPrefs.BodyLineSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
+		IdDoc.TextDefaults.PointSize = ConvertUnits(DocPrefs.DefaultFontSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
 	End Sub
 
 	Public Sub DoExportStylesheet(jobValue As Job, suppressMsg As Boolean)
@@ -660,7 +660,7 @@ Public Class ClsDocument
 	Default Public ReadOnly Property MinimumFrameHeightInRulerUnits(page As Page) As Double
 		Get
 			If ( m_MinimumFrameHeightInRulerUnits = 0 ) OrElse ( page.Id <> m_MinimumFrameHeightInRulerUnitsLastPageId ) Then
-				m_MinimumFrameHeightInRulerUnits = ConvertUnits(minimumFrameHeightInPicas, MeasuringUnits.RulerPicas, MeasuringUnits.RulerPoints, MEASUREMENT_PRECISION_POINTS, IdDoc)
+				m_MinimumFrameHeightInRulerUnits = ConvertUnits(minimumFrameHeightInPicas, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, MEASUREMENT_PRECISION_POINTS, IdDoc)
 				m_MinimumFrameHeightInRulerUnitsLastPageId = page.id
 			End If
 			Return m_MinimumFrameHeightInRulerUnits

@@ -69,7 +69,7 @@ Public Class ClsExportStyles
                 End If
                 ' The swap happens only when the breaking-change flag is set in the saved specs
                 ' and ppRTL is exactly "Yes".
-                If BreakingChanges.GetValue(jobValue.JobSpecs.GetSavedSpecs(), BreakingChangesEnum.RightToLeftScipture) Then
+                If BreakingChanges.GetValue(jobValue.JobSpecs.GetSavedSpecs(), BreakingChangesEnum.LeftCenterRightCapital) Then
                     If jobValue.JobSpecs.GetValue("ppRTL") = "Yes" Then
                         ' If this feature is turned on and the values are RTL then we need to swap left and right when writing out the diff styles.
                         SwapRTL(diffStyles)

@@ -64,10 +64,10 @@ Public Class ClsFigGroup
             Dim F As Double() = IDO.GeometricBounds(figure)
             ' The original size is the graphic's current extent: indexes 3 minus 1 for X and 2
             ' minus 0 for Y, each converted from points to millimetres.
-            originalXMMs = UnitUtilities.ConvertUnits(F(3), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 1, MyBase.FigureInDesignDoc) -
-                UnitUtilities.ConvertUnits(F(1), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 1, MyBase.FigureInDesignDoc)
-            originalYMMs = UnitUtilities.ConvertUnits(F(2), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 2, MyBase.FigureInDesignDoc) -
-                UnitUtilities.ConvertUnits(F(0), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 2, MyBase.FigureInDesignDoc)
+            originalXMMs = UnitUtilities.ConvertUnits(F(3), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 1, MyBase.FigureInDesignDoc) -
+                UnitUtilities.ConvertUnits(F(1), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 1, MyBase.FigureInDesignDoc)
+            originalYMMs = UnitUtilities.ConvertUnits(F(2), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 2, MyBase.FigureInDesignDoc) -
+                UnitUtilities.ConvertUnits(F(0), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 2, MyBase.FigureInDesignDoc)
         End If
 
         Dim doc As ClsDocument
@@ -125,7 +125,7 @@ Public Class ClsFigGroup
 
         ' This is the gap between the bottom of the graphic and the bottom of its rectangle,
         ' measured before resizing. FinishResize adds it back below the refitted graphic.
-        saveBlankSpace = DoubleArray(figureRectangle.GeometricBounds)(2) - IDO.GeometricBounds(figure)(2)
+        saveBlankSpace = Module1.DoubleArray(figureRectangle.GeometricBounds)(2) - IDO.GeometricBounds(figure)(2)
 
         intersectWidth1 = 0
         intersectWidth2 = 0
@@ -154,13 +154,13 @@ Public Class ClsFigGroup
             End If
         End If
 
-        body1 = DoubleArray(frame1.GeometricBounds)
-        body2 = DoubleArray(frame2.GeometricBounds)
+        body1 = Module1.DoubleArray(frame1.GeometricBounds)
+        body2 = Module1.DoubleArray(frame2.GeometricBounds)
 
         body1H = body1(3) - body1(1)
         body2H = body2(3) - body2(1)
 
-        picG = DoubleArray(figureGroup.GeometricBounds)
+        picG = Module1.DoubleArray(figureGroup.GeometricBounds)
         picBounds = IDO.GeometricBounds(figure)
         picH = picBounds(3) - picBounds(1)
         picW = picBounds(2) - picBounds(0)
@@ -272,8 +272,8 @@ Public Class ClsFigGroup
         If Not (IDUtilities.MyParentPage(figure).Side = figurePage.Side) Then
             'If the figure was on a left page, the function of move items adds the width of the figure to the distance it travels.
             'In this case, we don't want the pic to move at all when we flip it.
-            savePicCoords(1) += DoubleArray(figurePage.Bounds)(1)
-            savePicCoords(3) += DoubleArray(figurePage.Bounds)(1)
+            savePicCoords(1) += Module1.DoubleArray(figurePage.Bounds)(1)
+            savePicCoords(3) += Module1.DoubleArray(figurePage.Bounds)(1)
             IDO.SetGeometricBounds(figure, savePicCoords)
         End If
     End Sub
@@ -282,7 +282,7 @@ Public Class ClsFigGroup
         Dim mustMoveUp As Boolean = False
         ' trip this to nudge the pic up if it is placed at the bottom of the column
 
-        Dim pageBounds = DoubleArray(figurePage.Bounds)
+        Dim pageBounds = Module1.DoubleArray(figurePage.Bounds)
         ' With None, the group is neither moved nor restyled. It is still nudged to the closest
         ' baseline below, with mustMoveUp False.
         If CType(picPos, PicPositionWithinColumn) <> PicPositionWithinColumn.None Then
@@ -315,10 +315,10 @@ Public Class ClsFigGroup
                     frame2 = frame1 'If there's only one frame then frames can't overlap at all and we'll use the one frame for everything.
                 End If
             End If
-            Dim body1 As Double() = DoubleArray(frame1.GeometricBounds) 'array: top, left, bottom, right
-            Dim body2 As Double() = DoubleArray(frame2.GeometricBounds) 'array: top, left, bottom, right
+            Dim body1 As Double() = Module1.DoubleArray(frame1.GeometricBounds) 'array: top, left, bottom, right
+            Dim body2 As Double() = Module1.DoubleArray(frame2.GeometricBounds) 'array: top, left, bottom, right
 
-            Dim picG As Double() = DoubleArray(figureGroup.GeometricBounds) 'array: top, left, bottom, right
+            Dim picG As Double() = Module1.DoubleArray(figureGroup.GeometricBounds) 'array: top, left, bottom, right
             Dim picH As Double = picG(3) - picG(1)
             Dim picW As Double = picG(2) - picG(0)
 
@@ -329,22 +329,22 @@ Public Class ClsFigGroup
             ' alone, or frame1 widened to frame2's right edge when the group overlaps both.
             If GeometryUtilities.GbIntersection(body1, picG) IsNot Nothing Then
                 topFrame = frame1
-                topFrameGb = DoubleArray(frame1.GeometricBounds)
+                topFrameGb = Module1.DoubleArray(frame1.GeometricBounds)
             End If
             If GeometryUtilities.GbIntersection(body2, picG) IsNot Nothing Then
-                If topFrame Is Nothing OrElse topFrameGb Is Nothing Then topFrameGb = DoubleArray(frame2.GeometricBounds) Else topFrameGb(3) = DoubleArray(frame2.GeometricBounds)(3)
+                If topFrame Is Nothing OrElse topFrameGb Is Nothing Then topFrameGb = Module1.DoubleArray(frame2.GeometricBounds) Else topFrameGb(3) = Module1.DoubleArray(frame2.GeometricBounds)(3)
             End If
 
             ' A group touching neither frame is aligned across both columns.
             If topFrameGb Is Nothing Then
-                topFrameGb = DoubleArray(frame1.GeometricBounds)
-                topFrameGb(3) = DoubleArray(frame2.GeometricBounds)(3)
+                topFrameGb = Module1.DoubleArray(frame1.GeometricBounds)
+                topFrameGb(3) = Module1.DoubleArray(frame2.GeometricBounds)(3)
             End If
 
             ' A group about as wide as the span from frame1's left to frame2's right is treated as
             ' spanning both columns. Its left anchor becomes frame1's left even if only frame2
             ' overlapped.
-            If MathUtilities.PrettyDarnClose(picG(3) - picG(1), body2(3) - body1(1)) Then topFrameGb(1) = DoubleArray(frame1.GeometricBounds)(1)
+            If MathUtilities.PrettyDarnClose(picG(3) - picG(1), body2(3) - body1(1)) Then topFrameGb(1) = Module1.DoubleArray(frame1.GeometricBounds)(1)
             ' at this point, if the pic is cover wide, there is a pic page grid top & bottom and it is the same as the column grid.
             ' If the pic is column wide, and it sits in the gutter between 2 cols across a facing page, there is a pic page grid top and bottom,
             ' but the bottom grid corresponds to the column with one line less vrt space due to the top limit. Ugh. We don't handle this.
@@ -363,7 +363,7 @@ Public Class ClsFigGroup
                 If IsNothing(noteFrame) Then
                     Throw New InvalidPADataException(noteFrameMissingMessage, noteFrameMissingLocMessage)
                 End If
-                noteFrameGb = DoubleArray(noteFrame.GeometricBounds)
+                noteFrameGb = Module1.DoubleArray(noteFrame.GeometricBounds)
             End If
             Dim bottomLimit As Double
             ' The note frame's top bounds bottom placements only when it overlaps the alignment
@@ -385,45 +385,45 @@ Public Class ClsFigGroup
             End If
 
             Select Case picPos
-                Case PicPositionWithinColumn.ColumnWideTopLeft
+                Case PicPositionWithinColumn.TopLeft
                     newPicPosition(0) = topFrameGb(1)
                     newPicPosition(1) = pageBounds(0) + CDbl(figurePage.MarginPreferences.Top)
                     myStyleName = "ImageGroup"
-                Case PicPositionWithinColumn.ColumnWideTopCenter
+                Case PicPositionWithinColumn.TopCenter
                     ' This centres the group horizontally in the area. For example, with an area
                     ' from 36 to 336 and a group 100 wide: 36 + (300 - 100) / 2 = 136.
                     newPicPosition(0) = topFrameGb(1) + (topFrameGb(3) - topFrameGb(1) - picH) / 2
                     newPicPosition(1) = pageBounds(0) + CDbl(figurePage.MarginPreferences.Top)
                     myStyleName = "ImageGroup"
-                Case PicPositionWithinColumn.ColumnWideTopRight
+                Case PicPositionWithinColumn.TopRight
                     newPicPosition(0) = topFrameGb(3) - picH
                     newPicPosition(1) = pageBounds(0) + CDbl(figurePage.MarginPreferences.Top)
                     myStyleName = "ImageGroup"
-                Case PicPositionWithinColumn.SpotLeft
+                Case PicPositionWithinColumn.CenterLeft
                     newPicPosition(0) = topFrameGb(1)
                     newPicPosition(1) = picG(0)
                     myStyleName = "ImageGroup"
-                Case PicPositionWithinColumn.SpotCenter
+                Case PicPositionWithinColumn.CenterCenter
                     newPicPosition(0) = topFrameGb(1) + (topFrameGb(3) - topFrameGb(1) - picH) / 2
                     newPicPosition(1) = picG(0)
                     myStyleName = "ImageGroup"
-                Case PicPositionWithinColumn.SpotRight
+                Case PicPositionWithinColumn.CenterRight
                     newPicPosition(0) = topFrameGb(3) - picH
                     newPicPosition(1) = picG(0)
                     myStyleName = "ImageGroup"
-                Case PicPositionWithinColumn.ColumnWideBottomLeft
+                Case PicPositionWithinColumn.BottomLeft
                     newPicPosition(0) = topFrameGb(1)
                     ' The group's bottom edge lands on bottomLimit, which is why the bottom cases
                     ' also set mustMoveUp.
                     newPicPosition(1) = bottomLimit - picW
                     myStyleName = "ImageGroupAtBottomOfColumn"
                     mustMoveUp = True
-                Case PicPositionWithinColumn.ColumnWideBottomCenter
+                Case PicPositionWithinColumn.BottomCenter
                     newPicPosition(0) = topFrameGb(1) + (topFrameGb(3) - topFrameGb(1) - picH) / 2
                     newPicPosition(1) = bottomLimit - picW
                     myStyleName = "ImageGroupAtBottomOfColumn"
                     mustMoveUp = True
-                Case PicPositionWithinColumn.ColumnWideBottomRight
+                Case PicPositionWithinColumn.BottomRight
                     newPicPosition(0) = topFrameGb(3) - picH
                     newPicPosition(1) = bottomLimit - picW
                     myStyleName = "ImageGroupAtBottomOfColumn"
@@ -452,9 +452,9 @@ Public Class ClsFigGroup
         Dim frames As List(Of IDTextFrame) = IDUtilities.GetBodyFrames(figurePage)
         ' This requires at least two body frames, since frames(1) throws otherwise. It also
         ' returns Nothing when the group overlaps neither column.
-        Dim col1Gb As Double() = DoubleArray(frames(0).GeometricBounds)
-        Dim col2Gb As Double() = DoubleArray(frames(1).GeometricBounds)
-        Dim picG As Double() = DoubleArray(figureGroup.GeometricBounds)
+        Dim col1Gb As Double() = Module1.DoubleArray(frames(0).GeometricBounds)
+        Dim col2Gb As Double() = Module1.DoubleArray(frames(1).GeometricBounds)
+        Dim picG As Double() = Module1.DoubleArray(figureGroup.GeometricBounds)
         Dim inCol1 As Boolean = (Not (GeometryUtilities.GbIntersection(col1Gb, picG) Is Nothing))
         Dim inCol2 As Boolean = (Not (GeometryUtilities.GbIntersection(col2Gb, picG) Is Nothing))
         If inCol1 AndAlso Not inCol2 Then
@@ -501,7 +501,7 @@ Public Class ClsFigGroup
         figureRectangle.Fit(InDesign.idFitOptions.idFrameToContent)
 
         'Set the width of the rectangle.
-        Dim rectGB() As Double = DoubleArray(figureRectangle.GeometricBounds)
+        Dim rectGB() As Double = Module1.DoubleArray(figureRectangle.GeometricBounds)
         Dim myRectWidth As Double = rectGB(2) - rectGB(0)
         rectGB(0) = saveTop
         rectGB(2) = rectGB(0) + myRectWidth + saveBlankSpace
@@ -520,15 +520,15 @@ Public Class ClsFigGroup
 
     'Puts the caption inside the rectangle, moves the rectangle up as far as possible, and fits in the caption.
     Private Sub FinishCaptionResize()
-        Dim gb() As Double = DoubleArray(textFrameCaption.GeometricBounds)
+        Dim gb() As Double = Module1.DoubleArray(textFrameCaption.GeometricBounds)
 
         ' The caption keeps its height and is moved so its top sits on the rectangle's bottom.
-        gb(2) = DoubleArray(figureRectangle.GeometricBounds)(2) + gb(2) - gb(0)
-        gb(0) = DoubleArray(figureRectangle.GeometricBounds)(2)
+        gb(2) = Module1.DoubleArray(figureRectangle.GeometricBounds)(2) + gb(2) - gb(0)
+        gb(0) = Module1.DoubleArray(figureRectangle.GeometricBounds)(2)
         textFrameCaption.GeometricBounds = gb
 
-        gb(1) = DoubleArray(figureRectangle.GeometricBounds)(1)
-        gb(3) = DoubleArray(figureRectangle.GeometricBounds)(3)
+        gb(1) = Module1.DoubleArray(figureRectangle.GeometricBounds)(1)
+        gb(3) = Module1.DoubleArray(figureRectangle.GeometricBounds)(3)
         textFrameCaption.GeometricBounds = gb
 
         ' An empty or whitespace-only caption shrinks to the minimum frame size instead of being
@@ -536,7 +536,7 @@ Public Class ClsFigGroup
         If String.IsNullOrWhiteSpace(textFrameCaption.IDContents()) Then
             IDUtilities.SetFrameHeightToMinimumAllowedSize(textFrameCaption)
         Else
-            If PAGlobal.IDVersion.IDRelease = IDReleases.VS2011 Then
+            If PAGlobal.IDVersion.IDRelease = IDReleases.CS6 Then
                 IDUtilities.FitFrameBottomToText(textFrameCaption, figurePage, CType(figureDocument, ClsDocument).DocPrefs)
             Else
                 textFrameCaption.Fit(InDesign.idFitOptions.idFrameToContent)
@@ -545,9 +545,9 @@ Public Class ClsFigGroup
 
         ' Fitting can change the caption's horizontal extent, so its sides are set to the
         ' rectangle's again.
-        gb = DoubleArray(textFrameCaption.GeometricBounds)
-        gb(1) = DoubleArray(figureRectangle.GeometricBounds)(1)
-        gb(3) = DoubleArray(figureRectangle.GeometricBounds)(3)
+        gb = Module1.DoubleArray(textFrameCaption.GeometricBounds)
+        gb(1) = Module1.DoubleArray(figureRectangle.GeometricBounds)(1)
+        gb(3) = Module1.DoubleArray(figureRectangle.GeometricBounds)(3)
         textFrameCaption.GeometricBounds = gb
     End Sub
 End Class

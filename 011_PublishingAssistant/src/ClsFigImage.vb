@@ -35,8 +35,8 @@ Public Class ClsFigImage
             ' Geometric bounds are top, left, bottom, right in points. Width is right minus left,
             ' and height is bottom minus top, each edge converted to mm first.
             bounds = IDO.GeometricBounds(figure)
-            originalXMMs = UnitUtilities.ConvertUnits(bounds(3), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 1, FigureInDesignDoc) - UnitUtilities.ConvertUnits(bounds(1), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 1, FigureInDesignDoc)
-            originalYMMs = UnitUtilities.ConvertUnits(bounds(2), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 2, FigureInDesignDoc) - UnitUtilities.ConvertUnits(bounds(0), MeasuringUnits.idPoints, MeasuringUnits.idMillimeters, 2, FigureInDesignDoc)
+            originalXMMs = UnitUtilities.ConvertUnits(bounds(3), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 1, FigureInDesignDoc) - UnitUtilities.ConvertUnits(bounds(1), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 1, FigureInDesignDoc)
+            originalYMMs = UnitUtilities.ConvertUnits(bounds(2), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 2, FigureInDesignDoc) - UnitUtilities.ConvertUnits(bounds(0), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 2, FigureInDesignDoc)
         End If
 
         Dim doc As ClsDocument = Nothing
@@ -107,7 +107,7 @@ Public Class ClsFigImage
         ' saveBlankSpace is added below. For example, fitted bounds of 80..140 with saveTop 50 and
         ' blank space 6 give a frame of 50..116.
         figureRectangle.Fit(InDesign.idFitOptions.idFrameToContent)
-        Dim bnds() As Double = DoubleArray(figureRectangle.GeometricBounds)
+        Dim bnds() As Double = Module1.DoubleArray(figureRectangle.GeometricBounds)
         Dim figWidth As Double = bnds(2) - bnds(0)
         bnds(0) = saveTop
         bnds(2) = bnds(0) + figWidth + saveBlankSpace

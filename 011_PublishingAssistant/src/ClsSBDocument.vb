@@ -148,7 +148,7 @@ Public Class ClsSBDocument
             If validate Then DoSBValidateAllFrames(startPage, onePageOnly, True)
         Else
             tf = IDUtilities.GetSelectedNoteFrame(m_CommonDoc.Doc, True)
-            If Not tf Is Nothing AndAlso MyParentPage(tf) Is Nothing AndAlso GetSideBarIdentifyingText(tf) <> "" Then
+            If Not tf Is Nothing AndAlso IDUtilities.MyParentPage(tf) Is Nothing AndAlso GetSideBarIdentifyingText(tf) <> "" Then
                 DoSbRefreshNoteFrameOnPage(tf, True, True)
             Else
                 DoSbRefreshAllFramesOnPage(startPage, onePageOnly, True)
@@ -215,7 +215,7 @@ Public Class ClsSBDocument
 
         ' The click must land in a frame labeled exactly "body"; otherwise the move is abandoned
         ' before anything changes.
-        If Not oSel Is Nothing AndAlso IDO.InsertionPoints(oSel).Count > 0 AndAlso MyParentTextFrame(IDO.InsertionPoints(oSel).IDFirst).Label = "body" Then
+        If Not oSel Is Nothing AndAlso IDO.InsertionPoints(oSel).Count > 0 AndAlso IDUtilities.MyParentTextFrame(IDO.InsertionPoints(oSel).IDFirst).Label = "body" Then
             insertPoint = IDO.InsertionPoints(oSel).IDFirst
         Else
             MsgBox(Localizer.Str("You must click the text tool in a body frame on any page"))
@@ -230,7 +230,7 @@ Public Class ClsSBDocument
         insertPoint.ApplyCharacterStyle(m_CommonDoc.IdDoc.CharacterStyles.IDItem("noteText"))
         ' When the next character is also note text, a hair space in the first character style
         ' keeps the two notes apart.
-        If MyParentTextFrame(insertPoint).Characters.IDNext(insertPoint.Characters.IDLast).IDAppliedCharacterStyle.Name = "noteText" Then
+        If IDUtilities.MyParentTextFrame(insertPoint).Characters.IDNext(insertPoint.Characters.IDLast).IDAppliedCharacterStyle.Name = "noteText" Then
             Dim interParaLongSpace As InDesign.InsertionPoint = insertPoint.InsertionPoints.IDLast
             interParaLongSpace.Contents = InDesign.idSpecialCharacters.idHairSpace
             interParaLongSpace.ApplyCharacterStyle(m_CommonDoc.IdDoc.CharacterStyles.IDFirst)
@@ -239,7 +239,7 @@ Public Class ClsSBDocument
         txt.Delete()
         IDO.Delete(hilite)
         DoSbRefreshNoteFrameOnPage(tf, False, False)
-        Dim destPg As InDesign.Page = MyParentPage(oSel)
+        Dim destPg As InDesign.Page = IDUtilities.MyParentPage(oSel)
 
         sbPage = New ClsSBPage
         sbPage.InitSbClass(m_CommonDoc.IdDoc, destPg, m_CommonDoc.DocPrefs, SBPageDefs, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, Me, m_CommonDoc, False, False)
@@ -415,19 +415,19 @@ Public Class ClsSBDocument
 
     Private Function AdjustText(adjustType As AdjustTextTypes, oneLineOnly As Boolean) As Boolean
         Select Case adjustType
-            Case AdjustTextTypes.ExpandColumn
+            Case AdjustTextTypes.ExpandCol
                 Return ExpandSelectedColumn(oneLineOnly)
             Case AdjustTextTypes.ExpandPage
                 Return ExpandSelectedPage()
-            Case AdjustTextTypes.InitializeColumn
+            Case AdjustTextTypes.ResetCol
                 Return ResetSelectedColumn()
-            Case AdjustTextTypes.InitializePage
+            Case AdjustTextTypes.ResetPage
                 Return ResetSelectedPage()
-            Case AdjustTextTypes.ShrinkColumn
+            Case AdjustTextTypes.ShrinkCol
                 Return ShrinkSelectedColumn(oneLineOnly)
             Case AdjustTextTypes.ShrinkPage
                 Return ShrinkSelectedPage()
-            Case AdjustTextTypes.ShrinkTextSize, AdjustTextTypes.ResetTextSize, AdjustTextTypes.ExpandTextSize
+            Case AdjustTextTypes.ShrinkPara, AdjustTextTypes.ResetPara, AdjustTextTypes.ExpandPara
                 Return m_CommonDoc.AdjustText(adjustType, oneLineOnly)
             Case Else
                 Return False
@@ -438,7 +438,7 @@ Public Class ClsSBDocument
         Dim Column As InDesign.TextColumn = IDUtilities.GetSelectedTextColumn(m_CommonDoc.Doc)
 
         If Not Column Is Nothing Then
-            Dim tf As IDTextFrame = MyParentTextFrame(Column)
+            Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(Column)
 
             If Not tf Is Nothing Then
                 ' Frames without a label have no layout definition, so cls.Frame(tf.Label) would
@@ -464,7 +464,7 @@ Public Class ClsSBDocument
 
 
         If Not Column Is Nothing Then
-            Dim tf As IDTextFrame = MyParentTextFrame(Column)
+            Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(Column)
 
             If Not tf Is Nothing Then
                 If String.IsNullOrEmpty(tf.Label) Then Throw New PublishingAssistant.InvalidPADataException("This frame was not created by Publishing Assistant so it cannot be expanded by Publishing Assistant.", Localizer.Str("This frame was not created by Publishing Assistant so it cannot be expanded by Publishing Assistant."))
@@ -487,7 +487,7 @@ Public Class ClsSBDocument
         Dim Column As InDesign.TextColumn = IDUtilities.GetSelectedTextColumn(m_CommonDoc.Doc)
 
         If Not Column Is Nothing Then
-            Dim tf As IDTextFrame = MyParentTextFrame(Column)
+            Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(Column)
 
             If Not tf Is Nothing Then
                 If String.IsNullOrEmpty(tf.Label) Then Throw New PublishingAssistant.InvalidPADataException("This frame was not created by Publishing Assistant so it cannot be reset by Publishing Assistant.", Localizer.Str("This frame was not created by Publishing Assistant so it cannot be reset by Publishing Assistant."))
@@ -794,7 +794,7 @@ Public Class ClsSBDocument
             For Each gImg As Object In m_CommonDoc.IdDoc.AllGraphics.IDToList
                 For Each pair As KeyValuePair(Of String, ManualInsertionItem) In manualInsertionItems
                     With pair.Value
-                        If .ItemType = ManualInsertionItem.ManualInsertionItemTypes.Figure Then
+                        If .ItemType = ManualInsertionItem.ManualInsertionItemType.Illustration Then
                             ' A graphic is matched to a figure when its label is "fig" plus the
                             ' figure's LinkID, the same form used for non-sb keys in
                             ' GatherFigsInFile.
@@ -890,14 +890,14 @@ Public Class ClsSBDocument
             sbPage.InitSbClass(m_CommonDoc.IdDoc, addedPg, m_CommonDoc.DocPrefs, SBPageDefs, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, Me, m_CommonDoc, False, True)
             For Each item As ManualInsertionItem In manualInsertionItems.Values
                 Select Case item.ItemType
-                    Case ManualInsertionItem.ManualInsertionItemTypes.Sidebar
+                    Case ManualInsertionItem.ManualInsertionItemType.SidebarNote
                         Dim sidebarGroup As InDesign.Group = sbPage.AddManualSidebarToPage(item, GetExternalNotes())
 
                         AddSidebarGroupToLibrary(AvailableItemsLibrary(False), item, sidebarGroup)
                         ' The group is removed from the scratch page once stored, so the page is
                         ' empty again before the next item.
                         sidebarGroup.Delete()
-                    Case ManualInsertionItem.ManualInsertionItemTypes.Figure
+                    Case ManualInsertionItem.ManualInsertionItemType.Illustration
                         Dim figureGroup As InDesign.Group = sbPage.AddFigToPage(item)
                         ' AddFigToPage can return Nothing; such figures get no library asset.
                         If Not figureGroup Is Nothing Then
@@ -929,7 +929,7 @@ Public Class ClsSBDocument
         ' Sidebar assets are keyed by note id, which UpdateLibraries matches against group names
         ' in the document.
         newAsset.KeySet(mii.NoteItem.NoteId)
-        newAsset.TypeSet(IDExtensionsForSBAssets.AssetTypes.idNote)
+        newAsset.TypeSet(IDExtensionsForSBAssets.AssetTypes.Sidebar)
         newAsset.IdentifyingTextSet(GetSideBarIdentifyingText(esbNoteGroup.TextFrames.IDLast))
         newAsset.ReferenceSet(mii.HiddenChapText)
         Dim refList() As String = mii.HiddenChapText.Split("|"c)
@@ -970,7 +970,7 @@ Public Class ClsSBDocument
         Dim newAsset As InDesign.Asset = l.Store(figGroup)
 
         newAsset.KeySet(figGroup.Name)
-        newAsset.TypeSet(IDExtensionsForSBAssets.AssetTypes.idFigure)
+        newAsset.TypeSet(IDExtensionsForSBAssets.AssetTypes.Fig)
         newAsset.ReferenceSet(mii.HiddenChapText)
         newAsset.IdentifyingTextSet(mii.FigureItem.Caption)
         Dim refList() As String = mii.HiddenChapText.Split("|"c)
@@ -1012,7 +1012,7 @@ Public Class ClsSBDocument
             Dim lastReference As String
 
             mii.NoteItem = sideBarNote
-            mii.ItemType = ManualInsertionItem.ManualInsertionItemTypes.Sidebar
+            mii.ItemType = ManualInsertionItem.ManualInsertionItemType.SidebarNote
             If hiddenChapMarkers.Any Then
                 lastReference = ReferenceUtilities.GetPreviousReference(mii.NoteItem.NoteText, hiddenChapMarkers)
             Else
@@ -1040,7 +1040,7 @@ Public Class ClsSBDocument
                 Dim mii As ManualInsertionItem = New ManualInsertionItem()
 
                 mii.FigureItem = pair.Value
-                mii.ItemType = ManualInsertionItem.ManualInsertionItemTypes.Figure
+                mii.ItemType = ManualInsertionItem.ManualInsertionItemType.Illustration
 
                 ' Figures with no text object, such as those read from the notes file, are
                 ' positioned from their own reference text. Figures in the body story use the
@@ -1132,18 +1132,18 @@ Public Class ClsSBDocument
         End If
         Dim ps As InDesign.ParagraphStyle = Me.m_CommonDoc.IdDoc.ParagraphStyles.IDItem("head")
         Dim leading As Double = IDUtilities.ParaLeading(ps)
-        leading = UnitUtilities.ConvertUnits(leading, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, Me.m_CommonDoc.IdDoc)
+        leading = UnitUtilities.ConvertUnits(leading, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, Me.m_CommonDoc.IdDoc)
         tf = pg.TextFrames.IDAdd
 
         'This sets the correct direction.
         SetStoryDirection(tf, m_CommonDoc.DocPrefs)
 
-        Dim gb As Double() = DoubleArray(tf.GeometricBounds)
+        Dim gb As Double() = Module1.DoubleArray(tf.GeometricBounds)
         ' Header top is page top + TopMargin - (leading + HeaderSpaceBelow). Height is leading + 1
         ' pt. For example, 12 pt leading is about 0.167 in; with a 0.75 in margin and 0.1 in
         ' space, the top is about 0.483 in below the page top.
         gb(0) = pg.IDBounds()(0) + Me.m_CommonDoc.DocPrefs.TopMargin - (leading + Me.m_CommonDoc.DocPrefs.HeaderSpaceBelow)
-        gb(2) = gb(0) + leading + UnitUtilities.ConvertUnits(1, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, Me.m_CommonDoc.IdDoc)
+        gb(2) = gb(0) + leading + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, Me.m_CommonDoc.IdDoc)
         tf.TextFramePreferences.VerticalJustification = InDesign.idVerticalJustification.idTopAlign
         ' A non-empty DefaultHeader always wins over the header file. Once a file has been placed,
         ' its text becomes DefaultHeader, so the file is placed only for the first header frame
@@ -1171,7 +1171,7 @@ Public Class ClsSBDocument
         ' The label carries the page name, for example "headerRef12".
         tf.Label = "headerRef" & pg.Name
         tf.TextFramePreferences.TextColumnCount = 1
-        MySetTextWrapType(tf, "idBoundingBoxTextWrap")
+        IDUtilities.MySetTextWrapType(tf, "idBoundingBoxTextWrap")
         IDUtilities.ApplyObjectStyleToObject(Me.m_CommonDoc.IdDoc, tf, "ReferenceHeaderFrame", False, False, False)
 
         tf.ParentStory.AppliedParagraphStyle = Me.m_CommonDoc.IdDoc.ParagraphStyles.IDItem("head")
@@ -1198,15 +1198,15 @@ Public Class ClsSBDocument
         IDUtilities.EnsureParagraphStyleExists("foot LeftPg", Me.m_CommonDoc.IdDoc, "foot")
         ps = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("foot")
         leading = IDUtilities.ParaLeading(ps)
-        leading = UnitUtilities.ConvertUnits(leading, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, m_CommonDoc.IdDoc)
+        leading = UnitUtilities.ConvertUnits(leading, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
-        gb = DoubleArray(tf.GeometricBounds)
+        gb = Module1.DoubleArray(tf.GeometricBounds)
         If m_CommonDoc.DocPrefs.FooterNotEmpty Then
             ' The frame sits below the bottom margin line by leading + HeaderSpaceBelow, and its
             ' height is leading + 1 pt, measured up from that edge.
             gb(2) = pg.IDBounds()(2) - m_CommonDoc.DocPrefs.BottomMargin + (leading + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
-            gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, m_CommonDoc.IdDoc)
-            gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, m_CommonDoc.IdDoc)
+            gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
+            gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             If Me.m_CommonDoc.DocPrefs.CJKLayout = ClsDocPreferences.CJKLayoutType.CJKLayout_JapaneseCharacter Then
                 Call IDO.SetStoryOrientation(tf.ParentStory.StoryPreferences, InDesign.idHorizontalOrVertical.idVertical)
             End If
@@ -1226,16 +1226,16 @@ Public Class ClsSBDocument
                 ' With no footer content, leading is replaced by 0.1 pt. The frame bottom is then
                 ' 5 × (0.1 pt + 1 pt) = 5.5 pt below the margin line, and the frame is 1.1 pt
                 ' tall.
-                leading = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, m_CommonDoc.IdDoc)
-                gb(2) = pg.IDBounds()(2) - m_CommonDoc.DocPrefs.BottomMargin + 5 * (leading + UnitUtilities.ConvertUnits(1, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, m_CommonDoc.IdDoc))
-                gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.mPoint, MeasuringUnits.mInch, 2, m_CommonDoc.IdDoc)
+                leading = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
+                gb(2) = pg.IDBounds()(2) - m_CommonDoc.DocPrefs.BottomMargin + 5 * (leading + UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc))
+                gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             End If
         End If
         tf.TextFramePreferences.TextColumnCount = 1
         AdjustGbLeftRightMargins(pg, gb, m_CommonDoc.DocPrefs.RTLPageBinding)
         tf.GeometricBounds = gb
         tf.Label = "footer" & pg.Name
-        MySetTextWrapType(tf, "idBoundingBoxTextWrap")
+        IDUtilities.MySetTextWrapType(tf, "idBoundingBoxTextWrap")
         tf.TextFramePreferences.FirstBaselineOffset = InDesign.idFirstBaseline.idLeadingOffset
         IDUtilities.ApplyObjectStyleToObject(m_CommonDoc.IdDoc, tf, "ReferenceHeaderFrame", False, False, False)
         tf.ParentStory.AppliedParagraphStyle = ps
@@ -1340,7 +1340,7 @@ Public Class ClsSBDocument
             pg = PAGlobal.IDApp.IDActiveLayoutWindow.ActivePage
             If pg Is Nothing Then pg = m_CommonDoc.IdDoc.Pages.IDFirst
         Else
-            pg = MyParentPage(tf)
+            pg = IDUtilities.MyParentPage(tf)
         End If
         m_SBPage.InitSbClass(m_CommonDoc.IdDoc, pg, m_CommonDoc.DocPrefs, SBPageDefs, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, Me, m_CommonDoc, False, False)
         m_CommonDoc.Doc.ProgressFormSetMax(-1, m_CommonDoc.DocName & ": " & Localizer.Str("Refreshing All Frames on Page"))
@@ -1485,12 +1485,12 @@ Public Class ClsSBDocument
                 Dim refList() As String = asset.ReferenceGet.Split("|"c)
                 ' The asset reference must have three "|" fields. "3|16|X" gives "X 3:16".
                 Dim partialErr As String = refList(2) + " " + refList(0) + ":" + refList(1)
-                Dim assetType As String = If(asset.TypeGet = IDExtensionsForSBAssets.AssetTypes.idFigure, Localizer.Str("Figure"), Localizer.Str("Sidebar"))
+                Dim assetType As String = If(asset.TypeGet = IDExtensionsForSBAssets.AssetTypes.Fig, Localizer.Str("Figure"), Localizer.Str("Sidebar"))
 
                 If Not asset Is Nothing Then
                     ' A group with no parent page lies on the pasteboard, and its parent is then
                     ' taken as a spread.
-                    If MyParentPage(grp) Is Nothing Then 'group on a pasteboard.
+                    If IDUtilities.MyParentPage(grp) Is Nothing Then 'group on a pasteboard.
                         Dim parentSpread As InDesign.Spread = grp.Parent
 
                         locErrMsg += If(locErrMsg.Length = 0, "", vbCrLf) + String.Format(Localizer.Str("""{0}"" {1}: ""{2}"" is on the pasteboard near page {3}."), assetType, partialErr, asset.IdentifyingTextGet(), parentSpread.Pages.IDFirst.Name) + vbCrLf
@@ -1508,8 +1508,8 @@ Public Class ClsSBDocument
                             End If
                         Else
                             If tf.Overflows Then
-                                locErrMsg += If(locErrMsg.Length = 0, "", vbCrLf) + String.Format(Localizer.Str("""{0}"" {1}: ""{2}"" has an overflow condition on page {3}."), assetType, partialErr, asset.IdentifyingTextGet(), MyParentPage(tf).Name) + vbCrLf
-                                errMsg += If(errMsg.Length = 0, "", vbCrLf) + String.Format("""{0}"" {1}: ""{2}"" has an overflow condition on page {3}.", assetType, partialErr, asset.IdentifyingTextGet(), MyParentPage(tf).Name) + vbCrLf
+                                locErrMsg += If(locErrMsg.Length = 0, "", vbCrLf) + String.Format(Localizer.Str("""{0}"" {1}: ""{2}"" has an overflow condition on page {3}."), assetType, partialErr, asset.IdentifyingTextGet(), IDUtilities.MyParentPage(tf).Name) + vbCrLf
+                                errMsg += If(errMsg.Length = 0, "", vbCrLf) + String.Format("""{0}"" {1}: ""{2}"" has an overflow condition on page {3}.", assetType, partialErr, asset.IdentifyingTextGet(), IDUtilities.MyParentPage(tf).Name) + vbCrLf
                             End If
                         End If
                     End If
@@ -1558,7 +1558,7 @@ Public Class ClsSBDocument
 
         ' The frame must sit on a page with the same name as pg; frames on the pasteboard are
         ' never returned.
-        If Not tf Is Nothing AndAlso Not MyParentPage(tf) Is Nothing AndAlso MyParentPage(tf).Name = pg.Name Then Return tf
+        If Not tf Is Nothing AndAlso Not IDUtilities.MyParentPage(tf) Is Nothing AndAlso IDUtilities.MyParentPage(tf).Name = pg.Name Then Return tf
 
         Return Nothing
     End Function
@@ -1602,7 +1602,7 @@ Public Class ClsSBDocument
             ' A used asset whose group is gone returns to the available library, unless the
             ' available library already holds that key; then only the used copy is removed. Items
             ' marked not-in-use stay in the used library.
-            If item Is Nothing AndAlso Not status = IDExtensionsForSBAssets.AssetStatusTypes.idNotUsing Then
+            If item Is Nothing AndAlso Not status = IDExtensionsForSBAssets.AssetStatusTypes.NotUsing Then
                 If AvailableItemsLibrary(False).AssetGet(Asset.KeyGet) Is Nothing Then
                     'Move the asset to the AvailableItems Library
                     UpdateAssetDescription(MoveAsset(Asset, UsedItemsLibrary(False), AvailableItemsLibrary(False)))
@@ -1653,28 +1653,28 @@ Public Class ClsSBDocument
 
         ' Libraries are told apart by name, so the used and available library names must differ.
         If Asset.Parent.Name = UsedItemsLibrary(False).Name Then 'i.e. used item
-            If Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.idNotUsing Then
+            If Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.NotUsing Then
                 identifyingText += vbCrLf + Localizer.Str("Not Using Item")
-            ElseIf Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.idWarned Then
+            ElseIf Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.NoWarning Then
                 identifyingText += vbCrLf + Localizer.Str("*item available - don't warn again has been set")
             Else
                 Dim onPgFrame As InDesign.Group = m_CommonDoc.IdDoc.Groups.IDItem(Asset.KeyGet)
 
                 If Not onPgFrame Is Nothing Then
-                    If MyParentPage(onPgFrame) Is Nothing Then
+                    If IDUtilities.MyParentPage(onPgFrame) Is Nothing Then
                         Dim prSprd As InDesign.Spread = onPgFrame.Parent
 
                         identifyingText += vbCrLf + String.Format(Localizer.Str("Placed on pasteboard near page {0}."), prSprd.Pages.IDFirst.Name)
                     Else
-                        identifyingText += vbCrLf + String.Format(Localizer.Str("Placed on page {0}."), MyParentPage(onPgFrame).Name)
+                        identifyingText += vbCrLf + String.Format(Localizer.Str("Placed on page {0}."), IDUtilities.MyParentPage(onPgFrame).Name)
 
                     End If
-                ElseIf Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.idNotUsing Then
+                ElseIf Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.NotUsing Then
                     identifyingText += vbCrLf + Localizer.Str("Not Using Item")
                 End If
             End If
         ElseIf Asset.Parent.Name = AvailableItemsLibrary(False).Name Then
-            If Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.idWarned Then
+            If Asset.StatusGet = IDExtensionsForSBAssets.AssetStatusTypes.NoWarning Then
                 identifyingText += vbCrLf + Localizer.Str("*item available - don't warn again has been set")
             Else
                 identifyingText += vbCrLf + Localizer.Str("*item available")

@@ -166,13 +166,13 @@ Namespace PublishingAssistant
             End Get
         End Property
 
-        Public ReadOnly Property GlueToPosition() As SBFrameProperties.GluePositionTypes
+        Public ReadOnly Property GlueToPosition() As GluePositionTypes
             Get
                 Return m_FProps.GluePosition
             End Get
         End Property
 
-        Public ReadOnly Property GrowDirection() As SBFrameProperties.GrowDirectionTypes
+        Public ReadOnly Property GrowDirection() As GrowDirectionTypes
             Get
                 'This either returns up or down
                 Return m_FProps.GrowDirection
@@ -240,8 +240,8 @@ Namespace PublishingAssistant
                     m_DefaultLeadingInPoints = FrameDefaultLeadingInPoints()
 
                 Return UnitUtilities.ConvertUnits(m_DefaultLeadingInPoints,
-                                                  MeasuringUnits.Points,
-                                                  MeasuringUnits.CurRulerUnits,
+                                                  MeasuringUnits.MuPoints,
+                                                  MeasuringUnits.MuRulerUnits,
                                                   2, m_IdDoc)
             End Get
         End Property
@@ -303,8 +303,8 @@ Namespace PublishingAssistant
                         notesframerule.RuleAboveLineWeight = If(m_FProps.RuleWeight = "",
                                                                 0.5,
                                                                 UnitUtilities.ConvertStringValueToUnits(m_FProps.RuleWeight,
-                                                                                                        MeasuringUnits.Millimeters,
-                                                                                                        MeasuringUnits.Points))
+                                                                                                        MeasuringUnits.MuMillimeters,
+                                                                                                        MeasuringUnits.MuPoints))
                         Dim stSolid As StrokeStyle = IDUtilities.IDItemOrNothing(m_IdDoc.StrokeStyles, "$ID/Solid")
                         If stSolid IsNot Nothing Then notesframerule.RuleAboveType = stSolid
                     End If
@@ -328,7 +328,7 @@ Namespace PublishingAssistant
                 'Resize the frame
                 Dim ruleBounds() As Double = m_Tf.IDGeometricBounds
                 ' The rule frame is 0.1 point tall at the top of this frame.
-                ruleBounds(2) = ruleBounds(0) + UnitUtilities.ConvertUnits(0.1, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                ruleBounds(2) = ruleBounds(0) + UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 tf.GeometricBounds = ruleBounds
                 If gb IsNot Nothing Then m_Tf.GeometricBounds = gb
                 tf.Contents = " "
@@ -378,7 +378,7 @@ Namespace PublishingAssistant
                 Exit Sub
 
             ' Notes are renumbered per frame only for note types this frame's SFM list includes.
-            If m_DocPrefs.FnoteRenumberingOptions = NoteRenumberingOptions.SbfNumbers Then
+            If m_DocPrefs.FnoteRenumberingOptions = NoteRenumberingOptions.Page Then
                 If m_FProps.SbfSfms.Any(Function(sfm) sfm.SFMName = "f") Then
                     Dim footNotes As List(Of PANote) = GetNotes(inlineNotes, "f")
                     If footNotes.Any Then
@@ -390,7 +390,7 @@ Namespace PublishingAssistant
                 End If
             End If
 
-            If m_DocPrefs.EFnoteRenumberingOptions = NoteRenumberingOptions.SbfNumbers Then
+            If m_DocPrefs.EFnoteRenumberingOptions = NoteRenumberingOptions.Page Then
                 If m_FProps.SbfSfms.Any(Function(sfm) sfm.SFMName = "ef") Then
                     Dim eNotes As List(Of PANote) = GetNotes(inlineNotes, "ef")
                     If eNotes.Any Then
@@ -400,7 +400,7 @@ Namespace PublishingAssistant
                 End If
             End If
 
-            If m_DocPrefs.XrefRenumberingOptions = NoteRenumberingOptions.SbfNumbers Then
+            If m_DocPrefs.XrefRenumberingOptions = NoteRenumberingOptions.Page Then
                 If m_FProps.SbfSfms.Any(Function(sfm) sfm.SFMName = "x") Then
                     Dim crossRefs As List(Of PANote) = GetNotes(inlineNotes, "x")
                     If crossRefs.Any Then
@@ -608,7 +608,7 @@ Namespace PublishingAssistant
                     If cat.UseCategorySettings = False Then Continue For
 
                     Select Case cat.CategoryImageType
-                        Case SBCategory.SBCategoryImageTypes.noImage
+                        Case SBCategoryImageTypes.None
                         Case Else
                             If IO.File.Exists(cat.ImageFileName) Then
                                 Dim firstChar As InDesign.Character = tsr.Characters.IDFirst
@@ -626,21 +626,21 @@ Namespace PublishingAssistant
                                     If imageObjStyle Is Nothing Then imageObjStyle = SBUtilities.CreateNewSBFrameObjectStyle(imageObjStyleName, m_IdDoc, True, m_Tf, Nothing, m_DocPrefs)
                                     With imageObjStyle.AnchoredObjectSettings
                                         Select Case cat.CategoryImageType
-                                            Case SBCategory.SBCategoryImageTypes.categoryImageFileAtLeft
+                                            Case SBCategoryImageTypes.Inline
                                                 'image is aligned centered with the first line of body text
                                                 .AnchoredPosition = idAnchorPosition.idInlinePosition
                                                 .HorizontalAlignment = idHorizontalAlignment.idLeftAlign
-                                            Case SBCategory.SBCategoryImageTypes.categoryImageFileToLeftOfFrame
+                                            Case SBCategoryImageTypes.AboveNote
                                                 'image frame has top or bottom align with baseline depending on object style settings
                                                 .AnchoredPosition = idAnchorPosition.idAboveLine
-                                            Case SBCategory.SBCategoryImageTypes.categoryImageILayeredFileBeforeTextFrame
+                                            Case SBCategoryImageTypes.Frame
                                                 'image moves with text frame with the same category and right below it
                                                 .AnchoredPosition = idAnchorPosition.idCustomPosition
                                                 .HorizontalReferencePoint = idAnchoredRelativeTo.idTextFrame
                                                 .AnchorPoint = idAnchorPoint.idTopLeftAnchor
                                                 .VerticalAlignment = idVerticalAlignment.idTopAlign
                                                 .VerticalReferencePoint = idVerticallyRelativeTo.idTextFrame
-                                            Case SBCategory.SBCategoryImageTypes.categoryImageILayeredFileBeforeText
+                                            Case SBCategoryImageTypes.Page
                                                 'image on the same line as the referenced containing text
                                                 .AnchoredPosition = idAnchorPosition.idCustomPosition
                                                 .HorizontalReferencePoint = idAnchoredRelativeTo.idAnchorLocation
@@ -726,8 +726,8 @@ Namespace PublishingAssistant
             m_TextFrame.SetFramesGluedToMeAsExisting(m_FramesGluedToMeAsExistingFrame.Select(Function(f) CType(f, ISBFrame)).ToList)
             ' Only existing-frame glue positions record the host frame's name, which
             ' DistanceToClosestGrowToFrame uses.
-            If m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameTop OrElse
-                m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameBottom Then
+            If m_FProps.GluePosition = GluePositionTypes.GpGlueToExistingFrameTop OrElse
+                m_FProps.GluePosition = GluePositionTypes.GpGlueToExistingFrameBottom Then
                 m_NameOfExistingFrameIAmGluedTo = m_FProps.GlueToFrame
             End If
         End Sub
@@ -766,7 +766,7 @@ Namespace PublishingAssistant
 
         Private Sub AdjustSizeGrowToFrames()
             For Each gf As ClsSBFrame In m_GrowToFrames
-                gf.AdjustSize(gf.GrowDirection = SBFrameProperties.GrowDirectionTypes.Down)
+                gf.AdjustSize(gf.GrowDirection = GrowDirectionTypes.GdDown)
             Next gf
         End Sub
 
@@ -794,27 +794,27 @@ Namespace PublishingAssistant
             ' position. Frames glued to a page margin move directly. In both cases the frame
             ' resizes and then re-adjusts its dependants, because they follow its new edges.
             Select Case m_FProps.GluePosition
-                Case SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop
+                Case GluePositionTypes.GpGlueToFrameAbove
                     If Not AdjustGlueToFrame(inlineNotes, externalNotes) Then ok = False
                     MoveToGluePoint()
                     AdjustSize(True)
                     AdjustAllGluedToMeAsExisting(inlineNotes, externalNotes)
                     AdjustSizeGrowToFrames()
 
-                Case SBFrameProperties.GluePositionTypes.GlueToPageMarginTop
+                Case GluePositionTypes.GpGlueToPageTop
                     MoveToGluePoint()
                     AdjustSize(True)
                     AdjustAllGluedToMeAsExisting(inlineNotes, externalNotes)
                     AdjustSizeGrowToFrames()
 
-                Case SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameBottom
+                Case GluePositionTypes.GpGlueToFrameBelow
                     If Not AdjustGlueToFrame(inlineNotes, externalNotes) Then ok = False
                     MoveToGluePoint()
                     AdjustSize(False)
                     AdjustAllGluedToMeAsExisting(inlineNotes, externalNotes)
                     AdjustSizeGrowToFrames()
 
-                Case SBFrameProperties.GluePositionTypes.GlueToPageMarginBottom
+                Case GluePositionTypes.GpGlueToPageBottom
                     MoveToGluePoint()
                     AdjustSize(False)
                     AdjustAllGluedToMeAsExisting(inlineNotes, externalNotes)
@@ -822,11 +822,11 @@ Namespace PublishingAssistant
 
                 ' Frames glued to an existing frame only move and resize. Their dependants were
                 ' already handled in the first pass.
-                Case SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameTop
+                Case GluePositionTypes.GpGlueToExistingFrameTop
                     MoveToGluePoint()
                     AdjustSize(True)
 
-                Case SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameBottom
+                Case GluePositionTypes.GpGlueToExistingFrameBottom
                     MoveToGluePoint()
                     AdjustSize(False)
 
@@ -852,7 +852,7 @@ Namespace PublishingAssistant
             Dim dDistance As Double = DistanceToClosestGrowToFrame()
 
             If Not MathUtilities.PrettyDarnClose(dDistance, 0) Then
-                If GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+                If GrowDirection = GrowDirectionTypes.GdDown Then
                     gb(2) += dDistance
                 Else
                     ' For upward growth the distance is negative, so adding it raises the top. For
@@ -969,11 +969,11 @@ Namespace PublishingAssistant
                     dGluePoint = GlueToFrameSpace
                 ElseIf m_FProps.GrowToFrames.Count > 0 Then
                     dGluePoint = UnitUtilities.ConvertUnits(m_FProps.GrowToFrameSpaceInPoints(m_FProps.GrowToFrames.First().GrowToFrameName),
-                                                MeasuringUnits.Points,
-                                                MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                                                MeasuringUnits.MuPoints,
+                                                MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End If
                 If MathUtilities.PrettyDarnClose(dGluePoint, 0) Then
-                    dGluePoint = UnitUtilities.ConvertUnits(4, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    dGluePoint = UnitUtilities.ConvertUnits(4, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End If
 
                 ' The body moves below the sidebar with a gap. The glue spacing is used, or else
@@ -984,7 +984,7 @@ Namespace PublishingAssistant
                 ' by the room to the next frame.
                 If bounds(2) <= objSbar.IDGeometricBounds()(2) Then
                     'Body would end above the sbar: give it a minimal height first, then extend it
-                    bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     IDUtilities.MySetGeometricBounds(InDesignTextFrame, bounds)
                     Dim dDistanceToClosestGrowToFrame As Double = DistanceToClosestGrowToFrame()
                     If height > dDistanceToClosestGrowToFrame Then
@@ -1000,17 +1000,17 @@ Namespace PublishingAssistant
                     dGluePoint = GlueToFrameSpace
                 ElseIf m_FProps.GrowToFrames.Count > 0 Then
                     dGluePoint = UnitUtilities.ConvertUnits(m_FProps.GrowToFrameSpaceInPoints(m_FProps.GrowToFrames.First().GrowToFrameName),
-                                                MeasuringUnits.Points,
-                                                MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                                                MeasuringUnits.MuPoints,
+                                                MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End If
                 If MathUtilities.PrettyDarnClose(dGluePoint, 0) Then
-                    dGluePoint = UnitUtilities.ConvertUnits(4, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    dGluePoint = UnitUtilities.ConvertUnits(4, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End If
 
                 bounds(2) = objSbar.IDGeometricBounds()(0) - dGluePoint
                 If bounds(0) >= objSbar.IDGeometricBounds()(0) Then
                     'Body would start below the sbar: give it a minimal height first, then extend it
-                    bounds(0) = bounds(2) - UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    bounds(0) = bounds(2) - UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     IDUtilities.MySetGeometricBounds(InDesignTextFrame, bounds)
                     Dim dDistanceToClosestGrowToFrame As Double = DistanceToClosestGrowToFrame()
                     If height > dDistanceToClosestGrowToFrame Then
@@ -1027,7 +1027,7 @@ Namespace PublishingAssistant
             If Name = "body" Then Return False
 
             Dim objSbar As InDesign.Group = ManualSidebarFrameOnPage()
-            If objSbar IsNot Nothing AndAlso ObjectIsAtBottom(objSbar) AndAlso GlueToPosition = SBFrameProperties.GluePositionTypes.GlueToPageMarginBottom Then
+            If objSbar IsNot Nothing AndAlso ObjectIsAtBottom(objSbar) AndAlso GlueToPosition = GluePositionTypes.GpGlueToPageBottom Then
                 Dim bounds() As Double = IDUtilities.MyGetGeometricBounds(InDesignTextFrame)
 
                 'We need to keep our height but change our glue point to
@@ -1038,11 +1038,11 @@ Namespace PublishingAssistant
                     dGluePoint = GlueToFrameSpace
                 ElseIf m_FProps.GrowToFrames.Count > 0 Then
                     dGluePoint = UnitUtilities.ConvertUnits(m_FProps.GrowToFrameSpaceInPoints(m_FProps.GrowToFrames.First().GrowToFrameName),
-                                                MeasuringUnits.Points,
-                                                MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                                                MeasuringUnits.MuPoints,
+                                                MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End If
                 If MathUtilities.PrettyDarnClose(dGluePoint, 0) Then
-                    dGluePoint = UnitUtilities.ConvertUnits(4, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    dGluePoint = UnitUtilities.ConvertUnits(4, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End If
 
                 ' The frame keeps its height and is moved to sit the glue gap above the sidebar.
@@ -1066,7 +1066,7 @@ Namespace PublishingAssistant
 
             ' Upward-growing frames lose their top half and others their bottom half, so the glued
             ' edge stays in place.
-            If GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then
+            If GrowDirection = GrowDirectionTypes.GdUp Then
                 bounds(0) += height
             Else
                 bounds(2) -= height
@@ -1081,24 +1081,24 @@ Namespace PublishingAssistant
         ''' </summary>
         Private Function DistanceToClosestGlueToFrame() As Double
             Select Case GlueToPosition
-                Case SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop
+                Case GluePositionTypes.GpGlueToFrameAbove
                     Return Top - m_GlueToFrame.InDesignTextFrame.IDGeometricBounds(2)
 
-                Case SBFrameProperties.GluePositionTypes.GlueToPageMarginTop
+                Case GluePositionTypes.GpGlueToPageTop
                     Return Top - CDbl(m_Pg.MarginPreferences.Top)
 
-                Case SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameBottom
+                Case GluePositionTypes.GpGlueToFrameBelow
                     Return m_GlueToFrame.InDesignTextFrame.IDGeometricBounds(0) - Bottom
 
-                Case SBFrameProperties.GluePositionTypes.GlueToPageMarginBottom
+                Case GluePositionTypes.GpGlueToPageBottom
                     Return m_Pg.IDBounds()(2) - CDbl(m_Pg.MarginPreferences.Bottom) - Bottom
 
-                Case SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameTop
+                Case GluePositionTypes.GpGlueToExistingFrameTop
                     ' For the existing-frame glues the distance is measured inside the host frame:
                     ' from its top for top glue, and from its bottom for bottom glue.
                     Return Top - m_GlueToFrame.InDesignTextFrame.IDGeometricBounds(0)
 
-                Case SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameBottom
+                Case GluePositionTypes.GpGlueToExistingFrameBottom
                     Return m_GlueToFrame.InDesignTextFrame.IDGeometricBounds(2) - Bottom
             End Select
 
@@ -1106,7 +1106,7 @@ Namespace PublishingAssistant
         End Function
 
         Public Function DistanceToClosestGrowToFrame() As Double
-            If GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+            If GrowDirection = GrowDirectionTypes.GdDown Then
                 Dim dDistance As Double = 0
                 ' With no grow-to frames, a downward-growing frame may reach the page's bottom
                 ' margin.
@@ -1189,7 +1189,7 @@ Namespace PublishingAssistant
                     ' New bottom = lowest baseline + descent + bottom inset + stroke + 0.5 point.
                     ' For a baseline at 200, a descent of 3, an inset of 4 and a stroke of 1 in
                     ' points, the bottom is 208.5.
-                    Dim newBottom As Double = IDUtilities.GetBaseline(CType(LowestLine(), Object)) + CDbl(LowestLine().Descent) + IDUtilities.InSetSpacingBottom(m_Tf) + dFrameStrokeWeight + UnitUtilities.ConvertUnits(0.5, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    Dim newBottom As Double = IDUtilities.GetBaseline(CType(LowestLine(), Object)) + CDbl(LowestLine().Descent) + IDUtilities.InSetSpacingBottom(m_Tf) + dFrameStrokeWeight + UnitUtilities.ConvertUnits(0.5, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
                     bounds(2) = newBottom
 
@@ -1254,7 +1254,7 @@ Namespace PublishingAssistant
             IDUtilities.ApplyObjectStyleToObject(m_IdDoc, m_Tf, m_IdDoc.ObjectStyles.IDFirst, True, False, False)
             Dim bounds() As Double = IDUtilities.MyGetGeometricBounds(m_Tf)
 
-            bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+            bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
             IDUtilities.MySetGeometricBounds(m_Tf, bounds)
             System.Windows.Forms.Application.DoEvents()
             m_TextFrame.RefreshTextColumns()
@@ -1461,11 +1461,11 @@ Namespace PublishingAssistant
 
                 ' After moving an edge, the frame keeps at least 0.01 pica of height, and then at
                 ' least 3 points, so it always ends at 3 points or more.
-                If bounds(2) < bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc) Then _
-                    bounds(0) = bounds(2) - UnitUtilities.ConvertUnits(0.01, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                If bounds(2) < bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc) Then _
+                    bounds(0) = bounds(2) - UnitUtilities.ConvertUnits(0.01, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
-                If bounds(2) - bounds(0) < UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc) Then _
-                    bounds(0) = bounds(2) - UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                If bounds(2) - bounds(0) < UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc) Then _
+                    bounds(0) = bounds(2) - UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
                 System.Windows.Forms.Application.DoEvents()
                 IDUtilities.MySetGeometricBounds(m_Tf, bounds)
@@ -1482,11 +1482,11 @@ Namespace PublishingAssistant
 
                 ' The same minimum heights apply when the top is moved. Here the bottom is pushed
                 ' down instead of the top up.
-                If bounds(2) < bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc) Then _
-                    bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                If bounds(2) < bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc) Then _
+                    bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
-                If bounds(2) - bounds(0) < UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc) Then _
-                    bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                If bounds(2) - bounds(0) < UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc) Then _
+                    bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 
                 System.Windows.Forms.Application.DoEvents()
                 IDUtilities.MySetGeometricBounds(m_Tf, bounds)
@@ -1506,12 +1506,12 @@ Namespace PublishingAssistant
                 Throw New InvalidPADataException("There appears to be a problem with your frame definitions.", NetLoc.Localizer.Str("There appears to be a problem with your frame definitions."))
             End If
 
-            If GlueToPosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop Then
+            If GlueToPosition = GluePositionTypes.GpGlueToFrameAbove Then
                 m_GlueToFrame.PushUp(depth + 1)
                 MoveToGluePoint()
-            ElseIf GlueToPosition = SBFrameProperties.GluePositionTypes.GlueToPageMarginTop Then
+            ElseIf GlueToPosition = GluePositionTypes.GpGlueToPageTop Then
                 MoveToGluePoint()
-            ElseIf GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then
+            ElseIf GrowDirection = GrowDirectionTypes.GdUp Then
                 ' When growing up, this frame is re-glued after each grow-to frame is pushed. When
                 ' pushing down, it is moved once after all of them.
                 For Each gtf As ClsSBFrame In m_GrowToFrames
@@ -1528,12 +1528,12 @@ Namespace PublishingAssistant
                 Throw New InvalidPADataException("There appears to be a problem with your frame definitions.", NetLoc.Localizer.Str("There appears to be a problem with your frame definitions."))
             End If
 
-            If GlueToPosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameBottom Then
+            If GlueToPosition = GluePositionTypes.GpGlueToFrameBelow Then
                 m_GlueToFrame.PushDown(depth + 1)
                 MoveToGluePoint()
-            ElseIf GlueToPosition = SBFrameProperties.GluePositionTypes.GlueToPageMarginBottom Then
+            ElseIf GlueToPosition = GluePositionTypes.GpGlueToPageBottom Then
                 MoveToGluePoint()
-            ElseIf GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+            ElseIf GrowDirection = GrowDirectionTypes.GdDown Then
                 For Each gtf As ClsSBFrame In m_GrowToFrames
                     gtf.PushDown(depth + 1)
                     PAGlobal.CheckCancel()
@@ -1544,8 +1544,8 @@ Namespace PublishingAssistant
 
         Private Function MoveAwayFromAFrame(ByVal sbFrameToMoveAwayFrom As ClsSBFrame) As Boolean
             Dim bRet As Boolean = False
-            If m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameBottom OrElse
-                m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop Then
+            If m_FProps.GluePosition = GluePositionTypes.GpGlueToFrameBelow OrElse
+                m_FProps.GluePosition = GluePositionTypes.GpGlueToFrameAbove Then
                 ' A frame glued to the frame that asks it to move away cannot move off it. It
                 ' moves toward its own grow-to frame instead.
                 If sbFrameToMoveAwayFrom.Name = m_GlueToFrame.Name Then
@@ -1563,9 +1563,9 @@ Namespace PublishingAssistant
         End Sub
 
         Public Sub PushAwayAboveFrames()
-            If m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop Then
+            If m_FProps.GluePosition = GluePositionTypes.GpGlueToFrameAbove Then
                 m_GlueToFrame.PushUp(0)
-            ElseIf GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then
+            ElseIf GrowDirection = GrowDirectionTypes.GdUp Then
                 For Each sbf As ClsSBFrame In m_GrowToFrames
                     sbf.PushUp(0) 'Solves the "push back" problem for multiple grow-to-frames
                     PAGlobal.CheckCancel()
@@ -1574,9 +1574,9 @@ Namespace PublishingAssistant
         End Sub
 
         Public Sub PushAwayBelowFrames()
-            If m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameBottom Then
+            If m_FProps.GluePosition = GluePositionTypes.GpGlueToFrameBelow Then
                 m_GlueToFrame.PushDown(0)
-            ElseIf GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+            ElseIf GrowDirection = GrowDirectionTypes.GdDown Then
                 For Each sbf As ClsSBFrame In m_GrowToFrames
                     sbf.PushDown(0)
                     PAGlobal.CheckCancel()
@@ -1589,8 +1589,8 @@ Namespace PublishingAssistant
             Dim gtf As ClsSBFrame = Nothing
             ' Top-glued frames move toward their highest grow-to frame, and other frames toward
             ' the lowest.
-            Dim bFindHighest As Boolean = m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop OrElse
-                                          m_FProps.GluePosition = SBFrameProperties.GluePositionTypes.GlueToPageMarginTop
+            Dim bFindHighest As Boolean = m_FProps.GluePosition = GluePositionTypes.GpGlueToFrameAbove OrElse
+                                          m_FProps.GluePosition = GluePositionTypes.GpGlueToPageTop
 
             For Each gf As ClsSBFrame In m_GrowToFrames
                 If gtf Is Nothing OrElse (bFindHighest AndAlso gf.Top < gtf.Top) OrElse (Not bFindHighest AndAlso gf.Bottom > gtf.Bottom) Then _
@@ -1600,7 +1600,7 @@ Namespace PublishingAssistant
 
             Dim bAmountIsZero As Boolean
             If gtf Is Nothing Then
-                If GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+                If GrowDirection = GrowDirectionTypes.GdDown Then
                     amount = m_Pg.IDBounds()(2) - CDbl(m_Pg.MarginPreferences.Bottom) - Bottom
                 Else
                     amount = m_Pg.MarginPreferences.IDTop() - Top
@@ -1649,7 +1649,7 @@ Namespace PublishingAssistant
             End If
 
             Select Case m_FProps.GluePosition
-                Case SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameTop
+                Case GluePositionTypes.GpGlueToFrameAbove
                     ' An empty glue-to frame is collapsed, so this frame is placed from that
                     ' frame's top using that frame's glue spacing.
                     If m_GlueToFrame.IsEmpty Then
@@ -1660,7 +1660,7 @@ Namespace PublishingAssistant
                     bounds(0) = If(m_GlueToFrame.IsEmpty, m_GlueToFrame.Top + dGluePoint, m_GlueToFrame.Bottom + dGluePoint)
                     bounds(2) = bounds(0) + height
 
-                Case SBFrameProperties.GluePositionTypes.GlueToPageMarginTop
+                Case GluePositionTypes.GpGlueToPageTop
                     'Sbar frames.
                     'If manual sidebar (not created by scripture bldr but rather selected, grouped and given an sbar label) is over the body text then the body textframe
                     'must shrink from the top to accomodate the sbar frame. It should display the remaining text under the sBar frame.
@@ -1671,7 +1671,7 @@ Namespace PublishingAssistant
                         bounds(2) = bounds(0) + height
                     End If
 
-                Case SBFrameProperties.GluePositionTypes.GlueToSoftBoundaryFrameBottom
+                Case GluePositionTypes.GpGlueToFrameBelow
                     If m_GlueToFrame.IsEmpty Then
                         dGluePoint = m_GlueToFrame.GlueToFrameSpace
                     Else
@@ -1680,7 +1680,7 @@ Namespace PublishingAssistant
                     bounds(2) = If(m_GlueToFrame.IsEmpty, m_GlueToFrame.Bottom - dGluePoint, m_GlueToFrame.Top - dGluePoint)
                     bounds(0) = bounds(2) - height
 
-                Case SBFrameProperties.GluePositionTypes.GlueToPageMarginBottom
+                Case GluePositionTypes.GpGlueToPageBottom
                     'Sbar frames.
                     'If manual sidebar (not created by scripture bldr but rather selected, grouped and given an sbar label) is under the body text then the body textframe
                     'must shrink from the bottom to accomodate the sbar frame.
@@ -1699,7 +1699,7 @@ Namespace PublishingAssistant
                         bounds(0) = bounds(2) - height
                     End If
 
-                Case SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameTop
+                Case GluePositionTypes.GpGlueToExistingFrameTop
                     If m_GlueToFrame.IsEmpty Then
                         dGluePoint = m_GlueToFrame.GlueToFrameSpace
                     Else
@@ -1709,7 +1709,7 @@ Namespace PublishingAssistant
                     bounds(2) = bounds(0) + height
 
 
-                Case SBFrameProperties.GluePositionTypes.GlueToExistingFrameAsSoftBoundaryFrameBottom
+                Case GluePositionTypes.GpGlueToExistingFrameBottom
                     If m_GlueToFrame.IsEmpty Then
                         dGluePoint = m_GlueToFrame.GlueToFrameSpace
                     Else
@@ -1892,7 +1892,7 @@ Namespace PublishingAssistant
             Dim gb() As Double, iDistance As Double
             Dim halfHeight As Double, drs As Double
 
-            If GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+            If GrowDirection = GrowDirectionTypes.GdDown Then
                 iDistance = DistanceToClosestGrowToFrame()
             Else
                 iDistance = DistanceToClosestGlueToFrame()
@@ -1950,7 +1950,7 @@ Namespace PublishingAssistant
                 drs = (gb(2) - gb(0)) / 2
                 If drs < DefaultLeadingInRulerUnits Then _
                     drs = DefaultLeadingInRulerUnits
-                If GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+                If GrowDirection = GrowDirectionTypes.GdDown Then
                     iDistance = DistanceToClosestGrowToFrame()
                 Else
                     iDistance = DistanceToClosestGlueToFrame()
@@ -1962,8 +1962,8 @@ Namespace PublishingAssistant
                 ' inverted or shorter than 3 points, 3 points are added.
                 If gb(2) >= m_Pg.IDBounds()(2) - m_Pg.MarginPreferences.IDBottom() Then
                     gb(2) = m_Pg.IDBounds()(2) - m_Pg.MarginPreferences.IDBottom()
-                    If gb(2) < gb(0) OrElse MathUtilities.DoubleEquals(gb(0), gb(2), UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)) Then _
-                        gb(2) += UnitUtilities.ConvertUnits(3, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                    If gb(2) < gb(0) OrElse MathUtilities.DoubleEquals(gb(0), gb(2), UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then _
+                        gb(2) += UnitUtilities.ConvertUnits(3, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     IDUtilities.MySetGeometricBounds(m_Tf, gb)
                     MoveToGLuePointAnyFramesGluedToMeAsExistingFrame()
                     Exit Do
@@ -1989,14 +1989,14 @@ Namespace PublishingAssistant
             ' height beyond its insets.
             If m_Tf.Overflows = False AndAlso gb(2) - DefaultLeadingInRulerUnits - gb(0) _
                 - (IDUtilities.InSetSpacingTop(m_Tf) + IDUtilities.InSetSpacingBottom(m_Tf)) > _
-                   UnitUtilities.ConvertUnits(0.2, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc) Then
+                   UnitUtilities.ConvertUnits(0.2, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc) Then
                 ' The frame shrinks one line at a time until it overflows or only one line plus
                 ' 0.2 pica of usable height is left. The next loop then adds back the last line
                 ' that made it overflow.
-                Do Until m_Tf.Overflows OrElse IDUtilities.UsableFrameHeight(m_Tf) <= DefaultLeadingInRulerUnits + UnitUtilities.ConvertUnits(0.2, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)
+                Do Until m_Tf.Overflows OrElse IDUtilities.UsableFrameHeight(m_Tf) <= DefaultLeadingInRulerUnits + UnitUtilities.ConvertUnits(0.2, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     ' A single line whose auto leading already fills the usable height is left as
                     ' it is.
-                    If m_Tf.Lines.Count = 1 And MathUtilities.DoubleEquals(UnitUtilities.ConvertUnits(CType(m_Tf.Lines.IDFirst, InDesign.Line).IDAutoLeading, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc), IDUtilities.UsableFrameHeight(m_Tf), UnitUtilities.ConvertUnits(0.2, MeasuringUnits.Picas, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)) Then Exit Do
+                    If m_Tf.Lines.Count = 1 And MathUtilities.DoubleEquals(UnitUtilities.ConvertUnits(CType(m_Tf.Lines.IDFirst, InDesign.Line).IDAutoLeading, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc), IDUtilities.UsableFrameHeight(m_Tf), UnitUtilities.ConvertUnits(0.2, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Exit Do
 
                     IDUtilities.WaitForFrameToSettle(m_Tf)
                     gb(2) -= DefaultLeadingInRulerUnits
@@ -2059,7 +2059,7 @@ Namespace PublishingAssistant
                 ' In two columns, the last baselines must be within one line plus 6 points of each
                 ' other. The lower line's descent must then end within a quarter line of the
                 ' frame's inner bottom.
-                If MathUtilities.DoubleEquals(basel1, basel2, DefaultLeadingInRulerUnits + UnitUtilities.ConvertUnits(6, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc)) Then
+                If MathUtilities.DoubleEquals(basel1, basel2, DefaultLeadingInRulerUnits + UnitUtilities.ConvertUnits(6, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then
                     Dim descentMax As Double = Math.Max(basel1 + Convert.ToDouble(l1.Descent), basel2 + Convert.ToDouble(l2.Descent))
                     Return MathUtilities.DoubleEquals(descentMax, (m_Tf.IDGeometricBounds(2) - IDUtilities.FrameStrokeWeight(m_Tf) - IDUtilities.InSetSpacingBottom(m_Tf)), DefaultLeadingInRulerUnits / 4)
                 Else
@@ -2070,7 +2070,7 @@ Namespace PublishingAssistant
                 ' the inner bottom minus 0.5 point. This matches the 0.5 point added by
                 ' ReduceFrameHeightToLastBaseline.
                 Return MathUtilities.DoubleEquals(IDUtilities.GetBaseline(CType(LowestLine(), Object)) + LowestLine().IDDescent(),
-                                 m_Tf.IDGeometricBounds(2) - IDUtilities.InSetSpacingBottom(m_Tf) - UnitUtilities.ConvertUnits(0.5, MeasuringUnits.Points, MeasuringUnits.CurRulerUnits, 2, m_IdDoc),
+                                 m_Tf.IDGeometricBounds(2) - IDUtilities.InSetSpacingBottom(m_Tf) - UnitUtilities.ConvertUnits(0.5, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc),
                                  DefaultLeadingInRulerUnits / 4)
             End If
         End Function
@@ -2382,8 +2382,8 @@ Namespace PublishingAssistant
             Dim bounds() As Double = m_Tf.IDGeometricBounds
             Dim widthInRulerUnits As Double = bounds(3) - bounds(1)
             Return UnitUtilities.ConvertUnits(widthInRulerUnits, _
-                                              MeasuringUnits.CurRulerUnits, _
-                                              MeasuringUnits.Points, _
+                                              MeasuringUnits.MuRulerUnits, _
+                                              MeasuringUnits.MuPoints, _
                                               1, m_IdDoc)
         End Function
 

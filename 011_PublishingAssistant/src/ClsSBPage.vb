@@ -187,7 +187,7 @@ Public Class ClsSBPage
         IDUtilities.MySetTextWrapType(grp, "idBoundingBoxTextWrap")
         ' The label holds the image width, then its height, in millimetres, followed by fixed
         ' scaling fields. For example, a 72 pt wide image gives 25.4 for the width.
-        grp.Label = ConvertUnits(imgGb(3) - imgGb(1), MeasuringUnits.points, MeasuringUnits.millimeters, 1, m_IdDoc).ToString() & "|" & ConvertUnits(imgGb(2) - imgGb(0), MeasuringUnits.points, MeasuringUnits.millimeters, 2, m_IdDoc).ToString() & "|Percentage|100|100|True"
+        grp.Label = ConvertUnits(imgGb(3) - imgGb(1), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 1, m_IdDoc).ToString() & "|" & ConvertUnits(imgGb(2) - imgGb(0), MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters, 2, m_IdDoc).ToString() & "|Percentage|100|100|True"
 
         grp.Name = IO.Path.GetFileName(fig.ParatextFileName)
         Return grp
@@ -406,15 +406,15 @@ Public Class ClsSBPage
     End Function
 
     ''' <summary>
-    ''' Gluing above or growing up pushes the frames above. Gluing below or growing down pushes the
-    ''' frames below. Any other combination pushes nothing.
+    ''' Gluing to the frame below or growing up pushes the frames above. Gluing to the page bottom or
+    ''' growing down pushes the frames below. Any other combination pushes nothing.
     ''' </summary>
     Private Sub PushFramesAwayFromBody()
-        If m_SBBodyFrame.GlueToPosition = SBFrameProperties.GluePositionTypes.Above OrElse _
-                        m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then
+        If m_SBBodyFrame.GlueToPosition = GluePositionTypes.GpGlueToFrameBelow OrElse _
+                        m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdUp Then
             m_SBBodyFrame.PushAwayAboveFrames()
-        ElseIf m_SBBodyFrame.GlueToPosition = SBFrameProperties.GluePositionTypes.Below OrElse _
-                    m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Down Then
+        ElseIf m_SBBodyFrame.GlueToPosition = GluePositionTypes.GpGlueToPageBottom OrElse _
+                    m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdDown Then
             m_SBBodyFrame.PushAwayBelowFrames()
         End If
     End Sub
@@ -453,8 +453,8 @@ Public Class ClsSBPage
     Private Sub SetupGluedToExistingMapping()
         m_GluedToExistingMappings = New Dictionary(Of String, List(Of SBFrameProperties))
         For Each frameDef As SBFrameProperties In M_SBPageDefs.FrameDefs.Values
-            If frameDef.GluePosition <> SBFrameProperties.GluePositionTypes.GluedToExistingFrameBelow AndAlso _
-                frameDef.GluePosition <> SBFrameProperties.GluePositionTypes.GluedToExistingFrameAbove Then Continue For
+            If frameDef.GluePosition <> GluePositionTypes.GpGlueToExistingFrameBottom AndAlso _
+                frameDef.GluePosition <> GluePositionTypes.GpGlueToExistingFrameTop Then Continue For
             Dim listOfSBFrames As List(Of SBFrameProperties)
             If m_GluedToExistingMappings.Keys.Contains(frameDef.GlueToFrame) Then
                 listOfSBFrames = m_GluedToExistingMappings(frameDef.GlueToFrame)
@@ -533,7 +533,7 @@ Public Class ClsSBPage
             CheckCancel()
             ' An upward-growing body is glued at its bottom, so after trimming it must be moved
             ' back to its glue point.
-            If m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then m_SBBodyFrame.MoveToGluePoint()
+            If m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdUp Then m_SBBodyFrame.MoveToGluePoint()
             success = AdjustAllFrames(externalNotes)
             CheckCancel()
             ' The body is halved until the notes fit or it has too few lines to cut. Each halving
@@ -545,7 +545,7 @@ Public Class ClsSBPage
                 m_SBBodyFrame.ReduceFrameHeightToLastBaseline()
 
                 m_SBBodyFrame.ResetLastColumnSetToInitialValues()
-                If m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then m_SBBodyFrame.MoveToGluePoint()
+                If m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdUp Then m_SBBodyFrame.MoveToGluePoint()
 
                 CheckCancel()
                 PushFramesAwayFromBody()
@@ -591,7 +591,7 @@ Public Class ClsSBPage
 
             Do Until Not success OrElse CannotIncreaseBody()
                 CheckCancel()
-                Dim bodyGb() As Double = DoubleArray(m_SBBodyFrame.InDesignTextFrame.GeometricBounds)
+                Dim bodyGb() As Double = Module1.DoubleArray(m_SBBodyFrame.InDesignTextFrame.GeometricBounds)
 
                 ' Within three body lines of the grow-to frame, the body jumps the whole way.
                 ' Otherwise it covers half the remaining distance, and a failed half step ends the
@@ -601,7 +601,7 @@ Public Class ClsSBPage
                 ElseIf Not m_SBBodyFrame.ExpandTowardClosestGrowToFrameBy50Percent Then
                     Exit Do
                 End If
-                Dim bodyGbAfter As Double() = DoubleArray(m_SBBodyFrame.InDesignTextFrame.GeometricBounds)
+                Dim bodyGbAfter As Double() = Module1.DoubleArray(m_SBBodyFrame.InDesignTextFrame.GeometricBounds)
                 ' A body that reached its maximum, or no longer overflows on the last page, is
                 ' trimmed to its text.
                 If m_SBBodyFrame.ExpandedToMax OrElse (m_IdDoc.Pages.IDLast.Name = m_Pg.Name AndAlso Not m_SBBodyFrame.Overflows) Then
@@ -630,7 +630,7 @@ Public Class ClsSBPage
 
                 ' For an upward-growing body, an unchanged top edge after regluing means the
                 ' iteration gained nothing, so the loop ends.
-                If m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then
+                If m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdUp Then
                     m_SBBodyFrame.MoveToGluePoint()
                     If PrettyDarnClose(bodyGb(0), m_SBBodyFrame.InDesignTextFrame.IDGeometricBounds(0)) Then
                         m_SBBodyFrame.ExpandToClosestGrowToFrame()
@@ -709,7 +709,7 @@ Public Class ClsSBPage
                 bodyFrameBalanceColsSuccess = m_SBBodyFrame.BalanceCols()
                 CheckCancel()
                 m_SBBodyFrame.ReduceFrameHeightToLastBaseline()
-                If m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then m_SBBodyFrame.MoveToGluePoint()
+                If m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdUp Then m_SBBodyFrame.MoveToGluePoint()
                 PushFramesAwayFromBody()
                 CheckCancel()
                 smallestSize = AdjustAllFrames(externalNotes)
@@ -817,7 +817,7 @@ Public Class ClsSBPage
                     Throw New InvalidPADataException(msgMinusLocalizations, msgLocalized)
                 End Try
                 If rf.BBBCCCVVVS <= bodyHiddenChapter.LastVerseRef(M_CommonDoc.ScrText.Settings.Versification).BBBCCCVVVS Then
-                    If pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.DonNotWarnAgain Then Continue For
+                    If pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.NoWarning Then Continue For
                     Dim key As String = rf.BBBCCCVVVS
                     ' Equal references get "1" appended until the key is unique, so every item is
                     ' kept. Items are offered in key order.
@@ -835,7 +835,7 @@ Public Class ClsSBPage
                     ' Test mode skips the dialog and moves each item straight to the used-items
                     ' library.
                     If UI.TestMode Then
-                        pa.StatusSet(Extensions.IDExtensionsForSBAssets.AssetStatusTypes.OkIUsedIt)
+                        pa.StatusSet(Extensions.IDExtensionsForSBAssets.AssetStatusTypes.NotUsing)
                         M_ParentSbDoc.UpdateAssetDescription(MoveAsset(pa, M_ParentSbDoc(False), M_ParentSbDoc.UsedItemsLibrary(False)))
                     Else
                         Dim dlg As New FrmLibraryItemsMsgBox(pa)
@@ -846,13 +846,13 @@ Public Class ClsSBPage
                                 M_ParentSbDoc.UpdateAssetDescription(MoveAsset(PlaceAssetOnPage(pa), M_ParentSbDoc(False), M_ParentSbDoc.UsedItemsLibrary(False)))
                                 success = False
                             Case Else
-                                If pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.OkIUsedIt Then
+                                If pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.NotUsing Then
                                     Trace.TraceInformation("~~~ Not Using Item.")
                                     M_ParentSbDoc.UpdateAssetDescription(MoveAsset(pa, M_ParentSbDoc(False), M_ParentSbDoc.UsedItemsLibrary(False)))
-                                ElseIf pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.DonNotWarnAgain Then
+                                ElseIf pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.NoWarning Then
                                     Trace.TraceInformation("~~~ Don't Warn Again.")
                                     M_ParentSbDoc.UpdateAssetDescription(pa)    'sets status to don't warn again
-                                ElseIf pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.Available Then
+                                ElseIf pa.StatusGet = Extensions.IDExtensionsForSBAssets.AssetStatusTypes.NoStatus Then
                                     Trace.TraceInformation("~~~ OK.")
                                     pa.Select()
                                     success = False
@@ -971,7 +971,7 @@ Public Class ClsSBPage
         Dim bodyGrow As Double = m_SBBodyFrame.DistanceToClosestGrowToFrame
         Dim bodyGb() As Double = m_SBBodyFrame.InDesignTextFrame.IDGeometricBounds
         Dim bottomMargin As Double = m_Pg.IDBounds(2) - m_Pg.MarginPreferences.IDBottom
-        Return (m_SBBodyFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Down AndAlso bodyGb(2) > bottomMargin) OrElse DoubleEquals(bodyGb(2) + bodyGrow, bodyGb(2), m_DocPrefs.BodyLineSize)
+        Return (m_SBBodyFrame.GrowDirection = GrowDirectionTypes.GdDown AndAlso bodyGb(2) > bottomMargin) OrElse DoubleEquals(bodyGb(2) + bodyGrow, bodyGb(2), m_DocPrefs.BodyLineSize)
     End Function
 
     ''' <summary>
@@ -990,7 +990,7 @@ Public Class ClsSBPage
         Dim gb() As Double = IDUtilities.MyGetGeometricBounds(sbFrame.InDesignTextFrame)
         Dim halfHeight As Double = (gb(2) - gb(0)) / 2
 
-        If sbFrame.GrowDirection = SBFrameProperties.GrowDirectionTypes.Up Then
+        If sbFrame.GrowDirection = GrowDirectionTypes.GdUp Then
             gb(0) += halfHeight
         Else
             gb(2) -= halfHeight
@@ -1524,7 +1524,7 @@ Public Class ClsSBPage
         ipt.Contents = ipt.IDContents & pg.Name
         ipt.ApplyCharacterStyle(csSEnd)
 
-        Dim tf As IDTextFrame = MyParentTextFrame(iptStart)
+        Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(iptStart)
         If Not IsNothing(tf) Then WaitForFrameToSettle(tf)
 
     End Sub
@@ -1561,7 +1561,7 @@ Public Class ClsSBPage
 
         ' The box starts one pica high at the top margin. Its width is set below.
         gb(0) = m_Pg.MarginPreferences.IDTop
-        gb(2) = gb(0) + ConvertUnits(1, MeasuringUnits.picas, MeasuringUnits.points, 2, m_IdDoc)
+        gb(2) = gb(0) + ConvertUnits(1, MeasuringUnits.MuPicas, MeasuringUnits.MuPoints, 2, m_IdDoc)
         AdjustGbLeftRightMargins(m_Pg, gb, m_DocPrefs.RTL)
 
 
@@ -1587,7 +1587,7 @@ Public Class ClsSBPage
                     If tf.TextFramePreferences.TextColumnCount = 1 Then w /= 2
                 End If
             Else
-                tf = MyParentTextFrame(f.FigTextObject)
+                tf = IDUtilities.MyParentTextFrame(f.FigTextObject)
                 If tf Is Nothing Then tf = GetFrameByLabel("body", m_IdDoc.Pages.IDFirst, True) 'Inner CS5
                 w = tf.TextFramePreferences.IDTextColumnFixedWidth
                 If tf.TextFramePreferences.TextColumnCount = 1 Then w /= 2
@@ -1632,7 +1632,7 @@ Public Class ClsSBPage
 
         left = rec.IDGeometricBounds(0)
         rec.Fit(idFitOptions.idFrameToContent)
-        gb = DoubleArray(rec.GeometricBounds)
+        gb = Module1.DoubleArray(rec.GeometricBounds)
         ' The rectangle height becomes the image height plus ImageToCaptionSpace, keeping the top
         ' edge. For example, a 100 pt image with 6 pt spacing gives 106 pt.
         gb(2) = left + (gb(2) - gb(0)) + m_DocPrefs.ImageToCaptionSpace
@@ -1654,7 +1654,7 @@ Public Class ClsSBPage
         Dim tfCaption As IDTextFrame = m_Pg.TextFrames.IDAdd()
         Call SetStoryDirection(tfCaption, m_DocPrefs)
 
-        Dim gb As Double() = DoubleArray(tfCaption.GeometricBounds)
+        Dim gb As Double() = Module1.DoubleArray(tfCaption.GeometricBounds)
 
         ' The caption starts at the image rectangle's bottom and is one body line high.
         gb(0) = recImage.IDGeometricBounds(2)
@@ -1686,7 +1686,7 @@ Public Class ClsSBPage
 
         ' After the caption text is placed, its left and right edges are reset to the image
         ' rectangle's.
-        gb = DoubleArray(tfCaption.GeometricBounds)
+        gb = Module1.DoubleArray(tfCaption.GeometricBounds)
         gb(1) = recImage.IDGeometricBounds(1)
         gb(3) = recImage.IDGeometricBounds(3)
         tfCaption.GeometricBounds = gb

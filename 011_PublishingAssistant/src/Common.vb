@@ -627,7 +627,7 @@ Public Module Common
 
         If IDApp.Documents.Count > 0 AndAlso CheckAndGetActiveDocumentLocation(doc, book) Then
             TrackProjectUsage(doc.DocPrefs, "ExpandColumn")
-            done = doc.DoAdjustText(AdjustTextTypes.ExpandColumn, applyAll)
+            done = doc.DoAdjustText(AdjustTextTypes.ExpandCol, applyAll)
         End If
 
         If done AndAlso Not stayHere AndAlso AppSettings.ValidateAfterShrinkExpand Then
@@ -667,7 +667,7 @@ Public Module Common
             ' The diglot column reset needs both a diglot document and Ctrl. Otherwise the
             ' ordinary column reset runs.
             Dim how = If((doc.DocPrefs.Diglot AndAlso doDiglotColumns),
-                         AdjustTextTypes.ResetDiglotColumn, AdjustTextTypes.ResetColumn)
+                         AdjustTextTypes.ResetColHeight, AdjustTextTypes.ResetCol)
             done = doc.DoAdjustText(how, True)
         End If
         If done AndAlso Not stayHere AndAlso AppSettings.ValidateAfterShrinkExpand Then
@@ -688,7 +688,7 @@ Public Module Common
 
         If IDApp.Documents.Count > 0 AndAlso CheckAndGetActiveDocumentLocation(doc, book) Then
             TrackProjectUsage(doc.DocPrefs, "ShrinkColumn")
-            done = doc.DoAdjustText(AdjustTextTypes.ShrinkColumn, applyAll)
+            done = doc.DoAdjustText(AdjustTextTypes.ShrinkCol, applyAll)
         End If
         If done AndAlso Not stayHere AndAlso AppSettings.ValidateAfterShrinkExpand Then
             KeepSelectionValidatePage(doc)
@@ -709,7 +709,7 @@ Public Module Common
 
         If IDApp.Documents.Count > 0 AndAlso CheckAndGetActiveDocumentLocation(doc, book) Then
             TrackProjectUsage(doc.DocPrefs, "ExpandParagraph")
-            done = doc.DoAdjustText(AdjustTextTypes.ExpandParagraph, True)
+            done = doc.DoAdjustText(AdjustTextTypes.ExpandPara, True)
         End If
         If done AndAlso Not stayHere AndAlso AppSettings.ValidateAfterShrinkExpand Then
             KeepSelectionValidatePage(doc)
@@ -774,7 +774,7 @@ Public Module Common
             ' Id), or after one page when Alt is not held.
             Do
                 Dim how = If((doc.DocPrefs.Diglot AndAlso doDiglotColumns),
-                    AdjustTextTypes.ResetDiglotPage, AdjustTextTypes.ResetPage)
+                    AdjustTextTypes.ResetPageColsHeight, AdjustTextTypes.ResetPage)
 
 
                 isValid = doc.DoAdjustText(how, True)
@@ -842,7 +842,7 @@ Public Module Common
 
         If IDApp.Documents.Count > 0 AndAlso CheckAndGetActiveDocumentLocation(doc, book) Then
             TrackProjectUsage(doc.DocPrefs, "ResetParagraph")
-            done = doc.DoAdjustText(AdjustTextTypes.ResetParagraph, True)
+            done = doc.DoAdjustText(AdjustTextTypes.ResetPara, True)
         End If
         If done AndAlso Not stayHere AndAlso AppSettings.ValidateAfterShrinkExpand Then
 
@@ -863,7 +863,7 @@ Public Module Common
 
         If IDApp.Documents.Count > 0 AndAlso CheckAndGetActiveDocumentLocation(doc, book) Then
             TrackProjectUsage(doc.DocPrefs, "ShrinkParagraph")
-            done = doc.DoAdjustText(AdjustTextTypes.ShrinkParagraph, True)
+            done = doc.DoAdjustText(AdjustTextTypes.ShrinkPara, True)
         End If
         If done AndAlso Not stayHere AndAlso AppSettings.ValidateAfterShrinkExpand Then
             KeepSelectionValidatePage(doc)

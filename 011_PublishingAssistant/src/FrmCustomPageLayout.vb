@@ -102,8 +102,8 @@ Public Class FrmCustomPageLayout
     ' border is 8. With Height 727 and ClientSize.Height 688 the caption is 727 - 688 - 16 = 23.
     Dim frameSpace As Integer = CInt((Me.Width - ClientSize.Width) / 2)
     Dim captionHeight As Integer = Me.Height - ClientSize.Height - (2 * frameSpace)
-    Dim pageHeightInMMs As Double = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
-    Dim pageWidthInMMs As Double = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+    Dim pageHeightInMMs As Double = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
+    Dim pageWidthInMMs As Double = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 
     ' The zero test runs before anything divides by the page size. On failure the form is closed
     ' when the timer ticks rather than inside this call.
@@ -125,10 +125,10 @@ Public Class FrmCustomPageLayout
     ' Margins use the same factor. The inside margin sets the left offset, matching the right-hand
     ' page named in LabelPageLayout. PanelTextArea is a child of PanelPage, so these offsets share
     ' coordinates with the frame boxes.
-    PanelTextArea.Top = CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) * m_ConversionFactor)
-    PanelTextArea.Left = CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) * m_ConversionFactor)
-    PanelTextArea.Width = PanelPage.Width - PanelTextArea.Left - CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) * m_ConversionFactor)
-    PanelTextArea.Height = PanelPage.Height - PanelTextArea.Top - CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) * m_ConversionFactor)
+    PanelTextArea.Top = CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) * m_ConversionFactor)
+    PanelTextArea.Left = CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) * m_ConversionFactor)
+    PanelTextArea.Width = PanelPage.Width - PanelTextArea.Left - CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) * m_ConversionFactor)
+    PanelTextArea.Height = PanelPage.Height - PanelTextArea.Top - CInt(UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) * m_ConversionFactor)
     ' These offsets are added when drawing frames and subtracted when pixels are turned back into
     ' bounds strings, so they must follow every move of the text area.
     m_PageTextAreaTopInPixels = PanelTextArea.Top
@@ -164,8 +164,8 @@ Public Class FrmCustomPageLayout
     ' which scale by them.
     m_PageTextAreaWidthInPixels = PanelTextArea.Width
     m_PageTextAreaHeightInPixels = PanelTextArea.Height
-    m_PageTextAreaHeightInMMs = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
-    m_PageTextAreaWidthInMMs = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+    m_PageTextAreaHeightInMMs = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
+    m_PageTextAreaWidthInMMs = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) - UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 
     ' Frames are drawn in FrameDisplayOrder and each is brought to the front, so later names sit
     ' on top. Every name in FrameDisplayOrder must be a key of FrameDefs.
@@ -229,7 +229,7 @@ Public Class FrmCustomPageLayout
     If (value.IndexOf("%", StringComparison.Ordinal) > 0) Then
       percent = ParseUtilities.ParseDoublePercent(value) / 100
     Else
-      Dim distance As Double = UnitUtilities.ConvertStringValueToUnits(value, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+      Dim distance As Double = UnitUtilities.ConvertStringValueToUnits(value, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
       percent = distance / m_PageTextAreaWidthInMMs
     End If
     Return CInt(percent * m_PageTextAreaWidthInPixels)
@@ -241,7 +241,7 @@ Public Class FrmCustomPageLayout
     If value.IndexOf("%", StringComparison.Ordinal) > 0 Then
       percent = ParseUtilities.ParseDoublePercent(value) / 100
     Else
-      Dim distance As Double = UnitUtilities.ConvertStringValueToUnits(value, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+      Dim distance As Double = UnitUtilities.ConvertStringValueToUnits(value, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
       percent = distance / m_PageTextAreaHeightInMMs
     End If
     Return CInt(percent * m_PageTextAreaHeightInPixels)
@@ -330,13 +330,13 @@ Public Class FrmCustomPageLayout
   Private Function ValidateSBFrameDefinitions(pageDefinition As SBPageDefinition) As String
     ' Passes the text-area size, which is the page minus both margins on each axis. For example,
     ' 210 - 20 - 15 = 175 mm wide.
-    Return pageDefinition.ValidateFrameDefinitions(UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) _
-                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) _
-                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters),
-                                                   UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) _
-                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) _
-                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters),
-                                                   MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+    Return pageDefinition.ValidateFrameDefinitions(UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) _
+                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) _
+                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters),
+                                                   UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) _
+                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) _
+                                                   - UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters),
+                                                   MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 
   End Function
 
@@ -405,14 +405,14 @@ Public Class FrmCustomPageLayout
         newFrame.SbfGeometricBounds(1) = "0 %"
         newFrame.SbfGeometricBounds(2) = "25%"
         newFrame.SbfGeometricBounds(3) = "25%"
-        newFrame.GluePosition = SBFrameProperties.GluePositionTypes.Auto
+        newFrame.GluePosition = GluePositionTypes.GpGlueToPageBottom
         newFrame.SbfCols = 1
-        newFrame.Gutter = ParseUtilities.AddDefaultUnitIfNecessary("0", MeasuringUnits.Points)
+        newFrame.Gutter = ParseUtilities.AddDefaultUnitIfNecessary("0", MeasuringUnits.MuPoints)
         newFrame.SbfSfmNewLines = New List(Of Tuple(Of String, String))
         newFrame.SbfRuleAbove = False
         newFrame.GrowToFrames = New List(Of SBGrowToFrameItem)
         newFrame.SbfSfms = New List(Of SBSfm)
-        newFrame.GlueToFrameSpace = ParseUtilities.AddDefaultUnitIfNecessary("0", MeasuringUnits.Points)
+        newFrame.GlueToFrameSpace = ParseUtilities.AddDefaultUnitIfNecessary("0", MeasuringUnits.MuPoints)
 
         m_SBPageDef.FrameDefs.Add(newFrame.SbfName, newFrame)
         newFrame.NoteConfiguration = New List(Of List(Of Tuple(Of String, String)))
@@ -998,7 +998,7 @@ Public Class FrmCustomPageLayout
       defSbar.SbfGeometricBounds(0) = "0%"
       defSbar.SbfGeometricBounds(2) = "100%"
       defSbar.GrowToFrames = New List(Of SBGrowToFrameItem)
-      defSbar.GluePosition = SBFrameProperties.GluePositionTypes.AlignRight
+      defSbar.GluePosition = GluePositionTypes.GpGlueToPageTop
       ' Remove does nothing when the key is absent, so this both inserts and replaces.
       m_SBPageDef.FrameDefs.Remove("sbar")
       m_SBPageDef.FrameDefs.Add("sbar", defSbar)
@@ -1031,7 +1031,7 @@ Public Class FrmCustomPageLayout
     defSbar.SbfGeometricBounds(0) = "0%"
     defSbar.SbfGeometricBounds(2) = "100%"
     defSbar.GrowToFrames = New List(Of SBGrowToFrameItem)
-    defSbar.GluePosition = SBFrameProperties.GluePositionTypes.AlignRight
+    defSbar.GluePosition = GluePositionTypes.GpGlueToPageTop
     Dim sbarEDialog As New FrmEditSidebarDefinition(defSbar)
 
     If sbarEDialog.ShowDialog(Me) = DialogResult.OK Then

@@ -367,8 +367,8 @@ Public Class FrmDiglotWhiteSpaceReport
         Else
             proportion = UnitUtilities.ConvertStringValueToUnits(
                 diglotSecondaryProjectColWidth,
-                MeasuringUnits.InDesign_Prompt_Units_Centimeters,
-                MeasuringUnits.PubAssist_Measurement_Units_Centimeters
+                MeasuringUnits.MuCentimeters,
+                MeasuringUnits.MuCentimeters
                 ) / defaultColumnWidth
         End If
 

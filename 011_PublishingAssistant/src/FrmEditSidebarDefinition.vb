@@ -27,13 +27,13 @@ Public Class FrmEditSidebarDefinition
 
         m_Sbdef = sbDefinition
         ' Bounds without a unit are read as percentages.
-        Dim tbfw As String = AddDefaultUnitIfNecessary(m_Sbdef.SbfGeometricBounds(3), MeasuringUnits.Percent)
+        Dim tbfw As String = AddDefaultUnitIfNecessary(m_Sbdef.SbfGeometricBounds(3), MeasuringUnits.MuPercent)
 
-        Dim tbindent As String = AddDefaultUnitIfNecessary(m_Sbdef.SbfGeometricBounds(1), MeasuringUnits.Percent)
+        Dim tbindent As String = AddDefaultUnitIfNecessary(m_Sbdef.SbfGeometricBounds(1), MeasuringUnits.MuPercent)
         ' A nonzero indent is folded into the width and the indent reset to 0 %. For example, a 90
         ' mm frame with a 10 mm indent becomes 80 mm wide.
-        If Not PrettyDarnClose(ConvertStringValueToUnits(tbindent, MeasuringUnits.Millimeters, 100), 0) Then
-            Dim width As Double = ConvertStringValueToUnits(tbfw, MeasuringUnits.Millimeters, 100) - ConvertStringValueToUnits(tbindent, MeasuringUnits.Millimeters, 100)
+        If Not PrettyDarnClose(ConvertStringValueToUnits(tbindent, MeasuringUnits.MuMillimeters, 100), 0) Then
+            Dim width As Double = ConvertStringValueToUnits(tbfw, MeasuringUnits.MuMillimeters, 100) - ConvertStringValueToUnits(tbindent, MeasuringUnits.MuMillimeters, 100)
             m_Sbdef.SbfGeometricBounds(1) = "0 %"
             ' Invariant culture keeps a dot as the decimal separator whatever the user's locale.
             m_Sbdef.SbfGeometricBounds(3) = width.ToString(CultureInfo.InvariantCulture) & " mm"

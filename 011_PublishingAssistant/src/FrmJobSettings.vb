@@ -133,12 +133,12 @@ Friend Class FrmJobSettings
 
         ' Adds the percent unit to each value. The Leave handlers below do the same after each
         ' edit.
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIW, MeasuringUnits.unitsPercent)
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIW, MeasuringUnits.unitsPercent)
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIC, MeasuringUnits.unitsPercent)
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIC, MeasuringUnits.unitsPercent)
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinGS, MeasuringUnits.unitsPercent)
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxGS, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIW, MeasuringUnits.MuPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIW, MeasuringUnits.MuPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIC, MeasuringUnits.MuPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIC, MeasuringUnits.MuPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinGS, MeasuringUnits.MuPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxGS, MeasuringUnits.MuPercent)
 
         m_LoadingSettings = False
     End Sub
@@ -374,22 +374,22 @@ Friend Class FrmJobSettings
     ''' Reapplies the unit suffix after the user edits the value.
     ''' </summary>
     Private Sub txtMinIW_Leave(sender As Object, e As EventArgs) Handles txtMinIW.Leave
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIW, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIW, MeasuringUnits.MuPercent)
     End Sub
     Private Sub txtMaxIW_Leave(sender As Object, e As EventArgs) Handles txtMaxIW.Leave
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIW, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIW, MeasuringUnits.MuPercent)
     End Sub
     Private Sub txtMinIC_Leave(sender As Object, e As EventArgs) Handles txtMinIC.Leave
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIC, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinIC, MeasuringUnits.MuPercent)
     End Sub
     Private Sub txtMaxIC_Leave(sender As Object, e As EventArgs) Handles txtMaxIC.Leave
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIC, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxIC, MeasuringUnits.MuPercent)
     End Sub
     Private Sub txtMinGS_Leave(sender As Object, e As EventArgs) Handles txtMinGS.Leave
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinGS, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMinGS, MeasuringUnits.MuPercent)
     End Sub
     Private Sub txtMaxGS_Leave(sender As Object, e As EventArgs) Handles txtMaxGS.Leave
-        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxGS, MeasuringUnits.unitsPercent)
+        UnitUtilities.UpdateDefaultUnitsInTextBox(txtMaxGS, MeasuringUnits.MuPercent)
     End Sub
 
 End Class

@@ -68,11 +68,11 @@ Friend Class FrmLibraryItemsMsgBox
     ''' the stored status differs.
     ''' </summary>
     Private Sub ButtonDontWarnAgain_Click(sender As Object, e As EventArgs) Handles ButtonDontWarnAgain.Click
-        StatusSet(m_Asset, AssetStatusTypes.DoNotUsePopup)
+        StatusSet(m_Asset, AssetStatusTypes.NoWarning)
     End Sub
 
     Private Sub ButtonNotUsingItem_Click(sender As Object, e As EventArgs) Handles ButtonNotUsingItem.Click
-        StatusSet(m_Asset, AssetStatusTypes.NotUsingItem)
+        StatusSet(m_Asset, AssetStatusTypes.NotUsing)
     End Sub
 #End Region
 End Class

@@ -141,7 +141,7 @@ Public Class FrmLibraryManager
                 Dim asset = SelectedAsset(m_AvailableLib)
                 If asset IsNot Nothing Then
                     ' 'Don't Warn' keeps the item in the available library.
-                    asset.StatusSet(IDExtensionsForSBAssets.AssetStatusTypes.DontWarnInLibraryManager)
+                    asset.StatusSet(IDExtensionsForSBAssets.AssetStatusTypes.NoWarning)
                     m_SBDoc.UpdateAssetDescription(asset)
                 End If
                 Cursor = Cursors.Default
@@ -160,7 +160,7 @@ Public Class FrmLibraryManager
                 Cursor = Cursors.WaitCursor
                 Dim asset = SelectedAsset(m_AvailableLib)
                 If asset IsNot Nothing Then
-                    asset.StatusSet(IDExtensionsForSBAssets.AssetStatusTypes.NotSpecified)
+                    asset.StatusSet(IDExtensionsForSBAssets.AssetStatusTypes.NoStatus)
                     m_SBDoc.UpdateAssetDescription(asset)
                 End If
                 Cursor = Cursors.Default

@@ -28,7 +28,7 @@ End Sub
   Private Sub cmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
     ' check to see whether we should allow the "isPOD" option
 
-    If IsPOD.Checked = True AndAlso idRelease <= IDReleases.ID11 Then
+    If IsPOD.Checked = True AndAlso idRelease <= IDReleases.CS6 Then
       ' OK has no DialogResult of its own, so returning here leaves the dialog open with POD
       ' unchecked.
       IsPOD.Checked = False

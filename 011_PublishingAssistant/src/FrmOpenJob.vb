@@ -100,7 +100,7 @@ Public Class FrmOpenJob
         Dim idAppVer As New IDApplicationVersion(idVer, idVerRegion)
 
         ' check that we got something sensible
-        If idAppVer.IDRegion = IDRegions.NotSet OrElse idAppVer.IDRelease = IDReleases.NotSet Then _
+        If idAppVer.IDRegion = IDRegions.None OrElse idAppVer.IDRelease = IDReleases.None Then _
         Throw New InvalidPADataException("You need to open this job and select a version of InDesign.",
                                          Localizer.Str("You need to open this job and select a version of InDesign."))
 

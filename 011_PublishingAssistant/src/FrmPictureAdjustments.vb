@@ -765,13 +765,13 @@ Public Class FrmPictureAdjustments
         If ButtonColPosTL.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.TopLeft
         If ButtonColPosTC.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.TopCenter
         If ButtonColPosTR.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.TopRight
-        If ButtonColPosCL.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.LeftCenter
+        If ButtonColPosCL.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.CenterLeft
         If ButtonColPosCC.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.CenterCenter
-        If ButtonColPosCR.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.RightCenter
+        If ButtonColPosCR.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.CenterRight
         If ButtonColPosBL.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.BottomLeft
         If ButtonColPosBC.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.BottomCenter
         If ButtonColPosBR.BackColor = SystemColors.ControlDarkDark Then Return FigureAdjustmentsBase.PicPositionWithinColumn.BottomRight
-        Return FigureAdjustmentsBase.PicPositionWithinColumn.NoChange
+        Return FigureAdjustmentsBase.PicPositionWithinColumn.None
 
     End Function
 
@@ -916,7 +916,7 @@ Public Class FrmPictureAdjustments
     ''' for a bare number. The document comes from the selected group.
     ''' </summary>
     Private Function ExplicitToRulerUnits(amount As String, orientation As Integer) As Double
-        Return Utilities.UnitUtilities.ConvertStringValueToUnits(amount, CType(idMeasurementUnits.idMillimeters, MeasuringUnits), MeasuringUnits.RulerUnits, orientation,
+        Return Utilities.UnitUtilities.ConvertStringValueToUnits(amount, CType(idMeasurementUnits.idMillimeters, MeasuringUnits), MeasuringUnits.MuRulerUnits, orientation,
                                                                  Utilities.IDUtilities.IDParentUntilClassEncountered(Of InDesign.Document)(m_SelectedGrp))
     End Function
 

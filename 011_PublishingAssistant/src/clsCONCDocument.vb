@@ -323,13 +323,13 @@ Friend Class ClsCONCDocument
         IDUtilities.EnsureParagraphStyleExists("foot LeftPg", m_CommonDoc.IdDoc, "foot")
         Dim footStyle As ParagraphStyle = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("foot")
 
-        Dim lineHeight As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(footStyle), MeasuringUnits.idPoints, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        Dim lineHeight As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(footStyle), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
         bounds = tf.IDGeometricBounds()
         pageBnds = pg.IDBounds()
         If m_CommonDoc.DocPrefs.FooterNotEmpty Then
             bounds(2) = pageBnds(2) - m_CommonDoc.DocPrefs.BottomMargin + (lineHeight + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
-            bounds(0) = bounds(2) - lineHeight - UnitUtilities.ConvertUnits(1.0, MeasuringUnits.idPoints, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+            bounds(0) = bounds(2) - lineHeight - UnitUtilities.ConvertUnits(1.0, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             If m_CommonDoc.DocPrefs.CJKLayout = APGlobalEnums.LanguageOrientation.Horizontal Then
                 IDO.SetStoryOrientation(tf.ParentStory.StoryPreferences, idHorizontalOrVertical.idHorizontal)
             End If
@@ -344,9 +344,9 @@ Friend Class ClsCONCDocument
             tf.TextFramePreferences.VerticalJustification = idVerticalJustification.idBottomAlign
         Else
             ' Otherwise the frame is only 0.1 pt plus 1 pt tall.
-            lineHeight = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.idPoints, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+            lineHeight = UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             bounds(2) = pageBnds(2) - m_CommonDoc.DocPrefs.BottomMargin + (lineHeight + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
-            bounds(0) = bounds(2) - lineHeight - UnitUtilities.ConvertUnits(1.0, MeasuringUnits.idPoints, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+            bounds(0) = bounds(2) - lineHeight - UnitUtilities.ConvertUnits(1.0, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
         End If
 
         tf.TextFramePreferences.TextColumnCount = 1
@@ -376,7 +376,7 @@ Friend Class ClsCONCDocument
         If pg.Side = idPageSideOptions.idRightHand Then IDUtilities.EnsureParagraphStyleExists("head RightPg", m_CommonDoc.IdDoc, "head") ' make writing system appropriate headers
         If pg.Side = idPageSideOptions.idLeftHand Then IDUtilities.EnsureParagraphStyleExists("head LeftPg", m_CommonDoc.IdDoc, "head")
         Dim headStyle As ParagraphStyle = m_CommonDoc.IdDoc.ParagraphStyles.IDItem("head")
-        Dim lineHeight As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(headStyle), MeasuringUnits.idPoints, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        Dim lineHeight As Double = UnitUtilities.ConvertUnits(IDUtilities.ParaLeading(headStyle), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
 
         idHeader = pg.TextFrames.IDAdd()
         SetStoryDirection(idHeader, m_CommonDoc.DocPrefs)
@@ -385,7 +385,7 @@ Friend Class ClsCONCDocument
         bounds = idHeader.IDGeometricBounds()
         bounds(0) = pg.IDBounds()(0) + m_CommonDoc.DocPrefs.TopMargin - (lineHeight + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
 
-        bounds(2) = bounds(0) + lineHeight + UnitUtilities.ConvertUnits(1.0, MeasuringUnits.idPoints, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+        bounds(2) = bounds(0) + lineHeight + UnitUtilities.ConvertUnits(1.0, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
         idHeader.TextFramePreferences.VerticalJustification = idVerticalJustification.idTopAlign
         ' DefaultHeader wins over the file. The file is read only while DefaultHeader is empty.
         ' Its placed text is then stored there, so later pages reuse it.
@@ -585,7 +585,7 @@ Friend Class ClsCONCDocument
 
         Do
             If frame Is Nothing Then frame = AddIntroFrameToPage(pg, prevFrame)
-            Dim bounds() = DoubleArray(frame.GeometricBounds)
+            Dim bounds() = Module1.DoubleArray(frame.GeometricBounds)
             SetupIntroFrame(pg, frame, prevFrame)
             If prevFrame Is Nothing Then
                 Try
@@ -612,8 +612,8 @@ Friend Class ClsCONCDocument
                 ' This is an empty Intro. There is only a paragraph mark in the frame and there is no overflow.
                 '----------------------------------------------------------------------------------------------
                 ' The main goal here is to move the body text up to the header.
-                bounds(0) = CDbl(pg.MarginPreferences.Top) - UnitUtilities.ConvertUnits(0.02, MeasuringUnits.idPicas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
-                bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.idPicas, MeasuringUnits.DocumentUnits, 2, m_CommonDoc.IdDoc)
+                bounds(0) = CDbl(pg.MarginPreferences.Top) - UnitUtilities.ConvertUnits(0.02, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
+                bounds(2) = bounds(0) + UnitUtilities.ConvertUnits(0.01, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
                 frame.GeometricBounds = bounds
                 Exit Do
             End If
@@ -682,12 +682,12 @@ Friend Class ClsCONCDocument
         Dim tf As IDTextFrame = pg.TextFrames.IDAdd()
         SetStoryDirection(tf, m_CommonDoc.DocPrefs)
 
-        Dim bounds() As Double = DoubleArray(tf.GeometricBounds)
+        Dim bounds() As Double = Module1.DoubleArray(tf.GeometricBounds)
         bounds(0) = CDbl(pg.MarginPreferences.Top) 'do not use topMargin() as this gets affected by header frames
         If tfPreviousIntro Is Nothing AndAlso Not m_CommonDoc.DocPrefs.FooterContainsPageNumber Then
-            bounds(2) = DoubleArray(pg.Bounds)(2) - DirectCast(pg.MarginPreferences.Bottom, Double) - (m_CommonDoc.DocPrefs.BodyLineSize + m_CommonDoc.DocPrefs.HeaderSpaceBelow / 2)
+            bounds(2) = Module1.DoubleArray(pg.Bounds)(2) - DirectCast(pg.MarginPreferences.Bottom, Double) - (m_CommonDoc.DocPrefs.BodyLineSize + m_CommonDoc.DocPrefs.HeaderSpaceBelow / 2)
         Else
-            bounds(2) = DoubleArray(pg.Bounds)(2) - DirectCast(pg.MarginPreferences.Bottom, Double)
+            bounds(2) = Module1.DoubleArray(pg.Bounds)(2) - DirectCast(pg.MarginPreferences.Bottom, Double)
         End If
 
 
@@ -821,7 +821,7 @@ Friend Class ClsCONCDocument
                 If tf.Overflows Then
                     ' Only intro frames on pages after the first are checked. Only one that starts
                     ' at the top margin and overflows gets its bottom refitted to its text.
-                    If MathUtilities.PrettyDarnClose(DoubleArray(tf.GeometricBounds)(0), CDbl(pg.MarginPreferences.Top)) Then
+                    If MathUtilities.PrettyDarnClose(Module1.DoubleArray(tf.GeometricBounds)(0), CDbl(pg.MarginPreferences.Top)) Then
                         IDUtilities.FitFrameBottomToText(tf, pg, m_CommonDoc.DocPrefs)
                     End If
                 End If

@@ -177,7 +177,7 @@ Partial Public Class ClsDGPage
 			extraSpacePara = paras(i)
 			' Leading is in points and is converted to twips, the unit this sum is kept in.
 			extraBodySpace =
-				extraBodySpace + ConvertUnits(ParaLeading(extraSpacePara), MeasuringUnits.idPoints, MeasuringUnits.vbTwips, 2, m_IdDoc)
+				extraBodySpace + ConvertUnits(ParaLeading(extraSpacePara), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 		Next
 	End Sub
 
@@ -413,7 +413,7 @@ Partial Public Class ClsDGPage
 				Exit Sub
 			ElseIf Left(tfbody.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
 				'Active col has Intro text but no verses
-				Dim introPara As Paragraph = FindPreviousIntroPara(otherColTfBody, vpsonOtherColPage.First.HiddenText)
+				Dim introPara As Paragraph = FindPreviousIntroPara(otherColTfBody, vpsonOtherColPage.First.InsertionPoint)
 				If introPara Is Nothing Then
 					' Without an earlier intro paragraph the other column is collapsed to almost
 					' no height.
@@ -501,10 +501,10 @@ Partial Public Class ClsDGPage
 		End If
 
 		Dim newBound As Double
-		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
+		Dim ln As Line = DirectCast(vp.InsertionPoint.Lines.FirstItem, Line)
 		newBound = BLine(ln)
 		For i As Integer = 1 To addlLines
-			ln = DirectCast(MyParentTextFrame(ln).Lines.NextItem(ln), Line)
+			ln = DirectCast(IDUtilities.MyParentTextFrame(ln).Lines.NextItem(ln), Line)
 			newBound = BLine(ln)
 		Next
 
@@ -519,8 +519,8 @@ Partial Public Class ClsDGPage
 
 		' A difference under one line's leading (less a point) counts as the same height, so the
 		' frame is left alone.
-		If DoubleEquals(ConvertUnits(newBound, MeasuringUnits.vbTwips, MeasuringUnits.idPoints, 2, m_IdDoc), _
-			ConvertUnits(BLine(tf.Lines.LastItem), MeasuringUnits.vbTwips, MeasuringUnits.idPoints, 2, m_IdDoc), (leading - 1)) Then
+		If DoubleEquals(ConvertUnits(newBound, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), _
+			ConvertUnits(BLine(tf.Lines.LastItem), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), (leading - 1)) Then
 			' Then this column is already at the greater height.
 			Exit Sub
 		End If
@@ -535,8 +535,8 @@ Partial Public Class ClsDGPage
 		' but change it only plus or minus one interline space for safety.
 		For i As Integer = 1 To 2
 			If PageValue(m_Pg) < PageValue(m_IdDoc.Pages.IDLast) AndAlso _
-					MyParentPage(MyParentTextFrame(ln)).Name <> MyParentPage(tf).Name Then
-				bnds(2) = bnds(2) + ConvertUnits(leading, MeasuringUnits.idPoints, MeasuringUnits.vbTwips, 2, m_IdDoc)
+					IDUtilities.MyParentPage(IDUtilities.MyParentTextFrame(ln)).Name <> IDUtilities.MyParentPage(tf).Name Then
+				bnds(2) = bnds(2) + ConvertUnits(leading, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
 				tf.GeometricBounds = bnds
 			End If
 		Next
@@ -609,10 +609,10 @@ Partial Public Class ClsDGPage
 	'Roughly calculate lines in CurrentCol after VP
 	Private Function LinesInColAfterVp(vp As VersePoint) As Integer
 
-		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
+		Dim ln As Line = DirectCast(vp.InsertionPoint.Lines.FirstItem, Line)
 
 		Dim LastLineIndexThisCol As Integer = _
-			MyParentTextFrame(ln).Lines.LastItem.index
+			IDUtilities.MyParentTextFrame(ln).Lines.LastItem.index
 
 		LinesInColAfterVp = 0
 
@@ -622,7 +622,7 @@ Partial Public Class ClsDGPage
 			If ln.KeepWithNext = 0 Then
 				LinesInColAfterVp += 1
 			End If
-			ln = DirectCast(MyParentTextFrame(ln).Lines.NextItem(ln), Line)
+			ln = DirectCast(IDUtilities.MyParentTextFrame(ln).Lines.NextItem(ln), Line)
 		Loop
 
 	End Function
@@ -630,7 +630,7 @@ Partial Public Class ClsDGPage
 	'Roughly calculate lines in other col before VP
 	Private Function LinesInColBeforeVp(vp As VersePoint) As Integer
 
-		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
+		Dim ln As Line = DirectCast(vp.InsertionPoint.Lines.FirstItem, Line)
 		If TypeOf (ln.Parent) Is Cell Then
 			' A verse point inside a table cell triggers a warning that split tables balance
 			' poorly; counting still goes on.
@@ -644,7 +644,7 @@ Partial Public Class ClsDGPage
 		End If
 
 		Dim firstLineIndexOtherCol As Integer = ln.Index
-		Dim otherColTF As IDTextFrame = MyParentTextFrame(ln)
+		Dim otherColTF As IDTextFrame = IDUtilities.MyParentTextFrame(ln)
 
 		ln = DirectCast(otherColTF.Lines.FirstItem, Line)
 
@@ -681,9 +681,9 @@ Partial Public Class ClsDGPage
 		Next
 
 		If nextVp IsNot Nothing Then
-			Dim lines As Lines = MyParentTextFrame(vp.HiddenText).Lines
-			Dim vpLine As Line = CType(vp.HiddenText.Lines.FirstItem, Line)
-			Dim index As Int32 = nextVp.HiddenText.Lines.FirstItem.index
+			Dim lines As Lines = IDUtilities.MyParentTextFrame(vp.InsertionPoint).Lines
+			Dim vpLine As Line = CType(vp.InsertionPoint.Lines.FirstItem, Line)
+			Dim index As Int32 = nextVp.InsertionPoint.Lines.FirstItem.index
 			' Only the lines strictly between the two verse points' lines are counted.
 			Do While vpLine.Index < index
 				vpLine = DirectCast(lines.NextItem(vpLine), Line)
@@ -700,7 +700,7 @@ Partial Public Class ClsDGPage
 			Dim TfNext As IDTextFrame
 			' On the last page no next frame is looked at.
 			If PageValue(m_Pg) < PageValue(m_IdDoc.Pages.IDLast) Then
-				TfNext = MyParentTextFrame(vp.HiddenText).IDNextTextFrame(True)
+				TfNext = IDUtilities.MyParentTextFrame(vp.InsertionPoint).IDNextTextFrame(True)
 				If TfNext.IsValid Then
 					versePointsNextColPage = GatherVersePointsInFrame(TfNext, hiddenCharstyle, curVrs, othVrs)
 				Else

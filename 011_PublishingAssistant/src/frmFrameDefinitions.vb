@@ -16,7 +16,7 @@ Namespace PublishingAssistant
 ''' </summary>
 Public Class FrmFrameDefinitions
 
-    Private ReadOnly gluePositionDict As Dictionary(Of SBFrameProperties.GluePositionTypes, String)
+    Private ReadOnly gluePositionDict As Dictionary(Of GluePositionTypes, String)
     Private frameProperties As SBFrameProperties
     Private cachedNewLines As List(Of Tuple(Of String, String))
 
@@ -126,14 +126,14 @@ Public Class FrmFrameDefinitions
         Me.manualSideBars = manualSideBars
         Me.Text = frameProperties.SbfName & " - " & Me.Text
         ' Initialize Controls
-        gluePositionDict = New Dictionary(Of SBFrameProperties.GluePositionTypes, String)
+        gluePositionDict = New Dictionary(Of GluePositionTypes, String)
         ' Labels are mapped back to enum values by ReverseLookup, so each label must be unique.
-        gluePositionDict.Add(SBFrameProperties.GluePositionTypes.PageTop, Localizer.Str("Page Top"))
-        gluePositionDict.Add(SBFrameProperties.GluePositionTypes.PageBottom, Localizer.Str("Page Bottom"))
-        gluePositionDict.Add(SBFrameProperties.GluePositionTypes.FrameAbove, Localizer.Str("Frame Above"))
-        gluePositionDict.Add(SBFrameProperties.GluePositionTypes.FrameBelow, Localizer.Str("Frame Below"))
-        gluePositionDict.Add(SBFrameProperties.GluePositionTypes.ExistingFrameTop, Localizer.Str("Existing Frame Top"))
-        gluePositionDict.Add(SBFrameProperties.GluePositionTypes.ExistingFrameBottom, _
+        gluePositionDict.Add(GluePositionTypes.GpGlueToPageTop, Localizer.Str("Page Top"))
+        gluePositionDict.Add(GluePositionTypes.GpGlueToPageBottom, Localizer.Str("Page Bottom"))
+        gluePositionDict.Add(GluePositionTypes.GpGlueToFrameAbove, Localizer.Str("Frame Above"))
+        gluePositionDict.Add(GluePositionTypes.GpGlueToFrameBelow, Localizer.Str("Frame Below"))
+        gluePositionDict.Add(GluePositionTypes.GpGlueToExistingFrameTop, Localizer.Str("Existing Frame Top"))
+        gluePositionDict.Add(GluePositionTypes.GpGlueToExistingFrameBottom, _
                                                        Localizer.Str("Existing Frame Bottom"))
         ' Runs before Init, so the option list is first built with no active frame. Init
         ' invalidates and rebuilds it for frames other than body.
@@ -389,15 +389,15 @@ Public Class FrmFrameDefinitions
 
     Private Sub AddDefaultUnits()
         ' Margins are relative and default to percent. Gutter, glue space, grow space and weight
-        ' default to MeasuringUnits.MillimetersPoints.
+        ' default to points.
         Dim nonRelatives As Control() = {TextBoxGutter, TextBoxGlueSpace, TextBoxGrowSpace, TextBoxWeight}
         Dim relatives As Control() = {TextBoxBottom, TextBoxInside, TextBoxTop, TextBoxOutside}
 
         For Each c As Control In nonRelatives
-            c.Text = ParseUtilities.AddDefaultUnitIfNecessary(c.Text, MeasuringUnits.MillimetersPoints)
+            c.Text = ParseUtilities.AddDefaultUnitIfNecessary(c.Text, MeasuringUnits.MuPoints)
         Next
         For Each c As Control In relatives
-            c.Text = ParseUtilities.AddDefaultUnitIfNecessary(c.Text, MeasuringUnits.Percent)
+            c.Text = ParseUtilities.AddDefaultUnitIfNecessary(c.Text, MeasuringUnits.MuPercent)
         Next
     End Sub
 
@@ -438,8 +438,8 @@ Public Class FrmFrameDefinitions
             RaiseErrorOnControl(ComboBoxGlueFrame, _
                                 Localizer.Str("Your glue position requires a glue frame, and you have not specified one."), _
                                 errorList, _
-                                ComboBoxGluePosition.Text <> gluePositionDict(SBFrameProperties.GluePositionTypes.PageTop) _
-                                AndAlso ComboBoxGluePosition.Text <> gluePositionDict(SBFrameProperties.GluePositionTypes.PageBottom))
+                                ComboBoxGluePosition.Text <> gluePositionDict(GluePositionTypes.GpGlueToPageTop) _
+                                AndAlso ComboBoxGluePosition.Text <> gluePositionDict(GluePositionTypes.GpGlueToPageBottom))
         End If
 
         If errorList.Count > 0 And complainOnFailure Then
@@ -689,12 +689,12 @@ Public Class FrmFrameDefinitions
     ''' </summary>
     Private Sub GlueOptionEnabler()
         If ComboBoxGluePosition.Text <> "" Then
-            Dim glueValue As SBFrameProperties.GluePositionTypes = _
+            Dim glueValue As GluePositionTypes = _
                 gluePositionDict.ReverseLookup(ComboBoxGluePosition.Text)
 
             Dim enableFrameSelection As Boolean = True
-            If glueValue = SBFrameProperties.GluePositionTypes.PageTop _
-                OrElse glueValue = SBFrameProperties.GluePositionTypes.PageBottom Then
+            If glueValue = GluePositionTypes.GpGlueToPageTop _
+                OrElse glueValue = GluePositionTypes.GpGlueToPageBottom Then
                 enableFrameSelection = False
                 ComboBoxGlueFrame.Text = ""
             End If

@@ -46,7 +46,7 @@ Public Class FrmNewPODSettings
       ' All four sides are checked without stopping early, so every side that is too short gets
       ' its own error mark and every side that passes is cleared.
       For i As Integer = 0 To 3
-         If UnitUtilities.ConvertStringValueToUnits(newEdgeSpaces(i).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) < PODCalculator.MinimumEdgeSpace Then
+         If UnitUtilities.ConvertStringValueToUnits(newEdgeSpaces(i).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) < PODCalculator.MinimumEdgeSpace Then
             ErrorProvider1.SetError(newEdgeSpaces(i), message)
             enoughSpace = False
          Else
@@ -80,9 +80,9 @@ Public Class FrmNewPODSettings
       ' written with one decimal and a period in every culture.
       newEdgeSpaces(index).Text =
                ((UnitUtilities.
-                 ConvertStringValueToUnits(Me.currentEdgeSpaces(index).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) +
-                 UnitUtilities.ConvertStringValueToUnits(newMargins(index).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)) -
-                UnitUtilities.ConvertStringValueToUnits(Me.currentMargins(index).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)).ToString(
+                 ConvertStringValueToUnits(Me.currentEdgeSpaces(index).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) +
+                 UnitUtilities.ConvertStringValueToUnits(newMargins(index).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)) -
+                UnitUtilities.ConvertStringValueToUnits(Me.currentMargins(index).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)).ToString(
                   "F1", CultureInfo.InvariantCulture) & " mm"
       MarginValidate()
    End Sub
@@ -108,9 +108,9 @@ Public Class FrmNewPODSettings
       ' edge space. With a 20 mm margin, 8 mm edge space and 5 mm entered, the margin becomes
       ' "17.0 mm".
       newMargins(index).Text =
-            ((UnitUtilities.ConvertStringValueToUnits(currentMargins(index).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) +
-                UnitUtilities.ConvertStringValueToUnits(newEdgeSpaces(index).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) -
-                 UnitUtilities.ConvertStringValueToUnits(currentEdgeSpaces(index).Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)).
+            ((UnitUtilities.ConvertStringValueToUnits(currentMargins(index).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) +
+                UnitUtilities.ConvertStringValueToUnits(newEdgeSpaces(index).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) -
+                 UnitUtilities.ConvertStringValueToUnits(currentEdgeSpaces(index).Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)).
                  ToString("F1", CultureInfo.InvariantCulture) &
                " mm")
       MarginValidate()
@@ -131,12 +131,12 @@ Public Class FrmNewPODSettings
    Private Sub txtCustomWidth_Leave(sender As Object, e As EventArgs) Handles txtCustomWidth.Leave
       ' CInt rounds half to even, so 152.5 mm becomes 152. The box is then rewritten from the
       ' value the calculator now holds.
-      calculator.CustomWidth = CInt(UnitUtilities.ConvertStringValueToUnits(txtCustomWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters))
+      calculator.CustomWidth = CInt(UnitUtilities.ConvertStringValueToUnits(txtCustomWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters))
       txtCustomWidth.Text = calculator.CustomWidth.ToString & " mm"
    End Sub
 
    Private Sub txtCustomHeight_Leave(sender As Object, e As EventArgs) Handles txtCustomHeight.Leave
-      calculator.CustomHeight = CInt(UnitUtilities.ConvertStringValueToUnits(txtCustomHeight.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters))
+      calculator.CustomHeight = CInt(UnitUtilities.ConvertStringValueToUnits(txtCustomHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters))
       txtCustomHeight.Text = calculator.CustomHeight.ToString & " mm"
    End Sub
 

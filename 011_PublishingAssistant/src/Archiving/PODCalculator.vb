@@ -10,8 +10,8 @@ Public Class PODCalculator
     Public Sub New(customWidth As String, customHeight As String)
         ' CInt rounds to the nearest whole millimetre, ties to even, so a custom size such as
         ' 152.5 becomes 152.
-        Me.CustomWidth = CInt(UnitUtilities.ConvertStringValueToUnits(customWidth, MeasuringUnits.mm, MeasuringUnits.mm))
-        Me.CustomHeight = CInt(UnitUtilities.ConvertStringValueToUnits(customHeight, MeasuringUnits.mm, MeasuringUnits.mm))
+        Me.CustomWidth = CInt(UnitUtilities.ConvertStringValueToUnits(customWidth, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters))
+        Me.CustomHeight = CInt(UnitUtilities.ConvertStringValueToUnits(customHeight, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters))
     End Sub
 
     ''' <summary>

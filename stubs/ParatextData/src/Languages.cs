@@ -17,6 +17,9 @@ namespace Paratext.Data.Languages
 		/// <summary>The full id.</summary>
 		public string Id { get; }
 
+		/// <summary>The id as it is shown.</summary>
+		public string DisplayId => Id;
+
 		/// <summary>The language code part of the id (before any "-" subtag).</summary>
 		public string Code => Id.Split('-')[0];
 
@@ -59,12 +62,19 @@ namespace Paratext.Data.Languages
 	}
 }
 
-namespace Paratext.Data
+namespace Paratext.Data.Languages
 {
-	using Paratext.Data.Languages;
+	/// <summary>What text in a language is shown with.</summary>
+	public interface ILanguage
+	{
+		string Id { get; }
+		string FontName { get; }
+		float FontSize { get; }
+		bool RightToLeft { get; }
+	}
 
 	/// <summary>The writing-system facts of a project's language, from its settings.</summary>
-	public class ScrLanguage
+	public class ScrLanguage : ILanguage
 	{
 		private readonly ScrText scrText;
 
@@ -76,6 +86,7 @@ namespace Paratext.Data
 		private string Setting(string name, string defaultValue) => scrText.Settings.GetSetting(name, defaultValue);
 
 		public LanguageId LanguageId => scrText.Settings.LanguageID;
+		public string Id => LanguageId.Id;
 		public string LanguageTag => LanguageId.Id;
 		public string HtmlLang => LanguageId.Code;
 		public bool RightToLeft => Setting("RightToLeft", "F") == "T";
@@ -88,11 +99,10 @@ namespace Paratext.Data
 		public string FootnoteCallers => Setting("FootnoteCallers", "a b c d e f g h i j k l m n o p q r s t u v w x y z");
 		public string CrossReferenceCallers => Setting("CrossReferenceCallers", "*");
 
-		/// <summary>The project's language of the given id (its first project that has it).</summary>
-		public static ScrLanguage Get(LanguageId id)
-		{
-			return ScrTextCollection.FindLanguage(id?.Id);
-		}
+		/// <summary>The project's language of the given id (its first project that has it), or null.</summary>
+		public static ScrLanguage Get(LanguageId id) => Get(id?.Id);
+
+		public static ScrLanguage Get(string languageId) => ScrTextCollection.FindLanguage(languageId);
 
 		/// <summary>Replaces the settings' text replacements ("from=to" lines of setting "Replacements") in a text.</summary>
 		public string Replace(string text)

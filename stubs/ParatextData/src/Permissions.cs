@@ -28,6 +28,12 @@ namespace Paratext.Data.Users
 		Full,
 	}
 
+	public static class ProjectLicenseTypeExtensions
+	{
+		/// <summary>Registered with a licence (of any kind but none).</summary>
+		public static bool IsValidRegisteredProject(this ProjectLicenseType type) => type != ProjectLicenseType.NoLicense;
+	}
+
 	/// <summary>Which permissions an edit check looks at.</summary>
 	public enum PermissionSet
 	{

@@ -10,6 +10,7 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Xml.Linq;
 using Microsoft.Win32;
+using Paratext.Data.Languages;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.Users;
 using SIL.Scripture;
@@ -221,5 +222,47 @@ namespace Paratext.Data.RegistryServerAccess
 		{
 			throw new CannotConnectException("The registry server is not reachable.");
 		}
+	}
+
+	/// <summary>A project's registration as the registry server gives it.</summary>
+	public class ProjectMetadata
+	{
+		public ProjectMetadata(HexId projectGuid, string fullName, string copyright, ProjectVisibility visibility, LanguageId languageId)
+		{
+			ProjectGuid = projectGuid;
+			FullName = fullName;
+			Copyright = copyright;
+			Visibility = visibility;
+			LanguageId = languageId;
+		}
+
+		public HexId ProjectGuid { get; }
+		public string FullName { get; }
+		public string Copyright { get; }
+		public ProjectVisibility Visibility { get; }
+		public LanguageId LanguageId { get; }
+		public ProjectLicense License { get; set; }
+		public bool ValidLicense => License != null && License.Type.IsValidRegisteredProject();
+	}
+
+	/// <summary>
+	/// The registrations of projects the registry server gave, kept for when it cannot be reached.
+	/// Stand-in: the server is never reached, so there are none.
+	/// </summary>
+	public class RegistryMetaDataManager
+	{
+		private readonly Dictionary<HexId, ProjectMetadata> metadata = new Dictionary<HexId, ProjectMetadata>();
+
+		public static RegistryMetaDataManager Default { get; } = new RegistryMetaDataManager();
+
+		/// <summary>Asks the server for the registrations: false, as it cannot be reached.</summary>
+		public bool PollForMetaData(ScrText scrText) => RegistryServer.IsAvailable;
+
+		/// <summary>The registration kept for the project, or null.</summary>
+		public ProjectMetadata GetMatchingMetaData(ScrText scrText) => Find(scrText?.Guid);
+
+		public ProjectMetadata GetMatchingMetaData(Paratext7ProjectInfo projectInfo) => Find(projectInfo?.Guid);
+
+		private ProjectMetadata Find(HexId guid) => guid != null && metadata.TryGetValue(guid, out var data) ? data : null;
 	}
 }

@@ -9,6 +9,8 @@ using System.Linq;
 using System.Text;
 using System.Xml;
 using System.Xml.Linq;
+using NetLoc;
+using Paratext.Data.Languages;
 using Paratext.Data.Terms;
 using PtxUtils;
 using SIL.Scripture;
@@ -18,6 +20,16 @@ namespace Paratext.Data.Plugins
 	/// <summary>The notes of a project as plug-ins see them (the project's comment manager implements it).</summary>
 	public interface ICommentManager
 	{
+	}
+}
+
+namespace Paratext.Data.ProjectComments.Filters
+{
+	public static class UserFilter
+	{
+		/// <summary>The user's name as shown ("Unassigned" for nobody).</summary>
+		public static string GetLocalizedUsername(string userName) =>
+			string.IsNullOrEmpty(userName) ? Localizer.Str("Unassigned") : userName;
 	}
 }
 
@@ -138,6 +150,10 @@ namespace Paratext.Data.ProjectComments
 		public string AssignedUser { get; set; }
 		public string DravilixlTermId { get; set; }
 		public bool HideInTextWindow { get; set; }
+		/// <summary>The id of the language the note is written in (null: the project's).</summary>
+		public string Language { get; set; }
+		/// <summary>For a note recording a conflict between two edits: the edit that was kept (null otherwise).</summary>
+		public XmlNode AcceptedChangeXml { get; set; }
 		/// <summary>The ids of the tags the note added, as written (null when it added none).</summary>
 		public string[] TagsAdded { get; set; }
 
@@ -168,6 +184,7 @@ namespace Paratext.Data.ProjectComments
 			AssignedUser == null ? null : new XAttribute("AssignedUser", AssignedUser),
 			DravilixlTermId == null ? null : new XAttribute("DravilixlTermId", DravilixlTermId),
 			HideInTextWindow ? new XAttribute("HideInTextWindow", true) : null,
+			Language == null ? null : new XAttribute("Language", Language),
 			TagsAdded == null ? null : new XAttribute("Tags", string.Join(",", TagsAdded)),
 			new XElement("SelectedText", new XAttribute("Start", StartPosition), new XAttribute("Before", ContextBefore ?? ""),
 				new XAttribute("After", ContextAfter ?? ""), SelectedText ?? ""),
@@ -188,6 +205,7 @@ namespace Paratext.Data.ProjectComments
 				AssignedUser = (string)e.Attribute("AssignedUser"),
 				DravilixlTermId = (string)e.Attribute("DravilixlTermId"),
 				HideInTextWindow = (bool?)e.Attribute("HideInTextWindow") ?? false,
+				Language = (string)e.Attribute("Language"),
 				TagsAdded = ((string)e.Attribute("Tags"))?.Split(','),
 				SelectedText = selected?.Value ?? "",
 				StartPosition = (int?)selected?.Attribute("Start") ?? 0,
@@ -219,7 +237,17 @@ namespace Paratext.Data.ProjectComments
 
 		internal CommentManager Manager { get; }
 		public string Id { get; }
-		public IEnumerable<Comment> Comments => comments;
+		/// <summary>The thread's notes, oldest first.</summary>
+		public IReadOnlyList<Comment> Comments => comments;
+		/// <summary>The project the notes belong to.</summary>
+		public ScrText ScrText => Manager.ScrText;
+		/// <summary>The verse of the first note.</summary>
+		public VerseRef VerseRef => comments.Count == 0 ? new VerseRef() : comments[0].VerseRef;
+		/// <summary>The text of the project the first note was made on.</summary>
+		public ScriptureSelection ScriptureSelection => comments.Count == 0 ? null :
+			new ScriptureSelection(VerseRef, comments[0].SelectedText, comments[0].StartPosition, comments[0].ContextBefore, comments[0].ContextAfter);
+		/// <summary>A note of a consultant-notes project.</summary>
+		public bool IsConsultantNote => ScrText.Settings.TranslationInfo.Type.IsNoteType();
 		public NoteType Type => comments.Count == 0 ? NoteType.Normal : comments[0].Type;
 		public bool IsBTNote => Type == NoteType.BackTranslation;
 		public bool IsSpellingNote => Type == NoteType.Spelling;
@@ -256,6 +284,37 @@ namespace Paratext.Data.ProjectComments
 				}
 			}
 		}
+	}
+
+	/// <summary>The languages a project's notes are written in: the project's own, then those its notes name.</summary>
+	public class NoteLanguages
+	{
+		private readonly List<ILanguage> languages = new List<ILanguage>();
+
+		private NoteLanguages(ScrText scrText)
+		{
+			languages.Add(scrText.Language);
+			foreach (string id in CommentManager.Get(scrText).FindThreads(false, true).SelectMany(t => t.Comments)
+				.Select(c => c.Language).Where(l => !string.IsNullOrEmpty(l)).Distinct())
+			{
+				var language = ScrLanguage.Get(id);
+				if (language != null && languages.All(l => l.Id != language.Id))
+					languages.Add(language);
+			}
+		}
+
+		public static NoteLanguages Get(ScrText scrText) => new NoteLanguages(scrText);
+
+		public IEnumerable<ILanguage> AllLanguages => languages;
+	}
+
+	/// <summary>Texts of notes shown to the user.</summary>
+	public static class CommentHtmlBuilder
+	{
+		/// <summary>What a note recording a conflict between two edits of a verse says.</summary>
+		public static string ConflictMessage(Comment comment) =>
+			string.Format(Localizer.Str("{0} and another user changed {1} at the same time: one change was kept, the other is shown here."),
+				comment.User, comment.VerseRefStr);
 	}
 
 	/// <summary>Which notes the user has read.</summary>

@@ -252,7 +252,12 @@ namespace Paratext.Data.ProjectSettingsAccess
 		public string DBLId => GetSetting("DBLId");
 		/// <summary>The writing-system file of the project's language (in the project folder).</summary>
 		public string LdmlFileName => GetSetting("LdmlFileName", LanguageID.Id + ".ldml");
-		public string Visibility => GetSetting("Visibility", "Public");
+		/// <summary>Who may see the project in the registry (setting "Visibility").</summary>
+		public ProjectVisibility Visibility
+		{
+			get => Enum.TryParse(GetSetting("Visibility", "Public"), out ProjectVisibility v) ? v : ProjectVisibility.Public;
+			set => SetSetting("Visibility", value.ToString());
+		}
 		public bool SafeSave => GetBool("SafeSave", true);
 		public bool Vertical => GetBool("Vertical", false);
 		public bool PreserveWhitespace => GetBool("PreserveWhitespace", false);
@@ -261,10 +266,30 @@ namespace Paratext.Data.ProjectSettingsAccess
 		public bool AllowsInsertNotes => Editable;
 		public bool DoMapping => false;
 		public string EncodingConverter => GetSetting("EncodingConverter");
-		public string DefaultFont => GetSetting("DefaultFont", "Charis SIL");
-		public int DefaultFontSize => int.TryParse(GetSetting("DefaultFontSize", "12"), out int size) ? size : 12;
-		public string DefaultFontFeatures => GetSetting("DefaultFontFeatures");
-		public string DefaultHtmlLanguage => LanguageID.Code;
+		public string DefaultFont
+		{
+			get => GetSetting("DefaultFont", "Charis SIL");
+			set => SetSetting("DefaultFont", value);
+		}
+
+		public int DefaultFontSize
+		{
+			get => int.TryParse(GetSetting("DefaultFontSize", "12"), out int size) ? size : 12;
+			set => SetSetting("DefaultFontSize", value.ToString(CultureInfo.InvariantCulture));
+		}
+
+		public string DefaultFontFeatures
+		{
+			get => GetSetting("DefaultFontFeatures");
+			set => SetSetting("DefaultFontFeatures", value);
+		}
+
+		/// <summary>The language tag of the project's text in HTML (setting "HtmlLanguage"; by default the language code).</summary>
+		public string DefaultHtmlLanguage
+		{
+			get => GetSetting("HtmlLanguage", LanguageID.Code);
+			set => SetSetting("HtmlLanguage", value);
+		}
 		public string DelegatedText => GetSetting("DelegatedText");
 
 		public string ChapterVerseSeparator => GetSetting("ChapterVerseSeparator", ":");
@@ -292,6 +317,14 @@ namespace Paratext.Data.ProjectSettingsAccess
 			GetSetting(name, defaultValue).Split('|').Where(s => s.Length > 0).ToArray();
 
 		private static string FirstOf(string[] list) => list.FirstOrDefault() ?? "";
+	}
+
+	/// <summary>Who may see a project in the registry.</summary>
+	public enum ProjectVisibility
+	{
+		Public,
+		TestProject,
+		Confidential,
 	}
 
 	/// <summary>Named settings read through GetSetting.</summary>

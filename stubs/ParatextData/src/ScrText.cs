@@ -7,6 +7,7 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
+using Paratext.Data.Languages;
 using Paratext.Data.ProjectSettingsAccess;
 using SIL.Scripture;
 
@@ -95,6 +96,9 @@ namespace Paratext.Data
 
 		public bool IsResourceProject => Settings.TranslationInfo.Type == ProjectType.Resource ||
 			Settings.TranslationInfo.Type == ProjectType.AuxiliaryResource;
+
+		/// <summary>Whether the project may be registered: a kind that needs its own licence, and not a resource.</summary>
+		public bool ProjectRegistrationAllowed => !IsResourceProject && Settings.TranslationInfo.Type.NeedOwnProjectLicense();
 
 		/// <summary>Resources and projects whose settings say so are not to be copied out.</summary>
 		public bool IsProtectedText => IsResourceProject || Settings.GetSetting("Protected", "F") == "T";

@@ -6,6 +6,7 @@ using System.IO;
 using System.Linq;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.Languages;
+using PtxUtils;
 
 namespace Paratext.Data
 {
@@ -70,6 +71,25 @@ namespace Paratext.Data
 
 		/// <summary>Projects that hold Scripture text (every kind but the note kinds).</summary>
 		public static bool IsScripture(this ProjectType type) => type != ProjectType.NotSelected && !type.IsNoteType();
+
+		/// <summary>Projects based on another that are covered by its licence.</summary>
+		public static bool SharesProjectLicenseWithParent(this ProjectType type) =>
+			type == ProjectType.BackTranslation || type == ProjectType.Transliteration || type == ProjectType.TransliterationManual ||
+			type == ProjectType.TransliterationWithEncoder || type == ProjectType.Auxiliary || type == ProjectType.StudyBibleAdditions;
+
+		public static bool SharesProjectLicenseWithParent(this Enum<ProjectType> type) => type.Value.SharesProjectLicenseWithParent();
+
+		/// <summary>Kinds of project that are never registered (notes projects, resources).</summary>
+		public static bool ProjectTypeNotRegistered(this ProjectType type) =>
+			type.IsNoteType() || type == ProjectType.Resource || type == ProjectType.AuxiliaryResource || type == ProjectType.MarbleResource;
+
+		public static bool ProjectTypeNotRegistered(this Enum<ProjectType> type) => type.Value.ProjectTypeNotRegistered();
+
+		/// <summary>Kinds of project that must be registered with a licence of their own.</summary>
+		public static bool NeedOwnProjectLicense(this ProjectType type) =>
+			type != ProjectType.NotSelected && !type.SharesProjectLicenseWithParent() && !type.ProjectTypeNotRegistered();
+
+		public static bool NeedOwnProjectLicense(this Enum<ProjectType> type) => type.Value.NeedOwnProjectLicense();
 	}
 
 	/// <summary>Why a project cannot be opened by this version.</summary>

@@ -12,6 +12,7 @@ namespace PublishingAssistant
     /// </summary>
     public class DocumentMetadata
     {
+#if false // repeat: the older copy of PublishingAssistant.MtData (011 MtData.cs, same values, later names and more members)
 	    /// <summary>
 	    /// Enumerate metadata Items
 	    /// </summary>
@@ -132,6 +133,7 @@ namespace PublishingAssistant
 			mtProjectGuid,
 			mtDiglotSecondaryProjectGuid,
 		};
+#endif
 
 		private const string METADATA_NAMESPACE = "http://ns.adobe.com/xap/1.0/";
 		private readonly Document idDoc;

@@ -37,7 +37,7 @@ namespace PublishingAssistant
 	public class QuietPACancel : PAException
     {
         public QuietPACancel(string englishMessage,
-            string localizedMessage) :
+            string localizedMessage = "") :
             base(englishMessage, localizedMessage)
         {
         }

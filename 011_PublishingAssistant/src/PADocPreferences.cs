@@ -1978,16 +1978,17 @@ namespace PublishingAssistant
 		/// </summary>
 		public static void BackupOriginalMetadata(InDesign.Document doc)
 		{
+			// The marker is slot 1 (mtNumberOfColumns), as in the VB ClsDocPreferences.BackupOriginalMetadata.
 			DocumentMetadata originalMD = DocumentMetadata.OriginalMetadata(doc);
 			DocumentMetadata md = DocumentMetadata.Metadata(doc);
-			if (originalMD[(int)MtData.mtPublishingAssistant] != "")
+			if (originalMD[(int)MtData.mtNumberOfColumns] != "")
 				return;
-			for (int i = ((int)MtData.mtPublishingAssistant + 1); i <= DocumentMetadata.PropertyNames().Length; i++)
+			for (int i = ((int)MtData.mtNumberOfColumns + 1); i <= DocumentMetadata.PropertyNames().Length; i++)
 				originalMD[i] = md[i];
-			string PAVersion = md[(int)MtData.mtPublishingAssistant];
+			string PAVersion = md[(int)MtData.mtNumberOfColumns];
 			if (PAVersion == "")
 				PAVersion = "1";
-			originalMD[(int)MtData.mtPublishingAssistant] = PAVersion;
+			originalMD[(int)MtData.mtNumberOfColumns] = PAVersion;
 		}
 
 

@@ -30,22 +30,22 @@ namespace PublishingAssistant
 		/// <summary>
 		/// Store an error.
 		/// </summary>
-		public static void Error(string englishMessage, string localizedMessage)
+		public static void Error(string englishMessage, string localizedMessage = null)
 		{
 			Errors++;
 			englishResult.Append("ERROR: " + englishMessage + "\r\n\r\n");
 			// English and localized messages are collected side by side, in the same order.
-			localizedResult.Append(Localizer.Str("ERROR: ") + localizedMessage + "\r\n\r\n");
+			localizedResult.Append(Localizer.Str("ERROR: ") + (localizedMessage ?? englishMessage) + "\r\n\r\n");
 		}
 
 		/// <summary>
 		/// Store a warning.
 		/// </summary>
-		public static void Warning(string englishMessage, string localizedMessage)
+		public static void Warning(string englishMessage, string localizedMessage = null)
 		{
 			Warnings++;
 			englishResult.Append("Warning: " + englishMessage + "\r\n\r\n");
-			localizedResult.Append(Localizer.Str("Warning: ") + localizedMessage + "\r\n\r\n");
+			localizedResult.Append(Localizer.Str("Warning: ") + (localizedMessage ?? englishMessage) + "\r\n\r\n");
 		}
 
 		/// <summary>

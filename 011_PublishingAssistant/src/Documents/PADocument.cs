@@ -1475,7 +1475,7 @@ namespace PublishingAssistant.Documents
             PAGlobal.ProgressForm.ProgressSetMax(max, englishMessage, localizedMessage);
         }
 
-        public void ProgressFormSetValue(int value, bool hideCancelButton)
+        public void ProgressFormSetValue(int value, bool hideCancelButton = false)
         {
             PAGlobal.ProgressForm.ProgressSetValue(value, hideCancelButton);
         }

@@ -262,7 +262,7 @@ namespace PublishingAssistant.Utilities
 		/// <param name="shiftKey">True if <Shift> key is pressed</param>
 		/// <param name="controlKey">True if <Ctrl> key is pressed</param>
 		/// <param name="altKey">True if <Alt> key is pressed</param>
-		public static void LogKeys(string methodName, bool shiftKey, bool controlKey, bool altKey)
+		public static void LogKeys(string methodName, bool shiftKey = false, bool controlKey = false, bool altKey = false)
 		{
 			Trace.TraceInformation("~~~ {0}", methodName +
 												(shiftKey ? " <Shift>" : "") +

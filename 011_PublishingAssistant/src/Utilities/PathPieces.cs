@@ -40,7 +40,7 @@ namespace PublishingAssistant.Utilities
 		/// two versions of the structure: the current structure (PA7), and an old structure (PA6) which is supported so that
 		/// we can offer to clean it up.
 		/// </summary>
-		public PathPieces(string path, bool allowOldJobs)
+		public PathPieces(string path, bool allowOldJobs = false)
 		{
 			originalPath = path;
 			if (path == null)

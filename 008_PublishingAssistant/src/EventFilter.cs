@@ -10,6 +10,7 @@ namespace PublishingAssistant
 	using JetBrains.Annotations;
 	using Microsoft.Win32;
 	using PublishingAssistant.Utilities;
+	using Application = System.Windows.Forms.Application;
 
 	public class EventFilter: IMessageFilter
 	{

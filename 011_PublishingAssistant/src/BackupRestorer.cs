@@ -21,6 +21,7 @@ using PublishingAssistant.StudyBible;
 using PublishingAssistant.Utilities;
 using PublishingAssistant.Extensions;
 using SIL.Extensions;
+using Color = System.Drawing.Color;
 
 namespace PublishingAssistant
 {

@@ -73,7 +73,7 @@ namespace PublishingAssistant
 
         public IEnumerable<DocBookNameInfo> ValueEnumerator => bookNameInfos.Values;
 
-        private void UnpackDocBookNamesMetaData(string docBookNamesMetaData)
+        public void UnpackDocBookNamesMetaData(string docBookNamesMetaData)
         {
             // Entries are still unpacked even when the format check fails. The flag only blocks
             // later lookups.

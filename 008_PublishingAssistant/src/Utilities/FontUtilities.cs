@@ -6,6 +6,7 @@ using InDesign;
 using PublishingAssistant.PAForms;
 using Paratext.Data;
 using NetLoc;
+using Application = System.Windows.Forms.Application;
 
 namespace PublishingAssistant.Utilities
 {

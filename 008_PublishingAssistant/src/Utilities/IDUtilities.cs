@@ -4434,7 +4434,7 @@ namespace PublishingAssistant.Utilities
             SetConditionalTextVisibility(s, false);
         }
 
-        private static void SetConditionalTextVisibility(Story s, bool value)
+        public static void SetConditionalTextVisibility(Story s, bool value)
         {
             var conditions = new[] {
                 "HiddenAttribute", "HiddenMilestone",

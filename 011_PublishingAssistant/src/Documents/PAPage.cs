@@ -210,7 +210,7 @@ namespace PublishingAssistant.Documents
 		}
 
 		/// <summary>Makes the (pasteboard) frame that holds the page's text variables ("textVariable").</summary>
-		protected static IDTextFrame CreateTextVariableTextFrame(Page pg, InDesign.Document idDoc, PADocPreferences docPrefs, Job job, OperationOptions options)
+		public static IDTextFrame CreateTextVariableTextFrame(Page pg, InDesign.Document idDoc, PADocPreferences docPrefs, Job job, OperationOptions options)
 		{
 			var existing = IDUtilities.GetFrameByLabel("textVariable", pg, true);
 			if (existing != null)
@@ -407,7 +407,7 @@ namespace PublishingAssistant.Documents
 		/// in the body text and the one at the start of the note text. False when the sequence is
 		/// shorter than the notes.
 		/// </summary>
-		protected bool RenumberNotes(string noteType, Dictionary<string, string> externalNotes, ScrText project, List<NoteInfo> notes,
+		public bool RenumberNotes(string noteType, Dictionary<string, string> externalNotes, ScrText project, List<NoteInfo> notes,
 			PADocPreferences docPrefs, string prefix)
 		{
 			var sequence = TaggedTextUtilities.GetDefaultCallerSequence(noteType, project).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
@@ -480,10 +480,10 @@ namespace PublishingAssistant.Documents
 		}
 
 		/// <summary>True when a graphic with that label is placed on the page.</summary>
-		protected bool ImageExistsOnPage(string label) => page.AllGraphics.IDToEnumerable().Any(g => IDO.Label(g) == label);
+		public bool ImageExistsOnPage(string label) => page.AllGraphics.IDToEnumerable().Any(g => IDO.Label(g) == label);
 
 		/// <summary>The graphic with that label anywhere in the document, or null.</summary>
-		protected object ImageInDocument(string label) => Document.AllGraphics.IDToEnumerable().FirstOrDefault(g => IDO.Label(g) == label);
+		public object ImageInDocument(string label) => Document.AllGraphics.IDToEnumerable().FirstOrDefault(g => IDO.Label(g) == label);
 
 		/// <summary>
 		/// Places the illustrations of the page's fig fields that are not placed yet: the image in
@@ -542,7 +542,7 @@ namespace PublishingAssistant.Documents
 		/// Asks whether to move an illustration to the page where its fig field is (or, with
 		/// errors logged, logs the problem and goes on). True when the user agrees.
 		/// </summary>
-		protected bool AskUserAboutIllustration(string englishMessage, string localizedMessage, string heading, bool isWarning, object graphic,
+		public bool AskUserAboutIllustration(string englishMessage, string localizedMessage, string heading, bool isWarning, object graphic,
 			int targetPageOffset, int currentPageOffset, OperationOptions options)
 		{
 			if (options.LogErrors)
@@ -574,7 +574,7 @@ namespace PublishingAssistant.Documents
 			characters.IDToEnumerable().Any(c => !string.IsNullOrWhiteSpace(c.IDContents()) && ((object[])c.AppliedConditions ?? new object[0]).Length == 0);
 
 		/// <summary>True when a body frame's text overflows its frame.</summary>
-		protected bool Overflows() => BodyFrames.Any(f => f != null && f.Overflows);
+		public bool Overflows() => BodyFrames.Any(f => f != null && f.Overflows);
 
 		/// <summary>True when a body frame overflows with no frame to take the rest of its text.</summary>
 		public virtual bool OverflowsWithoutNextLink() => BodyFrames.Any(f => f != null && f.Overflows && f.NextTextFrame == null);
@@ -625,7 +625,7 @@ namespace PublishingAssistant.Documents
 		}
 
 		/// <summary>A problem on the page: logged when errors are logged, else shown to the user on the page.</summary>
-		protected void LogError(string englishMessage, string localizedMessage, string heading, OperationOptions options)
+		public void LogError(string englishMessage, string localizedMessage, string heading, OperationOptions options)
 		{
 			if (options.LogErrors)
 			{

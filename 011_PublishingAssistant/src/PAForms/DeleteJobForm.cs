@@ -180,7 +180,7 @@ namespace PublishingAssistant.PAForms
 
 		#endregion
 
-		private DeleteJobForm()
+		public DeleteJobForm()
 		{
 			InitializeComponent();
 			NetLoc.ParatextLocalizer.Ctrl(this);

@@ -6,6 +6,7 @@ using PublishingAssistant.Extensions;
 using PublishingAssistant.Utilities;
 using NetLoc;
 using InDesign;
+using Font = System.Drawing.Font;
 
 namespace PublishingAssistant.PAForms
 {

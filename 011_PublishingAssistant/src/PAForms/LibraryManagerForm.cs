@@ -7,6 +7,7 @@ using PublishingAssistant.Extensions;
 using PublishingAssistant.Utilities;
 using NetLoc;
 using InDesign;
+using Font = System.Drawing.Font;
 #endregion
 
 namespace PublishingAssistant.PAForms

@@ -25,6 +25,7 @@ using System.Security;
 using System.Security.Cryptography;
 using System.Threading;
 using System.Windows.Forms;
+using OpenFileDialog = System.Windows.Forms.OpenFileDialog;
 
 namespace PublishingAssistant.PAForms
 {

@@ -28,6 +28,7 @@ using ParatextText = Paratext.Data;
 using SIL.Scripture;
 using System.ComponentModel;
 using PublishingAssistant.Extensions;
+using OpenFileDialog = System.Windows.Forms.OpenFileDialog;
 
 namespace PublishingAssistant.PAForms
 {

@@ -14,6 +14,7 @@ using Paratext.Base;
 using PtxUtils;
 using PublishingAssistant.Extensions;
 using PublishingAssistant.Utilities;
+using Color = System.Drawing.Color;
 
 
 namespace PublishingAssistant.PAForms

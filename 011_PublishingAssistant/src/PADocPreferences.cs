@@ -621,6 +621,9 @@ namespace PublishingAssistant
 			}
 		}
 
+		/// <summary>The body line (leading) under the name IDocPreferences gives it.</summary>
+		public double BodyLineSize => BodyLeading;
+
 		public double BodyLeadingInPoints
 		{
 			get

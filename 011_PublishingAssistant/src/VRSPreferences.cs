@@ -25,6 +25,7 @@ public class VRSPreferences : IDocumentHeaderPreferences, IDocPreferences
       // numbers shown.
       singleChapterBookHideChapterNumber = vrs.GetFromDictionaryOrNull("ppSingleChapterBookHideChapterNum")?.StartsWith("yes", StringComparison.InvariantCultureIgnoreCase) == true;
 			breakingChanges.LoadValues(vrs);
+      bookNameInfos = new DocBookNameData(vrs.GetFromDictionaryOrNull("ppBookNameInfos") ?? "");
       project = scr;
   }
 
@@ -34,6 +35,12 @@ public class VRSPreferences : IDocumentHeaderPreferences, IDocPreferences
   public string HeaderChapVerseSeparator { get; set; }
   public string HeaderBookChapterSeparator { get; set; }
   public bool BreakingChangeValue(BreakingChangesEnum breakingChange) => breakingChanges[breakingChange];
+  // IDocPreferences members: the specifications' book names; no document, so no job and no sizes in ruler units.
+  private DocBookNameData bookNameInfos;
+  DocBookNameData IDocPreferences.BookNameInfos { get => bookNameInfos; set => bookNameInfos = value; }
+  Job IDocPreferences.Job => null;
+  double IDocPreferences.BodyLineSize => throw new NotSupportedException("Specifications without a document have no sizes in ruler units.");
+  double IDocPreferences.ImageToCaptionSpace => throw new NotSupportedException("Specifications without a document have no sizes in ruler units.");
 	public bool ShowSingleChapterNumber(string id)
 	{
 		if (!singleChapterBookHideChapterNumber)

@@ -10,5 +10,12 @@ namespace PublishingAssistant.Interfaces
 		/// </summary>
 		bool BreakingChangeValue(BreakingChangesEnum breakingChange);
 
+		// What the callers of the interface read (008's CustomReferencgalviTecer, FigureAdjustmentsBase,
+		// IDUtilities.FitFrame*ToText; the VB ClsDocPreferences implements the first three).
+		double BodyLineSize { get; }
+		DocBookNameData BookNameInfos { get; set; }
+		double ImageToCaptionSpace { get; }
+		Job Job { get; }
+
 	}
 }

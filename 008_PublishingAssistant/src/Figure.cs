@@ -174,10 +174,10 @@ namespace PublishingAssistant
 			// but to check for still-to-be-considered paths we have to adjust for case sensitive linux
 			var pathsConsideredAlready = new List<string>();
 			// if the user has checked our debug setting and given a folder for debugging images, put that image in.
-			if (PAGlobal.AppSettings.UseOptionalFiguresFolder)
-				AddCandidates(pathsConsideredAlready, candidatesAndResolutions, nameCandidates, PAGlobal.AppSettings.OptionalFiguresFolder);
+			if (PAGlobal.AppSettings.UseOptionalIllustrationsFolder)
+				AddCandidates(pathsConsideredAlready, candidatesAndResolutions, nameCandidates, PAGlobal.AppSettings.OptionalIllustrationsFolder);
 			// also do it for job-specified options, which can be set under the TOOLS menu.
-			AddCandidates(pathsConsideredAlready, candidatesAndResolutions, nameCandidates, _job.AdjustmentProps.OptionalFiguresFolder);
+			AddCandidates(pathsConsideredAlready, candidatesAndResolutions, nameCandidates, _job.AdjustmentProps.OptionalIllustrationsFolder);
 			// these locations are hard-coded, case insensitive because, hey, it's Windows...(?)
 			AddCandidates(pathsConsideredAlready, candidatesAndResolutions, nameCandidates, Path.Combine(scrTextFolder, "Local", "figures"));
 			AddCandidates(pathsConsideredAlready, candidatesAndResolutions, nameCandidates, Path.Combine(scrTextFolder, "figures"));

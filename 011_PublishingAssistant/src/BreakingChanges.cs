@@ -263,6 +263,7 @@ public class ApplicationSettings
     public bool AutoColumnBalance;
     public bool PreferShrinkFirst;
     public bool AutoAdjustImages;
+    public bool AttemptOpenCorrectIDVersion; // from 008's ApplicationSettings (IDUtilities and the VB read it)
     public string InterfaceLanguageId;
     public string OptionalIllustrationsFolder = "";
     public bool ShowSILGraphiteComposer;
@@ -398,6 +399,7 @@ public class ApplicationSettings
         AutoColumnBalance = GetSetting("Current", "AutoColumnBalance", "1") == "1";
         PreferShrinkFirst = GetSetting("Current", "PreferShrinkFirst", "1") == "1";
         AutoAdjustImages = GetSetting("Current", "AutoAdjustImages", "1") == "1";
+        AttemptOpenCorrectIDVersion = GetSetting("Current", "AttemptOpenCorrectIDVersion", "1") == "1";
         InterfaceLanguageId = GetSetting("Current", "InterfaceLanguageId", "en");
         ShowSILGraphiteComposer = GetSetting("Current", "ShowSILGraphiteComposer", "1") == "1";
         UseOptionalIllustrationsFolder = GetSetting("Current", "UseOptionalIllustrationsFolder", "0") == "1";
@@ -427,6 +429,7 @@ public class ApplicationSettings
         AutoColumnBalance = true;
         PreferShrinkFirst = true;
         AutoAdjustImages = true;
+        AttemptOpenCorrectIDVersion = true;
         InterfaceLanguageId = "en";
         ShowSILGraphiteComposer = true;
         UseOptionalIllustrationsFolder = false;
@@ -450,6 +453,7 @@ public class ApplicationSettings
         SaveSetting("Current", "AutoColumnBalance", AutoColumnBalance ? "1" : "0");
         SaveSetting("Current", "PreferShrinkFirst", PreferShrinkFirst ? "1" : "0");
         SaveSetting("Current", "AutoAdjustImages", AutoAdjustImages ? "1" : "0");
+        SaveSetting("Current", "AttemptOpenCorrectIDVersion", AttemptOpenCorrectIDVersion ? "1" : "0");
         SaveSetting("Current", "AutomaticUpdates", AutomaticUpdates ? "1" : "0");
         SaveSetting("Current", "ShowHelpTexts", ShowHelpTexts ? "1" : "0");
         SaveSetting("Current", "EnableToolbarShortcuts", EnableToolbarShortcuts ? "1" : "0");

@@ -608,6 +608,7 @@ namespace PublishingAssistant
 	/// </summary>
 	public static class IDRegionRegistry
 	{
+		public static bool UserRefused = false; // as 008's IDRegionRegistry (IDUtilities and the VB read it)
 		/// <summary>
 		/// We won't easily be able to change the Middle Eastern ID Region setting in the Registry
 		/// from being attempted in OpenInDesign(), so we need to give users the chance to switch to

@@ -5,8 +5,9 @@ using Paratext.Data.Encodings;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class FileUtilities
+	public static partial class FileUtilities
 	{
+#if false // repeat: in 011's FileUtilities
 		/// <summary>
 		/// Reads a text file.  This version handles UTF-8 files which have had their BOM removed.
 		/// </summary>
@@ -31,12 +32,15 @@ namespace PublishingAssistant.Utilities
 			}
 			return false;
 		}
+#endif
 
+#if false // repeat: in 011's FileUtilities
 		public static long GetFileSize(string filename)
 		{
 			FileInfo fi = new FileInfo(filename);
 			return fi.Length;
 		}
+#endif
 
 		// Read a text file assumong UTF-16 encoding
 		public static bool MyReadFileUnicode(string fileName, ref string returnText)
@@ -55,6 +59,7 @@ namespace PublishingAssistant.Utilities
 			return false;
 		}
 
+#if false // repeat: in 011's FileUtilities
 		public static void SafeDelete(string fileName)
 		{
 			if (File.Exists(fileName))
@@ -62,7 +67,9 @@ namespace PublishingAssistant.Utilities
 				File.Delete(fileName);
 			}
 		}
+#endif
 
+#if false // repeat: in 011's FileUtilities
 		/// <summary>
 		/// Overwrites output. If output is the same path as an input, the input is truncated before
 		/// it is read.
@@ -88,7 +95,9 @@ namespace PublishingAssistant.Utilities
 				}
 			}
 		}
+#endif
 
+#if false // repeat: in 011's FileUtilities
 		/// <summary>
 		/// Returns name2 without checking that it exists.
 		/// </summary>
@@ -96,5 +105,6 @@ namespace PublishingAssistant.Utilities
 		{
 			return File.Exists(name1) ? name1 : name2;
 		}
+#endif
 	}
 }

@@ -12,24 +12,42 @@ using NetLoc;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class PathUtilities
+	public static partial class PathUtilities
 	{
 		private static string writableDataPath;
+#if false // repeat: in 011's PathUtilities
 		private static string defaultFilesFolder;
+#endif
+#if false // repeat: in 011's PathUtilities
 		private const string TEMP_IMAGE_DATA_PATH = "tmp_image";
+#endif
 
 		public const string PA_JOBS_DIRECTORY = "InDesign";
 		public const string PA7_JOBS_SUBDIRECTORY = "PA7";
+#if false // repeat: in 011's PathUtilities
 		public const string POD_SPEC_FILE_NAME = "PODSpecs.xml";
+#endif
+#if false // repeat: in 011's PathUtilities
 		public const string POD_SUBMISSION_DIRECTORY_PREFIX = "POD_";
+#endif
+#if false // repeat: in 011's PathUtilities
 		private const string POD_SUBMISSION_COVER_PREFIX = "ZZCVR - ";
+#endif
+#if false // repeat: in 011's PathUtilities
 		private const string RELEASE_STAGE_FILE_NAME = "ReleaseStage.txt";
+#endif
 		private const string APP_NAME_FOLDER = "PublishingAssistant61";
+#if false // repeat: in 011's PathUtilities
 		public const string JOB_SPECS_INI_FILE = "JobSpecs5.ini";
+#endif
 		private const string OLD_JOB_SPECS_INI_FILE = "JobSpecs.ini";
+#if false // repeat: in 011's PathUtilities
 		public const string JOB_ADJ_PROPS_INI_FILE = "AdjustmentProps.ini";
+#endif
 		private const string JOB_IMPORT_FOLDER_NAME = "Import";
+#if false // repeat: in 011's PathUtilities
 		public const string PA_PROJECT_SETTINGS_FILE = "PAProjectSettings.xml";
+#endif
 
 		#region Properties
 
@@ -71,12 +89,14 @@ namespace PublishingAssistant.Utilities
 
 		#endregion Properties
 
+#if false // repeat: in 011's PathUtilities
 		public static string GetTempImagePath(string imageName)
 		{
 			string dir = Path.Combine(WritableDataPath, TEMP_IMAGE_DATA_PATH);
 			Directory.CreateDirectory(dir);
 			return Path.Combine(dir, imageName);
 		}
+#endif
 
 		public static string GetTempImagePath()
 		{
@@ -85,6 +105,7 @@ namespace PublishingAssistant.Utilities
 			return dir;
 		}
 
+#if false // repeat: in 011's PathUtilities
 		/// <returns>true if successful</returns>
 		public static bool CreateFolder(string filespec)
 		{
@@ -100,13 +121,16 @@ namespace PublishingAssistant.Utilities
 				return false;
 			}
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		public static string AppPath
 		{
 			// Under the test runner the base directory is mapped onto the tests folder, so AppPath
 			// resolves to the same place that tests expect.
 			get { return AppDomain.CurrentDomain.BaseDirectory.Replace("PublishingAssistant\\HelperClasses.Tests", "PublishingAssistant.Tests"); }
 		}
+#endif
 
 		/// <summary>
 		/// Returns the storage path for general PublishingAssistant data for the given project.
@@ -166,6 +190,7 @@ namespace PublishingAssistant.Utilities
 			return GetImportPath(project.Name, jobName);
 		}
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// Returns the path for the InDesign document used to assemble this PA Job.
 		/// </summary>
@@ -173,12 +198,16 @@ namespace PublishingAssistant.Utilities
 		{
 			return Path.Combine(GetJobPath(project, jobName), jobName + ".indb");
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		public static string GetPT7XJobPath(Paratext7ProjectInfo pt7XProject, string jobName)
 		{
 			return Path.Combine(pt7XProject.Directory, PA_JOBS_DIRECTORY, jobName);
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// Path to release stage file.
 		/// </summary>
@@ -186,7 +215,9 @@ namespace PublishingAssistant.Utilities
 		{
 			return Path.Combine(WritableDataPath, RELEASE_STAGE_FILE_NAME);
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// This reads the cached field, not WritableDataPath, so it is null unless the property has
 		/// already been read once.
@@ -195,7 +226,9 @@ namespace PublishingAssistant.Utilities
 		{
 			return Path.Combine(writableDataPath, "tempDoc.indd");
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// This also reads the cached field directly. Only ".indd" is replaced; any other name
 		/// keeps its extension, e.g. "Job.indd" becomes "Job.idml".
@@ -207,6 +240,7 @@ namespace PublishingAssistant.Utilities
 			var idmlFileName = fileName.Replace(".indd", ".idml");
 			return Path.Combine(tempIdmlFolder, idmlFileName);
 		}
+#endif
 
 		public static string GetBackupFolder(string jobPath)
 		{
@@ -215,6 +249,7 @@ namespace PublishingAssistant.Utilities
 			return bakFolder;
 		}
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// Returns the path for the submission directory.
 		/// </summary>
@@ -222,7 +257,9 @@ namespace PublishingAssistant.Utilities
 		{
 			return Path.Combine(GetJobPath(project, paJobName), POD_SUBMISSION_DIRECTORY_PREFIX + podSubmissionName);
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// Returns the full path to the cover document for this POD Submission
 		/// </summary>
@@ -230,7 +267,9 @@ namespace PublishingAssistant.Utilities
 		{
 			return Path.Combine(GetJobPath(project, paJobName), POD_SUBMISSION_COVER_PREFIX + podSubmissionName + ".indd");
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// Returns the full path to the spec file for this POD Submission
 		/// </summary>
@@ -238,6 +277,7 @@ namespace PublishingAssistant.Utilities
 		{
 			return Path.Combine(GetSubmissionDirectory(project, paJobName, podSubmissionName), POD_SPEC_FILE_NAME);
 		}
+#endif
 
 		/// <summary>
 		/// The checks run in order and stop at the first that fails: empty, then a trailing space,
@@ -319,6 +359,7 @@ namespace PublishingAssistant.Utilities
 			return GetJobSpecsFile(GetJobPath(project, jobName), backwardsCompatible);
 		}
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// Returns the folder holding the default files.
 		/// Throws if the default files are missing.
@@ -355,7 +396,9 @@ namespace PublishingAssistant.Utilities
 				return defaultFilesFolder;
 			}
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// The source subfolder is used only when "PublishingAssistant" appears after position 0 in
 		/// appPath and that folder exists; otherwise defaultPath is returned.
@@ -374,6 +417,7 @@ namespace PublishingAssistant.Utilities
 			}
 			return sFolder;
 		}
+#endif
 
 		/// <summary>
 		/// This method gets the project name from a full path.
@@ -393,6 +437,7 @@ namespace PublishingAssistant.Utilities
 			return projectAndMore;
 		}
 
+#if false // repeat: in 011's PathUtilities
 		/// <summary>
 		/// This method gets the job name from a full path.
 		/// See the comment on method GetJobPath(project, job)
@@ -413,25 +458,32 @@ namespace PublishingAssistant.Utilities
 			}
 			return jobNameAndMore;
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		public static string GetPAProjectSettingsPath(ScrText project)
 		{
 			return GetPAProjectSettingsPath(project.Directory);
 		}
+#endif
 
+#if false // repeat: in 011's PathUtilities
 		public static string GetPAProjectSettingsPath(string scrTextDirectory)
 		{
 			return Path.Combine(scrTextDirectory, PA_PROJECT_SETTINGS_FILE);
 		}
+#endif
 
 		public static bool ValidJobName(string newJobName)
 		{
 			// Only printable ASCII from space to '~' is allowed. An empty name also matches.
 			return Regex.IsMatch(newJobName, "^[ -~]*$");
 		}
+#if false // repeat: in 011's PathUtilities
 		public static string GetRegistrationPath()
 		{
 			return Path.Combine(ParatextInfo.AppDataFolder, "RegistrationInfo.xml");
 		}
+#endif
 	}
 }

@@ -4,7 +4,7 @@ using NetLoc;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class StringUtilities
+	public static partial class StringUtilities
 	{
 		/// <summary>
 		/// Returns baseString with prefix added at the start, unless baseString
@@ -70,6 +70,7 @@ namespace PublishingAssistant.Utilities
 			return returnValue;
 		}
 
+#if false // repeat: in 011's StringUtilities
 		/// <summary>
 		/// Left mimics the VB6/VBScript Left$() function.
 		/// </summary>
@@ -91,6 +92,8 @@ namespace PublishingAssistant.Utilities
 				return s.Substring(0, s.Length + length);
 			return "";
 		}
+#endif
+#if false // repeat: in 011's StringUtilities
 		/// <summary>
 		/// Right mimics the VB6/VBScript right$() function.
 		/// </summary>
@@ -112,7 +115,9 @@ namespace PublishingAssistant.Utilities
 				return s.Substring(-length);
 			return "";
 		}
+#endif
 
+#if false // repeat: in 011's StringUtilities
 		public static string TruncateString(string s, int maxLength)
 		{
 			if (s.Length <= maxLength)
@@ -121,7 +126,9 @@ namespace PublishingAssistant.Utilities
 			// Substring throw.
 			return s.Substring(0, maxLength - 3) + "...";
 		}
+#endif
 
+#if false // repeat: in 011's StringUtilities
 		//NextLine does the following:
 		//1)  finds the index of the first line break
 		//2)  trims off the delimeter from the text
@@ -136,6 +143,7 @@ namespace PublishingAssistant.Utilities
 		{
 			return NextDelimiter(ref lines, "\r\n");
 		}
+#endif
 
 		public static string NextDelimiter(ref string s, String delimiter)
 		{
@@ -149,6 +157,7 @@ namespace PublishingAssistant.Utilities
 			return cur;
 		}
 
+#if false // repeat: in 011's StringUtilities
 		public static string FormatBuildStage(int revision)
 		{
 			// Build numbers 0–49 show "Alpha", 50–99 "Beta", and 100 and up show no stage.
@@ -158,7 +167,9 @@ namespace PublishingAssistant.Utilities
 				return Localizer.Str("Beta") + " ";
 			return ""; // Released version
 		}
+#endif
 
+#if false // repeat: in 011's StringUtilities
 		/// <summary>
 		/// Creates a QuasiHex string from a regular string. Replaces Page End, Tab, and Right Align Tab
 		/// (0018, 0009, 0008, resp) with corresponding strings for display and log results.
@@ -180,7 +191,9 @@ namespace PublishingAssistant.Utilities
 	
 			return sr;
 		}
+#endif
 
+#if false // repeat: in 011's StringUtilities
 		/// <summary>
 		/// Creates Hex '0000' representation of string.
 		/// </summary>
@@ -197,7 +210,10 @@ namespace PublishingAssistant.Utilities
 
 			return sr;
 		}
+#endif
 
+#if false // repeat: in 011's StringUtilities
 		public const string DEGREE = "°";
+#endif
 	}
 }

@@ -11,17 +11,26 @@ using NetLoc;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class TaggedTextUtilities
+	public partial class TaggedTextUtilities
 	{
+#if false // repeat: in 011's TaggedTextUtilities
 		/// <summary>
         /// This constant indicates that sText is a valid InDesign TaggedText stream,
         /// and also that this tells InDesign what code page to expect/use when
         /// parsing the stream.
 		/// </summary>
 		public const string TAGGED_TEXT_UNICODE_DEF = "<UNICODE-WIN>";
+#endif
+#if false // repeat: in 011's TaggedTextUtilities
         public const string HIDDEN_RUBY_CONDITION_NAME = "HiddenRuby";
+#endif
+#if false // repeat: in 011's TaggedTextUtilities
         public const string HIDDEN_ATTRIBUTE_CONDITION_NAME = "HiddenAttribute";
+#endif
+#if false // repeat: in 011's TaggedTextUtilities
         public const string HIDDEN_MILESTONE_CONDITION_NAME = "HiddenMilestone";
+#endif
+#if false // repeat: in 011's TaggedTextUtilities
         public static string RemoveTaggedTextFormatting(string text)
         {
             // Strips the header only when it is followed by CRLF; every other <...> tag is then
@@ -32,7 +41,9 @@ namespace PublishingAssistant.Utilities
             }
             return Regex.Replace(text, "<[^<>]*>", "");
         }
+#endif
 
+#if false // repeat: in 011's TaggedTextUtilities
         public static List<string> GetCatsInIdString(string str)
         {
             List<string> catList = new List<string>();
@@ -46,7 +57,9 @@ namespace PublishingAssistant.Utilities
             }
             return catList;
         }
+#endif
 
+#if false // repeat: in 011's TaggedTextUtilities
         public static string GetCategoryName(string note)
         {
             string catName = "";
@@ -55,7 +68,9 @@ namespace PublishingAssistant.Utilities
                 catName = m.Groups[2].ToString().Trim();
             return catName;
         }
+#endif
 
+#if false // repeat: in 011's TaggedTextUtilities
         public static string GetNoteType(string noteText)
         {
             int startPosition = 0;
@@ -67,7 +82,9 @@ namespace PublishingAssistant.Utilities
             // digit the whole string is returned.
             return noteText.Substring(0, startPosition);
         }
+#endif
 
+#if false // repeat: in 011's TaggedTextUtilities
         public static string GetNoteId(string noteText)
         {
             int startPosition = 0;
@@ -85,7 +102,9 @@ namespace PublishingAssistant.Utilities
             // returns "".
             return noteText.Substring(startPosition, endPosition - startPosition);
         }
+#endif
 
+#if false // repeat: in 011's TaggedTextUtilities
         public static void ConcatTaggedTextFiles(string input1, string input2, string output)
         {
             string text1 = File.ReadAllText(input1, Encoding.Unicode);
@@ -117,9 +136,11 @@ namespace PublishingAssistant.Utilities
 
             File.WriteAllText(output, text1, Encoding.Unicode);
         }
+#endif
 
         #region Find href and anchors in text
 
+#if false // repeat: in 011's TaggedTextUtilities
         /// <summary>
         /// This finds the position of each anchor (<Anchor:link-id="1234">) in the text &
         /// returns a Dictionary with the link-id and position of each one found
@@ -175,6 +196,8 @@ namespace PublishingAssistant.Utilities
             }
             return (idList);
         }
+#endif
+#if false // repeat: in 011's TaggedTextUtilities
         /// <summary>
         /// This adds the anchor definitions to the end of the text from the Dictionary
         /// </summary>
@@ -195,6 +218,7 @@ namespace PublishingAssistant.Utilities
             }
             return (text);
         }
+#endif
 
         #endregion Find href and anchors in text
 
@@ -227,6 +251,7 @@ namespace PublishingAssistant.Utilities
 			return sb.ToString();
 		}
 
+#if false // repeat: in 011's TaggedTextUtilities
         public static string[] GetChapterLabels(string bookText, bool verbose)
         {
             List<string> chapterLabelCache = new List<string>();
@@ -283,8 +308,11 @@ namespace PublishingAssistant.Utilities
             }
             return (chapterLabelCache.ToArray());
         }
+#endif
 
+#if false // repeat: in 011's TaggedTextUtilities
 		public static string[] XT_MARKERS = new string[] {"xt", "xdc", "xnt", "xot"};
+#endif
 
 		#endregion Layout of Splitter
 

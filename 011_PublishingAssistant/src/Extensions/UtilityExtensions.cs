@@ -136,6 +136,9 @@ namespace PublishingAssistant
 		// StringUtilities
 		public static string EnsureNotStartsWith(this string baseString, string prefix, StringComparison stringComparison = StringComparison.Ordinal) => PublishingAssistant.Utilities.StringUtilities.EnsureNotStartsWith(baseString, prefix, stringComparison);
 		public static string EnsureNotEndsWith(this string baseString, string suffix, StringComparison stringComparison = StringComparison.Ordinal) => PublishingAssistant.Utilities.StringUtilities.EnsureNotEndsWith(baseString, suffix, stringComparison);
+		public static string EnsureEndsWith(this string baseString, string suffix, StringComparison stringComparison) => PublishingAssistant.Utilities.StringUtilities.EnsureEndsWith(baseString, suffix, stringComparison);
+		// TaggedTextUtilities
+		public static string UnescapeIdStrings(this string text) => PublishingAssistant.Utilities.TaggedTextUtilities.UnescapeIdStrings(text);
 		public static string Left(this string s, int length) => PublishingAssistant.Utilities.StringUtilities.Left(s, length);
 		public static string TruncateString(this string s, int maxLength) => PublishingAssistant.Utilities.StringUtilities.TruncateString(s, maxLength);
 		public static string ToHexString(this string s) => PublishingAssistant.Utilities.StringUtilities.ToHexString(s);

@@ -11,7 +11,7 @@ using PtxUtils;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class FileUtilities
+	public static partial class FileUtilities
 	{
 		public static bool MyReadFile(string fileSpecification, out string returnText, StringEncoder fileEncoding)
 		{

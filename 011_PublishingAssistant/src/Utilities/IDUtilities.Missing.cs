@@ -408,7 +408,7 @@ namespace PublishingAssistant.Utilities
 				return true;
 			if (PAGlobal.IDVersion?.ReleaseName == docPrefs.RequiredIDVersion)
 				return true;
-			if (UI.TestMode || adjustmentProps.DontAskDifferentIdVersion)
+			if (UI.TestMode || adjustmentProps.DoNotAskDifferentIdVersion)
 				return true;
 			using (var warning = new WarningForm())
 			{
@@ -418,7 +418,7 @@ namespace PublishingAssistant.Utilities
 				warning.ShowDialog();
 				bool result = warning.UserResponse == DialogResult.Yes;
 				if (result && warning.DoNotTellAgain)
-					adjustmentProps.DontAskDifferentIdVersion = true;
+					adjustmentProps.DoNotAskDifferentIdVersion = true;
 				return result;
 			}
 		}

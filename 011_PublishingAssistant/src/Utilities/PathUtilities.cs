@@ -9,7 +9,7 @@ using System.Windows.Forms;
 
 namespace PublishingAssistant.Utilities
 {
-    public class PathUtilities
+    public partial class PathUtilities
     {
         private static string writableDataDirectory = null;
         private static string defaultFilesFolder = null;

@@ -7,7 +7,7 @@ using PtxUtils;
 
 namespace PublishingAssistant.Utilities
 {
-    public static class StringUtilities
+    public static partial class StringUtilities
     {
         /// <summary>
         /// Import form wraps the joiner in a character-style tag; export uses the bare U+2060.

@@ -15,7 +15,7 @@ using Paratext.Data;
 
 namespace PublishingAssistant.Utilities
 {
-	public class TaggedTextUtilities
+	public partial class TaggedTextUtilities
 	{
 		public const string TAGGED_TEXT_UNICODE_DEF = "<UNICODE-WIN>";
 		public const string RUBY_START_MARKER = "Ruby:Markup:Start";

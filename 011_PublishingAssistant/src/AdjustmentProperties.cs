@@ -72,6 +72,7 @@ namespace PublishingAssistant
 			// Unlike the Allow switches, this flag is on only for the exact string "1"; any other
 			// value leaves it off.
 			doNotAskDifferentIdVersion = propertiesFile.Read("JobPrefs", "DoNotAskDifferentIdVersion", "0") == "1";
+			dontAskWRComposerBug = propertiesFile.Read("JobPrefs", "DontAskWRComposerBug", "0") == "1";
 		}
 
 		public bool AllowWordSpacing
@@ -225,6 +226,18 @@ namespace PublishingAssistant
 				// is, including an empty string.
 				propertiesFile.Write("JobPrefs", "OptionalIllustrationsFolder", optionalIllustrationsFolder);
 				propertiesFile.Save();
+			}
+		}
+
+		// As 008's AdjustmentProperties (the VB job specifications form reads and sets it).
+		private bool dontAskWRComposerBug;
+		public bool DontAskWRComposerBug
+		{
+			get { return dontAskWRComposerBug; }
+			set
+			{
+				dontAskWRComposerBug = value;
+				WritePropertiesFile("JobPrefs", "DontAskWRComposerBug", dontAskWRComposerBug);
 			}
 		}
 

@@ -21,11 +21,11 @@ namespace PublishingAssistant
 		/// With createNew the section is created empty; otherwise the settings file must already
 		/// exist or InvalidPADataException is thrown.
 		/// </summary>
-		public JobSpecs(string jobName, Paratext.Data.ScrText scrText, bool createNew)
+		public JobSpecs(string jobName, Paratext.Data.ScrText scrText, bool createNew = false, string jobSpecsFilename = "")
         {
 			this.jobName = jobName;
 			this.scrText = scrText;
-			var iniPath = GetJobSpecsPath(scrText, jobName);
+			var iniPath = jobSpecsFilename == "" ? GetJobSpecsPath(scrText, jobName) : jobSpecsFilename;
 			paIniFile = new IniFile(iniPath);
 			if (createNew)
 			{
@@ -196,6 +196,14 @@ namespace PublishingAssistant
 		public void SaveIni()
         {
 			paIniFile.Save();
+        }
+
+        /// <summary>As 008's: writes every key of vrs, then saves (the VB job specifications form passes a NameValueCollection).</summary>
+        public void SaveSpecs(System.Collections.Specialized.NameValueCollection vrs)
+        {
+            for (int i = 0; i < vrs.Count; i++)
+                paIniFile.Write("TypesettingSpecs", vrs.GetKey(i), vrs[i]);
+            SaveIni();
         }
 
         public void SaveSpecs(Dictionary<string, string> vrs)

@@ -81,7 +81,7 @@ Partial Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppColumnGutterRuleTopOffset_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppColumnGutterRuleTopOffset_Click(sender As Object, e As EventArgs) Handles LabelppColumnGutterRuleTopOffset.Click
         ShowLabelHelp(sender)
     End Sub
 
@@ -125,7 +125,7 @@ Partial Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppSpacingTitleCenteredChapterMarginBottom_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppSpacingTitleCenteredChapterMarginBottom_Click(sender As Object, e As EventArgs) Handles LabelppSpacingTitleCenteredChapterMarginBottom.Click
         ShowLabelHelp(sender)
     End Sub
 
@@ -242,31 +242,31 @@ Partial Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppAlignTitleSubSection_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppAlignTitleSubSection_Click(sender As Object, e As EventArgs) Handles LabelppAlignTitleSubSection.Click
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppFontTitleSubSectionSize_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppFontTitleSubSectionSize_Click(sender As Object, e As EventArgs) Handles LabelppFontTitleSubSectionSize.Click
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppSpacingTitleSubSectionInterline_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppSpacingTitleSubSectionInterline_Click(sender As Object, e As EventArgs) Handles LabelppSpacingTitleSubSectionInterline.Click
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppSpacingTitleSubSectionMarginTop_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppSpacingTitleSubSectionMarginTop_Click(sender As Object, e As EventArgs) Handles LabelppSpacingTitleSubSectionMarginTop.Click
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppSpacingTitleSubSectionMarginBottom_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppSpacingTitleSubSectionMarginBottom_Click(sender As Object, e As EventArgs) Handles LabelppSpacingTitleSubSectionMarginBottom.Click
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppFontTitleSubSectionReferenceStyle_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppFontTitleSubSectionReferenceStyle_Click(sender As Object, e As EventArgs) Handles LabelppFontTitleSubSectionReferenceStyle.Click
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppFontTitleSubSectionReferenceSize_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppFontTitleSubSectionReferenceSize_Click(sender As Object, e As EventArgs) Handles LabelppFontTitleSubSectionReferenceSize.Click
         ShowLabelHelp(sender)
     End Sub
     ''' <summary>
@@ -445,13 +445,13 @@ Partial Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelHeaderLP_Click(sender As Object, e As EventArgs)
+    Private Sub LabelHeaderLP_Click(sender As Object, e As EventArgs) Handles LabelHeaderLP.Click
         ShowLabelHelp(sender)
     End Sub
-    Private Sub LabelHeaderRP_Click(sender As Object, e As EventArgs)
+    Private Sub LabelHeaderRP_Click(sender As Object, e As EventArgs) Handles LabelHeaderRP.Click
         ShowLabelHelp(sender)
     End Sub
-    Private Sub LabelFooter_Click(sender As Object, e As EventArgs)
+    Private Sub LabelFooter_Click(sender As Object, e As EventArgs) Handles LabelFooter.Click
         ShowLabelHelp(sender)
     End Sub
 
@@ -615,7 +615,7 @@ Partial Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppDiglotSecondaryProjectJob_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppDiglotSecondaryProjectJob_Click(sender As Object, e As EventArgs) Handles LabelppDiglotSecondaryProjectJob.Click
         ShowLabelHelp(sender)
     End Sub
 
@@ -667,7 +667,7 @@ Partial Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
-    Private Sub LabelppConcNumberOfColumns_Click(sender As Object, e As EventArgs)
+    Private Sub LabelppConcNumberOfColumns_Click(sender As Object, e As EventArgs) Handles LabelppConcNumberOfColumns.Click
         ShowLabelHelp(sender)
     End Sub
 
@@ -693,6 +693,35 @@ Partial Class FrmJobSpecifications
     ''' </summary>
     Private Sub labelSbPageLayoutDescription_Click(sender As Object, e As EventArgs) Handles labelSbPageLayoutDescription.Click
         ShowLabelHelp(sender)
+    End Sub
+
+    ''' <summary>
+    ''' The alignment tools' and custom layout's labels show their help the same way.
+    ''' </summary>
+    Private Sub HelpLabel_Click(sender As Object, e As EventArgs) Handles LabelCatImageFile.Click, LabelCatImageType.Click,
+            LabelUseStyles.Click, labelCatName.Click, LinkLabelASHBodyFrameHeight.Click, LinkLabelASHNoteFontsize.Click,
+            LinkLabelASHNoteLeading.Click, LinkLabelASHRecommendNewMargins.Click, LinkLabelASHRecommendReducedLeadingA.Click,
+            LinkLabelASHRecommendations.Click, LinkLabelASHRecommendedExpandLeadingA.Click, LinkLabelASHppFontSize.Click,
+            LinkLabelASHppMarginBottom.Click, LinkLabelASHppMarginTop.Click, LinkLabelASHppPageHeight.Click,
+            LinkLabelASHppSpacingInterline.Click, LinkLabelAlignmentHelperRunningHeaderSpaceBelow.Click,
+            LinkLabelBISBodyFrameHeight.Click, LinkLabelBISBottomBodyBaseline.Click, LinkLabelBISFootnoteBaselineLocation.Click,
+            LinkLabelBISLineCount.Click, LinkLabelBISLowestNotesBaseline.Click, LinkLabelBISMarginBottom.Click,
+            LinkLabelBISMarginTop.Click, LinkLabelBISNoteBaselinesDistanceFromBottomMargin.Click,
+            LinkLabelBISNoteFramesBottomInsetSpacing.Click, LinkLabelBISPageHeight.Click, LinkLabelBISSpacingInterline.Click,
+            LinkLabelNoteframeRuleLeading.Click, LinkLabelTTMTextBoxFontRunningHeaderSize.Click, LinkLabelppASHDescenderPadding.Click,
+            LinkLabelppASHNotePercentage.Click, LinkLabelppBottomInsetSpacing.Click, LinkLabelppEffectiveHeaderHeight.Click,
+            LinkLabelppMarginalVersesPoetryMarkers.Click, LinkLabelppMarginalVersesToShow.Click, LinkLabelppNoteFrameRuleLeading.Click
+        ShowLabelHelp(sender)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the help that SetLabelsTagData put in the label's Tag; a label without one shows its
+    ''' own text.
+    ''' </summary>
+    Private Shared Sub ShowLabelHelp(sender As Object)
+        Dim label = DirectCast(sender, Control)
+        Dim help As String = If(label.Tag Is Nothing, label.Text, label.Tag.ToString())
+        UI.TestableMessageBox(help, help, NetLoc.Localizer.Str("Help"), MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 End Class
 End Namespace

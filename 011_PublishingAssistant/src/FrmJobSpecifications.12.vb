@@ -43,19 +43,19 @@ Partial Public Class FrmJobSpecifications
 #End Region
 
 #Region "Heading >  Heading Text Fields"
-    Private Sub ppFontTitleSubSectionSize_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ppFontTitleSubSectionSize_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppFontTitleSubSectionSize.Leave
         UpdateMeasuringUnits()
     End Sub
-    Private Sub ppSpacingTitleSubSectionInterline_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ppSpacingTitleSubSectionInterline_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppSpacingTitleSubSectionInterline.Leave
         UpdateMeasuringUnits()
     End Sub
-    Private Sub ppSpacingTitleSubSectionMarginTop_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ppSpacingTitleSubSectionMarginTop_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppSpacingTitleSubSectionMarginTop.Leave
         UpdateMeasuringUnits()
     End Sub
-    Private Sub ppSpacingTitleSubSectionMarginBottom_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ppSpacingTitleSubSectionMarginBottom_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppSpacingTitleSubSectionMarginBottom.Leave
         UpdateMeasuringUnits()
     End Sub
-    Private Sub ppFontTitleSubSectionReferenceSize_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ppFontTitleSubSectionReferenceSize_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppFontTitleSubSectionReferenceSize.Leave
         UpdateMeasuringUnits()
     End Sub
 #End Region
@@ -100,6 +100,28 @@ Partial Public Class FrmJobSpecifications
     Private Sub ppSpacingGlyphScaleStretch_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ppSpacingGlyphScaleStretch.Leave
         UpdateMeasuringUnits()
     End Sub
+
+    ''' <summary>
+    ''' A spacing that is not a percentage keeps the focus; one outside its minimum and maximum is
+    ''' marked.
+    ''' </summary>
+    Private Sub ppSpacingWord_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ppSpacingWordBasic.Validating,
+            ppSpacingWordSquash.Validating, ppSpacingWordStretch.Validating
+        e.Cancel = Not ValidateNonNegativePercentage(sender, TabPageTextSpacing)
+        If Not e.Cancel Then ValidateWordSpacingDesired()
+    End Sub
+
+    Private Sub ppSpacingLetter_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ppSpacingLetterBasic.Validating,
+            ppSpacingLetterSquash.Validating, ppSpacingLetterStretch.Validating
+        e.Cancel = Not ValidatePercentage(sender, TabPageTextSpacing)
+        If Not e.Cancel Then ValidateLetterSpacingDesired()
+    End Sub
+
+    Private Sub ppSpacingGlyphScale_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ppSpacingGlyphScaleBasic.Validating,
+            ppSpacingGlyphScaleSquash.Validating, ppSpacingGlyphScaleStretch.Validating
+        e.Cancel = Not ValidateNonNegativePercentage(sender, TabPageTextSpacing)
+        If Not e.Cancel Then ValidateGlyphScalingDesired()
+    End Sub
 #End Region
 
 #Region "Header / Footer Fields"
@@ -140,9 +162,95 @@ Partial Public Class FrmJobSpecifications
     End Sub
 #End Region
 
+#Region "Basics and Headings Fields"
+    ''' <summary>
+    ''' A measurement that does not parse keeps the focus; a valid one gets its default unit.
+    ''' </summary>
+    Private Sub ppMeasurement_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ppColumnGutter.Leave, ppFontSize.Leave,
+            ppFontTitleCenteredChapterSize.Leave, ppFontTitleSectionSize.Leave, ppMarginBottom.Leave, ppMarginInside.Leave,
+            ppMarginOutside.Leave, ppMarginTop.Leave, ppPageHeight.Leave, ppPageWidth.Leave, ppSpacingInterline.Leave,
+            ppSpacingTitleCenteredChapterInterline.Leave, ppSpacingTitleSectionInterline.Leave, ppSpacingTitleSectionMarginTop.Leave,
+            ppTitleMainSize.Leave
+        If Not ValidateNonNegativeMeasurement(sender, ContainingTab(sender)) Then
+            DirectCast(sender, TextBox).Select()
+            Return
+        End If
+        UpdateMeasuringUnits()
+    End Sub
+
+    ''' <summary>
+    ''' The gutter rule may start above or end below the columns, so its offsets may be negative.
+    ''' </summary>
+    Private Sub ppColumnGutterRuleOffset_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ppColumnGutterRuleTopOffset.Leave,
+            ppColumnGutterRuleBottomOffset.Leave
+        If Not ValidateMeasurement(sender, TabPageBasics) Then
+            DirectCast(sender, TextBox).Select()
+            Return
+        End If
+        UpdateMeasuringUnits()
+    End Sub
+
+    Private Sub ppGlossaryCaller_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ppGlossaryCaller.Leave
+        ' The caller's font style applies only while there is a caller.
+        EnableDisableControls()
+    End Sub
+
+    ''' <summary>
+    ''' A separator holding an ordinary space normally wants a figure space, the width of a digit.
+    ''' </summary>
+    Private Sub ppRunningHeaderSeparator_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles ppRunningHeaderChapterVerseSeparator.Leave,
+            ppRunningHeaderConsecutiveSeparator.Leave, ppRunningHeaderNonConsecutiveSeparator.Leave, ppRunningHeaderNonConsecutiveSeparatorVerseOnly.Leave
+        Dim separator = DirectCast(sender, TextBox)
+        If Not separator.Text.Contains(" ") Then Return
+        If UI.TestableMessageBox("This separator contains a standard space but normally a figure space would be used. Would you like the space converted to a figure space?",
+                Localizer.Str("This separator contains a standard space but normally a figure space would be used. Would you like the space converted to a figure space?"),
+                Localizer.Str("Warning"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            separator.Text = separator.Text.Replace(" ", "figurespace")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A measurement entered without a unit gets the default unit that the help of its label names
+    ''' (see SetLabelsTagData), so the saved specifications say what they mean.
+    ''' </summary>
+    Private Sub UpdateMeasuringUnits()
+        Dim strUnits As String = Localizer.Str("(default units: {0})")
+        For Each box As TextBox In m_AllPPcontrols.Values.OfType(Of TextBox)()
+            Dim labels = Controls.Find("Label" & box.Name, True).Concat(Controls.Find("LinkLabel" & box.Name, True))
+            Dim help As String = If(labels.FirstOrDefault()?.Tag, "").ToString()
+            If help.EndsWith(String.Format(strUnits, "mm"), StringComparison.Ordinal) Then
+                box.Text = AddDefaultUnitIfNecessary(box.Text, MeasuringUnits.MuMillimeters)
+            ElseIf help.EndsWith(String.Format(strUnits, "pt"), StringComparison.Ordinal) Then
+                box.Text = AddDefaultUnitIfNecessary(box.Text, MeasuringUnits.MuPoints)
+            End If
+        Next
+    End Sub
+#End Region
+
 #End Region
 
 #Region "Alignment Tools Events"
+
+    Private Sub TabControlSpecs_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControlSpecs.SelectedIndexChanged
+        ChangeGuide(TabControlSpecs.SelectedIndex)
+        ' The alignment tools start from the values of the other tabs, so they are loaded afresh.
+        If TabControlSpecs.SelectedTab Is TabPageAlignmentHelper Then
+            ErrorUtils.IgnoreErrors("The tools show errors in their results; an exception now is unhelpful.",
+                                    Sub()
+                                        LoadTopMarginTab()
+                                        LoadBISTab()
+                                        LoadASHTab()
+                                    End Sub)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The help box follows the guide of the page shown: the specification tabs count from 0, the
+    ''' alignment tools' tabs from 10.
+    ''' </summary>
+    Private Sub ChangeGuide(page As Integer)
+        HelpBoxControlJobSpecs.OverrideFormName = Name & page.ToString(CultureInfo.InvariantCulture)
+    End Sub
 
     Private Sub TabControlAlignmentTools_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabControlAlignmentTools.SelectedIndexChanged
         ChangeGuide(TabControlAlignmentTools.SelectedIndex + 10)
@@ -254,13 +362,13 @@ Partial Public Class FrmJobSpecifications
         Dim totalDistanceFromPaperTop As Double
 
         'Units in millimeters for calculations
-        Dim distanceFromPaperTopToRunningHeaderTop As Double = ConvertStringValueToUnits(ppTTMMarginToTopOfHeaderOffset.Text, MeasuringUnits.millimeters, MeasuringUnits.millimeters)
-        Dim distanceFromRunningHeaderBottomToBodyTopOfFrame = ConvertStringValueToUnits(TextBoxTTMRunningHeaderSpaceBelow.Text, MeasuringUnits.points, MeasuringUnits.millimeters)
+        Dim distanceFromPaperTopToRunningHeaderTop As Double = ConvertStringValueToUnits(ppTTMMarginToTopOfHeaderOffset.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
+        Dim distanceFromRunningHeaderBottomToBodyTopOfFrame = ConvertStringValueToUnits(TextBoxTTMRunningHeaderSpaceBelow.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
         ' A zero space below falls back to the body interline spacing.
         If distanceFromRunningHeaderBottomToBodyTopOfFrame = 0 Then
-            distanceFromRunningHeaderBottomToBodyTopOfFrame = ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.points, MeasuringUnits.millimeters)
+            distanceFromRunningHeaderBottomToBodyTopOfFrame = ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
         End If
-        Dim heightOfRunningHeaderText As Double = ConvertStringValueToUnits(TextBoxTTMFontRunningHeaderSize.Text, MeasuringUnits.points, MeasuringUnits.millimeters)
+        Dim heightOfRunningHeaderText As Double = ConvertStringValueToUnits(TextBoxTTMFontRunningHeaderSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
         Dim effectiveTextHeight As Double
 
         ' An empty value or exactly "0 pt" counts as unset and is replaced by the 0.7 em default.
@@ -271,8 +379,8 @@ Partial Public Class FrmJobSpecifications
             If ppTTMEffectiveHeaderHeight.Text.ToLowerInvariant.Contains("em") Then
                 effectiveTextHeight = heightOfRunningHeaderText * ParseDouble(ppTTMEffectiveHeaderHeight.Text.Replace("em", ""))
             Else
-                effectiveTextHeight = ConvertStringValueToUnits(ppTTMEffectiveHeaderHeight.Text, MeasuringUnits.points, MeasuringUnits.millimeters)
-                UpdateDefaultUnitsInTextBox(ppTTMEffectiveHeaderHeight, MeasuringUnits.points)
+                effectiveTextHeight = ConvertStringValueToUnits(ppTTMEffectiveHeaderHeight.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
+                UpdateDefaultUnitsInTextBox(ppTTMEffectiveHeaderHeight, MeasuringUnits.MuPoints)
             End If
         Else
             ppTTMEffectiveHeaderHeight.Text = "0.7 em"
@@ -283,10 +391,10 @@ Partial Public Class FrmJobSpecifications
         ' text height, plus the gap down to the body frame.
         totalDistanceFromPaperTop = distanceFromPaperTopToRunningHeaderTop + distanceFromRunningHeaderBottomToBodyTopOfFrame + effectiveTextHeight
 
-        TextBoxppMarginToTopOfHeaderOffsetInUnits.Text = ConvertStringValueToMeasurementSystemAsFormattedString(distanceFromPaperTopToRunningHeaderTop, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
-        TextBoxTTMRunningHeaderSpaceBelowInUnits.Text = ConvertStringValueToMeasurementSystemAsFormattedString(distanceFromRunningHeaderBottomToBodyTopOfFrame, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
-        TextBoxppEffectiveHeaderHeightInUnits.Text = ConvertStringValueToMeasurementSystemAsFormattedString(effectiveTextHeight, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
-        TextBoxTTMTotalTopMargin.Text = ConvertStringValueToMeasurementSystemAsFormattedString(totalDistanceFromPaperTop, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
+        TextBoxppMarginToTopOfHeaderOffsetInUnits.Text = ConvertStringValueToMeasurementSystemAsFormattedString(distanceFromPaperTopToRunningHeaderTop, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
+        TextBoxTTMRunningHeaderSpaceBelowInUnits.Text = ConvertStringValueToMeasurementSystemAsFormattedString(distanceFromRunningHeaderBottomToBodyTopOfFrame, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
+        TextBoxppEffectiveHeaderHeightInUnits.Text = ConvertStringValueToMeasurementSystemAsFormattedString(effectiveTextHeight, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
+        TextBoxTTMTotalTopMargin.Text = ConvertStringValueToMeasurementSystemAsFormattedString(totalDistanceFromPaperTop, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
 
         TextBoxProposedTopMargin.Text = TextBoxTTMTotalTopMargin.Text
         TextBoxTTMCurrentTopMargin.Text = ppMarginTop.Text
@@ -298,11 +406,11 @@ Partial Public Class FrmJobSpecifications
     ''' </summary>
     Private Sub UpdateBISTabCalculations()
         'All measurements in millimeters
-        Dim bodyFrameHeight As Double = ConvertStringValueToUnits(TextBoxBISPageHeight.Text, MeasuringUnits.millimeters, MeasuringUnits.millimeters) - (ConvertStringValueToUnits(TextBoxBISMarginTop.Text, MeasuringUnits.millimeters, MeasuringUnits.millimeters) + ConvertStringValueToUnits(TextBoxBISMarginBottom.Text, MeasuringUnits.millimeters, MeasuringUnits.millimeters))
+        Dim bodyFrameHeight As Double = ConvertStringValueToUnits(TextBoxBISPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) - (ConvertStringValueToUnits(TextBoxBISMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) + ConvertStringValueToUnits(TextBoxBISMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters))
         ' A zero height leaves the previous results on screen. A negative height passes this
         ' check.
         If bodyFrameHeight = 0 Then Return
-        Dim interlineSpacing As Double = ConvertStringValueToUnits(TextBoxBISSpacingInterline.Text, MeasuringUnits.millimeters, MeasuringUnits.millimeters)
+        Dim interlineSpacing As Double = ConvertStringValueToUnits(TextBoxBISSpacingInterline.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 
         ' Int drops the partial line, so only whole lines count. Example: 203 mm / 5 mm gives 40
         ' lines.
@@ -311,7 +419,7 @@ Partial Public Class FrmJobSpecifications
         Dim lowestNotesBaseline As Double
 
         ' A bare number here is read as points, while the other BIS inputs default to millimeters.
-        Dim offsetFromBodyBaseline = ConvertStringValueToUnits(ppBISFootnoteBaselineOffset.Text, MeasuringUnits.points, MeasuringUnits.millimeters)
+        Dim offsetFromBodyBaseline = ConvertStringValueToUnits(ppBISFootnoteBaselineOffset.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
 
         lowestNotesBaseline = bottomBodyBaseline + offsetFromBodyBaseline
 
@@ -324,13 +432,13 @@ Partial Public Class FrmJobSpecifications
         ' −0.706 mm and the inset at 0.
         If noteFramesBottomInsetSpacing < 0 Then noteFramesBottomInsetSpacing = 0
 
-        TextBoxBISBodyFrameHeight.Text = ConvertStringValueToMeasurementSystemAsFormattedString(bodyFrameHeight, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISBodyFrameHeightUnits.Text))
+        TextBoxBISBodyFrameHeight.Text = ConvertStringValueToMeasurementSystemAsFormattedString(bodyFrameHeight, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISBodyFrameHeightUnits.Text))
         TextBoxBISLineCount.Text = linesFittingInBody
-        TextBoxBISBottomBodyBaseline.Text = ConvertStringValueToMeasurementSystemAsFormattedString(bottomBodyBaseline, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISBottomBodyBaselineUnits.Text))
-        TextBoxBISLowestNotesBaseline.Text = ConvertStringValueToMeasurementSystemAsFormattedString(lowestNotesBaseline, MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISLowestNotesBaselineUnits.Text))
+        TextBoxBISBottomBodyBaseline.Text = ConvertStringValueToMeasurementSystemAsFormattedString(bottomBodyBaseline, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISBottomBodyBaselineUnits.Text))
+        TextBoxBISLowestNotesBaseline.Text = ConvertStringValueToMeasurementSystemAsFormattedString(lowestNotesBaseline, MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISLowestNotesBaselineUnits.Text))
         ' The value is fixed at six decimals before unit conversion and formatting.
-        TextBoxBISNoteBaselinesDistanceFromBottomMargin.Text = ConvertStringValueToMeasurementSystemAsFormattedString(noteBaselinesDistanceFromBottomMargin.ToString("F6"), MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISNoteBaselinesDistanceFromBottomMarginUnits.Text))
-        TextBoxBISNoteFramesBottomInsetSpacing.Text = ConvertStringValueToMeasurementSystemAsFormattedString(noteFramesBottomInsetSpacing.ToString("F6"), MeasuringUnits.millimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISNoteFramesBottomInsetSpacingUnits.Text))
+        TextBoxBISNoteBaselinesDistanceFromBottomMargin.Text = ConvertStringValueToMeasurementSystemAsFormattedString(noteBaselinesDistanceFromBottomMargin.ToString("F6"), MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISNoteBaselinesDistanceFromBottomMarginUnits.Text))
+        TextBoxBISNoteFramesBottomInsetSpacing.Text = ConvertStringValueToMeasurementSystemAsFormattedString(noteFramesBottomInsetSpacing.ToString("F6"), MeasuringUnits.MuMillimeters, ConvertSuffixToMeasuringUnit(ComboBoxBISNoteFramesBottomInsetSpacingUnits.Text))
         TextBoxBISProposedNoteFramesBottomInsetSpacing.Text = TextBoxBISNoteFramesBottomInsetSpacing.Text
     End Sub
 
@@ -341,15 +449,15 @@ Partial Public Class FrmJobSpecifications
         'All measurements in points for calculations
 
         ' performed in points
-        Dim effectiveHeight = ConvertStringValueToUnits(TextBoxASHppPageHeight.Text, MeasuringUnits.millimeters, MeasuringUnits.points)
-        Dim marginTop = ConvertStringValueToUnits(TextBoxASHppMarginTop.Text, MeasuringUnits.millimeters, MeasuringUnits.points)
-        Dim marginBottom = ConvertStringValueToUnits(TextBoxASHppMarginBottom.Text, MeasuringUnits.millimeters, MeasuringUnits.points)
+        Dim effectiveHeight = ConvertStringValueToUnits(TextBoxASHppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPoints)
+        Dim marginTop = ConvertStringValueToUnits(TextBoxASHppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPoints)
+        Dim marginBottom = ConvertStringValueToUnits(TextBoxASHppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPoints)
 
         ' Computing descender offset in points
         Dim descenderOffset As Double
         If (ppASHDescenderPadding.Text.ToLowerInvariant.Contains("em")) Then
             ' An em padding scales the body font size. Example: 0.2 em at 11 pt is 2.2 pt.
-            descenderOffset = ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.points, MeasuringUnits.points) * ParseDouble(ppASHDescenderPadding.Text.Replace("em", "")) ' convert value like "0.2em" to double
+            descenderOffset = ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuPoints) * ParseDouble(ppASHDescenderPadding.Text.Replace("em", "")) ' convert value like "0.2em" to double
         Else
             If ppASHDescenderPadding.Text = "" Then
                 ' set the default descender value by the cell descent of the Ft font (see CGP2-695)
@@ -375,10 +483,10 @@ Partial Public Class FrmJobSpecifications
         Dim bodyFrameHeight = RoundDownThousands(effectiveHeight - marginTop - marginBottom - descenderOffset - 0.01)
 
         ' Output to user interface in the Units requested
-        TextBoxASHBodyFrameHeight.Text = ConvertStringValueToMeasurementSystemAsFormattedString(bodyFrameHeight.ToString(CultureInfo.InvariantCulture), MeasuringUnits.points, ConvertSuffixToMeasuringUnit(ComboBoxASHBodyFrameHeightUnits.Text))
+        TextBoxASHBodyFrameHeight.Text = ConvertStringValueToMeasurementSystemAsFormattedString(bodyFrameHeight.ToString(CultureInfo.InvariantCulture), MeasuringUnits.MuPoints, ConvertSuffixToMeasuringUnit(ComboBoxASHBodyFrameHeightUnits.Text))
 
         ' Available White Space
-        Dim lineSpacing = ConvertStringValueToUnits(TextBoxASHppSpacingInterline.Text, MeasuringUnits.millimeters, MeasuringUnits.points)
+        Dim lineSpacing = ConvertStringValueToUnits(TextBoxASHppSpacingInterline.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPoints)
         ' Truncation counts only whole lines. Example: 676.99 / 13 gives 52 lines. A zero line
         ' spacing makes the quotient infinite, and CInt then throws OverflowException.
         Dim maxLineCount As Integer = CInt(Math.Truncate(bodyFrameHeight / lineSpacing))
@@ -406,11 +514,11 @@ Partial Public Class FrmJobSpecifications
 
         ' "Optional Top Margin 
         Dim suggestedTopMargin = (leftOverSpace / 2) + marginTop
-        TextBoxASHRecommendNewTopMargin.Text = ConvertUnits(suggestedTopMargin, MeasuringUnits.points, MeasuringUnits.millimeters).ToString("0.###", CultureInfo.InvariantCulture)
+        TextBoxASHRecommendNewTopMargin.Text = ConvertUnits(suggestedTopMargin, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters).ToString("0.###", CultureInfo.InvariantCulture)
 
         ' "Optional Bottom Margin
         Dim suggestedBottomMargin = marginBottom + leftOverSpace - (leftOverSpace / 2)
-        TextBoxASHRecommendNewBottomMargin.Text = ConvertUnits(suggestedBottomMargin, MeasuringUnits.points, MeasuringUnits.millimeters).ToString("0.###", CultureInfo.InvariantCulture)
+        TextBoxASHRecommendNewBottomMargin.Text = ConvertUnits(suggestedBottomMargin, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters).ToString("0.###", CultureInfo.InvariantCulture)
 
         ' Bottom Inset Spacing on the Alignment Tool Helper
         TextBoxBISNoteFramesBottomInsetSpacing.Text = TextBoxASHRecommendNewBottomMargin.Text
@@ -446,15 +554,15 @@ Partial Public Class FrmJobSpecifications
 
         ' The percentage is turned into a scale factor. Example: 80% of an 11 pt body font gives
         ' 8.8 pt notes.
-        footNoteScale = ConvertStringValueToUnits(ppASHNotePercentage.Text, MeasuringUnits.percent, MeasuringUnits.percent) / 100
-        suggestedFootNoteFontSize = ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.points, MeasuringUnits.points) * footNoteScale
-        suggestedFootNoteLeading = ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.points, MeasuringUnits.points) * footNoteScale
+        footNoteScale = ConvertStringValueToUnits(ppASHNotePercentage.Text, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent) / 100
+        suggestedFootNoteFontSize = ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuPoints) * footNoteScale
+        suggestedFootNoteLeading = ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuPoints) * footNoteScale
         ' The rule leading is two-thirds of the body interline. Example: 13.5 pt gives 9 pt.
-        suggestedRuleLeading = ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.points, MeasuringUnits.points) * 2 / 3
+        suggestedRuleLeading = ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuPoints) * 2 / 3
 
-        TextBoxASHNoteFontsize.Text = ConvertStringValueToMeasurementSystemAsFormattedString(suggestedFootNoteFontSize.ToString(CultureInfo.InvariantCulture), MeasuringUnits.points, MeasuringUnits.points)
-        TextBoxASHNoteLeading.Text = ConvertStringValueToMeasurementSystemAsFormattedString(suggestedFootNoteLeading.ToString(CultureInfo.InvariantCulture), MeasuringUnits.points, MeasuringUnits.points)
-        TextBoxNoteframeRuleLeading.Text = ConvertStringValueToMeasurementSystemAsFormattedString(suggestedRuleLeading.ToString(CultureInfo.InvariantCulture), MeasuringUnits.points, MeasuringUnits.points)
+        TextBoxASHNoteFontsize.Text = ConvertStringValueToMeasurementSystemAsFormattedString(suggestedFootNoteFontSize.ToString(CultureInfo.InvariantCulture), MeasuringUnits.MuPoints, MeasuringUnits.MuPoints)
+        TextBoxASHNoteLeading.Text = ConvertStringValueToMeasurementSystemAsFormattedString(suggestedFootNoteLeading.ToString(CultureInfo.InvariantCulture), MeasuringUnits.MuPoints, MeasuringUnits.MuPoints)
+        TextBoxNoteframeRuleLeading.Text = ConvertStringValueToMeasurementSystemAsFormattedString(suggestedRuleLeading.ToString(CultureInfo.InvariantCulture), MeasuringUnits.MuPoints, MeasuringUnits.MuPoints)
 
     End Sub
 
@@ -485,7 +593,7 @@ Partial Public Class FrmJobSpecifications
                 style = FontStyle.Regular
         End Select
 
-        Return New Font(ppFontName.Text, CSng(ConvertStringValueToUnits(fontSize.Text, MeasuringUnits.points, MeasuringUnits.points)), style, GraphicsUnit.Point)
+        Return New Font(ppFontName.Text, CSng(ConvertStringValueToUnits(fontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuPoints)), style, GraphicsUnit.Point)
     End Function
 
 
@@ -505,7 +613,7 @@ Partial Public Class FrmJobSpecifications
             Return
         End If
         ' A bare number gets points as its unit.
-        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.points)
+        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.MuPoints)
         UpdateHelperToolsCalculations()
     End Sub
 
@@ -527,7 +635,7 @@ Partial Public Class FrmJobSpecifications
             Return
         End If
 
-        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.points)
+        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.MuPoints)
         UpdateHelperToolsCalculations()
     End Sub
 
@@ -540,7 +648,7 @@ Partial Public Class FrmJobSpecifications
         ' An empty value is left as it is. It is not copied to the Headers / Footers tab and does
         ' not trigger a recalculation.
         If DirectCast(sender, TextBox).Text = "" Then Return
-        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.points)
+        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.MuPoints)
         'Keep the Headers / Footers tab in sync
         ppRunningHeaderSpaceBelow.Text = TextBoxTTMRunningHeaderSpaceBelow.Text
         UpdateHelperToolsCalculations()
@@ -552,7 +660,7 @@ Partial Public Class FrmJobSpecifications
             Return
         End If
 
-        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.points)
+        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.MuPoints)
         'Keep the Headers / Footer tab in sync
         ppFontRunningHeaderSize.Text = TextBoxTTMFontRunningHeaderSize.Text
         UpdateHelperToolsCalculations()
@@ -564,7 +672,7 @@ Partial Public Class FrmJobSpecifications
             Return
         End If
 
-        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.points)
+        DirectCast(sender, TextBox).Text = AddDefaultUnitIfNecessary(DirectCast(sender, TextBox).Text, MeasuringUnits.MuPoints)
         UpdateHelperToolsCalculations()
     End Sub
 
@@ -576,6 +684,96 @@ Partial Public Class FrmJobSpecifications
         ShowLabelHelp(sender)
     End Sub
 
+
+    Private Sub ComboBoxASHBodyFrameHeightUnits_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBoxASHBodyFrameHeightUnits.SelectedIndexChanged
+        UpdateHelperToolsCalculations()
+    End Sub
+
+    ''' <summary>
+    ''' The page values the alignment tools work from: a bare number is in millimeters, as the
+    ''' calculations read it.
+    ''' </summary>
+    Private Sub AlignmentToolPageValue_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxASHppPageHeight.Leave,
+            TextBoxASHppMarginTop.Leave, TextBoxASHppMarginBottom.Leave, TextBoxASHppSpacingInterline.Leave, TextBoxBISPageHeight.Leave,
+            TextBoxBISMarginTop.Leave, TextBoxBISMarginBottom.Leave, TextBoxBISSpacingInterline.Leave
+        AlignmentToolValue_Leave(DirectCast(sender, TextBox), MeasuringUnits.MuMillimeters)
+    End Sub
+
+    ''' <summary>
+    ''' The type sizes and leadings of the alignment tools: a bare number is in points.
+    ''' </summary>
+    Private Sub AlignmentToolTypeValue_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxASHppFontSize.Leave,
+            TextBoxASHNoteFontsize.Leave, TextBoxASHNoteLeading.Leave, TextBoxNoteframeRuleLeading.Leave
+        AlignmentToolValue_Leave(DirectCast(sender, TextBox), MeasuringUnits.MuPoints)
+    End Sub
+
+    Private Sub TextBoxProposedTopMargin_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxProposedTopMargin.Leave
+        ' The proposed margin is in the units chosen for the total top margin.
+        AlignmentToolValue_Leave(TextBoxProposedTopMargin, ConvertSuffixToMeasuringUnit(ComboBoxTTMTotalTopMarginUnits.Text))
+    End Sub
+
+    Private Sub AlignmentToolValue_Leave(box As TextBox, defaultUnit As MeasuringUnits)
+        If Not ValidateNonNegativeMeasurement(box, ContainingTab(box)) Then
+            box.Select()
+            Return
+        End If
+        box.Text = AddDefaultUnitIfNecessary(box.Text, defaultUnit)
+        UpdateHelperToolsCalculations()
+    End Sub
+
+    Private Sub ppASHDescenderPadding_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppASHDescenderPadding.Leave
+        If Not ValidateNonNegativeMeasurementOrEm(sender, TabPageAlignmentSettingsHelper) Then
+            DirectCast(sender, TextBox).Select()
+            Return
+        End If
+        UpdateHelperToolsCalculations()
+    End Sub
+
+    Private Sub ppASHNotePercentage_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppASHNotePercentage.Leave
+        If Not ValidateNonNegativePercentage(sender, TabPageAlignmentSettingsHelper) Then
+            DirectCast(sender, TextBox).Select()
+            Return
+        End If
+        UpdateHelperToolsCalculations()
+    End Sub
+
+    Private Sub ButtonApplyProposedTopMargin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonApplyProposedTopMargin.Click
+        ppMarginTop.Text = TextBoxProposedTopMargin.Text
+        UpdateHelperToolsCalculations()
+    End Sub
+
+    Private Sub ButtonBISProposedNoteFramesBottomInsetSpacing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonBISProposedNoteFramesBottomInsetSpacing.Click
+        ppNoteframeBIS.Text = TextBoxBISProposedNoteFramesBottomInsetSpacing.Text
+        TextBoxCurrentBIS.Text = ppNoteframeBIS.Text
+    End Sub
+
+    Private Sub ButtonASHApplySettingExpandLeading_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonASHApplySettingExpandLeading.Click
+        ApplyASHSetting(ppSpacingInterline, TextBoxASHRecommendedExpandLeading, MeasuringUnits.MuPoints)
+    End Sub
+
+    Private Sub ButtonASHApplySettingReduceLeading_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonASHApplySettingReduceLeading.Click
+        ApplyASHSetting(ppSpacingInterline, TextBoxASHRecommendReducedLeading, MeasuringUnits.MuPoints)
+    End Sub
+
+    Private Sub ButtonASHApplySettingMargins_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonASHApplySettingMargins.Click
+        ApplyASHSetting(ppMarginTop, TextBoxASHRecommendNewTopMargin, MeasuringUnits.MuMillimeters)
+        ApplyASHSetting(ppMarginBottom, TextBoxASHRecommendNewBottomMargin, MeasuringUnits.MuMillimeters)
+    End Sub
+
+    Private Sub ButtonASHApplyFootnoteRecommendations_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonASHApplyFootnoteRecommendations.Click
+        ApplyASHSetting(ppFontSizeNotes, TextBoxASHNoteFontsize, MeasuringUnits.MuPoints)
+        ApplyASHSetting(ppSpacingInterlineNotes, TextBoxASHNoteLeading, MeasuringUnits.MuPoints)
+        ApplyASHSetting(ppNoteFrameRuleLeading, TextBoxNoteframeRuleLeading, MeasuringUnits.MuPoints)
+    End Sub
+
+    ''' <summary>
+    ''' A recommendation of the alignment settings helper becomes the specification, and the helper
+    ''' calculates again from it.
+    ''' </summary>
+    Private Sub ApplyASHSetting(spec As TextBox, recommendation As TextBox, unit As MeasuringUnits)
+        spec.Text = AddDefaultUnitIfNecessary(recommendation.Text, unit)
+        RefreshASHTab()
+    End Sub
 #End Region
 
 #End Region

@@ -137,13 +137,13 @@ Partial Public Class FrmJobSpecifications
 			HandleRightPageHeaderCombos(paJobVersion)
 			' Jobs created with PaVersion3 or later have separate left and right page headers.
 			' Older jobs keep one "Header" row, and the right page combos are disabled.
-			LabelHeaderLP.Text = CStr(IIf(paJobVersion >= JobCreatedTypes.PaVersion3, "Left Page Head", "Header"))
+			LabelHeaderLP.Text = CStr(IIf(paJobVersion >= JobCreatedTypes.PA3, "Left Page Head", "Header"))
 		End If
 	End Sub
 
 	Private Sub HandleRightPageHeaderCombos(paJobVersion As JobCreatedTypes)
 		LabelHeaderRP.Enabled = True
-		ppHeaderInsideRP.Enabled = paJobVersion >= JobCreatedTypes.PaVersion3
+		ppHeaderInsideRP.Enabled = paJobVersion >= JobCreatedTypes.PA3
 		ppHeaderCenterRP.Enabled = ppHeaderInsideRP.Enabled
 		ppHeaderOutsideRP.Enabled = ppHeaderInsideRP.Enabled
 	End Sub
@@ -193,9 +193,9 @@ Partial Public Class FrmJobSpecifications
 			ppFontSizeNotes.Enabled = fnOrXrefAllowed
 			' Numbering choices need the note type switched on and a job created with PaVersion3
 			' or later.
-			ppFnoteNumbering.Enabled = ppTypesetFNotes.Text = "Yes" AndAlso Job.JobCreationPaVersion >= JobCreatedTypes.PaVersion3
-			ppEFnoteNumbering.Enabled = ppStudyBible.Text = "Yes" AndAlso Job.JobCreationPaVersion >= JobCreatedTypes.PaVersion3
-			ppXrefNumbering.Enabled = ppTypesetXRefs.Text = "Yes" AndAlso Job.JobCreationPaVersion >= JobCreatedTypes.PaVersion3
+			ppFnoteNumbering.Enabled = ppTypesetFNotes.Text = "Yes" AndAlso Job.JobCreationPaVersion >= JobCreatedTypes.PA3
+			ppEFnoteNumbering.Enabled = ppStudyBible.Text = "Yes" AndAlso Job.JobCreationPaVersion >= JobCreatedTypes.PA3
+			ppXrefNumbering.Enabled = ppTypesetXRefs.Text = "Yes" AndAlso Job.JobCreationPaVersion >= JobCreatedTypes.PA3
 			labelppFnoteNumbering.Enabled = ppFnoteNumbering.Enabled
 			labelppEFnoteNumbering.Enabled = ppEFnoteNumbering.Enabled
 			LabelppXrefNumbering.Enabled = ppXrefNumbering.Enabled
@@ -449,6 +449,155 @@ Partial Public Class FrmJobSpecifications
 		AdjustDefaultValueForOneField(vrs, "ppFooterInside")
 		AdjustDefaultValueForOneField(vrs, "ppFooterOutside")
 		AdjustDefaultValueForOneField(vrs, "ppFooterCenter")
+	End Sub
+
+	''' <summary>
+	''' These choices decide which other settings apply.
+	''' </summary>
+	Private Sub ppControl_EnableDisable(sender As Object, e As EventArgs) Handles ppChapterNumber.SelectedIndexChanged,
+			ppColumnGutterRule.SelectedIndexChanged, ppConcordance.SelectedIndexChanged, ppDiglot.SelectedIndexChanged,
+			ppDiglotAlignmentOptions.SelectedIndexChanged, ppFootnoteIncludeReference.SelectedIndexChanged, ppHyphenation.SelectedIndexChanged,
+			ppMergeFnotesAndXrefs.SelectedIndexChanged, ppNoteFrameStyle.SelectedIndexChanged, ppNumberOfColumns.SelectedIndexChanged,
+			ppPOD.SelectedIndexChanged, ppPageBinding.SelectedIndexChanged, ppPsalmsChapterNumber.SelectedIndexChanged,
+			ppStudyBible.SelectedIndexChanged, ppTypesetFNotes.SelectedIndexChanged, ppTypesetXRefs.SelectedIndexChanged
+		If m_Loading OrElse m_IgnoreClick Then Return
+		EnableDisableControls()
+	End Sub
+
+	''' <summary>
+	''' The InDesign version decides the font catalog and the features the job may use.
+	''' </summary>
+	Private Sub ppIDVersion_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppIDVersion.SelectedIndexChanged,
+			ppIDVersionRegion.SelectedIndexChanged
+		If m_Loading Then Return
+		If UpdateFontCatalog("") Then
+			For Each fontCombo As ComboBoxFont In m_AllPPcontrols.Values.OfType(Of ComboBoxFont)()
+				PopulateFontCombo(fontCombo)
+			Next
+		End If
+		EnableDisableControls()
+	End Sub
+
+	''' <summary>
+	''' A version or region marked wrong is checked again once the user has changed it.
+	''' </summary>
+	Private Sub ppIDVersion_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ppIDVersion.Validating,
+			ppIDVersionRegion.Validating
+		If ErrorProvider1.GetError(DirectCast(sender, Control)) <> "" Then ValidateIDVersionAndFeatureSet()
+	End Sub
+
+	''' <summary>
+	''' The user's choices: the values of the pp controls, with the project, job and books they are for.
+	''' </summary>
+	Private Function GatherUserChoices(useID As Boolean) As NameValueCollection
+		Dim vrs As New NameValueCollection
+		GetControlValues(vrs, useID)
+		vrs.Set("Books", m_SelectedBooks.Books)
+		vrs.Set("ppProjectName", m_ScrText.Name)
+		vrs.Set("ppProjectGuid", m_ScrText.Guid.Id)
+		vrs.Set("ppJobName", m_Job.JobName)
+		vrs.Set("ppJobFolder", m_Job.JobPath)
+		vrs.Set("ppIDME", If(ppIDVersionRegion.Text = "Middle East", "Yes", "No"))
+		vrs.Set("CustomPODWidth", m_CustomPODWidth)
+		vrs.Set("CustomPODHeight", m_CustomPODHeight)
+		Return vrs
+	End Function
+
+	''' <summary>
+	''' Documents are made for the loaded job (never the read-only one) and at least one book;
+	''' appending takes one canonical book, and neither a diglot nor a custom layout.
+	''' </summary>
+	Private Sub EnableDisableCreateAppendButtons()
+		cmdBooks.Enabled = m_ScrText IsNot Nothing
+		ButtonCreateIDDocs.Enabled = m_ScrText IsNot Nothing AndAlso m_Job IsNot Nothing AndAlso m_Job.JobName = ppTypesettingJob.Text AndAlso
+			m_Job.JobName <> readOnlyJob AndAlso m_SelectedBooks.Count > 0
+		ButtonAppendToOpenDocument.Enabled = ButtonCreateIDDocs.Enabled AndAlso m_SelectedBooks.Count = 1 AndAlso ppDiglot.Text <> "Yes" AndAlso
+			ppStudyBible.Text <> "Yes" AndAlso SIL.Scripture.Canon.IsCanonical(m_SelectedBooks.FirstSelectedBookNum)
+	End Sub
+
+	Private Function ShowingHeaderOrFooter() As Boolean
+		Return ShowingHeader() OrElse ShowingFooter()
+	End Function
+
+	Private Function ShowingHeader() As Boolean
+		Return HeaderFooterShows({ppHeaderInsideLP, ppHeaderCenterLP, ppHeaderOutsideLP, ppHeaderInsideRP, ppHeaderCenterRP, ppHeaderOutsideRP},
+								 Function(contents) contents.NotEmpty())
+	End Function
+
+	Private Function ShowingFooter() As Boolean
+		Return HeaderFooterShows({ppFooterInside, ppFooterCenter, ppFooterOutside}, Function(contents) contents.NotEmpty())
+	End Function
+
+	Private Function ShowingHeaderFooterPageNumber() As Boolean
+		Return ShowingLPPageNumber() OrElse ShowingRPPageNumber()
+	End Function
+
+	Private Function ShowingHeaderFooterCVReferences() As Boolean
+		Return ShowingLPCVReferences() OrElse ShowingRPCVReferences()
+	End Function
+
+	Private Function ShowingHeaderFooterVerseReferences() As Boolean
+		Return HeaderFooterShows(LeftPageHeaderFooter().Concat(RightPageHeaderFooter()), Function(contents) contents.ContainsVerseNumber())
+	End Function
+
+	Private Function ShowingLPCVReferences() As Boolean
+		Return HeaderFooterShows(LeftPageHeaderFooter(), Function(contents) contents.ContainsCVReference())
+	End Function
+
+	Private Function ShowingRPCVReferences() As Boolean
+		Return HeaderFooterShows(RightPageHeaderFooter(), Function(contents) contents.ContainsCVReference())
+	End Function
+
+	Private Function ShowingLPPageNumber() As Boolean
+		Return HeaderFooterShows(LeftPageHeaderFooter(), Function(contents) contents.ContainsPageNumber())
+	End Function
+
+	Private Function ShowingRPPageNumber() As Boolean
+		Return HeaderFooterShows(RightPageHeaderFooter(), Function(contents) contents.ContainsPageNumber())
+	End Function
+
+	Private Function LeftPageHeaderFooter() As ComboBox()
+		Return {ppHeaderInsideLP, ppHeaderCenterLP, ppHeaderOutsideLP, ppFooterInside, ppFooterCenter, ppFooterOutside}
+	End Function
+
+	Private Function RightPageHeaderFooter() As ComboBox()
+		Return {ppHeaderInsideRP, ppHeaderCenterRP, ppHeaderOutsideRP, ppFooterInside, ppFooterCenter, ppFooterOutside}
+	End Function
+
+	''' <summary>
+	''' True when one of the header or footer combos holds contents that pass the test: a choice
+	''' from the list by its key, typed codes as they are.
+	''' </summary>
+	Private Shared Function HeaderFooterShows(combos As IEnumerable(Of ComboBox), test As Func(Of Headers.HeaderContentsOptions, Boolean)) As Boolean
+		Return combos.Any(Function(combo) test(New Headers.HeaderContentsOptions(
+			If(TypeOf combo.SelectedItem Is ListItem, CStr(DirectCast(combo.SelectedItem, ListItem).Key), combo.Text))))
+	End Function
+
+	''' <summary>
+	''' The note frame styles that suit the number of columns: all of them for two columns (or none
+	''' entered), otherwise the page-wide ones. The choice is kept while it is offered.
+	''' </summary>
+	Private Sub PopulateNoteStyleCombo()
+		Dim styles As String() = If(ppNumberOfColumns.Text = "" OrElse ppNumberOfColumns.Text = "2",
+			{"1 Column - Page Wide", "2 Columns - Page Wide", "1 Column - Left", "1 Column - Right", "1 Column - Inside", "1 Column - Outside"},
+			{"1 Column - Page Wide", "2 Columns - Page Wide"})
+		If styles.Length = ppNoteFrameStyle.Items.Count Then Return
+		Dim choice As String = ppNoteFrameStyle.Text
+		m_IgnoreClick = True
+		ppNoteFrameStyle.Items.Clear()
+		ppNoteFrameStyle.Items.AddRange(styles)
+		ppNoteFrameStyle.SelectedIndex = Math.Max(0, ppNoteFrameStyle.Items.IndexOf(choice))
+		m_IgnoreClick = False
+	End Sub
+
+	''' <summary>
+	''' No hyphenation, the project's list of hyphenated words, then the languages InDesign
+	''' hyphenates (see EnableDisableControls for what each index means).
+	''' </summary>
+	Private Sub PopulateHyphenationCombo()
+		If ppHyphenation.Items.Count > 0 Then Return
+		ppHyphenation.Items.AddRange({"None", "hyphenatedWords.txt"})
+		ppHyphenation.Items.AddRange(LocaleUtilities.HyphenationLanguages.Keys.ToArray())
 	End Sub
 
 #End Region

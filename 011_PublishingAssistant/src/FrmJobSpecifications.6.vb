@@ -146,7 +146,7 @@ Partial Public Class FrmJobSpecifications
 			ppNRComposer.SelectedItem = initialComposer
 			If ppPageBinding.Items.Count > 0 Then ppPageBinding.SelectedIndex = 0
 		End If
-		If UserSelectedIDRelease() >= IDReleases.CC2015_40
+		If UserSelectedIDRelease() >= IDReleases.CC2015
 			ppPOD.Enabled = True
 		Else
 			' Print on demand needs CC2015_40 or later, so it is also forced to "No" and a
@@ -191,6 +191,141 @@ Partial Public Class FrmJobSpecifications
 		Dim secondaryScrText = ScrTextCollection.Get(project, False, False)
 		ShowAvailableJobsForScrText(secondaryScrText, ppDiglotSecondaryProjectJob)
 	End Sub
+
+	Private Sub ppPtwProject_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppPtwProject.SelectedIndexChanged
+		If m_ProcessingJobSelection Then Return
+		DebugUtilities.CatchEventExceptions(
+			Sub()
+				' Cancelling the question about unsaved changes keeps the project.
+				If Not SaveChanges(ppPtwProject, CStr(ppPtwProject.Tag)) Then
+					RestoreSelection(ppPtwProject)
+					Return
+				End If
+				m_Job = Nothing
+				PopulateJobCombo(Paratext.Base.ParatextUtils.GetNameFromProjectCombo(ppPtwProject.Text))
+				ppPtwProject.Tag = ppPtwProject.Text
+			End Sub)
+		EnableDisableControls()
+	End Sub
+
+	Private Sub ppTypesettingJob_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppTypesettingJob.SelectedIndexChanged
+		If m_ProcessingJobSelection OrElse ppTypesettingJob.Text.StartsWith("==============", StringComparison.Ordinal) Then Return
+		DebugUtilities.CatchEventExceptions(
+			Sub()
+				If Not SaveChanges(ppTypesettingJob, CStr(ppTypesettingJob.Tag)) Then
+					RestoreSelection(ppTypesettingJob)
+					Return
+				End If
+				OpenJob(ppTypesettingJob.Text)
+			End Sub)
+		EnableDisableControls()
+	End Sub
+
+	Private Sub ppDiglotSecondaryProject_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppDiglotSecondaryProject.SelectedIndexChanged
+		If ppDiglotSecondaryProject.Text <> "" Then PopulateSecondaryJobCombo(Paratext.Base.ParatextUtils.GetNameFromProjectCombo(ppDiglotSecondaryProject.Text))
+	End Sub
+
+	''' <summary>
+	''' Shows the name of the project or job again when the user cancelled changing it.
+	''' </summary>
+	Private Sub RestoreSelection(combo As ComboBox)
+		m_ProcessingJobSelection = True
+		SetComboListIndex(CStr(combo.Tag), combo)
+		m_ProcessingJobSelection = False
+	End Sub
+
+	''' <summary>
+	''' Makes the job (in the project's InDesign folder) the form's job and shows its
+	''' specifications; a job being created keeps what the form shows. The values shown are the
+	''' ones SaveChanges compares with.
+	''' </summary>
+	Private Sub OpenJob(jobName As String)
+		m_ProcessingJobSelection = True
+		m_Loading = True
+		Try
+			m_Job = New Job(jobName, Path.Combine(m_ScrText.Directory, "InDesign", jobName), m_ScrText, Nothing)
+			If Not m_CreatingNewJob Then
+				Dim specs = New JobSpecs(jobName, m_ScrText, False, m_Job.JobSpecsPath).GetSavedSpecs()
+				' The fonts of a job made where InDesign knows other fonts are listed as well.
+				For Each fontSpec In specs.Where(Function(s) s.Key.EndsWith("FontName", StringComparison.Ordinal) AndAlso s.Value <> "")
+					UpdateNoIDFontCatalog(fontSpec.Value)
+				Next
+				For Each fontCombo As ComboBoxFont In m_AllPPcontrols.Values.OfType(Of ComboBoxFont)()
+					PopulateFontCombo(fontCombo)
+				Next
+				' A font or secondary project comes before the faces or jobs whose lists it fills.
+				For Each spec In specs.OrderBy(Function(s) Not (s.Key.EndsWith("FontName", StringComparison.Ordinal) OrElse s.Key = ppDiglotSecondaryProject.Name))
+					If spec.Key <> ppPtwProject.Name AndAlso spec.Key <> ppTypesettingJob.Name Then SetControlValue(spec.Key, spec.Value)
+				Next
+				If specs.ContainsKey("Books") Then m_SelectedBooks.Books = specs("Books")
+			End If
+			HandleHeaderLocationCtlLabels(m_Job.JobCreationPaVersion)
+			PopulateStylesheets(True)
+			For Each ctl As Control In m_AllPPcontrols.Values
+				ctl.Tag = ctl.Text
+			Next
+		Finally
+			m_Loading = False
+			m_ProcessingJobSelection = False
+		End Try
+		cmdBooks.Text = BookSetX.Summary(m_SelectedBooks, Nothing)
+	End Sub
+
+	''' <summary>
+	''' The jobs of a project: the folders of its InDesign folder that hold job specifications,
+	''' under the heading new jobs are put after.
+	''' </summary>
+	Private Shared Sub ShowAvailableJobsForScrText(scrText As ScrText, jobCombo As ComboBox)
+		jobCombo.Items.Clear()
+		Dim jobsFolder As String = Path.Combine(scrText.Directory, "InDesign")
+		If Not Directory.Exists(jobsFolder) Then Return
+		Dim jobNames = Directory.GetDirectories(jobsFolder).Where(Function(folder) Directory.GetFiles(folder, "JobSpecs*.ini").Any()).
+			Select(Function(folder) Path.GetFileName(folder)).ToArray()
+		If jobNames.Length = 0 Then Return
+		jobCombo.Items.Add(PA6XJobs)
+		jobCombo.Items.AddRange(jobNames)
+	End Sub
+
+	Private Shared ReadOnly Property PA6XJobs As String
+		Get
+			Return "============== " & Localizer.Str("PA 6.x Jobs") & " =============="
+		End Get
+	End Property
+
+	''' <summary>
+	''' The kind of custom layout is part of the job's page layout, which FrmCustomPageLayout
+	''' edits (manual sidebars belong to the extended kind).
+	''' </summary>
+	Private Sub ppCustomLayout_CheckedChanged(sender As Object, e As EventArgs) Handles ppCustomLayoutComplex.CheckedChanged,
+			ppCustomLayoutSimple.CheckedChanged
+		If m_Loading OrElse m_Job Is Nothing OrElse Not DirectCast(sender, RadioButton).Checked Then Return
+		DebugUtilities.CatchEventExceptions(Sub() LoadSBPageDefinition())
+		EnableDisableControls()
+	End Sub
+
+	Private Sub ButtonEditSbLayout_Click(sender As Object, e As EventArgs) Handles ButtonEditSbLayout.Click
+		DebugUtilities.CatchClickExceptions(
+			Sub()
+				If Not LoadSBPageDefinition() Then Return
+				If m_FrmSBLayout Is Nothing OrElse m_FrmSBLayout.IsDisposed Then m_FrmSBLayout = New FrmCustomPageLayout()
+				m_FrmSBLayout.CallingForm = Me
+				m_FrmSBLayout.Init(m_SBPageDef)
+				m_FrmSBLayout.ShowDialog(Me)
+				ErrorProvider1.SetError(ButtonEditSbLayout, "")
+			End Sub)
+	End Sub
+
+	''' <summary>
+	''' Reads the job's custom page layout, offering the default one of the chosen kind when the
+	''' job has none; False when it still has none.
+	''' </summary>
+	Private Function LoadSBPageDefinition() As Boolean
+		If Not SBUtilities.DeserializableFileExists(m_Job.JobPath) AndAlso
+			Not SBUtilities.PromptUserToOverwriteCustomLayoutFile(m_Job, ppCustomLayoutSimple.Checked) Then Return False
+		m_SBPageDef = SBPageDefinition.InitializeFromFile(m_Job.JobPath)
+		m_SBPageDef.ComplexLayout = ppCustomLayoutComplex.Checked
+		Return True
+	End Function
 
 	Private Sub CreateNewJob()
 		If IsNothing(m_ScrText) Then
@@ -357,7 +492,7 @@ Partial Public Class FrmJobSpecifications
 	''' whether the user pressed OK or Cancel.
 	''' </summary>
 	Private Function SetupPODJob(mustShowDialog As Boolean) As Boolean
-		If UserSelectedIDRelease() < IDReleases.CC2015_40 Then
+		If UserSelectedIDRelease() < IDReleases.CC2015 Then
 			MessageBox.Show(Localizer.Str("Print on demand is only an option for InDesign CC", "", "", ""),
 			    Localizer.Str("Print on Demand", "", "", ""),
 			    MessageBoxButtons.OK,
@@ -425,14 +560,14 @@ Partial Public Class FrmJobSpecifications
 		frm.comboPageSize.Items.Add("Custom")
 		' CInt rounds the current page size to whole millimetres, so 147.6 mm is matched as 148,
 		' before the closest preset is chosen.
-		frm.comboPageSize.Text = calculator.ClosestFormattedPageSize(CInt(UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.mm, MeasuringUnits.mm)),
-			CInt(UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.mm, MeasuringUnits.mm)), True)
+		frm.comboPageSize.Text = calculator.ClosestFormattedPageSize(CInt(UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)),
+			CInt(UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)), True)
 		' topEdgeSpace will be supplied by GetTopEdgeSpace
 		' bottomEdgeSpace is marginBottom - interline - spaceBetween.
 		' leftEdgeSpace and rightEdgeSpace are the margin settings. 
 		Dim spaceBetween As Double = GetSpaceBetween()
-		Dim interline As Double = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.pts, MeasuringUnits.mm)
-		Dim mBottom As Double = UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.mm, MeasuringUnits.mm)
+		Dim interline As Double = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
+		Dim mBottom As Double = UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 		frm.txtCurrentTopEdgeSpace.Text = GetTopEdgeSpace().ToString("F1", CultureInfo.InvariantCulture) & " mm"
 		If ShowingFooter() Then
 			' Example: a 20 mm bottom margin, 12 pt interline (4.23 mm) and 4.23 mm space between
@@ -441,8 +576,8 @@ Partial Public Class FrmJobSpecifications
 		Else
 			frm.txtCurrentBottomEdgeSpace.Text = mBottom.ToString("F1", CultureInfo.InvariantCulture) & " mm"
 		End If
-		frm.txtCurrentInsideEdgeSpace.Text = UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.mm, MeasuringUnits.mm).ToString("F1", CultureInfo.InvariantCulture) & " mm"
-		frm.txtCurrentOutsideEdgeSpace.Text = UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.mm, MeasuringUnits.mm).ToString("F1", CultureInfo.InvariantCulture) & " mm"
+		frm.txtCurrentInsideEdgeSpace.Text = UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters).ToString("F1", CultureInfo.InvariantCulture) & " mm"
+		frm.txtCurrentOutsideEdgeSpace.Text = UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters).ToString("F1", CultureInfo.InvariantCulture) & " mm"
 		' Set margin controls.
 		frm.txtCurrentTopMargin.Text = ppMarginTop.Text
 		frm.txtCurrentBottomMargin.Text = ppMarginBottom.Text
@@ -466,9 +601,9 @@ Partial Public Class FrmJobSpecifications
 		' space between. Example: 25 mm, 11 pt font, 13 pt interline (4.59 mm) and 4.59 mm between
 		' give 15.8 mm.
 		Dim spaceBetween As Double = GetSpaceBetween()
-		Dim interline As Double = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.pts, MeasuringUnits.mm)
-		Dim fontSize As Double = UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.pts, MeasuringUnits.mm)
-		Dim headerMargin As Double = UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.mm, MeasuringUnits.mm)
+		Dim interline As Double = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
+		Dim fontSize As Double = UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
+		Dim headerMargin As Double = UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 		If fontSize > interline Then
 			Return headerMargin - fontSize - spaceBetween
 		Else
@@ -482,10 +617,10 @@ Partial Public Class FrmJobSpecifications
 	Private Function GetSpaceBetween() As Double
 		' headerMarginShift is from the browser TB
 		If Not ppRunningHeaderSpaceBelow.Text = "" Then
-			Return UnitUtilities.ConvertStringValueToUnits(ppRunningHeaderSpaceBelow.Text, MeasuringUnits.mm, MeasuringUnits.mm)
+			Return UnitUtilities.ConvertStringValueToUnits(ppRunningHeaderSpaceBelow.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 		Else
 			' copy running head placement
-			Return UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.pts, MeasuringUnits.mm)
+			Return UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
 		End If
 	End Function
 
@@ -494,7 +629,7 @@ Partial Public Class FrmJobSpecifications
 	''' returned, so "3.0 mm" with a minimum of 5 gives "5.0 mm".
 	''' </summary>
 	Private Shared Function MinimumMm(ByVal current As String, mustHave As Integer) As String
-		Dim curr As Double = UnitUtilities.ConvertStringValueToUnits(current, MeasuringUnits.mm, MeasuringUnits.mm)
+		Dim curr As Double = UnitUtilities.ConvertStringValueToUnits(current, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 		If curr >= mustHave Then
 			Return current
 		Else
@@ -521,7 +656,7 @@ Partial Public Class FrmJobSpecifications
 	''' </summary>
 	''' ------------------------------------------------------------------------------------
 	Private Function ValidatePODOutsideMargin() As Boolean
-		Return UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.mm, MeasuringUnits.mm) >= PODCalculator.MinimumEdgeSpace
+		Return UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) >= PODCalculator.MinimumEdgeSpace
 	End Function
 
 	''' ------------------------------------------------------------------------------------
@@ -530,7 +665,7 @@ Partial Public Class FrmJobSpecifications
 	''' </summary>
 	''' ------------------------------------------------------------------------------------
 	Private Function ValidatePODInsideMargin() As Boolean
-		Return UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.mm, MeasuringUnits.mm) >= PODCalculator.MinimumEdgeSpace
+		Return UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) >= PODCalculator.MinimumEdgeSpace
 	End Function
 
 	''' ------------------------------------------------------------------------------------
@@ -548,11 +683,11 @@ Partial Public Class FrmJobSpecifications
 	''' </summary>
 	''' ------------------------------------------------------------------------------------
 	Private Function ValidatePODBottomMargin() As Boolean
-		Dim Margin As Double = UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.mm, MeasuringUnits.mm)
+		Dim Margin As Double = UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 		' With a footer, the bottom check uses the same edge-space formula the POD form shows.
 		If ShowingFooter() Then
 			Dim spaceBetween As Double = GetSpaceBetween()
-			Dim interlineMm As Double = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.pts, MeasuringUnits.mm)
+			Dim interlineMm As Double = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
 			Return Margin - interlineMm - spaceBetween >= PODCalculator.MinimumEdgeSpace
 		Else	
 			Return Margin >= PODCalculator.MinimumEdgeSpace
@@ -568,8 +703,8 @@ Partial Public Class FrmJobSpecifications
 		Dim calculator = New PODCalculator(m_CustomPODWidth, m_CustomPODHeight)
 		' Assigning the Double to an Integer rounds to the nearest whole millimetre with ties to
 		' even, so 147.5 becomes 148 and 146.5 becomes 146.
-		Dim Width As Integer = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.mm, MeasuringUnits.mm)
-		Dim Height As Integer = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.mm, MeasuringUnits.mm)
+		Dim Width As Integer = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
+		Dim Height As Integer = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 		Return calculator.PageSizeOkay(Width, Height)
 	End Function
 

@@ -113,13 +113,13 @@ Partial Public Class FrmJobSpecifications
 
         ' The form is hidden and pending messages are processed before the long append begins.
         Visible = False
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Dim docType = GetDocumentType(specsFromUser)
         Paratext.Base.UsageTracker.TrackUsage("Layout Type", docType, "Append")
         Paratext.Base.UsageTracker.TrackUsage("ID Version", ppIDVersion.Text, "Append")
         Paratext.Base.UsageTracker.TrackUsage("ID Region", ppIDVersionRegion.Text, "Append")
-        Paratext.Base.UsageTracker.TrackUsage("Project GUID", Me.m_ScrText.Settings.Guid, "Append")
+        Paratext.Base.UsageTracker.TrackUsage("Project GUID", Me.m_ScrText.Settings.Guid.ToString(), "Append")
 
         ' Enumerable.First requires at least one selected book.
         Dim SecondBookID As String = m_SelectedBooks.SelectedBookIds.First
@@ -128,7 +128,7 @@ Partial Public Class FrmJobSpecifications
         If ppDiglot.Text = "Yes" AndAlso ppDiglotSecondaryProject.Text <> "" Then
             Dim SecondProject = ScrTextCollection.Get(Paratext.Base.ParatextUtils.GetNameFromProjectCombo(ppDiglotSecondaryProject.Text), False, False)
             Common.TrackProjectUsage("Diglot", Me.m_ScrText, SecondProject, "Append", SecondBookID)
-            Paratext.Base.UsageTracker.TrackUsage("Secondary Project GUID", SecondProject.Settings.Guid, "Append")
+            Paratext.Base.UsageTracker.TrackUsage("Secondary Project GUID", SecondProject.Settings.Guid.ToString(), "Append")
         ElseIf ppStudyBible.Text = "Yes" Then
             Common.TrackProjectUsage("Custom", Me.m_ScrText, Nothing, "Append", SecondBookID)
         Else
@@ -150,7 +150,8 @@ Partial Public Class FrmJobSpecifications
         appendedDoc.DebugSave()
         Dim doResult As JobResultTypes
         Try
-            doResult = m_Job.AppendToOpenDoc(m_SelectedBooks, appendedDoc)
+            m_Job.AddDocsToJob(m_SelectedBooks, Me, False, True)
+            doResult = JobResultTypes.NoProblem
         Finally
             PAGlobal.ProgressForm.Close()
 
@@ -165,15 +166,67 @@ Partial Public Class FrmJobSpecifications
 
         ' Any result not listed below also counts as failure.
         Select Case doResult
-            Case JobResultTypes.JobFailed, JobResultTypes.StopRequested, JobResultTypes.InDesignErrorsEncountered, JobResultTypes.SomeErrors
+            Case JobResultTypes.UserCancelled, JobResultTypes.TaggedTextFailed, JobResultTypes.IdCreateFailed, JobResultTypes.AdjustFailed
                 Return False
-            Case JobResultTypes.JobSuccess, JobResultTypes.JobSuccessWithWarnings
+            Case JobResultTypes.NoProblem, JobResultTypes.CreateFinished
                 Return True
             Case Else
                 Return False
         End Select
 
     End Function
+
+    Private Sub ButtonCreate_New_Job_Click(sender As Object, e As EventArgs) Handles ButtonCreate_New_Job.Click
+        DebugUtilities.CatchClickExceptions(AddressOf CreateNewJob)
+        EnableDisableControls()
+    End Sub
+
+    Private Sub ButtonCreateIDDocs_Click(sender As Object, e As EventArgs) Handles ButtonCreateIDDocs.Click,
+            CreateInDesignDocumentsToolStripMenuItem.Click
+        DebugUtilities.CatchClickExceptions(AddressOf CreateIDDocs)
+    End Sub
+
+    Private Sub ButtonAppendToOpenDocument_Click(sender As Object, e As EventArgs) Handles ButtonAppendToOpenDocument.Click,
+            AppendToolStripMenuItem.Click
+        DebugUtilities.CatchClickExceptions(Sub() If AppendToOpenDoc() Then DialogResult = DialogResult.OK)
+    End Sub
+
+    ''' <summary>
+    ''' Saves the checked specifications, then makes the documents of the chosen books in the job's
+    ''' InDesign book. As when appending, the form steps aside for the work in InDesign.
+    ''' </summary>
+    Private Sub CreateIDDocs()
+        Dim specsFromUser = GatherUserChoices(True)
+        If Not ValidateSpecs(False) Then Return
+        SaveSpecs(specsFromUser)
+        m_Job.RefreshJobSpecs()
+        Visible = False
+        m_Job.AddDocsToJob(m_SelectedBooks, Me, False, False)
+        DialogResult = DialogResult.OK
+    End Sub
+
+    Private Sub cmdBooks_Click(sender As Object, e As EventArgs) Handles cmdBooks.Click
+        Using chooser As New Paratext.Base.CommonForms.BookChooserForm(NetLoc.Localizer.Str("Books to typeset"),
+                m_ScrText.Settings.BooksPresentSet, m_SelectedBooks)
+            If chooser.ShowDialog(Me) = DialogResult.OK Then
+                ' Books chosen by priority instead of by name leave the selection as it was.
+                Dim books = CType(chooser.SelectedPassages, BookSet)
+                If books IsNot Nothing Then m_SelectedBooks = New BookSet(books)
+            End If
+        End Using
+        cmdBooks.Text = BookSetX.Summary(m_SelectedBooks, Nothing)
+        EnableDisableCreateAppendButtons()
+    End Sub
+
+    Private Sub cmdPODAdjust_Click(sender As Object, e As EventArgs) Handles cmdPODAdjust.Click, AdjustJobForPODToolStripMenuItem.Click
+        ' The print on demand settings are asked for only when the page size or margins do not suit.
+        If SetupPODJob(False) Then
+            UI.TestableMessageBox("This job's specifications are already POD compliant.",
+                NetLoc.Localizer.Str("This job's specifications are already POD compliant."), NetLoc.Localizer.Str("Print on Demand"),
+                MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+        End If
+        EnableDisableControls()
+    End Sub
 #End Region
 
 #Region "***** Specifications Form - Save and Read dialog box *****"
@@ -295,10 +348,10 @@ Partial Public Class FrmJobSpecifications
         ppHyphenateWordsWithAtLeast.Text = "5"
         ppHyphenationZone.Text = "0 mm"
 
-        SetComboListIndexByKey(PtxHeaderFooterFields.ChapVerseRef, ppHeaderCenterLP)
-        SetComboListIndexByKey(PtxHeaderFooterFields.ChapVerseRef, ppHeaderCenterRP)
-        SetComboListIndexByKey(PtxHeaderFooterFields.Chapter, ppHeaderOutsideLP)
-        SetComboListIndexByKey(PtxHeaderFooterFields.Chapter, ppHeaderOutsideRP)
+        SetComboListIndexByKey(HeaderContentsEnum.ChapterVerseRefRange.ToString(), ppHeaderCenterLP)
+        SetComboListIndexByKey(HeaderContentsEnum.ChapterVerseRefRange.ToString(), ppHeaderCenterRP)
+        SetComboListIndexByKey(HeaderContentsEnum.ChapterRefRange.ToString(), ppHeaderOutsideLP)
+        SetComboListIndexByKey(HeaderContentsEnum.ChapterRefRange.ToString(), ppHeaderOutsideRP)
 
         ppFontRunningHeaderSize.Text = ""
         ppRunningHeaderSpaceBelow.Text = ""
@@ -459,7 +512,7 @@ Partial Public Class FrmJobSpecifications
             End If
         Next
 
-        If m_Job.JobCreationPaVersion < Versions.Version3 Then
+        If m_Job.JobCreationPaVersion < JobCreatedTypes.PA3 Then
             SetHeaderFooterCombosFromPA2Data(refLoc, includeVerses, pgNumLoc)
         End If
 
@@ -520,7 +573,7 @@ Partial Public Class FrmJobSpecifications
             ElseIf TypeOf thisCtl Is ComboBox Then
                 ' From version 3 on, header, footer and numbering combos store keys rather than
                 ' display text. ppHeaderLabelsFontStyle always matches by text.
-                If (name_.StartsWith("ppHeader") OrElse name_.StartsWith("ppFooter") OrElse name_ = "ppFnoteNumbering" OrElse name_ = "ppEFnoteNumbering" OrElse name_ = "ppXrefNumbering") AndAlso (m_Job.JobCreationPaVersion >= Versions.Version3) AndAlso (name_ <> "ppHeaderLabelsFontStyle") Then
+                If (name_.StartsWith("ppHeader") OrElse name_.StartsWith("ppFooter") OrElse name_ = "ppFnoteNumbering" OrElse name_ = "ppEFnoteNumbering" OrElse name_ = "ppXrefNumbering") AndAlso (m_Job.JobCreationPaVersion >= JobCreatedTypes.PA3) AndAlso (name_ <> "ppHeaderLabelsFontStyle") Then
                     SetComboListIndexByKey(value, CType(thisCtl, ComboBox))
                 Else
                     SetComboListIndex(value, CType(thisCtl, ComboBox), True)
@@ -531,7 +584,7 @@ Partial Public Class FrmJobSpecifications
             thisCtl.Enabled = Not wasStarred
             ' Processes pending events after each value so that change handlers run before the
             ' next setting is applied.
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         End If
     End Sub
 
@@ -602,6 +655,51 @@ Partial Public Class FrmJobSpecifications
             currentFontCatalogKey = ""
             Return False
         End If
+    End Function
+
+    ''' <summary>
+    ''' A chosen template's settings fill the form; a bundle is first unpacked into the job and its
+    ''' stylesheet applied.
+    ''' </summary>
+    Private Sub ppUseSavedStylesheet_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppUseSavedStylesheet.SelectedIndexChanged
+        If m_IgnoreClick OrElse m_Loading OrElse m_Job Is Nothing Then Return
+        Dim templateName As String = ppUseSavedStylesheet.Text
+        ' Headings and blank lines of the list are not templates.
+        If templateName.StartsWith("==============", StringComparison.Ordinal) OrElse templateName.Trim() = "" Then Return
+        DebugUtilities.CatchEventExceptions(
+            Sub()
+                If templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase) Then templateName = LoadTemplateBundle(templateName)
+                LoadTemplate(templateName)
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The kind of layout, as the usage statistics name it.
+    ''' </summary>
+    Private Shared Function GetDocumentType(vrs As System.Collections.Specialized.NameValueCollection) As String
+        If vrs("ppDiglot") = "Yes" Then Return "Diglot"
+        If vrs("ppStudyBible") = "Yes" Then Return "Custom"
+        If vrs("ppConcordance") = "Yes" Then Return "Concordance"
+        Return "Basic"
+    End Function
+
+    ''' <summary>
+    ''' Jobs older than version 3 kept one reference and one page number location ("Inside",
+    ''' "Center" or "Outside"; the page number also "Bottom") instead of the header and footer lists.
+    ''' </summary>
+    Private Sub SetHeaderFooterCombosFromPA2Data(refLoc As String, includeVerses As String, pgNumLoc As String)
+        For Each combo As ComboBox In {ppHeaderInsideLP, ppHeaderCenterLP, ppHeaderOutsideLP, ppFooterInside, ppFooterCenter, ppFooterOutside}
+            SetComboListIndexByKey(HeaderContentsEnum.None.ToString(), combo)
+        Next
+        Dim reference = If(includeVerses = "Yes", HeaderContentsEnum.ChapterVerseRefRange, HeaderContentsEnum.ChapterRefRange)
+        If refLoc <> "" Then SetComboListIndexByKey(reference.ToString(), HeaderComboAt(refLoc, False))
+        If pgNumLoc <> "" Then SetComboListIndexByKey(HeaderContentsEnum.PageNumber.ToString(), HeaderComboAt(pgNumLoc, pgNumLoc.StartsWith("Bottom")))
+    End Sub
+
+    Private Function HeaderComboAt(location As String, inFooter As Boolean) As ComboBox
+        If location.Contains("Inside") Then Return If(inFooter, ppFooterInside, ppHeaderInsideLP)
+        If location.Contains("Center") OrElse location = "Bottom" Then Return If(inFooter, ppFooterCenter, ppHeaderCenterLP)
+        Return If(inFooter, ppFooterOutside, ppHeaderOutsideLP)
     End Function
 
 #End Region

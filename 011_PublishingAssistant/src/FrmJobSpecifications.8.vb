@@ -202,12 +202,12 @@ Partial Public Class FrmJobSpecifications
             ' existing name updates that category in place.
             For Each ctl As CtlCategory In FlowLayoutPanel1.Controls
                 Dim cat As SBCategory
-                If Not m_SBPageDef.CategoryDefs.Any(Function(c) c.CategoryName = ctl.txtCatName.Text) Then
+                If Not m_SBPageDef.CategoryDefs.Any(Function(c) c.Name = ctl.txtCatName.Text) Then
                     cat = New SBCategory(ctl.txtCatName.Text)
                     m_SBPageDef.CategoryDefs.Add(cat)
                 End If
-                cat = m_SBPageDef.CategoryDefs.First(Function(c) c.CategoryName = ctl.txtCatName.Text)
-                cat.CategoryImageType = CType(ctl.ComboCatType.SelectedIndex, SBCategory.SBCategoryImageTypes)
+                cat = m_SBPageDef.CategoryDefs.First(Function(c) c.Name = ctl.txtCatName.Text)
+                cat.CategoryImageType = CType(ctl.ComboCatType.SelectedIndex, SBCategoryImageTypes)
                 cat.ImageFileName = ctl.ToolTip1.GetToolTip(ctl.ButtonCatImageFile)
                 cat.UseCatStyles = ctl.CheckBoxCatStyles.Checked
                 cat.UseCategorySettings = ctl.CheckBoxUseCatSettings.Checked
@@ -220,7 +220,7 @@ Partial Public Class FrmJobSpecifications
                 m_SBPageDef.SaveChanges(m_Job.JobPath)
             End If
         End If
-        Dim js As New JobSpecs(m_Job.JobName, m_ScrText, False, "")
+        Dim js As New JobSpecs(m_Job.JobName, m_ScrText, Not IO.File.Exists(m_Job.JobSpecsPath), m_Job.JobSpecsPath)
         js.SaveSpecs(vrs)
 
         ' Make sure the saved data is up to date w/ the screen

@@ -19,7 +19,7 @@ Partial Public Class FrmJobSpecifications
         If ValidateNonNegativeMeasurement(ppFontSize, TabPageBasics) Then
             ' ValidateNonNegativeMeasurement rejects negative or malformed text, and this test
             ' then rejects zero. The target unit does not change a zero result.
-            If UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters) = 0 Then
+            If UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters) = 0 Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppFontSize, Localizer.Str("Font size must be specified", "", "", ""))
                 valuesHaveProblems = True
@@ -29,7 +29,7 @@ Partial Public Class FrmJobSpecifications
         End If
 
         If ValidateNonNegativeMeasurement(ppSpacingInterline, TabPageBasics) Then
-            If UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters) = 0 Then
+            If UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters) = 0 Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppSpacingInterline, Localizer.Str("Line Spacing must be specified", "", "", ""))
                 valuesHaveProblems = True
@@ -40,7 +40,7 @@ Partial Public Class FrmJobSpecifications
 
 
         If ValidateNonNegativeMeasurement(ppPageWidth, TabPageBasics) Then
-            Dim pageWidth = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+            Dim pageWidth = UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
 
             Dim minBookWidth As Double = 0.0
             ' The minimum width is 50 mm if any selected book passes
@@ -71,7 +71,7 @@ Partial Public Class FrmJobSpecifications
         End If
 
         If ValidateNonNegativeMeasurement(ppPageHeight, TabPageBasics) Then
-            Dim pageHeight = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+            Dim pageHeight = UnitUtilities.ConvertStringValueToUnits(ppPageHeight.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
             If pageHeight < 50 OrElse pageHeight > 450 Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppPageHeight, Localizer.Str("Page Height must be between 50mm and 450mm.", "", "", ""))
@@ -89,11 +89,11 @@ Partial Public Class FrmJobSpecifications
 
         ' Top margin must be larger than Font and Spacing
         If ValidateNonNegativeMeasurement(ppMarginTop, TabPageBasics) Then
-            Dim marginTop = UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
+            Dim marginTop = UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
             ' Leading and font size are converted from points to mm so they compare directly with
             ' the margin. For example, 12 pt is about 4.23 mm.
-            Dim leading = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters)
-            Dim fontSize = UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters)
+            Dim leading = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
+            Dim fontSize = UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
             Dim topEdgeSpace As Double = 0
             Try
                 ' An ArgumentException leaves topEdgeSpace at 0, so the header-space rule further
@@ -129,7 +129,7 @@ Partial Public Class FrmJobSpecifications
         End If
 
         If ValidateNonNegativeMeasurement(ppMarginBottom, TabPageBasics) Then
-            If UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) = 0 Then
+            If UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) = 0 Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginBottom, Localizer.Str("Page Margin Bottom must be specified", "", "", ""))
                 valuesHaveProblems = True
@@ -143,7 +143,7 @@ Partial Public Class FrmJobSpecifications
         End If
 
         If ValidateNonNegativeMeasurement(ppMarginInside, TabPageBasics) Then
-            If UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) = 0 Then
+            If UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) = 0 Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginInside, Localizer.Str("Page Margin Inside must be specified", "", "", ""))
                 valuesHaveProblems = True
@@ -157,7 +157,7 @@ Partial Public Class FrmJobSpecifications
         End If
 
         If ValidateNonNegativeMeasurement(ppMarginOutside, TabPageBasics) Then
-            If UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) = 0 Then
+            If UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) = 0 Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginOutside, Localizer.Str("Page Margin Outside must be specified", "", "", ""))
                 valuesHaveProblems = True
@@ -242,7 +242,7 @@ Partial Public Class FrmJobSpecifications
         If ValidateNonNegativeMeasurement(ppFontSizeNotes, TabPageFootNotes) Then
             ' A disabled field only has to pass the non-negative check, so zero is accepted there.
             If ppFontSizeNotes.Enabled Then
-                If UnitUtilities.ConvertStringValueToUnits(ppFontSizeNotes.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters) = 0 Then
+                If UnitUtilities.ConvertStringValueToUnits(ppFontSizeNotes.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters) = 0 Then
                     TabControlSpecs.SelectTab(TabPageFootNotes)
                     ErrorProvider1.SetError(ppFontSizeNotes, Localizer.Str("Font size must be specified", "", "", ""))
                     valuesHaveProblems = True
@@ -252,9 +252,9 @@ Partial Public Class FrmJobSpecifications
             valuesHaveProblems = True
         End If
 
-        If ValidateNonNegativeMeasurement(ppSpacingInterlineNotes, TabPageHeadings) Then
+        If ValidateNonNegativeMeasurement(ppSpacingInterlineNotes, TabPageFootNotes) Then
             If ppSpacingInterlineNotes.Enabled Then
-                If UnitUtilities.ConvertStringValueToUnits(ppSpacingInterlineNotes.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters) = 0 Then
+                If UnitUtilities.ConvertStringValueToUnits(ppSpacingInterlineNotes.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters) = 0 Then
                     TabControlSpecs.SelectTab(TabPageFootNotes)
                     ErrorProvider1.SetError(ppSpacingInterlineNotes, Localizer.Str("Line Spacing must be specified", "", "", ""))
                     valuesHaveProblems = True
@@ -264,9 +264,9 @@ Partial Public Class FrmJobSpecifications
             valuesHaveProblems = True
         End If
 
-        If ValidateNonNegativeMeasurement(ppNoteFrameGutterWidth, TabPageHeadings) Then
+        If ValidateNonNegativeMeasurement(ppNoteFrameGutterWidth, TabPageFootNotes) Then
             If ppNoteFrameGutterWidth.Enabled Then
-                If UnitUtilities.ConvertStringValueToUnits(ppNoteFrameGutterWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) = 0 Then
+                If UnitUtilities.ConvertStringValueToUnits(ppNoteFrameGutterWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) = 0 Then
                     TabControlSpecs.SelectTab(TabPageFootNotes)
                     ErrorProvider1.SetError(ppNoteFrameGutterWidth, Localizer.Str("Gutter width must be specified", "", "", ""))
                     valuesHaveProblems = True
@@ -420,7 +420,7 @@ Partial Public Class FrmJobSpecifications
             ' An empty size is allowed. Converting points to points normalises any unit suffix,
             ' and values of 2 pt or more pass.
             If Not String.IsNullOrWhiteSpace(ppFontRunningHeaderSize.Text) Then
-                If UnitUtilities.ConvertStringValueToUnits(ppFontRunningHeaderSize.Text, MeasuringUnits.Points, MeasuringUnits.Points) < 2 Then
+                If UnitUtilities.ConvertStringValueToUnits(ppFontRunningHeaderSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuPoints) < 2 Then
                     TabControlSpecs.SelectTab(TabPageHeadersFooters)
                     ErrorProvider1.SetError(ppFontRunningHeaderSize, Localizer.Str("Font size must either be empty or be greater than 2 pts.", "", "", ""))
                     valuesHaveProblems = True
@@ -431,9 +431,9 @@ Partial Public Class FrmJobSpecifications
         End If
 
         If ValidateNonNegativeMeasurement(ppRunningHeaderSpaceBelow, TabPageHeadersFooters) Then
-            Dim marginTop = UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters)
-            Dim leading = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters)
-            Dim fontSize = UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.Points, MeasuringUnits.Millimeters)
+            Dim marginTop = UnitUtilities.ConvertStringValueToUnits(ppMarginTop.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters)
+            Dim leading = UnitUtilities.ConvertStringValueToUnits(ppSpacingInterline.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
+            Dim fontSize = UnitUtilities.ConvertStringValueToUnits(ppFontSize.Text, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters)
             ' A negative top-edge space means the header and the space below it do not fit inside
             ' the top margin. The three values are shown in mm, formatted with the invariant
             ' culture.
@@ -509,12 +509,12 @@ Partial Public Class FrmJobSpecifications
                     ErrorProvider1.SetError(ppDiglotSecondaryProjectColWidth, Localizer.Str("Column Width value appears unreasonable. This is usually about 50%.", "", "", ""))
                     valuesHaveProblems = True
                 ElseIf Not ppDiglotSecondaryProjectColWidth.Text.Contains("%") AndAlso
-                    (UnitUtilities.ConvertStringValueToUnits(ppDiglotSecondaryProjectColWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) < 25 OrElse
-                    (UnitUtilities.ConvertStringValueToUnits(ppDiglotSecondaryProjectColWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) >
-                    UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) -
-                    UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) -
-                    UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) -
-                    UnitUtilities.ConvertStringValueToUnits(ppColumnGutter.Text, MeasuringUnits.Millimeters, MeasuringUnits.Millimeters) - 25)) Then
+                    (UnitUtilities.ConvertStringValueToUnits(ppDiglotSecondaryProjectColWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) < 25 OrElse
+                    (UnitUtilities.ConvertStringValueToUnits(ppDiglotSecondaryProjectColWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) >
+                    UnitUtilities.ConvertStringValueToUnits(ppPageWidth.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) -
+                    UnitUtilities.ConvertStringValueToUnits(ppMarginInside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) -
+                    UnitUtilities.ConvertStringValueToUnits(ppMarginOutside.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) -
+                    UnitUtilities.ConvertStringValueToUnits(ppColumnGutter.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters) - 25)) Then
                     ' An absolute width must leave at least 25 mm for the other column. For
                     ' example, a 148 mm page with 15 mm inside, 12 mm outside and 5 mm gutter
                     ' allows 25 to 91 mm.
@@ -559,6 +559,127 @@ Partial Public Class FrmJobSpecifications
         End If
 
         Return Not valuesHaveProblems
+    End Function
+    Private Function ValidateAlignmentHelperTabValues() As Boolean
+        ' Every field is checked, so that each bad one gets its own error mark.
+        Dim valid As Boolean = ValidateNonNegativeMeasurement(ppTTMMarginToTopOfHeaderOffset, TabPageCalculateTopMargin)
+        valid = ValidateNonNegativeMeasurementOrEm(ppTTMEffectiveHeaderHeight, TabPageAlignmentHelper) And valid
+        valid = ValidateMeasurement(ppBISFootnoteBaselineOffset, TabPageAlignmentHelper) And valid
+        valid = ValidateNonNegativeMeasurementOrEm(ppASHDescenderPadding, TabPageAlignmentSettingsHelper) And valid
+        Return ValidateNonNegativePercentage(ppASHNotePercentage, TabPageAlignmentSettingsHelper) And valid
+    End Function
+
+    ''' <summary>
+    ''' A custom layout needs its page layout, which the layout editor keeps in the job folder.
+    ''' </summary>
+    Private Function ValidateSB() As Boolean
+        If ppStudyBible.Text <> "Yes" OrElse m_Job Is Nothing OrElse IO.File.Exists(IO.Path.Combine(m_Job.JobPath, "StudyBibleLayout.xml")) Then Return True
+        TabControlSpecs.SelectTab(TabPageCustomLayout)
+        ErrorProvider1.SetError(ButtonEditSbLayout, Localizer.Str("You must edit the study Bible page layout before typesetting a custom layout.", "", "", ""))
+        Return False
+    End Function
+
+    Private Function ValidateWordSpacingDesired() As Boolean
+        Return ValidateWordSpacingMin() AndAlso ValidateWordSpacingMax()
+    End Function
+
+    Private Function ValidateWordSpacingMin() As Boolean
+        Return ValidateSpacingMinimum(ppSpacingWordSquash, ppSpacingWordBasic, "Word")
+    End Function
+
+    Private Function ValidateWordSpacingMax() As Boolean
+        Return ValidateSpacingMaximum(ppSpacingWordBasic, ppSpacingWordStretch, "Word")
+    End Function
+
+    Private Function ValidateLetterSpacingDesired() As Boolean
+        Return ValidateLetterSpacingMin() AndAlso ValidateLetterSpacingMax()
+    End Function
+
+    Private Function ValidateLetterSpacingMin() As Boolean
+        Return ValidateSpacingMinimum(ppSpacingLetterSquash, ppSpacingLetterBasic, "Letter")
+    End Function
+
+    Private Function ValidateLetterSpacingMax() As Boolean
+        Return ValidateSpacingMaximum(ppSpacingLetterBasic, ppSpacingLetterStretch, "Letter")
+    End Function
+
+    Private Function ValidateGlyphScalingDesired() As Boolean
+        Return ValidateGlyphScalingMin() AndAlso ValidateGlyphScalingMax()
+    End Function
+
+    Private Function ValidateGlyphScalingMin() As Boolean
+        Return ValidateSpacingMinimum(ppSpacingGlyphScaleSquash, ppSpacingGlyphScaleBasic, "GlyphScale")
+    End Function
+
+    Private Function ValidateGlyphScalingMax() As Boolean
+        Return ValidateSpacingMaximum(ppSpacingGlyphScaleBasic, ppSpacingGlyphScaleStretch, "GlyphScale")
+    End Function
+
+    ''' <summary>
+    ''' The minimum (squash) of a spacing may not exceed its desired value; the minimum is marked.
+    ''' </summary>
+    Private Function ValidateSpacingMinimum(minimum As TextBox, desired As TextBox, spacingName As String) As Boolean
+        Return ValidateField(minimum, TabPageTextSpacing, Function(v) ParseUtilities.SafeParseDouble(v.Replace("%", "")) <= ParseUtilities.SafeParseDouble(desired.Text.Replace("%", "")),
+                             String.Format(Localizer.Str("The {0} spacing minimum must be less than the desired {0} spacing."), spacingName))
+    End Function
+
+    ''' <summary>
+    ''' The maximum (stretch) of a spacing may not be below its desired value; the maximum is marked.
+    ''' </summary>
+    Private Function ValidateSpacingMaximum(desired As TextBox, maximum As TextBox, spacingName As String) As Boolean
+        Return ValidateField(maximum, TabPageTextSpacing, Function(v) ParseUtilities.SafeParseDouble(v.Replace("%", "")) >= ParseUtilities.SafeParseDouble(desired.Text.Replace("%", "")),
+                             String.Format(Localizer.Str("The {0} spacing maximum must be greater than the desired {0} spacing."), spacingName))
+    End Function
+
+    Private Function ValidateNonNegativeMeasurement(sender As Object, tab As TabPage) As Boolean
+        Return ValidateField(sender, tab, Function(v) ParseUtilities.ValidateNonNegativeMeasurement(v), Localizer.Str("Invalid Measurement."))
+    End Function
+
+    Private Function ValidateMeasurement(sender As Object, tab As TabPage) As Boolean
+        Return ValidateField(sender, tab, Function(v) ParseUtilities.ValidateMeasurement(v), Localizer.Str("Invalid Measurement."))
+    End Function
+
+    Private Function ValidateNonNegativeMeasurementOrEm(sender As Object, tab As TabPage) As Boolean
+        Return ValidateField(sender, tab, Function(v) ParseUtilities.ValidateNonNegativeMeasurementOrEm(v), Localizer.Str("Invalid Measurement."))
+    End Function
+
+    Private Function ValidateMeasurementOrPercentage(sender As Object, tab As TabPage) As Boolean
+        Return ValidateField(sender, tab, Function(v) ParseUtilities.ValidateNonNegativeMeasurementOrPct(v), Localizer.Str("Invalid Measurement."))
+    End Function
+
+    Private Function ValidateNonNegativePercentage(sender As Object, tab As TabPage) As Boolean
+        Return ValidateField(sender, tab, Function(v) ParseUtilities.ValidateNonNegativeDoublePercent(v), Localizer.Str("Invalid Percentage."))
+    End Function
+
+    Private Function ValidatePercentage(sender As Object, tab As TabPage) As Boolean
+        Return ValidateField(sender, tab, Function(v) ParseUtilities.ValidateDoublePercent(v), Localizer.Str("Invalid Percentage."))
+    End Function
+
+    ''' <summary>
+    ''' Checks the text of a field. A bad value is marked on the field and its tab is brought
+    ''' forward; a good one clears the field's mark.
+    ''' </summary>
+    Private Function ValidateField(sender As Object, tab As TabPage, isValid As Func(Of String, Boolean), errorText As String) As Boolean
+        Dim field = DirectCast(sender, Control)
+        If isValid(field.Text) Then
+            ErrorProvider1.SetError(field, "")
+            Return True
+        End If
+        ' A tab page of the alignment tools lies in a tab control of its own.
+        Do While tab IsNot Nothing
+            DirectCast(tab.Parent, TabControl).SelectedTab = tab
+            tab = ContainingTab(tab.Parent)
+        Loop
+        ErrorProvider1.SetError(field, errorText)
+        Return False
+    End Function
+
+    Private Shared Function ContainingTab(control As Object) As TabPage
+        Dim ctl = DirectCast(control, Control)
+        Do Until ctl Is Nothing OrElse TypeOf ctl Is TabPage
+            ctl = ctl.Parent
+        Loop
+        Return DirectCast(ctl, TabPage)
     End Function
 End Class
 End Namespace

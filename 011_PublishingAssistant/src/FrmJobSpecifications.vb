@@ -192,6 +192,49 @@ Partial Public Class FrmJobSpecifications
     ''' </summary>
     Private readOnlyJob As String
 
+    Public Sub New(job As Job, loc As NetLoc.ParatextLocalizer)
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' NetLoc overrides the captions of the controls, so this must come after InitializeComponent.
+        NetLoc.ParatextLocalizer.Ctrl(Me)
+        Icon = PaIcon
+        m_Job = job
+        m_Localizer = loc
+        noIDFontCatalog = New SortedDictionary(Of String, FontFamilyItem)
+        breakingChanges = New BreakingChanges()
+        m_SelectedBooks = New BookSet()
+    End Sub
+
+    ''' <summary>
+    ''' The job whose specifications the form shows: Nothing until one is chosen or created.
+    ''' </summary>
+    Public ReadOnly Property Job As Job
+        Get
+            Return m_Job
+        End Get
+    End Property
+
+    Private Sub FrmJobSpecifications_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        m_Loading = True
+        SetLabelsTagData()
+        m_AllPPcontrols = FormUtilities.GetSubControlsByCondition(Function(c) c.Name.StartsWith("pp", StringComparison.Ordinal), Me).ToDictionary(Function(c) c.Name)
+        PopulateComboBoxes()
+        SetSpecificationDefaults()
+        m_Loading = False
+
+        ' The job handed in (the active document's) is opened, otherwise the one last saved.
+        Dim jobName As String = If(m_Job IsNot Nothing, m_Job.JobName, PAGlobal.AppSettings.GetSetting("Current", "LastTypesettingJob", ""))
+        Dim project As ScrText = If(m_Job IsNot Nothing, m_Job.ScrText,
+            ScrTextCollection.Find(Paratext.Base.ParatextUtils.GetNameFromProjectCombo(PAGlobal.AppSettings.GetSetting("Current", "LastPtwProject", ""))))
+        m_Job = Nothing
+        FormUtilities.FillPAProjectCombo(ppDiglotSecondaryProject)
+        FormUtilities.FillPAProjectCombo(ppPtwProject, project)
+        If m_ScrText IsNot Nothing Then SetComboListIndex(jobName, ppTypesettingJob)
+        IsReady = True
+        EnableDisableControls()
+    End Sub
+
 #End Region
 
 #Region "FrmJobSpecifications_Load and associated routines"
@@ -202,6 +245,97 @@ Partial Public Class FrmJobSpecifications
     ''' </summary>
     <JetBrains.Annotations.UsedImplicitly> _
     Private IsReady As Boolean
+
+    ''' <summary>
+    ''' Fills the lists of the specification combo boxes. A Yes/No setting lists its default first,
+    ''' as SetSpecificationDefaults chooses the first item of each list.
+    ''' </summary>
+    Private Sub PopulateComboBoxes()
+        For Each name As String In {"ppTypesetFNotes", "ppTypesetXRefs", "ppFootnoteIncludeReference", "ppNoteRule", "ppParJustify",
+                "ppAlignTitleSection", "ppAlignTitleMajorSection", "ppAlignTitleSubSection", "ppVerseFirstInChapterDisplay",
+                "ppVerseFormatRaised", "ppShowPageNumberFirstPage", "ppHyphenateLastWord", "ppHyphenateAcrossColumns", "ppOMA",
+                "ppDiglotRespectVersification"}
+            DirectCast(m_AllPPcontrols(name), ComboBox).Items.AddRange({"Yes", "No"})
+        Next
+        For Each name As String In {"ppColumnGutterRule", "ppConcordance", "ppDiglot", "ppMarginalVerses", "ppMarginalVersesHideInBody",
+                "ppMergeFnotesAndXrefs", "ppPOD", "ppStudyBible", "ppNoteGutterRule", "ppSpaceBetweenFtAndXt", "ppNoteOnNewline",
+                "ppHyphenateCapitalizedWords", "ppDisable1stParaIndent", "ppDiglotFnFrameAtBottom", "ppPsalmsVerseFirstInChapterDisplay",
+                "ppVerticalJustify", "ppHideFnoteCallee", "ppHideXrefCallee", "ppVerseFormatBold", "ppSingleChapterBookHideChapterNum",
+                "ppConcContinueKeyword", "ppKashidas", "ppShowFigReference"}
+            DirectCast(m_AllPPcontrols(name), ComboBox).Items.AddRange({"No", "Yes"})
+        Next
+        For Each name As String In {"ppFontTitleCenteredChapterStyle", "ppFontTitleSectionReferenceStyle", "ppFontTitleMajorSectionReferenceStyle",
+                "ppFontTitleSubSectionReferenceStyle", "ppFootnoteCallerFontStyle", "ppCrossReferenceCallerFontStyle",
+                "ppFootnoteReferenceFontStyle", "ppGlossaryCallerFontStyle", "ppHeaderLabelsFontStyle"}
+            DirectCast(m_AllPPcontrols(name), ComboBox).Items.AddRange({"Regular", "Bold", "Italic", "Bold Italic"})
+        Next
+        ppHyphenLimit.Items.AddRange(Enumerable.Range(0, 26).Select(Function(n) CStr(n)).ToArray())
+        ppHyphenateWordsWithAtLeast.Items.AddRange(Enumerable.Range(1, 25).Select(Function(n) CStr(n)).ToArray())
+        ppHyphenateAfterFirst.Items.AddRange(Enumerable.Range(1, 15).Select(Function(n) CStr(n)).ToArray())
+        ppHyphenateBeforeLast.Items.AddRange(Enumerable.Range(1, 15).Select(Function(n) CStr(n)).ToArray())
+        ppNumberOfColumns.Items.AddRange({"1", "2"})
+        ppConcNumberOfColumns.Items.AddRange({"1", "2", "3", "4", "5"})
+        ppChapterNumber.Items.AddRange({"Drop Cap", "Centered", "Inline"})
+        ppPsalmsChapterNumber.Items.AddRange({"Centered", "Drop Cap", "Inline"})
+        ppPageBinding.Items.AddRange({"Right to Left", "Left to Right"})
+        ppCJKNoteStyle.Items.AddRange({"Inline", "Bottom"})
+        ppChineseJapaneseLayout.Items.AddRange({"Horizontal", "Vertical"})
+        ppKern.Items.AddRange({"Optical", "Metrics", "None"})
+        ppHindiDigits.Items.AddRange({"Default", "Arabic", "Hindi", "Farsi"})
+        ppCharacterDirection.Items.AddRange({"Default", "Left To Right", "Right To Left"})
+        ppDiacriticPositioning.Items.AddRange({"OpenType", "None", "Loose", "Normal", "Tight"})
+        ppParagraphJustification.Items.AddRange({"Naskh", "Arabic", "Standard"})
+        ppConcContinuationCharLoc.Items.AddRange({"Before", "After"})
+        ppMarginalVersesLocation.Items.AddRange({"Show To Left", "Show To Right", "Show Outside", "Show Inside"})
+        ppMarginalVersesToShow.Items.AddRange({"All Verses", "Only those in the Middle of Paragraph"})
+        ppMarginalVersesPoetryMarkers.Items.AddRange({"Show markers for all verses in poetry", "Show markers only in middle of poetic paragraph/line"})
+        ppDiglotAlignmentOptions.Items.AddRange({"Align Chapters and Section Breaks", "Align Chapters and Verse Paragraphs", "Align Chapters", "Align Top of Columns", "None"})
+        ppDiglotRunningHeaderSource.Items.AddRange({"Primary Text", "Secondary Text", "Text In Page Outside Column"})
+        ppDiglotPgNumSource.Items.AddRange({"Primary Text", "Secondary Text"})
+        ppDiglotColumnLayout.Items.AddRange({"Primary Text in left column", "Primary Text in outside column"})
+        NumberScripts.NumberScripts.PopulateNumberScriptCombo(ppChapterNumberScriptName)
+        NumberScripts.NumberScripts.PopulateNumberScriptCombo(ppVerseNumberScriptName)
+        NumberScripts.NumberScripts.PopulateNumberScriptCombo(ppPageNumberScriptName)
+
+        ' Header, footer and note numbering choices are saved by their key (see GetControlValues).
+        Dim headerChoices = {"Page Number", "Chapter Range", "First Chapter", "Last Chapter", "Reference Range", "First Reference", "Last Reference"}
+        For Each combo As ComboBox In {ppHeaderInsideLP, ppHeaderCenterLP, ppHeaderOutsideLP, ppHeaderInsideRP, ppHeaderCenterRP, ppHeaderOutsideRP,
+                ppFooterInside, ppFooterCenter, ppFooterOutside}
+            combo.Items.Add(New ListItem("------------------------------------------", HeaderContentsEnum.None.ToString()))
+            For i As Integer = 0 To headerChoices.Length - 1
+                combo.Items.Add(New ListItem(NetLoc.Localizer.Str(headerChoices(i)), CType(HeaderContentsEnum.PageNumber + i, HeaderContentsEnum).ToString()))
+            Next
+        Next
+        For Each combo As ComboBox In {ppFnoteNumbering, ppEFnoteNumbering, ppXrefNumbering}
+            For Each choice As NoteRenumberingOptions In [Enum].GetValues(GetType(NoteRenumberingOptions))
+                combo.Items.Add(New ListItem(NetLoc.Localizer.Str(choice.ToString()), choice.ToString()))
+            Next
+        Next
+        ppHeaderReferenceHandling.Items.AddRange({New ListItem(NetLoc.Localizer.Str("Header contains the reference for the partial verse"), HeaderContentsEnum.PartialVerseYes.ToString()),
+            New ListItem(NetLoc.Localizer.Str("Header contains the first reference on the page"), HeaderContentsEnum.PartialVerseNo.ToString())})
+
+        ' The InDesign releases from CS5 on, the newest first.
+        For release As IDReleases = [Enum].GetValues(GetType(IDReleases)).Cast(Of IDReleases)().Max() To IDReleases.CS5 Step -1
+            ppIDVersion.Items.Add(IDApplicationVersion.GetReleaseName(release))
+        Next
+        ppIDVersionRegion.Items.AddRange({"Roman", "Middle East", "CJK"})
+        ppIDVersion.SelectedIndex = 0
+        ppIDVersionRegion.SelectedIndex = 0
+        For Each combo As ComboBox In {ComboBoxTTMTotalTopMarginUnits, ComboBoxBISBodyFrameHeightUnits, ComboBoxBISBottomBodyBaselineUnits,
+                ComboBoxBISLowestNotesBaselineUnits, ComboBoxBISNoteBaselinesDistanceFromBottomMarginUnits, ComboBoxBISNoteFramesBottomInsetSpacingUnits,
+                ComboBoxASHBodyFrameHeightUnits}
+            combo.Items.AddRange({"millimeters", "points", "picas", "inches"})
+        Next
+
+        PopulateHyphenationCombo()
+        PopulateNoteStyleCombo()
+        ' Without the fonts of InDesign, the job's default font is listed all the same.
+        UpdateNoIDFontCatalog(DefaultJobFont())
+        UpdateFontCatalog("")
+        For Each fontCombo As ComboBoxFont In m_AllPPcontrols.Values.OfType(Of ComboBoxFont)()
+            PopulateFontCombo(fontCombo)
+        Next
+    End Sub
 
 #End Region
 
@@ -224,6 +358,85 @@ Partial Public Class FrmJobSpecifications
     ''' throws, and Add with an existing key throws.
     ''' </summary>
     Private ReadOnly noIDFontCatalog As SortedDictionary(Of String, FontFamilyItem)
+
+    ''' <summary>
+    ''' A font list is filled from the font catalog of the chosen InDesign version as it opens.
+    ''' </summary>
+    Private Sub FontName_DropDown(sender As Object, e As EventArgs) Handles ppFontName.DropDown, ppItalicFontName.DropDown,
+            ppBoldFontName.DropDown, ppBoldItalicFontName.DropDown, ppTitleMainFontName.DropDown, ppFontTitleSectionFontName.DropDown,
+            ppFontTitleMajorSectionFontName.DropDown, ppFontTitleSubSectionFontName.DropDown
+        UpdateFontCatalog("")
+        PopulateFontCombo(DirectCast(sender, ComboBoxFont))
+    End Sub
+
+    Private Sub ppFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppFontName.SelectedIndexChanged
+        SetFaceCombo(ppFontName, ppFaceName, ppFaceName.Text)
+        If TypeOf ppFontName.SelectedItem Is FontFamilyItem Then SetTextBoxFonts(DirectCast(ppFontName.SelectedItem, FontFamilyItem))
+    End Sub
+
+    Private Sub ppItalicFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppItalicFontName.SelectedIndexChanged
+        SetFaceCombo(ppItalicFontName, ppItalicFaceName, ppItalicFaceName.Text)
+    End Sub
+
+    Private Sub ppBoldFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppBoldFontName.SelectedIndexChanged
+        SetFaceCombo(ppBoldFontName, ppBoldFaceName, ppBoldFaceName.Text)
+    End Sub
+
+    Private Sub ppBoldItalicFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppBoldItalicFontName.SelectedIndexChanged
+        SetFaceCombo(ppBoldItalicFontName, ppBoldItalicFaceName, ppBoldItalicFaceName.Text)
+    End Sub
+
+    Private Sub ppTitleMainFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppTitleMainFontName.SelectedIndexChanged
+        SetDefaultTitleMainStyle()
+    End Sub
+
+    Private Sub ppFontTitleSectionFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppFontTitleSectionFontName.SelectedIndexChanged
+        SetDefaultTitleSectionStyle()
+    End Sub
+
+    Private Sub ppFontTitleMajorSectionFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppFontTitleMajorSectionFontName.SelectedIndexChanged
+        SetDefaultTitleMajorSectionStyle()
+    End Sub
+
+    Private Sub ppFontTitleSubSectionFontName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ppFontTitleSubSectionFontName.SelectedIndexChanged
+        SetDefaultTitleSubSectionStyle()
+    End Sub
+
+    Private Sub SetDefaultFaceName()
+        SetFaceCombo(ppFontName, ppFaceName, "Regular")
+    End Sub
+
+    Private Sub SetDefaultTitleMainStyle()
+        SetFaceCombo(ppTitleMainFontName, ppTitleMainStyle, "Bold")
+    End Sub
+
+    Private Sub SetDefaultTitleSectionStyle()
+        SetFaceCombo(ppFontTitleSectionFontName, ppFontTitleSectionStyle, "Bold")
+    End Sub
+
+    Private Sub SetDefaultTitleMajorSectionStyle()
+        SetFaceCombo(ppFontTitleMajorSectionFontName, ppFontTitleMajorSectionStyle, "Bold")
+    End Sub
+
+    Private Sub SetDefaultTitleSubSectionStyle()
+        SetFaceCombo(ppFontTitleSubSectionFontName, ppFontTitleSubSectionStyle, "Bold")
+    End Sub
+
+    ''' <summary>
+    ''' Lists the faces of the family chosen in fontCombo, choosing face when the family has it.
+    ''' </summary>
+    Private Shared Sub SetFaceCombo(fontCombo As ComboBox, faceCombo As ComboBox, face As String)
+        If TypeOf fontCombo.SelectedItem Is FontFamilyItem Then PopulateTypeFacesCombo(fontCombo, faceCombo, face)
+    End Sub
+
+    Private Shared Sub SetFontComboListIndex(fontName As String, fontCombo As ComboBox)
+        For Each family As FontFamilyItem In fontCombo.Items.OfType(Of FontFamilyItem)()
+            If family.FontFamilyName = fontName Then
+                fontCombo.SelectedItem = family
+                Return
+            End If
+        Next
+    End Sub
 
 #End Region
 
@@ -262,5 +475,53 @@ Partial Public Class FrmJobSpecifications
     Private m_SelectedAlignmentHelperToolTab As TabPage
 #End Region
 
+End Class
+
+''' <summary>
+''' A row of the note categories of a custom layout: the program's CategoryControl, under the
+''' names the job specifications form uses for its parts.
+''' </summary>
+Public Class CtlCategory
+    Inherits PAForms.Controls.CategoryControl
+
+    Public Sub New(cat As SBCategory, inManualSidebar As Boolean)
+        MyBase.New(cat, inManualSidebar)
+    End Sub
+
+    Public ReadOnly Property txtCatName As TextBox
+        Get
+            Return uiCategoryNameTextBox
+        End Get
+    End Property
+
+    Public ReadOnly Property CheckBoxCatStyles As CheckBox
+        Get
+            Return uiCategorySpecificStylesCheckBox
+        End Get
+    End Property
+
+    Public ReadOnly Property ComboCatType As ComboBox
+        Get
+            Return uiImagePlacementTypeComboBox
+        End Get
+    End Property
+
+    Public ReadOnly Property ButtonCatImageFile As Button
+        Get
+            Return uiSelectImageButton
+        End Get
+    End Property
+
+    Public ReadOnly Property CheckBoxUseCatSettings As CheckBox
+        Get
+            Return uiUseCategorySettingsCheckBox
+        End Get
+    End Property
+
+    Public ReadOnly Property ToolTip1 As ToolTip
+        Get
+            Return ToolTipControl
+        End Get
+    End Property
 End Class
 End Namespace

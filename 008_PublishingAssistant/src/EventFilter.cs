@@ -172,7 +172,7 @@ namespace PublishingAssistant
 		{
 			// Event handling needs script version above 3; otherwise no filter is added and the
 			// listener dictionary stays null.
-			if (IDUtilities.IDScriptVersion > 3) // Only works in CS6+
+			if ((int)IDUtilities.IDScriptVersion > 3) // Only works in CS6+
 			{
 				Application.AddMessageFilter(this);
 

@@ -934,7 +934,7 @@ namespace PublishingAssistant.Documents
 			{
 				if (string.IsNullOrWhiteSpace(activeTf.IDContents()))
 				{
-					if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+					if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 						SetColumnHeightAfterVersePoint(otherTf, otherVersePoints.First(), -1, IsCJK);
 					return;
 				}
@@ -942,7 +942,7 @@ namespace PublishingAssistant.Documents
 				if (activeTf.Paragraphs.IDLast().IDAppliedParagraphStyle().Name[0] == 'i')
 				{
 					//set white space frame to end of previous paragraph
-					if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+					if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 					{
 						var fip = FindPreviousIntroPara(otherTf, otherVersePoints.First().InsertionPoint);
 						if (fip == null)
@@ -961,7 +961,7 @@ namespace PublishingAssistant.Documents
 			}
 			if (!activeVersePoints.Any())
 			{
-				if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+				if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 					SetColumnHeightAfterVersePoint(otherTf, otherVersePoints.First(), -1, IsCJK);
 				return;
 			}
@@ -1012,7 +1012,7 @@ namespace PublishingAssistant.Documents
 				resultLinesThisCol = 0;
 			else if (resultLinesThisCol > linesThisCol2)
 				resultLinesThisCol = linesThisCol2;
-			if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+			if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 				SetColumnHeightAfterVersePoint(otherTf, otherVersePoint, resultLinesThisCol, IsCJK);
 		}
 
@@ -1294,7 +1294,7 @@ namespace PublishingAssistant.Documents
 			{
 				GatherNoteIdsInActiveNoteFrame();
 				noteToPush = RemoveNotesFromActiveNoteFrameUntilLastCallerOnPage();
-				if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms) && noteToPush != null)
+				if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms) && noteToPush != null)
 				{
 					var l = m_BodyFrame_Active.Lines.IDPrevious(noteToPush.NoteText.StartOffset.Lines.IDFirst());
 					SetFrameBottom(m_BodyFrame_Active, l.GetAnchorBaseline() + l.IDDescent());
@@ -1420,7 +1420,7 @@ namespace PublishingAssistant.Documents
 		/// </summary>
 		private void FitBodyFrameBottom()
 		{
-			if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+			if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 				IDUtilities.FitBodyFrameBottom(m_BodyFrame_Active, page, DocPreferencesActive.IsCJKJob, DocPreferencesActive.BodyLeading, DocPreferencesActive.BodyLineAki, () =>
 				{
 					PlaceNotesActiveCol();
@@ -1948,7 +1948,7 @@ namespace PublishingAssistant.Documents
 				// We have extra space at the top of the secondary column
 				{
 					if (primaryPara.IDLast().IDAppliedParagraphStyle().Name.StartsWith("i", System.StringComparison.Ordinal)
-						&& Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+						&& Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 					{
 						//set white space frame to end of previous paragraph
 						var fip = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First().InsertionPoint);
@@ -1967,7 +1967,7 @@ namespace PublishingAssistant.Documents
 				else if (m_VersePoints_Primary.Any() && !m_VersePoints_Secondary.Any())
 				{
 					if (secondaryPara.IDLast().IDAppliedParagraphStyle().Name.StartsWith("i", System.StringComparison.Ordinal)
-						&& Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+						&& Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 					{
 						//set white space frame to end of previous paragraph
 						var fip = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First().InsertionPoint);
@@ -2075,7 +2075,7 @@ namespace PublishingAssistant.Documents
 		/// </summary>
 		private void PushChapToNextPage(VersePoint vpt)
 		{
-			if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+			if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 			{
 				var tf = vpt.Metadata.StartOffset.MyParentTextFrame();
 				if (tf == null)
@@ -2131,7 +2131,7 @@ namespace PublishingAssistant.Documents
 				if (!m_VersePoints_Primary.Any() && m_VersePoints_Secondary.Any())
 				{
 					//We have extra space at the top of the first column
-					if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms)
+					if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms)
 						&& primaryPara.IDLast().IDAppliedParagraphStyle().Name.StartsWith("i", System.StringComparison.Ordinal))
 					{
 						//set white space frame to end of previous paragraph
@@ -2151,7 +2151,7 @@ namespace PublishingAssistant.Documents
 				else if (m_VersePoints_Primary.Any() && !m_VersePoints_Secondary.Any())
 				{
 					//We have extra space at the top of the second column
-					if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms)
+					if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms)
 						&& secondaryPara.IDLast().IDAppliedParagraphStyle().Name.StartsWith("i", System.StringComparison.Ordinal))
 					{
 						//set white space frame to end of previous paragraph
@@ -3361,7 +3361,7 @@ namespace PublishingAssistant.Documents
 				var details = string.Format(NetLoc.Localizer.Str("A note frame on page {0} is corrupted. You should do a reset-adjust on this page."), page.Name);
 				throw new InvalidPADataException(engStr, details);
 			}
-			if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+			if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 			{
 				var b = m_BodyFrame_Active.IDGeometricBounds();
 				// An empty body collapses to minimum height; otherwise its bottom is the lowest of
@@ -3464,7 +3464,7 @@ namespace PublishingAssistant.Documents
 		/// </summary>
 		private void ShortenFrameToLastLine(IDTextFrame tf, PADocPreferences docPrefs)
 		{
-			if (Job.JobSettings.GetDevelopmentOption(Script.DevelopmentOption.MoveDiglotBodyFrameBottoms))
+			if (Job.JobSettings.GetDevelopmentOption(DevelopmentOption.MoveDiglotBodyFrameBottoms))
 			{
 				// To eliminate white space from the page, make sure the frame hugs its final line.
 				if (tf.Lines.Count > 0)

@@ -308,7 +308,7 @@ namespace PublishingAssistant.Documents
                     IDO.SetStoryOrientation(IDDoc.StoryPreferences, idHorizontalOrVertical.idHorizontal);
                 }
 
-                if (IDUtilities.IDScriptVersion > IDVersionInfo.IDScriptVersions.InD5_6_CS4)
+                if (IDUtilities.IDScriptVersion > IDReleases.CS4)
                 {
                     IDDoc.MarginPreferences.ColumnDirection = idHorizontalOrVertical.idHorizontal;
                 }
@@ -406,7 +406,7 @@ namespace PublishingAssistant.Documents
                 IDDoc.TextPreferences.LinkTextFilesWhenImporting = false;
             }
 
-            if (Preferences.BreakingChangeValue(BreakingChangesEnum.Honour2023Indents) && IDUtilities.IDScriptVersion >= IDVersionInfo.IDScriptVersions.InD18_CS6_VS2015)
+            if (Preferences.BreakingChangeValue(BreakingChangesEnum.Honour2023Indents) && IDUtilities.IDScriptVersion >= IDReleases.ID2023)
             {
                 IDDoc.TextPreferences.HonourTextIndentsWithTextWrap = false;
             }
@@ -458,7 +458,7 @@ namespace PublishingAssistant.Documents
                 {
                     pmMaster.MarginPreferences.ColumnDirection = Preferences.CJKLayout;
                 }
-                else if (IDUtilities.IDScriptVersion > IDVersionInfo.IDScriptVersions.InD5_6_CS4)
+                else if (IDUtilities.IDScriptVersion > IDReleases.CS4)
                 {
                     pmMaster.MarginPreferences.ColumnDirection = idHorizontalOrVertical.idHorizontal;
                 }
@@ -1663,7 +1663,7 @@ namespace PublishingAssistant.Documents
                     currDocPreset.FacingPages = true;
                 }
 
-                if (IDUtilities.IDScriptVersion > IDVersionInfo.IDScriptVersions.InD8_CS6 && currDocPreset.CreatePrimaryTextFrame)
+                if (IDUtilities.IDScriptVersion > IDReleases.CS6 && currDocPreset.CreatePrimaryTextFrame)
                 {
                     currDocPreset.CreatePrimaryTextFrame = false;
                 }
@@ -1697,7 +1697,7 @@ namespace PublishingAssistant.Documents
             Preferences.BackupOriginalMetadata();
             RefreshIDDocumentPreferences();
 
-            if (IDUtilities.IDScriptVersion >= IDVersionInfo.IDScriptVersions.InD5_6_CS4)
+            if (IDUtilities.IDScriptVersion >= IDReleases.CS4)
             {
                 if (UI.TestMode)
                 {
@@ -2349,7 +2349,7 @@ namespace PublishingAssistant.Documents
                 PAGlobal.IDApp.TaggedTextImportPreferences.StyleConflict = idStyleConflict.idPublicationDefinition;
             }
 
-            if (IDUtilities.IDScriptVersion >= IDVersionInfo.IDScriptVersions.InD15_CS6_2017)
+            if (IDUtilities.IDScriptVersion >= IDReleases.ID2020)
             {
                 IDUtilities.SetHarfBuzz(Preferences.HarfBuzz);
             }

@@ -33,3 +33,24 @@ namespace InDesign
 		public const int IdRight = PublishingAssistant.Extensions.ObjectExtensions.GB_RIGHT;
 	}
 }
+
+namespace PublishingAssistant
+{
+	/// <summary>The same positions as an enum, as CVDocument indexes bounds with (int)IDBounds.X.</summary>
+	public enum IDBounds
+	{
+		Top = Extensions.ObjectExtensions.GB_TOP,
+		Left = Extensions.ObjectExtensions.GB_LEFT,
+		Bottom = Extensions.ObjectExtensions.GB_BOTTOM,
+		Right = Extensions.ObjectExtensions.GB_RIGHT,
+	}
+
+	/// <summary>The same positions under the name IDBreakLineUtilities passes to IDGeometricBound.</summary>
+	public static class IDIndex
+	{
+		public const int Top = Extensions.ObjectExtensions.GB_TOP;
+		public const int Left = Extensions.ObjectExtensions.GB_LEFT;
+		public const int Bottom = Extensions.ObjectExtensions.GB_BOTTOM;
+		public const int Right = Extensions.ObjectExtensions.GB_RIGHT;
+	}
+}

@@ -82,10 +82,10 @@ namespace PublishingAssistant.PAForms
                 var idVersion = new IDApplicationVersion(VersionComboBox.Text, RegionComboBox.Text);
                 // Release and region are checked separately, so the message names whichever one is
                 // missing.
-                if (idVersion.IDRelease == IDProductRelease.None)
+                if (idVersion.IDRelease == IDReleases.None)
                     throw new InvalidPADataException("A version of InDesign must be selected.",
                         Localizer.Str("A version of InDesign must be selected."));
-                if (idVersion.IDRegion == IDProductRegion.None)
+                if (idVersion.IDRegion == IDRegions.None)
                     throw new InvalidPADataException("An InDesign region must be selected.",
                         Localizer.Str("An InDesign region must be selected."));
 

@@ -123,7 +123,7 @@ namespace PublishingAssistant.PAForms
             var idVersionStr = job.JobSpecs.GetValue("ppIDVersion");
             var idVersionRegionStr = job.JobSpecs.GetValue("ppIDVersionRegion");
             var idVersion = new IDApplicationVersion(idVersionStr, idVersionRegionStr);
-            if (idVersion.IDRegion == IDProductRegion.None || idVersion.IDRelease == IDProductRelease.None)
+            if (idVersion.IDRegion == IDRegions.None || idVersion.IDRelease == IDReleases.None)
                 throw new InvalidPADataException(
                     "You need to open the Job Specifications for this job and select a version of InDesign.",
                     Localizer.Str("You need to open the Job Specifications for this job and select a version of InDesign."));

@@ -61,9 +61,9 @@ namespace PublishingAssistant.Utilities
 					if (fileName.Length >= 4 + 2 + 4)
 						bookCode = fileName.Substring(2, 3);
 
-					if (sourceJob.JobCreatedVersion < MigrationVersionEnum.Version6_0)
+					if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA6)
 					{
-						if (sourceJob.JobCreatedVersion < MigrationVersionEnum.Version2_0)
+						if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA2)
 						{
 							// Create the marker-specific notes and colors
 							IDUtilities.CreateNoteErrorColor(idDoc);
@@ -127,7 +127,7 @@ namespace PublishingAssistant.Utilities
 
 						PADocPreferences prefs = new PADocPreferences(newProject, idDoc, false, false, new Job(newJobName, newProject));
 						
-						if (sourceJob.JobCreatedVersion <= MigrationVersionEnum.Version3_5)
+						if (sourceJob.JobCreatedVersion <= JobCreatedTypes.PA3)
 						{
 							// Fills the required InDesign version from the file's own version only
 							// when it is still empty.
@@ -196,7 +196,7 @@ namespace PublishingAssistant.Utilities
 							// Remove extra character style character (TE-6454)
 							if (story.IDContents().EndsWith("\u0008 ", StringComparison.Ordinal))
 								story.Characters.IDLast().Delete();
-							if (sourceJob.JobCreatedVersion <= MigrationVersionEnum.Version3_5)
+							if (sourceJob.JobCreatedVersion <= JobCreatedTypes.PA3)
 							{
 								// PA4 stylesheet updates mt space before peripheral to separator content as well (TE-9856)
 								if (story.Paragraphs.Count > 0)

@@ -272,7 +272,7 @@ namespace PublishingAssistant.Utilities
 			{
 				Directory.CreateDirectory(importDirectory);
 			}
-			if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA60)
+			if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA6)
 			{
 				// Before PA60 only, five-character ".txt" names (one "?" per character) gain a
 				// "_combo" suffix; this runs before the loop below, so renamed files are
@@ -323,7 +323,7 @@ namespace PublishingAssistant.Utilities
 
 				// Pre-PA60 notes files were saved as UTF-16; they are read that way and rewritten
 				// as UTF-8.
-				if (fnameUpdated.EndsWith("_notes.txt", StringComparison.OrdinalIgnoreCase) && sourceJob.JobCreatedVersion < JobCreatedTypes.PA60)
+				if (fnameUpdated.EndsWith("_notes.txt", StringComparison.OrdinalIgnoreCase) && sourceJob.JobCreatedVersion < JobCreatedTypes.PA6)
 				{
 					string contentsUnicode = System.IO.File.ReadAllText(fnameUpdated, Encoding.Unicode);
 					System.IO.File.WriteAllText(fnameUpdated, contentsUnicode, Encoding.UTF8);
@@ -332,7 +332,7 @@ namespace PublishingAssistant.Utilities
 				if (fnameUpdated.EndsWith(".ini", StringComparison.OrdinalIgnoreCase))
 				{
 					IniFile iniFile;
-					if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA60)
+					if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA6)
 					{
 						// PA2 files were already UTF-8; other pre-PA60 versions are read as
 						// UTF-16.
@@ -489,7 +489,7 @@ namespace PublishingAssistant.Utilities
 						iniFile.Write("Settings", "ppShowFigReference", iniFile.Read("Settings", "ppShowFigReference", "Yes"));
 						// Only jobs from PA30 or earlier get their secondary column width
 						// rewritten, and only in the primary folder.
-						if (sourceJob.JobCreatedVersion <= JobCreatedTypes.PA30)
+						if (sourceJob.JobCreatedVersion <= JobCreatedTypes.PA3)
 							iniFile.Write("Settings", "ppDiglotSecondaryProjectColWidth", FixDiglotColumnWidth(iniFile.Read("Settings", "ppDiglotSecondaryProjectColWidth", "")));
 					}
 
@@ -497,7 +497,7 @@ namespace PublishingAssistant.Utilities
 					iniFile.Write("Settings", "ppPAProgramVersion", PAGlobal.AppVersion);
 
 					// Last thing to do is deal with breaking changes
-					if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA60)
+					if (sourceJob.JobCreatedVersion < JobCreatedTypes.PA6)
 					{
 						// Before PA60, each under-development breaking-change flag is written with
 						// its listed value, then any remaining flags are filled in.

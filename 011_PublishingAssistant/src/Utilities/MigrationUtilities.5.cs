@@ -530,7 +530,7 @@ namespace PublishingAssistant.Utilities
 
 			// Newer jobs return their styles text unchanged. Older ones take the "head" size,
 			// falling back to "default", for all three head styles.
-			if (sourceVersion < JobCreatedTypes.Version6070)
+			if (sourceVersion < JobCreatedTypes.PA7)
 			{
 				GetStyleSize("default");
 				GetStyleSize("head");
@@ -603,7 +603,7 @@ namespace PublishingAssistant.Utilities
 					sourceTemplatePath = paratextTemplatePath;
 				else if (File.Exists(paProjectsTemplatePath) && !File.Exists(paratextTemplatePath))
 					sourceTemplatePath = paProjectsTemplatePath;
-				else if (sourceVersion <= JobCreatedTypes.Version1087)
+				else if (sourceVersion <= JobCreatedTypes.PA2)
 					sourceTemplatePath = paProjectsTemplatePath;
 				else
 					sourceTemplatePath = paratextTemplatePath;

@@ -322,7 +322,7 @@ namespace PublishingAssistant.Utilities
 				metadata[MtData.mtIDVersion] = targetVersion.ReleaseName;
 				// Only CS5 or earlier CJK targets get the fixed first-baseline offset, taken from
 				// the document's default font size converted from points to millimetres.
-				if (targetVersion.IDRelease <= IDApplicationRelease.IDCS5 && targetVersion.IDRegion == IDRegions.CJK)
+				if (targetVersion.IDRelease <= IDReleases.CS5 && targetVersion.IDRegion == IDRegions.CJK)
 				{
 					foreach (var page in doc.Pages.IDToList())
 					{

@@ -53,7 +53,7 @@ namespace PublishingAssistant.Utilities.Migration
 		/// </summary>
 		public static void UpdatePA40SBGroupNames(MigrationJob sourceJob, Document idDoc, ScrText project, string jobName, PADocPreferences docPreferences)
 		{
-			if (sourceJob.JobCreatedVersion >= PAVersions.v40)
+			if (sourceJob.JobCreatedVersion >= JobCreatedTypes.PA4)
 				return;
 
 			if (!sourceJob.IsStudyBible)

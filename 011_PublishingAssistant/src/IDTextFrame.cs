@@ -37,6 +37,7 @@ namespace PublishingAssistant
         /// still reports false if any other frame in the thread holds text.
         /// </summary>
         public bool IsEmptyOrWhitespace => ParentStory.IDContents().IsNullOrWhiteSpace();
+        public bool IsEmpty => string.IsNullOrEmpty(ParentStory.IDContents()); // ImageCaption.IsEmpty reads it
         public AnchoredObjectSetting AnchoredObjectSettings => GetAsTextFrame() == null ? GetAsEndNoteTextFrame().AnchoredObjectSettings : GetAsTextFrame().AnchoredObjectSettings;
         public int TextFrameIndex => GetAsTextFrame() == null ? GetAsEndNoteTextFrame().TextFrameIndex : GetAsTextFrame().TextFrameIndex;
         public Lines Lines => GetAsTextFrame() == null ? GetAsEndNoteTextFrame().Lines : GetAsTextFrame().Lines;

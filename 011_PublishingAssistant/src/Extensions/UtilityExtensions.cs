@@ -23,6 +23,29 @@ namespace PublishingAssistant
 		// ListUtilities: the collection's items as a list of the given type
 		public static List<T> IDToList<T>(this Object idCollection) => PublishingAssistant.Utilities.ListUtilities.IDItemToList<T>(idCollection);
 
+		// IDUtilities members called on frames and text (IDUtilities.Missing.cs and others)
+		public static void SetStoryDirection(this IDTextFrame frame, PADocPreferences docPrefs) => IDUtilities.SetStoryDirection(frame, docPrefs);
+		public static bool SetFrameBottomToClosestBaselineGrid(this IDTextFrame frame, Page page, bool mustMoveDown, bool mustMoveUp, bool isImage, Interfaces.IDocPreferences docPrefs) => IDUtilities.SetFrameBottomToClosestBaselineGrid(frame, page, mustMoveDown, mustMoveUp, isImage, docPrefs);
+		public static void FitFrameBottomToContent(this IDTextFrame frame, Page page, Interfaces.IDocPreferences docPrefs) => IDUtilities.FitFrameBottomToContent(frame, page, docPrefs);
+		public static bool IsFrameThreaded(this IDTextFrame frame) => IDUtilities.IsFrameThreaded(frame);
+		public static IEnumerable<Paragraph> GetParagraphsInFrameByStyleName(this IDTextFrame frame, string styleName) => IDUtilities.GetParagraphsInFrameByStyleName(frame, styleName);
+		public static T IDParentUntilClassEncountered<T>(this IDTextFrame frame) => IDUtilities.IDParentUntilClassEncountered<T>(frame.GetBackingTextFrame());
+		public static T IDParentUntilClassEncountered<T>(this Object o) => IDUtilities.IDParentUntilClassEncountered<T>(o);
+		public static void SetNoteFrameError(this IDTextFrame frame, Document idDoc) => IDUtilities.SetNoteFrameError(frame, idDoc);
+		public static Page GetParentFromSpread(this IDTextFrame frame) => IDUtilities.GetParentFromSpread(frame);
+		// PADebug
+		public static string PrintLine(this Object o) => PublishingAssistant.PADebug.PrintLine(o);
+		public static void LogObject(this Object o) => PublishingAssistant.PADebug.LogObject(o);
+		// GeometryUtilities, ListUtilities, ReferenceUtilities, IDTextUtilities
+		public static double GbArea(this double[] gb) => GeometryUtilities.GbArea(gb);
+		public static void MoveItemToIndex<T>(this IList<T> list, int startIndex, int endIndex) => ListUtilities.MoveItemToIndex(list, startIndex, endIndex);
+		public static string LocalizeReference(this string reference, PADocPreferences docPrefs) => ReferenceUtilities.LocalizeReference(reference, docPrefs);
+		public static string UnlocalizeReference(this string reference, PADocPreferences docPrefs) => ReferenceUtilities.UnlocalizeReference(reference, docPrefs);
+		public static string GetLabelPrefix(this string storyLabel) => IDTextUtilities.GetLabelPrefix(storyLabel);
+		// UnitUtilities: a value in points / ruler units of the document
+		public static double ToPoints(this double rulerUnits, Document idDoc) => UnitUtilities.ConvertUnits(rulerUnits, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, idDoc);
+		public static double ToRulerUnits(this double points, Document idDoc) => UnitUtilities.ConvertUnits(points, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, idDoc);
+
 		// IDO
 		public static void ApplyObjectStyle(this Object o, InDesign.ObjectStyle os, bool clearOverrides, bool clearOverridesThruRootStyle) => PublishingAssistant.IDO.ApplyObjectStyle(o, os, clearOverrides, clearOverridesThruRootStyle);
 		public static string Contents(this Object o) => PublishingAssistant.IDO.Contents(o);

@@ -210,7 +210,7 @@ namespace PublishingAssistant.Utilities
 		}
 
 		private static double[] FrameBounds(object frame) =>
-			frame is IDTextFrame tf ? tf.IDGeometricBounds() : MyGetGeometricBounds(frame);
+			frame is IDTextFrame tf ? tf.IDGeometricBounds() : IDO.GeometricBounds(frame);
 
 		/// <summary>True when the frame's bottom is not on a baseline-grid line (with the same choice of direction as SetFrameBottomToClosestBaselineGrid).</summary>
 		public static bool IsOffClosestBaselineGrid(object frame, Page page, bool mustMoveDown, bool mustMoveUp, bool isImage, IDocPreferences docPrefs)
@@ -236,7 +236,7 @@ namespace PublishingAssistant.Utilities
 			if (frame is IDTextFrame tf)
 				tf.GeometricBounds = gb;
 			else
-				MySetGeometricBounds(frame, gb);
+				IDO.SetGeometricBounds(frame, gb);
 			return true;
 		}
 
@@ -285,7 +285,7 @@ namespace PublishingAssistant.Utilities
 			if (namedGrid != null)
 				objectStyle.AppliedNamedGrid = namedGrid;
 			if (fontSize > 0 && namedGrid != null)
-				namedGrid.GridData.PointSize = UnitUtilities.ConvertUnits(fontSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, docPrefs?.IdDoc ?? IDParentUntilClassEncountered<Document>(objectStyle));
+				namedGrid.GridData.PointSize = UnitUtilities.ConvertUnits(fontSize, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, IDParentUntilClassEncountered<Document>(objectStyle));
 		}
 
 		/// <summary>
@@ -298,7 +298,7 @@ namespace PublishingAssistant.Utilities
 			IDTextFrame frame = page.TextFrames.IDAdd();
 			frame.GeometricBounds = bounds;
 			frame.Label = "intro";
-			frame.ItemLayerSet(EnsureLayerExists(idDoc, "PAHidden"));
+			frame.GetAsTextFrame().ItemLayer = EnsureLayerExists(idDoc, "PAHidden");
 			SetStoryDirection(frame, docPrefs);
 			if (!string.IsNullOrEmpty(introFileName) && File.Exists(introFileName))
 				MyTextFramePlace(frame, introFileName);
@@ -430,7 +430,7 @@ namespace PublishingAssistant.Utilities
 		public static bool ValidatePath(bool showMessage, string path, out string projectName, out string jobName, bool allowOldJobs)
 		{
 			var pieces = new PathPieces(path, allowOldJobs);
-			projectName = pieces.ProjectName;
+			projectName = pieces.Project?.Name;
 			jobName = pieces.JobName;
 			bool valid = !string.IsNullOrEmpty(projectName) && !string.IsNullOrEmpty(jobName);
 			if (!valid && showMessage)
@@ -448,6 +448,7 @@ namespace PublishingAssistant.Utilities
 		public static void LoopThroughAcceptableBookDocuments(string currentDocPath, PABook book, string englishMessage, string localizedMessage, Action<Documents.PADocument> action)
 		{
 			var paths = book.IdBook.BookContents.IDToList().Select(c => c.FullName).ToList();
+			Job job = PAUtilities.InitJob(book);
 			PAGlobal.ProgressForm.ProgressSetMax(Math.Max(1, paths.Count), englishMessage, localizedMessage);
 			int i = 0;
 			try
@@ -458,7 +459,7 @@ namespace PublishingAssistant.Utilities
 					if (!File.Exists(path))
 						continue;
 					Document idDoc = OpenDocumentAndWindow(path);
-					Documents.PADocument document = Documents.PADocument.CreatePADocument(idDoc, book.Job);
+					Documents.PADocument document = Documents.PADocument.CreatePADocument(job, new BreakingChanges(), idDoc);
 					if (document != null)
 						action(document);
 				}
@@ -487,5 +488,31 @@ namespace PublishingAssistant.Utilities
 			Document idDoc = IDParentUntilClassEncountered<Document>(frame.GetBackingTextFrame());
 			frame.AppliedObjectStyle = idDoc.ObjectStyles.IDFirst();
 		}
-	}
+	
+		/// <summary>The frame shows the note error colour (as the pages' SetNoteFrameErrorStatus).</summary>
+		public static void SetNoteFrameError(IDTextFrame frame, Document idDoc)
+		{
+			CreateNoteErrorColor(idDoc);
+			var errorColor = (InDesign.Color)ItemFromCollection_ErrorMasked(idDoc.Colors, "Note Error");
+			if (frame.IDFillColorName() != errorColor.Name)
+				frame.FillColor = errorColor;
+		}
+
+		/// <summary>The page of the frame's spread whose bounds hold the frame's centre (for a frame not on a page); null when none.</summary>
+		public static Page GetParentFromSpread(IDTextFrame frame)
+		{
+			Spread spread = IDParentUntilClassEncountered<Spread>(frame.GetBackingTextFrame());
+			if (spread == null)
+				return null;
+			double[] gb = frame.IDGeometricBounds();
+			double x = (gb[PAGlobal.GB_LEFT] + gb[PAGlobal.GB_RIGHT]) / 2;
+			foreach (Page page in spread.Pages.IDToList())
+			{
+				double[] pb = page.IDBounds();
+				if (x >= pb[PAGlobal.GB_LEFT] && x <= pb[PAGlobal.GB_RIGHT])
+					return page;
+			}
+			return spread.Pages.IDFirst();
+		}
+}
 }

@@ -110,7 +110,7 @@ Friend Class ClsBBDocument
   ''' <param name="onePageOnly">True if just the current page is to be processed (many other items are not processed in this mode)</param>
   ''' <remarks></remarks>
   Public Sub RebuildMarginalVerses(ByVal startPage As InDesign.Page,
-                                   ByVal onePageOnly As Boolean)
+                                   ByVal onePageOnly As Boolean) Implements Interfaces.IDocInterface.RebuildMarginalVerses
     m_CommonDoc.RebuildMarginalVerses(startPage, onePageOnly)
   End Sub
 
@@ -650,7 +650,7 @@ SkipThisElement:
     End If
 
   End Sub
-  Public Function HarvestFigureInformation() As String
+  Public Function HarvestFigureInformation() As String Implements Interfaces.IDocInterface.HarvestFigureInformation
     HarvestFigureInformation = m_CommonDoc.HarvestFigureInformation
   End Function
   Private Sub InsertIllustrations(ByVal startPage As InDesign.Page)
@@ -665,7 +665,7 @@ SkipThisElement:
     m_BBPage.AdjustGutterRule(False)
   End Sub
 
-  Public Sub ShowLibraryManager()
+  Public Sub ShowLibraryManager() Implements Interfaces.IDocInterface.ShowLibraryManager
     Throw New NotImplementedException("Invalid library request for a basic Bible.")
   End Sub
 
@@ -872,7 +872,7 @@ SkipThisElement:
     ' placed later make it grow.
     gb(0) = pg.IDBounds(2) - pg.MarginPreferences.IDBottom + UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
     gb(2) = gb(0) + UnitUtilities.ConvertUnits(0.001, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)  ' height should get larger as more paragraphs are added
-    AdjustGbLeftRightNoteFrameMargins(pg, gb, m_CommonDoc.DocPrefs, tfNote)
+    GeometryUtilities.AdjustGbLeftRightNoteFrameMargins(pg, gb, m_CommonDoc.DocPrefs, tfNote)
 
     tfNote.GeometricBounds = gb
 

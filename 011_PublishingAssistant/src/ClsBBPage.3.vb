@@ -128,7 +128,7 @@ Partial Public Class ClsBBPage
                 gbInto(3) = (ConvertUnits(picGBo(3), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 1, m_IDDoc)) * 10000000
                 gbInto(0) = (ConvertUnits(picGBo(0), MeasuringUnits.MuPoints, MeasuringUnits.MuInches, 2, m_IDDoc) * 10000000)
 
-                gbOverlap = GbIntersection(gbInt, gbInto)
+                gbOverlap = GeometryUtilities.GbIntersection(gbInt, gbInto)
                 If IsNothing(gbOverlap) = False Then
                     AdjustAndCreateRulesForPic(fFigGroup, Fgr, FStartingRuleBottom)
                 End If

@@ -156,7 +156,7 @@ Partial Public Class ClsBBPage
         If m_NoteFrame IsNot Nothing Then
             Dim gb As Double() = m_NoteFrame.IDGeometricBounds
             If (idCol Is Nothing OrElse
-                GbInColumn(gb, idCol.IDGeometricBounds)) AndAlso gb(0) < highestSoFar.GeometricBounds(0) Then highestSoFar = m_NoteFrame
+                GeometryUtilities.GbInColumn(gb, idCol.IDGeometricBounds)) AndAlso gb(0) < highestSoFar.GeometricBounds(0) Then highestSoFar = m_NoteFrame
         End If
         Return highestSoFar
     End Function

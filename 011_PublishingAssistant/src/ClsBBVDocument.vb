@@ -30,7 +30,7 @@ Class ClsBBVDocument
     Private Function IDocInterface_AdjustPage(startPage As InDesign.Page, onePageOnly As Boolean, handleHeaders As Boolean, resetPagesFirst As Boolean, doNotShrink As Boolean) As Boolean Implements Interfaces.IDocInterface.AdjustPage
         Return AdjustPage(startPage, onePageOnly, handleHeaders, resetPagesFirst, doNotShrink)
     End Function
-    Private Function IDocInterface_AdjustText(adjustType As Interfaces.AdjustTextTypes, oneLineOnly As Boolean) As Boolean Implements Interfaces.IDocInterface.AdjustText
+    Private Function IDocInterface_AdjustText(adjustType As AdjustTextTypes, oneLineOnly As Boolean) As Boolean Implements Interfaces.IDocInterface.AdjustText
         Return m_CommonDoc.AdjustText(adjustType, oneLineOnly)
     End Function
     Private Function IDocInterface_Create(docName As String) As Boolean Implements Interfaces.IDocInterface.Create
@@ -58,7 +58,7 @@ Class ClsBBVDocument
     ''' <summary>
     ''' Marginal verses are not built for vertical bibles; this only shows a message.
     ''' </summary>
-    Public Sub RebuildMarginalVerses(startPage As InDesign.Page, onePageOnly As Boolean)
+    Public Sub RebuildMarginalVerses(startPage As InDesign.Page, onePageOnly As Boolean) Implements Interfaces.IDocInterface.RebuildMarginalVerses
         ' IIf returns Object, so the style is converted back; RTL reading is used only for an RTL
         ' interface.
         Dim style As MsgBoxStyle = CInt(IIf(PAGlobal.UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0))
@@ -452,7 +452,7 @@ NextOne:
 
     End Sub
 
-    Public Function HarvestFigureInformation() As String
+    Public Function HarvestFigureInformation() As String Implements Interfaces.IDocInterface.HarvestFigureInformation
         Return m_CommonDoc.HarvestFigureInformation()
     End Function
 

@@ -132,7 +132,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
         Dim rslt As Boolean = True
         Dim tf As IDTextFrame
         For i As Integer = 1 To m_Pg.TextFrames.Count
-            tf = IDItem(m_Pg.TextFrames, i)
+            tf = IDCollectionExtensions.IDItem(m_Pg.TextFrames, i)
             If tf.Overflows AndAlso tf.NextTextFrame Is Nothing Then
                 If OverflowTextIsImportant(tf) Then
                     ' Overset text in a frame labelled "body..." (case-insensitive) fails on any
@@ -327,8 +327,8 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
         Dim footRTL As Boolean = False
         ' Direction is read from the frames as they stand before the null check, because
         ' PageHeaderFooterData needs it. A missing frame then fails validation.
-        If headerFrame IsNot Nothing AndAlso headerFrame.Paragraphs.Count > 0 Then hdrRTL = IDFirst(headerFrame.Paragraphs).ParagraphDirection = InDesign.idParagraphDirectionOptions.idRightToLeftDirection
-        If footerFrame IsNot Nothing AndAlso footerFrame.Paragraphs.Count > 0 Then footRTL = IDFirst(footerFrame.Paragraphs).ParagraphDirection = InDesign.idParagraphDirectionOptions.idRightToLeftDirection
+        If headerFrame IsNot Nothing AndAlso headerFrame.Paragraphs.Count > 0 Then hdrRTL = IDCollectionExtensions.IDFirst(headerFrame.Paragraphs).ParagraphDirection = InDesign.idParagraphDirectionOptions.idRightToLeftDirection
+        If footerFrame IsNot Nothing AndAlso footerFrame.Paragraphs.Count > 0 Then footRTL = IDCollectionExtensions.IDFirst(footerFrame.Paragraphs).ParagraphDirection = InDesign.idParagraphDirectionOptions.idRightToLeftDirection
         PageHeaderFooterData(hdrFooterString, footerString, hdrRTL, footRTL)
         If headerFrame Is Nothing OrElse footerFrame Is Nothing Then Return False
         If Not CheckMappedHeaderFooter(m_Pg, Me.headerFrame, m_Job, hdrFooterString, True, details) Then Return False
@@ -510,8 +510,8 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
     End Function
 
     Private Function ChaptersNeedToBeBalanced() As Boolean
-        ' Chapter balancing applies only to the AlignChapters_VerseParas_SectionHeads option.
-        If m_DocPrefs_Primary.DiglotAlignmentOption <> ClsDocPreferences.DiglotAlignmentOptions.AlignChapters_VerseParas_SectionHeads Then
+        ' Chapter balancing applies only to the AlignChapters option.
+        If m_DocPrefs_Primary.DiglotAlignmentOption <> ClsDocPreferences.DiglotAlignmentOptions.AlignChapters Then
             Return False
         End If
         GatherVersePointsOnPage()

@@ -26,15 +26,15 @@ Public Class ClsDocPreferences
     Public Property HeaderReferenceLocation As String Implements Interfaces.IDocumentHeaderPreferences.HeaderReferenceLocation, Interfaces.IDocPreferences.HeaderReferenceLocation
     Public Property HeaderUserDefinedStyle As String
     Public ShowPageNumberFirstPage As Boolean
-    Public Property FootnotesOnSeparateLines As Boolean
-    Public Property NoteRule As Boolean
-    Public Property NoteFrameStyle As NoteFrameStylesEnum
+    Public Property FootnotesOnSeparateLines As Boolean Implements IDocumentNotePreferences.FootnotesOnSeparateLines
+    Public Property NoteRule As Boolean Implements IDocumentNotePreferences.NoteRule
+    Public Property NoteFrameStyle As NoteFrameStylesEnum Implements IDocumentNotePreferences.NoteFrameStyle
     Public NoteGutterRule As Boolean
-    Public Property SpaceBetweenFtAndXt As Boolean
+    Public Property SpaceBetweenFtAndXt As Boolean Implements IDocumentNotePreferences.SpaceBetweenFNoteAndXRef
     Public FnoteRenumberingOptions As NoteRenumberingOptions
     Public EFnoteRenumberingOptions As NoteRenumberingOptions
     Public XrefRenumberingOptions As NoteRenumberingOptions
-    Public Property MergeFnotesAndXrefs As Boolean
+    Public Property MergeFnotesAndXrefs As Boolean Implements IDocumentNotePreferences.MergeFNotesAndXRefs
     Public Property Diglot As Boolean Implements IDocumentNotePreferences.Diglot, Interfaces.IDocumentHeaderPreferences.Diglot, Interfaces.IDocPreferences.Diglot
     Private isSecondaryProjectPrefs As Boolean
     Private hasMetadata As Boolean = False
@@ -178,7 +178,7 @@ Public Class ClsDocPreferences
             Else
                 ' Both branches throw the same NotPAFileException, naming the first candidate
                 ' path.
-                If metadata(DocumentMetadata.MtData.mtPADataVersion) = "" Then
+                If metadata(MtData.mtPADataVersion) = "" Then
                     Throw New NotPAFileException(iniFileName, System.IO.Path.GetFileNameWithoutExtension(docName))
                 Else
                     Throw New NotPAFileException(iniFileName, System.IO.Path.GetFileNameWithoutExtension(docName))
@@ -573,7 +573,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_DiglotSecondaryProjectColWidth = Value
-            SetString(DocumentMetadata.MtData.mtDiglotSecondaryProjectColWidth, Value)
+            SetString(MtData.mtDiglotSecondaryProjectColWidth, Value)
         End Set
     End Property
 
@@ -584,7 +584,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Boolean)
             m_ShowFigReference = Value
-            SetBoolean(DocumentMetadata.MtData.mtShowFigReference, Value)
+            SetBoolean(MtData.mtShowFigReference, Value)
         End Set
     End Property
 
@@ -685,59 +685,59 @@ Public Class ClsDocPreferences
     Private Sub GetDocumentPreferences(ByVal resetPreferences As Boolean)
         ' A bare number in these settings is read as millimetres and stored as picas. Example:
         ' "12" means 12 mm, which is about 2.83 picas.
-        m_TopMargin = GetDouble(DocumentMetadata.MtData.mtTopMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        m_BottomMargin = GetDouble(DocumentMetadata.MtData.mtBottomMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        m_InsideMargin = GetDouble(DocumentMetadata.MtData.mtInsideMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        m_OutsideMargin = GetDouble(DocumentMetadata.MtData.mtOutsideMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        m_PageWidth = GetDouble(DocumentMetadata.MtData.mtPageWidth, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        m_PageHeight = GetDouble(DocumentMetadata.MtData.mtPageHeight, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_TopMargin = GetDouble(MtData.mtTopMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_BottomMargin = GetDouble(MtData.mtBottomMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_InsideMargin = GetDouble(MtData.mtInsideMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_OutsideMargin = GetDouble(MtData.mtOutsideMargin, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_PageWidth = GetDouble(MtData.mtPageWidth, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_PageHeight = GetDouble(MtData.mtPageHeight, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
         ' Line spacing and font sizes treat bare numbers as points. Example: "12" means 12 pt,
         ' which is 1 pica.
-        m_NoteLineSize = GetDouble(DocumentMetadata.MtData.mtNoteLineSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
-        m_BodyLineSize = GetDouble(DocumentMetadata.MtData.mtBodyLineSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
+        m_NoteLineSize = GetDouble(MtData.mtNoteLineSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
+        m_BodyLineSize = GetDouble(MtData.mtBodyLineSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
         ' Count values are read without any unit conversion. CInt then rounds half to even, so
         ' "2.5" becomes 2.
-        Me.NumberOfColumns = CInt(GetDouble(DocumentMetadata.MtData.mtNumberOfColumns, resetPreferences, MeasuringUnits.MuNone, MeasuringUnits.MuNone))
-        m_ColumnGutter = GetDouble(DocumentMetadata.MtData.mtColumnGutter, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        Me.ColumnGutterRule = GetBoolean(DocumentMetadata.MtData.mtColumnGutterRule, resetPreferences)
-        Me.VerticalJustify = GetBoolean(DocumentMetadata.MtData.mtVerticalJustify, resetPreferences)
+        Me.NumberOfColumns = CInt(GetDouble(MtData.mtNumberOfColumns, resetPreferences, MeasuringUnits.MuNone, MeasuringUnits.MuNone))
+        m_ColumnGutter = GetDouble(MtData.mtColumnGutter, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        Me.ColumnGutterRule = GetBoolean(MtData.mtColumnGutterRule, resetPreferences)
+        Me.VerticalJustify = GetBoolean(MtData.mtVerticalJustify, resetPreferences)
         ' Only "yes" in any case counts as true here; "true" does not, unlike in GetBoolean.
-        Me.HeaderIncludeVerseNumber = GetString(DocumentMetadata.MtData.mtHeaderIncludeVerseNumber, resetPreferences).ToLowerInvariant = "yes"
-        Me.HeaderReferenceLocation = GetString(DocumentMetadata.MtData.mtHeaderReferenceLocation, resetPreferences)
-        Me.HeaderPageNumberLocation = GetString(DocumentMetadata.MtData.mtHeaderPageNumberLocation, resetPreferences)
-        m_HeaderInsideLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderInsideLP, resetPreferences))
-        m_HeaderInsideRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderInsideRP, resetPreferences))
-        m_HeaderCenterLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderCenterLP, resetPreferences))
-        m_HeaderCenterRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderCenterRP, resetPreferences))
-        m_HeaderOutsideLP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderOutsideLP, resetPreferences))
-        m_HeaderOutsideRP = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtHeaderOutsideRP, resetPreferences))
-        m_FooterInside = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterInside, resetPreferences))
-        m_FooterCenter = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterCenter, resetPreferences))
-        m_FooterOutside = New Headers.HeaderContentsOptions(GetString(DocumentMetadata.MtData.mtFooterOutside, resetPreferences))
+        Me.HeaderIncludeVerseNumber = GetString(MtData.mtHeaderIncludeVerseNumber, resetPreferences).ToLowerInvariant = "yes"
+        Me.HeaderReferenceLocation = GetString(MtData.mtHeaderReferenceLocation, resetPreferences)
+        Me.HeaderPageNumberLocation = GetString(MtData.mtHeaderPageNumberLocation, resetPreferences)
+        m_HeaderInsideLP = New Headers.HeaderContentsOptions(GetString(MtData.mtHeaderInsideLP, resetPreferences))
+        m_HeaderInsideRP = New Headers.HeaderContentsOptions(GetString(MtData.mtHeaderInsideRP, resetPreferences))
+        m_HeaderCenterLP = New Headers.HeaderContentsOptions(GetString(MtData.mtHeaderCenterLP, resetPreferences))
+        m_HeaderCenterRP = New Headers.HeaderContentsOptions(GetString(MtData.mtHeaderCenterRP, resetPreferences))
+        m_HeaderOutsideLP = New Headers.HeaderContentsOptions(GetString(MtData.mtHeaderOutsideLP, resetPreferences))
+        m_HeaderOutsideRP = New Headers.HeaderContentsOptions(GetString(MtData.mtHeaderOutsideRP, resetPreferences))
+        m_FooterInside = New Headers.HeaderContentsOptions(GetString(MtData.mtFooterInside, resetPreferences))
+        m_FooterCenter = New Headers.HeaderContentsOptions(GetString(MtData.mtFooterCenter, resetPreferences))
+        m_FooterOutside = New Headers.HeaderContentsOptions(GetString(MtData.mtFooterOutside, resetPreferences))
         ' The leading "0" turns a blank value into 0, while "3" becomes "03", which is still 3.
-        m_HeaderReferenceHandling = Convert.ToInt32("0" & GetString(DocumentMetadata.MtData.mtHeaderReferenceHandling, resetPreferences))
-        m_PADataVersion = GetString(DocumentMetadata.MtData.mtPADataVersion, resetPreferences)
-        m_PageNumberScriptName = GetString(DocumentMetadata.MtData.mtPageNumberScriptName, resetPreferences)
-        m_ChapterNumberScriptName = GetString(DocumentMetadata.MtData.mtChapterNumberScriptName, resetPreferences)
-        m_VerseNumberScriptName = GetString(DocumentMetadata.MtData.mtVerseNumberScriptName, resetPreferences)
+        m_HeaderReferenceHandling = Convert.ToInt32("0" & GetString(MtData.mtHeaderReferenceHandling, resetPreferences))
+        m_PADataVersion = GetString(MtData.mtPADataVersion, resetPreferences)
+        m_PageNumberScriptName = GetString(MtData.mtPageNumberScriptName, resetPreferences)
+        m_ChapterNumberScriptName = GetString(MtData.mtChapterNumberScriptName, resetPreferences)
+        m_VerseNumberScriptName = GetString(MtData.mtVerseNumberScriptName, resetPreferences)
         ' The first-page page number is shown when the setting is blank.
-        Me.ShowPageNumberFirstPage = GetBoolean(DocumentMetadata.MtData.mtShowPageNumberFirstPage, resetPreferences, "yes")
+        Me.ShowPageNumberFirstPage = GetBoolean(MtData.mtShowPageNumberFirstPage, resetPreferences, "yes")
 
         ' Note that we need to default to the same value as m_BodyLineSize to please the idml files, 
         ' even if the contents of docpref.ini is blank.
-        If String.IsNullOrWhiteSpace(GetString(DocumentMetadata.MtData.mtHeaderSpaceBelow, resetPreferences)) Then
+        If String.IsNullOrWhiteSpace(GetString(MtData.mtHeaderSpaceBelow, resetPreferences)) Then
             m_HeaderSpaceBelow = m_BodyLineSize
         Else
-            m_HeaderSpaceBelow = GetDouble(DocumentMetadata.MtData.mtHeaderSpaceBelow, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+            m_HeaderSpaceBelow = GetDouble(MtData.mtHeaderSpaceBelow, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
         End If
 
-        Me.FootnotesOnSeparateLines = GetBoolean(DocumentMetadata.MtData.mtFootnotesOnSeparateLines, resetPreferences)
-        Me.NoteRule = GetBoolean(DocumentMetadata.MtData.mtNoteRule, resetPreferences)
-        m_NoteFrameGutterWidth = GetDouble(DocumentMetadata.MtData.mtNoteFrameGutterWidth, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        Me.FootnotesOnSeparateLines = GetBoolean(MtData.mtNoteOnNewline, resetPreferences)
+        Me.NoteRule = GetBoolean(MtData.mtNoteRule, resetPreferences)
+        m_NoteFrameGutterWidth = GetDouble(MtData.mtNoteFrameGutterWidth, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
 
         Dim renumberOptionsStr As String
         ' A blank setting becomes "0", and text that is not a number is logged and treated as 0.
-        renumberOptionsStr = "0" & GetString(DocumentMetadata.MtData.mtFnoteRenumberingOptions, resetPreferences)
+        renumberOptionsStr = "0" & GetString(MtData.mtFnoteRenumberingOptions, resetPreferences)
         Try
             Me.FnoteRenumberingOptions = CInt(renumberOptionsStr)
         Catch ex As System.InvalidCastException
@@ -745,7 +745,7 @@ Public Class ClsDocPreferences
             Me.FnoteRenumberingOptions = 0
         End Try
 
-        renumberOptionsStr = "0" & GetString(DocumentMetadata.MtData.mtEFnoteRenumberingOptions, resetPreferences)
+        renumberOptionsStr = "0" & GetString(MtData.mtEFnoteRenumberingOptions, resetPreferences)
         Try
             Me.EFnoteRenumberingOptions = CInt(renumberOptionsStr)
         Catch ex As System.InvalidCastException
@@ -753,7 +753,7 @@ Public Class ClsDocPreferences
             Me.EFnoteRenumberingOptions = 0
         End Try
 
-        renumberOptionsStr = "0" & GetString(DocumentMetadata.MtData.mtXrefRenumberingOptions, resetPreferences)
+        renumberOptionsStr = "0" & GetString(MtData.mtXrefRenumberingOptions, resetPreferences)
         Try
             Me.XrefRenumberingOptions = CInt(renumberOptionsStr)
         Catch ex As System.InvalidCastException
@@ -761,21 +761,21 @@ Public Class ClsDocPreferences
             Me.XrefRenumberingOptions = 0
         End Try
 
-        Me.MergeFnotesAndXrefs = GetBoolean(DocumentMetadata.MtData.mtMergeFnotesAndXrefs, resetPreferences)
-        Me.DefaultFontName = GetString(DocumentMetadata.MtData.mtDefaultFontName, resetPreferences)
-        m_DefaultFontSize = GetDouble(DocumentMetadata.MtData.mtDefaultFontSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
-        m_DefaultNoteFontSize = GetDouble(DocumentMetadata.MtData.mtFontSizeNotes, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
+        Me.MergeFnotesAndXrefs = GetBoolean(MtData.mtMergeFnotesAndXrefs, resetPreferences)
+        Me.DefaultFontName = GetString(MtData.mtDefaultFontName, resetPreferences)
+        m_DefaultFontSize = GetDouble(MtData.mtDefaultFontSize, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
+        m_DefaultNoteFontSize = GetDouble(MtData.mtFontSizeNotes, resetPreferences, MeasuringUnits.MuPoints, MeasuringUnits.MuPicas)
         ' Letter spacing is converted from a percentage to ems. Word spacing and glyph scaling
         ' stay as percentages.
-        Me.SpacingLetterBasic = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
-        Me.SpacingLetterSquash = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
-        Me.SpacingLetterStretch = UnitUtilities.PercentToEm(GetDouble(DocumentMetadata.MtData.mtSpacingLetterStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
-        Me.SpacingWordBasic = GetDouble(DocumentMetadata.MtData.mtSpacingWordBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
-        Me.SpacingWordSquash = GetDouble(DocumentMetadata.MtData.mtSpacingWordSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
-        Me.SpacingWordStretch = GetDouble(DocumentMetadata.MtData.mtSpacingWordStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
-        Me.SpacingGlyphScaleBasic = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
-        Me.SpacingGlyphScaleSquash = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
-        Me.SpacingGlyphScaleStretch = GetDouble(DocumentMetadata.MtData.mtSpacingGlyphScaleStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingLetterBasic = UnitUtilities.PercentToEm(GetDouble(MtData.mtSpacingLetterBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
+        Me.SpacingLetterSquash = UnitUtilities.PercentToEm(GetDouble(MtData.mtSpacingLetterSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
+        Me.SpacingLetterStretch = UnitUtilities.PercentToEm(GetDouble(MtData.mtSpacingLetterStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent))
+        Me.SpacingWordBasic = GetDouble(MtData.mtSpacingWordBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingWordSquash = GetDouble(MtData.mtSpacingWordSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingWordStretch = GetDouble(MtData.mtSpacingWordStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingGlyphScaleBasic = GetDouble(MtData.mtSpacingGlyphScaleBasic, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingGlyphScaleSquash = GetDouble(MtData.mtSpacingGlyphScaleSquash, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
+        Me.SpacingGlyphScaleStretch = GetDouble(MtData.mtSpacingGlyphScaleStretch, resetPreferences, MeasuringUnits.MuPercent, MeasuringUnits.MuPercent)
         ' Glyph scaling is all-or-nothing. If basic, squash or stretch is zero, all three become
         ' 100. Example: basic 100, squash 0, stretch 105 gives 100/100/100, because a single zero
         ' would otherwise collapse the glyphs.
@@ -785,12 +785,12 @@ Public Class ClsDocPreferences
             Me.SpacingGlyphScaleStretch = 100
         End If
 
-        Me.HeaderChapVerseSeparator = GetString(DocumentMetadata.MtData.mtHeaderChapVerseSeparator, resetPreferences)
+        Me.HeaderChapVerseSeparator = GetString(MtData.mtHeaderChapVerseSeparator, resetPreferences)
         ' Defaults are applied before the keyword replacement, so a default passes through it
         ' unchanged.
         If Me.HeaderChapVerseSeparator = "" Then Me.HeaderChapVerseSeparator = "."
 
-        m_HeaderConsecutiveSeparator = GetString(DocumentMetadata.MtData.mtHeaderConsecutiveSeparator, resetPreferences)
+        m_HeaderConsecutiveSeparator = GetString(MtData.mtHeaderConsecutiveSeparator, resetPreferences)
         If m_HeaderConsecutiveSeparator = "" Then m_HeaderConsecutiveSeparator = ","
         ' The words emdash, endash and figurespace in the setting are replaced by the matching
         ' characters. figurespace becomes U+2007.
@@ -798,13 +798,13 @@ Public Class ClsDocPreferences
         m_HeaderConsecutiveSeparator = m_HeaderConsecutiveSeparator.Replace("endash", "–", True)
         m_HeaderConsecutiveSeparator = m_HeaderConsecutiveSeparator.Replace("figurespace", ChrW(&H2007), True)
 
-        Me.HeaderNonConsecutiveSeparator = GetString(DocumentMetadata.MtData.mtHeaderNonConsecutiveSeparator, resetPreferences)
+        Me.HeaderNonConsecutiveSeparator = GetString(MtData.mtHeaderNonConsecutiveSeparator, resetPreferences)
         If Me.HeaderNonConsecutiveSeparator = "" Then Me.HeaderNonConsecutiveSeparator = "—"
         Me.HeaderNonConsecutiveSeparator = Me.HeaderNonConsecutiveSeparator.Replace("emdash", "—", True)
         Me.HeaderNonConsecutiveSeparator = Me.HeaderNonConsecutiveSeparator.Replace("endash", "–", True)
         Me.HeaderNonConsecutiveSeparator = Me.HeaderNonConsecutiveSeparator.Replace("figurespace", ChrW(&H2007), True)
 
-        Me.HeaderNonConsecutiveSeparatorVerseOnly = GetString(DocumentMetadata.MtData.mtHeaderNonConsecutiveSeparatorVerseOnly, resetPreferences)
+        Me.HeaderNonConsecutiveSeparatorVerseOnly = GetString(MtData.mtHeaderNonConsecutiveSeparatorVerseOnly, resetPreferences)
         ' A blank verse-only separator copies the non-consecutive separator after its keywords
         ' have already been replaced.
         If Me.HeaderNonConsecutiveSeparatorVerseOnly = "" Then Me.HeaderNonConsecutiveSeparatorVerseOnly = Me.HeaderNonConsecutiveSeparator
@@ -812,9 +812,9 @@ Public Class ClsDocPreferences
         Me.HeaderNonConsecutiveSeparatorVerseOnly = Me.HeaderNonConsecutiveSeparatorVerseOnly.Replace("endash", "–", True)
         Me.HeaderNonConsecutiveSeparatorVerseOnly = Me.HeaderNonConsecutiveSeparatorVerseOnly.Replace("figurespace", ChrW(&H2007), True)
 
-        Me.HeaderUserDefinedStyle = GetString(DocumentMetadata.MtData.mtHeaderUserDefinedStyle, resetPreferences)
+        Me.HeaderUserDefinedStyle = GetString(MtData.mtHeaderUserDefinedStyle, resetPreferences)
 
-        Dim tempStr As String = GetString(DocumentMetadata.MtData.mtCJKLayout, resetPreferences)
+        Dim tempStr As String = GetString(MtData.mtCJKLayout, resetPreferences)
         Select Case LCase(tempStr)
             Case "horizontal"
                 CJKLayout = CJKLayoutEnum.Horizontal
@@ -823,39 +823,39 @@ Public Class ClsDocPreferences
             Case Else
                 CJKLayout = CJKLayoutEnum.Horizontal
         End Select
-        tempStr = GetString(DocumentMetadata.MtData.mtCJKNoteStyle, resetPreferences)
+        tempStr = GetString(MtData.mtCJKNoteStyle, resetPreferences)
         ' Notes are inline only for "inline" in any case; everything else means they are not.
         Me.CJKInlineNotes = (LCase(tempStr) = "inline")
-        Me.Concordance = GetBoolean(DocumentMetadata.MtData.mtConcordance, resetPreferences)
-        Me.ConcordanceContinueKeyword = GetBoolean(DocumentMetadata.MtData.mtConcContinueKeyword, resetPreferences)
-        Me.ConcordanceContinuationChar = GetString(DocumentMetadata.MtData.mtConcContinuationChar, resetPreferences)
+        Me.Concordance = GetBoolean(MtData.mtConcordance, resetPreferences)
+        Me.ConcordanceContinueKeyword = GetBoolean(MtData.mtConcContinueKeyword, resetPreferences)
+        Me.ConcordanceContinuationChar = GetString(MtData.mtConcContinuationChar, resetPreferences)
         ' Only the exact text "Before" places the continuation character before.
-        Me.ConcordanceContinuationCharBefore = GetString(DocumentMetadata.MtData.mtConcContinuationCharLocation, resetPreferences) = "Before"
-        Me.StudyBible = GetBoolean(DocumentMetadata.MtData.mtStudyBibleLayout, resetPreferences)
-        Me.PODCover = GetBoolean(DocumentMetadata.MtData.mtPODCover, resetPreferences)
-        Me.PODPages = CInt(GetDouble(DocumentMetadata.MtData.mtPODPages, resetPreferences))
-        Me.OMA = GetBoolean(DocumentMetadata.MtData.mtOMA, resetPreferences)
-        Me.RTL = GetBoolean(DocumentMetadata.MtData.mtRTL, resetPreferences)
-        Me.RequiresIDME = GetBoolean(DocumentMetadata.MtData.mtRequiresIDME, resetPreferences)
+        Me.ConcordanceContinuationCharBefore = GetString(MtData.mtConcContinuationCharLocation, resetPreferences) = "Before"
+        Me.StudyBible = GetBoolean(MtData.mtStudyBibleLayout, resetPreferences)
+        Me.PODCover = GetBoolean(MtData.mtPODCover, resetPreferences)
+        Me.PODPages = CInt(GetDouble(MtData.mtPODPages, resetPreferences))
+        Me.OMA = GetBoolean(MtData.mtOMA, resetPreferences)
+        Me.RTL = GetBoolean(MtData.mtRTL, resetPreferences)
+        Me.RequiresIDME = GetBoolean(MtData.mtRequiresIDME, resetPreferences)
         ' A right-to-left binding is kept only for vertical CJK layout or when IDME is required.
         ' Otherwise it is reset, and "Left to Right" is written back to both the ini file and the
         ' metadata.
-        Me.RTLPageBinding = GetString(DocumentMetadata.MtData.mtPageBinding, resetPreferences) = "Right to Left"
+        Me.RTLPageBinding = GetString(MtData.mtPageBinding, resetPreferences) = "Right to Left"
         If RTLPageBinding AndAlso Me.CJKLayout <> CJKLayoutEnum.Vertical AndAlso Not RequiresIDME Then
             RTLPageBinding = False
-            SetString(DocumentMetadata.MtData.mtPageBinding, "Left to Right")
+            SetString(MtData.mtPageBinding, "Left to Right")
         End If
-        Me.ParagraphJustification = GetString(DocumentMetadata.MtData.mtParaJust, resetPreferences)
+        Me.ParagraphJustification = GetString(MtData.mtParaJust, resetPreferences)
         ' Footnotes and cross references are typeset when their settings are blank.
-        Me.TypesetFNotes = GetBoolean(DocumentMetadata.MtData.mtTypesetFNotes, resetPreferences, "yes")
-        Me.TypesetXRefs = GetBoolean(DocumentMetadata.MtData.mtTypesetXrefs, resetPreferences, "yes")
-        m_DefaultHeader = GetString(DocumentMetadata.MtData.mtDefaultHeader, resetPreferences)
-        Me.Diglot = GetBoolean(DocumentMetadata.MtData.mtDiglot, resetPreferences)
-        Me.DiglotFnFrameAtBottom = GetBoolean(DocumentMetadata.MtData.mtDiglotFnFrameAtBottom, resetPreferences)
-        Me.DiglotSecondaryProjectName = GetString(DocumentMetadata.MtData.mtDiglotSecondaryProject, resetPreferences)
-        Me.DiglotSecondaryProjectGuid = GetString(DocumentMetadata.MtData.mtDiglotSecondaryProjectGuid, resetPreferences)
-        m_DiglotSecondaryProjectColWidth = GetString(DocumentMetadata.MtData.mtDiglotSecondaryProjectColWidth, resetPreferences)
-        tempStr = GetString(DocumentMetadata.MtData.mtDiglotAlignmentOptions, resetPreferences)
+        Me.TypesetFNotes = GetBoolean(MtData.mtTypesetFNotes, resetPreferences, "yes")
+        Me.TypesetXRefs = GetBoolean(MtData.mtTypesetXrefs, resetPreferences, "yes")
+        m_DefaultHeader = GetString(MtData.mtDefaultHeader, resetPreferences)
+        Me.Diglot = GetBoolean(MtData.mtDiglot, resetPreferences)
+        Me.DiglotFnFrameAtBottom = GetBoolean(MtData.mtDiglotFnFrameAtBottom, resetPreferences)
+        Me.DiglotSecondaryProjectName = GetString(MtData.mtDiglotSecondaryProject, resetPreferences)
+        Me.DiglotSecondaryProjectGuid = GetString(MtData.mtDiglotSecondaryProjectGuid, resetPreferences)
+        m_DiglotSecondaryProjectColWidth = GetString(MtData.mtDiglotSecondaryProjectColWidth, resetPreferences)
+        tempStr = GetString(MtData.mtDiglotAlignmentOptions, resetPreferences)
         ' Unknown or blank alignment text falls back to AlignChapters. Note that "Section Breaks"
         ' maps to AlignChaptersAndSectionHeads.
         Select Case tempStr
@@ -875,12 +875,12 @@ Public Class ClsDocPreferences
         ' Respecting versification only applies to verse-paragraph alignment; for every other
         ' option it is forced off.
         If DiglotAlignmentOption = ClsDocPreferences.DiglotAlignmentOptions.AlignChaptersAndVerseParagraphs Then
-            DiglotRespectVersification = GetBoolean(DocumentMetadata.MtData.mtDiglotRespectVersification, resetPreferences)
+            DiglotRespectVersification = GetBoolean(MtData.mtDiglotRespectVersification, resetPreferences)
         Else
             DiglotRespectVersification = False
         End If
 
-        tempStr = GetString(DocumentMetadata.MtData.mtDiglotRunningHeaderSource, resetPreferences)
+        tempStr = GetString(MtData.mtDiglotRunningHeaderSource, resetPreferences)
         Select Case tempStr
             Case "Primary Text"
                 DiglotRunningHeaderSource = DiglotRunningHeaderSources.PrimaryText
@@ -893,11 +893,11 @@ Public Class ClsDocPreferences
             Case ""
                 ' Do nothing
             Case Else
-                InvalidPreference(DocumentMetadata.MtData.mtDiglotRunningHeaderSource, tempStr, "Primary Text")
+                InvalidPreference(MtData.mtDiglotRunningHeaderSource, tempStr, "Primary Text")
                 DiglotRunningHeaderSource = DiglotRunningHeaderSources.PrimaryText
         End Select
 
-        tempStr = GetString(DocumentMetadata.MtData.mtDiglotColumnLayout, resetPreferences)
+        tempStr = GetString(MtData.mtDiglotColumnLayout, resetPreferences)
         ' Text other than these two leaves DiglotColumnLayout unchanged.
         Select Case tempStr
             Case "Primary Text in left column"
@@ -906,7 +906,7 @@ Public Class ClsDocPreferences
                 DiglotColumnLayout = DiglotColumnLayouts.PrimaryTextInOutsideColumn
         End Select
 
-        tempStr = GetString(DocumentMetadata.MtData.mtDiglotPgNumSource, resetPreferences)
+        tempStr = GetString(MtData.mtDiglotPgNumSource, resetPreferences)
         Select Case tempStr
             Case "Primary Text"
                 DiglotPgNumSource = DiglotRunningHeaderSources.PrimaryText
@@ -915,11 +915,11 @@ Public Class ClsDocPreferences
             Case ""
                 ' Do nothing
             Case Else
-                InvalidPreference(DocumentMetadata.MtData.mtDiglotPgNumSource, tempStr, "Primary Text")
+                InvalidPreference(MtData.mtDiglotPgNumSource, tempStr, "Primary Text")
                 DiglotPgNumSource = DiglotRunningHeaderSources.PrimaryText
         End Select
 
-        tempStr = GetString(DocumentMetadata.MtData.mtNoteFrameStyle, resetPreferences)
+        tempStr = GetString(MtData.mtNoteFrameStyle, resetPreferences)
         ' Both "none" and blank mean a single page-wide note column. Unknown text leaves
         ' NoteFrameStyle unchanged.
         If tempStr = "none" OrElse tempStr = "" Then tempStr = "1 Column - Page Wide"
@@ -937,15 +937,15 @@ Public Class ClsDocPreferences
             Case "1 Column - Outside"
                 NoteFrameStyle = NoteFrameStylesEnum.NfOutsideCol
         End Select
-        Me.NoteGutterRule = GetBoolean(DocumentMetadata.MtData.mtNoteGutterRule, resetPreferences)
-        Me.SpaceBetweenFtAndXt = GetBoolean(DocumentMetadata.MtData.mtSpaceBetweenFtAndXt, resetPreferences)
+        Me.NoteGutterRule = GetBoolean(MtData.mtNoteGutterRule, resetPreferences)
+        Me.SpaceBetweenFtAndXt = GetBoolean(MtData.mtSpaceBetweenFNoteAndXRef, resetPreferences)
 
-        If String.IsNullOrWhiteSpace(GetString(DocumentMetadata.MtData.mtNoteFrameBottomInsetSpacing, resetPreferences)) Then
+        If String.IsNullOrWhiteSpace(GetString(MtData.mtNoteFrameBottomInsetSpacing, resetPreferences)) Then
             ' Apply default value.
             m_NoteFrameBottomInsetSpacingDefault = True
         Else
             m_NoteFrameBottomInsetSpacingDefault = False
-            m_NoteFrameBottomInsetSpacing = UnitUtilities.ConvertStringValueToUnits(GetString(DocumentMetadata.MtData.mtNoteFrameBottomInsetSpacing, resetPreferences), MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+            m_NoteFrameBottomInsetSpacing = UnitUtilities.ConvertStringValueToUnits(GetString(MtData.mtNoteFrameBottomInsetSpacing, resetPreferences), MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
             ' A negative inset also means the default applies, the same as a blank one.
             If m_NoteFrameBottomInsetSpacing < 0 Then
                 m_NoteFrameBottomInsetSpacingDefault = True
@@ -958,20 +958,20 @@ Public Class ClsDocPreferences
         m_DefaultColWidth = (
             m_PageWidth - m_InsideMargin - m_OutsideMargin - (m_ColumnGutter * (Me.NumberOfColumns - 1))) /
             Me.NumberOfColumns
-        Me.ChapterNumber = GetString(DocumentMetadata.MtData.mtChapterNumber, resetPreferences)
-        Me.PsalmsChapterNumber = GetString(DocumentMetadata.MtData.mtPsalmsChapterNumber, resetPreferences)
-        m_IDVersion = GetString(DocumentMetadata.MtData.mtIDVersion, resetPreferences)
-        m_ColumnGutterRuleTopOffset = GetDouble(DocumentMetadata.MtData.mtColumnGutterRuleTopOffset, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
-        m_ColumnGutterRuleBottomOffset = GetDouble(DocumentMetadata.MtData.mtColumnGutterRuleBottomOffset, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        Me.ChapterNumber = GetString(MtData.mtChapterNumber, resetPreferences)
+        Me.PsalmsChapterNumber = GetString(MtData.mtPsalmsChapterNumber, resetPreferences)
+        m_IDVersion = GetString(MtData.mtIDVersion, resetPreferences)
+        m_ColumnGutterRuleTopOffset = GetDouble(MtData.mtColumnGutterRuleTopOffset, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
+        m_ColumnGutterRuleBottomOffset = GetDouble(MtData.mtColumnGutterRuleBottomOffset, resetPreferences, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPicas)
 
         ' The book id is matched as a substring of "CNC.NDX", so both CNC and NDX books qualify.
         ' The block only runs when a column count is already set.
-        If Me.Concordance AndAlso "CNC.NDX".Contains(Me.BookId) AndAlso GetDouble(DocumentMetadata.MtData.mtNumberOfColumns, resetPreferences, MeasuringUnits.MuNone, MeasuringUnits.MuNone) > 0 Then
+        If Me.Concordance AndAlso "CNC.NDX".Contains(Me.BookId) AndAlso GetDouble(MtData.mtNumberOfColumns, resetPreferences, MeasuringUnits.MuNone, MeasuringUnits.MuNone) > 0 Then
             ' The number of columns for the concordance is stored in the ini file.
             Me.NumberOfColumns = Convert.ToInt32(Me.iniFile.Read("Settings", "ppconcnumberofcolumns", Me.NumberOfColumns.ToString))
 
             ' Need to update the metadata
-            SetString(DocumentMetadata.MtData.mtNumberOfColumns, Me.NumberOfColumns.ToString)
+            SetString(MtData.mtNumberOfColumns, Me.NumberOfColumns.ToString)
 
             ' The width is recomputed because the concordance column count read above can differ
             ' from the one used for the first calculation.
@@ -980,25 +980,25 @@ Public Class ClsDocPreferences
             Me.NumberOfColumns
         End If
 
-        Me.DefaultComposer = GetString(DocumentMetadata.MtData.mtDefaultComposer, resetPreferences)
+        Me.DefaultComposer = GetString(MtData.mtDefaultComposer, resetPreferences)
 
         ' Book names are never reset from the ini file, even when resetPreferences is set.
-        Dim unpackedbookNames As String = GetString(DocumentMetadata.MtData.mtBookName, False)
+        Dim unpackedbookNames As String = GetString(MtData.mtBookName, False)
         m_DocBookNameInfos = New DocBookNameData()
         m_DocBookNameInfos.UnpackDocBookNamesMetaData(unpackedbookNames)
 
-        tempStr = GetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, resetPreferences)
+        tempStr = GetString(MtData.mtSingleChapterBookHideChapterNum, resetPreferences)
         ' Any value other than the two accepted phrases, compared without case, is replaced by
         ' "Hide Chapter Number" and written back.
         If tempStr.ToLowerInvariant() <> "hide chapter number" AndAlso tempStr.ToLowerInvariant() <> "show chapter number" Then
             tempStr = "Hide Chapter Number"
-            SetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, tempStr)
+            SetString(MtData.mtSingleChapterBookHideChapterNum, tempStr)
         End If
         m_SingleChapterBookHideChapterNumber = tempStr.StartsWith("hide", StringComparison.InvariantCultureIgnoreCase)
-        m_ShowFigReference = GetBoolean(DocumentMetadata.MtData.mtShowFigReference, resetPreferences)
+        m_ShowFigReference = GetBoolean(MtData.mtShowFigReference, resetPreferences)
 
-        Me.MarginalAnchoredVerses = GetBoolean(DocumentMetadata.MtData.mtMarginalVerses, resetPreferences)
-        Me.MarginalVersesLocation = GetString(DocumentMetadata.MtData.mtMarginalVersesLocation, resetPreferences)
+        Me.MarginalAnchoredVerses = GetBoolean(MtData.mtMarginalVerses, resetPreferences)
+        Me.MarginalVersesLocation = GetString(MtData.mtMarginalVersesLocation, resetPreferences)
         ' "outside" is tested before "inside" because "outside" contains "inside". Reversing the
         ' order would turn every outside setting into "inside". Text matching none of the four
         ' words is kept as it stands.
@@ -1011,10 +1011,10 @@ Public Class ClsDocPreferences
         ElseIf Me.MarginalVersesLocation.ToLowerInvariant().Contains("right") Then
             Me.MarginalVersesLocation = "right"
         End If
-        Me.MarginalVersesAnchoredInsetSpacing = GetString(DocumentMetadata.MtData.mtMarginalVersesOffset, resetPreferences)
-        Me.MarginalVersesHideInBody = GetBoolean(DocumentMetadata.MtData.mtMarginalVersesHideInBody, resetPreferences)
-        Me.MarginalVersesTextMarker = GetString(DocumentMetadata.MtData.mtMarginalVersesTextMarker, resetPreferences)
-        Me.MarginalVersesToShow = GetString(DocumentMetadata.MtData.mtMarginalVersesToShow, resetPreferences)
+        Me.MarginalVersesAnchoredInsetSpacing = GetString(MtData.mtMarginalVersesOffset, resetPreferences)
+        Me.MarginalVersesHideInBody = GetBoolean(MtData.mtMarginalVersesHideInBody, resetPreferences)
+        Me.MarginalVersesTextMarker = GetString(MtData.mtMarginalVersesTextMarker, resetPreferences)
+        Me.MarginalVersesToShow = GetString(MtData.mtMarginalVersesToShow, resetPreferences)
         ' The value is reduced to "all" or "middle" by substring match. Any other text is kept as
         ' it is.
         If Me.MarginalVersesToShow.ToLowerInvariant().Contains("all") Then
@@ -1022,14 +1022,14 @@ Public Class ClsDocPreferences
         ElseIf Me.MarginalVersesToShow.ToLowerInvariant().Contains("middle") Then
             Me.MarginalVersesToShow = "middle"
         End If
-        Me.MarginalVersesPoetryMarkers = GetString(DocumentMetadata.MtData.mtMarginalVersesPoetryMarkers, resetPreferences)
+        Me.MarginalVersesPoetryMarkers = GetString(MtData.mtMarginalVersesPoetryMarkers, resetPreferences)
         If Me.MarginalVersesPoetryMarkers.ToLowerInvariant().Contains("all") Then
             Me.MarginalVersesPoetryMarkers = "all"
         ElseIf Me.MarginalVersesPoetryMarkers.ToLowerInvariant().Contains("middle") Then
             Me.MarginalVersesPoetryMarkers = "middle"
         End If
 
-        tempStr = GetString(DocumentMetadata.MtData.mtImageToCaptionSpace, resetPreferences)
+        tempStr = GetString(MtData.mtImageToCaptionSpace, resetPreferences)
         If tempStr = "" Then
             ' -1 means no value is set; ImageToCaptionSpace then uses the ascent height instead.
             Me.m_ImageToCaptionSpaceInPicas = -1
@@ -1040,13 +1040,13 @@ Public Class ClsDocPreferences
                 MeasuringUnits.MuPicas)
         End If
 
-        Me.HideFnoteCallee = GetBoolean(DocumentMetadata.MtData.mtHideFnoteCallee, resetPreferences)
-        Me.HideXrefCallee = GetBoolean(DocumentMetadata.MtData.mtHideXrefCallee, resetPreferences)
-        Me.ProjectName = GetString(DocumentMetadata.MtData.mtProjectName, resetPreferences)
-        Me.ProjectGuid = GetString(DocumentMetadata.MtData.mtProjectGuid, resetPreferences)
+        Me.HideFnoteCallee = GetBoolean(MtData.mtHideFnoteCallee, resetPreferences)
+        Me.HideXrefCallee = GetBoolean(MtData.mtHideXrefCallee, resetPreferences)
+        Me.ProjectName = GetString(MtData.mtProjectName, resetPreferences)
+        Me.ProjectGuid = GetString(MtData.mtProjectGuid, resetPreferences)
     End Sub
 
-    Private Shared Sub InvalidPreference(ByVal mtData As DocumentMetadata.MtData, ByVal value As String, ByVal defaultValue As String)
+    Private Shared Sub InvalidPreference(ByVal mtData As MtData, ByVal value As String, ByVal defaultValue As String)
         Dim localMessage As String = String.Format(NetLoc.Localizer.Str("The metadata field, {0}, has an invalid value ""{1}"". ""{2}"" will be used instead."),
                                                     mtData.ToString, value, defaultValue)
         Dim englishMessage As String = String.Format("The metadata field, {0}, has an invalid value ""{1}"". ""{2}"" will be used instead.",
@@ -1059,7 +1059,7 @@ Public Class ClsDocPreferences
     ''' Secondary preferences read only the ini file. A blank value takes the default, and "yes" or
     ''' "true" in any case means True.
     ''' </summary>
-    Private Function GetBoolean(ByVal datatype As DocumentMetadata.MtData, ByVal resetPreferences As Boolean, Optional ByVal defaultValue As String = "no") As Boolean
+    Private Function GetBoolean(ByVal datatype As MtData, ByVal resetPreferences As Boolean, Optional ByVal defaultValue As String = "no") As Boolean
         Dim l_Temp As String
         Dim result As Boolean
         If isSecondaryProjectPrefs Then
@@ -1127,7 +1127,7 @@ Public Class ClsDocPreferences
     ''' A blank value is read as 0. On reset, the ini value overwrites the metadata before it is
     ''' read.
     ''' </summary>
-    Private Function GetDouble(ByVal datatype As DocumentMetadata.MtData, ByVal resetPreferences As Boolean, Optional ByVal defaultMeasureSys As MeasuringUnits = MeasuringUnits.MuNone, Optional ByVal returnMeasureSys As MeasuringUnits = MeasuringUnits.MuNone) As Double
+    Private Function GetDouble(ByVal datatype As MtData, ByVal resetPreferences As Boolean, Optional ByVal defaultMeasureSys As MeasuringUnits = MeasuringUnits.MuNone, Optional ByVal returnMeasureSys As MeasuringUnits = MeasuringUnits.MuNone) As Double
         Dim sTemp As String
         If isSecondaryProjectPrefs Then
             sTemp = Trim(GetParameterValue(datatype))
@@ -1151,7 +1151,7 @@ Public Class ClsDocPreferences
     ''' Secondary preferences read the ini file only. Primary preferences fill blank metadata from
     ''' the ini, and on reset overwrite it.
     ''' </summary>
-    Private Function GetString(ByVal datatype As DocumentMetadata.MtData, ByVal resetPreferences As Boolean) As String
+    Private Function GetString(ByVal datatype As MtData, ByVal resetPreferences As Boolean) As String
         Dim l_Temp As String
         If isSecondaryProjectPrefs Then
             l_Temp = GetParameterValue(datatype)
@@ -1169,7 +1169,7 @@ Public Class ClsDocPreferences
     ''' <summary>
     ''' Booleans are written as "Yes" or "No", which GetBoolean reads back case-insensitively.
     ''' </summary>
-    Private Sub SetBoolean(ByVal datatype As DocumentMetadata.MtData, ByVal value As Boolean)
+    Private Sub SetBoolean(ByVal datatype As MtData, ByVal value As Boolean)
         Dim s As String = "Yes"
         If Not value Then
             s = "No"
@@ -1181,7 +1181,7 @@ Public Class ClsDocPreferences
     ''' The ini file is written first, and in full. Metadata only gets its shortened copy
     ''' afterwards.
     ''' </summary>
-    Private Sub SetString(ByVal datatype As DocumentMetadata.MtData, ByVal value As String)
+    Private Sub SetString(ByVal datatype As MtData, ByVal value As String)
         SetParameterValue(datatype, value)
         ' Metadata keeps at most 501 characters, while the ini file keeps the full value. A
         ' cut-off copy is therefore always longer than 500 characters, which is exactly what
@@ -1192,13 +1192,13 @@ Public Class ClsDocPreferences
     ''' <summary>
     ''' Secondary preferences have no metadata, so this does nothing for them.
     ''' </summary>
-    Protected Overridable Sub SetMetaData(ByVal datatype As DocumentMetadata.MtData, ByVal data As String)
+    Protected Overridable Sub SetMetaData(ByVal datatype As MtData, ByVal data As String)
         If Me.hasMetadata Then
             metadata(datatype) = data
         End If
     End Sub
 
-    Private Function GetParameterValue(ByVal datatype As DocumentMetadata.MtData) As String
+    Private Function GetParameterValue(ByVal datatype As MtData) As String
         Dim l_Temp As String = ""
         If Not IsNothing(iniFile) Then
             ' Keys are looked up in lowercase. An outer pair of braces is removed, so "{abc}"
@@ -1221,7 +1221,7 @@ Public Class ClsDocPreferences
         Return l_Temp
     End Function
 
-    Private Sub SetParameterValue(ByVal datatype As DocumentMetadata.MtData, ByVal value As String)
+    Private Sub SetParameterValue(ByVal datatype As MtData, ByVal value As String)
         If Not IsNothing(iniFile) Then
             iniFile.Write("Settings", Me.ParameterName(datatype).ToLowerInvariant(), value)
             ' The file is saved on every single write, so each setter reaches disk right away.
@@ -1229,60 +1229,60 @@ Public Class ClsDocPreferences
         End If
     End Sub
 
-    Private Function ParameterName(ByVal datatype As DocumentMetadata.MtData) As String
-        If datatype = DocumentMetadata.MtData.mtHeaderChapVerseSeparator Then
+    Private Function ParameterName(ByVal datatype As MtData) As String
+        If datatype = MtData.mtHeaderChapVerseSeparator Then
             Return "ppRunningHeaderChapterVerseSeparator"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderConsecutiveSeparator Then
+        ElseIf datatype = MtData.mtHeaderConsecutiveSeparator Then
             Return "ppRunningHeaderConsecutiveSeparator"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderIncludeVerseNumber Then
+        ElseIf datatype = MtData.mtHeaderIncludeVerseNumber Then
             Return "ppRunningHeaderIncludeVerses"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderNonConsecutiveSeparator Then
+        ElseIf datatype = MtData.mtHeaderNonConsecutiveSeparator Then
             Return "ppRunningHeaderNonConsecutiveSeparator"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderNonConsecutiveSeparatorVerseOnly Then
+        ElseIf datatype = MtData.mtHeaderNonConsecutiveSeparatorVerseOnly Then
             Return "ppRunningHeaderNonConsecutiveSeparatorVerseOnly"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderPageNumberLocation Then
+        ElseIf datatype = MtData.mtHeaderPageNumberLocation Then
             Return "ppRunningHeaderPageNumberLocation"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderReferenceLocation Then
+        ElseIf datatype = MtData.mtHeaderReferenceLocation Then
             Return "ppRunningHeaderReferenceLocation"
-        ElseIf datatype = DocumentMetadata.MtData.mtHeaderSpaceBelow Then
+        ElseIf datatype = MtData.mtHeaderSpaceBelow Then
             Return "ppRunningHeaderSpaceBelow"
-        ElseIf datatype = DocumentMetadata.MtData.mtFnoteRenumberingOptions Then
+        ElseIf datatype = MtData.mtFnoteRenumberingOptions Then
             Return "ppFnoteNumbering"
-        ElseIf datatype = DocumentMetadata.MtData.mtXrefRenumberingOptions Then
+        ElseIf datatype = MtData.mtXrefRenumberingOptions Then
             Return "ppXrefNumbering"
-        ElseIf datatype = DocumentMetadata.MtData.mtEFnoteRenumberingOptions Then
+        ElseIf datatype = MtData.mtEFnoteRenumberingOptions Then
             Return "ppEFnoteNumbering"
-        ElseIf datatype = DocumentMetadata.MtData.mtDefaultFontName Then
+        ElseIf datatype = MtData.mtDefaultFontName Then
             Return "ppFontName"
-        ElseIf datatype = DocumentMetadata.MtData.mtDefaultFontSize Then
+        ElseIf datatype = MtData.mtDefaultFontSize Then
             Return "ppFontSize"
-        ElseIf datatype = DocumentMetadata.MtData.mtFootnotesOnSeparateLines Then
+        ElseIf datatype = MtData.mtNoteOnNewline Then
             Return "ppNoteOnNewline"
-        ElseIf datatype = DocumentMetadata.MtData.mtCJKLayout Then
+        ElseIf datatype = MtData.mtCJKLayout Then
             Return "ppChineseJapaneseLayout"
-        ElseIf datatype = DocumentMetadata.MtData.mtConcContinuationCharLocation Then
+        ElseIf datatype = MtData.mtConcContinuationCharLocation Then
             Return "ppConcContinuationCharLoc"
-        ElseIf datatype = DocumentMetadata.MtData.mtStudyBibleLayout Then
+        ElseIf datatype = MtData.mtStudyBibleLayout Then
             Return "ppStudyBible"
-        ElseIf datatype = DocumentMetadata.MtData.mtRequiresIDME Then
+        ElseIf datatype = MtData.mtRequiresIDME Then
             Return "ppIDME"
-        ElseIf datatype = DocumentMetadata.MtData.mtParaJust Then
+        ElseIf datatype = MtData.mtParaJust Then
             Return "ppParagraphJustification"
-        ElseIf datatype = DocumentMetadata.MtData.mtDefaultComposer Then
+        ElseIf datatype = MtData.mtDefaultComposer Then
             Return "ppNRComposer"
-        ElseIf datatype = DocumentMetadata.MtData.mtNoteLineSize Then
+        ElseIf datatype = MtData.mtNoteLineSize Then
             Return "ppSpacingInterlineNotes"
-        ElseIf datatype = DocumentMetadata.MtData.mtBodyLineSize Then
+        ElseIf datatype = MtData.mtBodyLineSize Then
             Return "ppSpacingInterline"
-        ElseIf datatype = DocumentMetadata.MtData.mtTopMargin Then
+        ElseIf datatype = MtData.mtTopMargin Then
             Return "ppMarginTop"
-        ElseIf datatype = DocumentMetadata.MtData.mtBottomMargin Then
+        ElseIf datatype = MtData.mtBottomMargin Then
             Return "ppMarginBottom"
-        ElseIf datatype = DocumentMetadata.MtData.mtInsideMargin Then
+        ElseIf datatype = MtData.mtInsideMargin Then
             Return "ppMarginInside"
-        ElseIf datatype = DocumentMetadata.MtData.mtOutsideMargin Then
+        ElseIf datatype = MtData.mtOutsideMargin Then
             Return "ppMarginOutside"
-        ElseIf datatype = DocumentMetadata.MtData.mtNoteFrameBottomInsetSpacing Then
+        ElseIf datatype = MtData.mtNoteFrameBottomInsetSpacing Then
             Return "ppNoteframeBIS"
         Else
             ' Replace acts on every "mt" in the enum name. Any new member with "mt" elsewhere in
@@ -1303,7 +1303,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As DocBookNameData)
             m_DocBookNameInfos = Value
-            SetString(DocumentMetadata.MtData.mtBookName, Value.PackForDocBookNamesMetaData)
+            SetString(MtData.mtBookName, Value.PackForDocBookNamesMetaData)
         End Set
     End Property
     Private m_DefaultHeader As String
@@ -1313,7 +1313,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_DefaultHeader = Value
-            SetString(DocumentMetadata.MtData.mtDefaultHeader, Value)
+            SetString(MtData.mtDefaultHeader, Value)
         End Set
     End Property
 
@@ -1334,9 +1334,9 @@ Public Class ClsDocPreferences
         Set(ByVal value As Boolean)
             m_SingleChapterBookHideChapterNumber = value
             If value Then
-                SetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, "Hide Chapter Number")
+                SetString(MtData.mtSingleChapterBookHideChapterNum, "Hide Chapter Number")
             Else
-                SetString(DocumentMetadata.MtData.mtSingleChapterBookHideChapterNum, "Show Chapter Number")
+                SetString(MtData.mtSingleChapterBookHideChapterNum, "Show Chapter Number")
             End If
         End Set
     End Property
@@ -1349,7 +1349,7 @@ Public Class ClsDocPreferences
             ' Setting this does not clear the cached PACreationVersion, so a value already worked
             ' out from the old data version stays in place.
             m_PADataVersion = Value
-            SetString(DocumentMetadata.MtData.mtPADataVersion, Value)
+            SetString(MtData.mtPADataVersion, Value)
         End Set
     End Property
 
@@ -1359,7 +1359,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_IDVersion = Value
-            SetString(DocumentMetadata.MtData.mtIDVersion, Value)
+            SetString(MtData.mtIDVersion, Value)
         End Set
     End Property
 
@@ -1370,7 +1370,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_HeaderConsecutiveSeparator = Value
-            SetString(DocumentMetadata.MtData.mtHeaderConsecutiveSeparator, Value)
+            SetString(MtData.mtHeaderConsecutiveSeparator, Value)
         End Set
     End Property
 
@@ -1378,8 +1378,19 @@ Public Class ClsDocPreferences
     ''' <summary>
     ''' Blank falls back to HeaderNonConsecutiveSeparator when preferences are read.
     ''' </summary>
-    Public Property HeaderNonConsecutiveSeparatorVerseOnly() As String
-    Public Property HeaderChapVerseSeparator() As String
+    Public Property HeaderNonConsecutiveSeparatorVerseOnly() As String Implements Interfaces.IDocumentHeaderPreferences.HeaderNonConsecutiveSeparatorVerseOnly
+    Public Property HeaderChapVerseSeparator() As String Implements Interfaces.IDocumentHeaderPreferences.HeaderChapVerseSeparator
+    ''' <summary>Between the book name and the chapter in running headers: a figure space, as the older rules always give.</summary>
+    Public Property HeaderBookChapterSeparator As String = ChrW(&H2007) Implements Interfaces.IDocumentHeaderPreferences.HeaderBookChapterSeparator
+    ''' <summary>Cross references follow the one notes-on-separate-lines setting.</summary>
+    Private Property XRefsOnSeparateLines As Boolean Implements IDocumentNotePreferences.XRefsOnSeparateLines
+        Get
+            Return FootnotesOnSeparateLines
+        End Get
+        Set(value As Boolean)
+            FootnotesOnSeparateLines = value
+        End Set
+    End Property
 
     Public Property PageNumberScriptName() As String Implements IDocumentNotePreferences.PageNumberScriptName, Interfaces.IDocPreferences.PageNumberScriptName
         Get
@@ -1387,7 +1398,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_PageNumberScriptName = Value
-            SetString(DocumentMetadata.MtData.mtPageNumberScriptName, Value)
+            SetString(MtData.mtPageNumberScriptName, Value)
         End Set
     End Property
 
@@ -1397,7 +1408,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_ChapterNumberScriptName = Value
-            SetString(DocumentMetadata.MtData.mtChapterNumberScriptName, Value)
+            SetString(MtData.mtChapterNumberScriptName, Value)
         End Set
     End Property
 
@@ -1407,7 +1418,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As String)
             m_VerseNumberScriptName = Value
-            SetString(DocumentMetadata.MtData.mtVerseNumberScriptName, Value)
+            SetString(MtData.mtVerseNumberScriptName, Value)
         End Set
     End Property
 
@@ -1426,7 +1437,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderOutsideLP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderOutsideLP, Value.GetINICodes())
+            SetString(MtData.mtHeaderOutsideLP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderCenterLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderCenterLP
@@ -1435,7 +1446,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderCenterLP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderCenterLP, Value.GetINICodes())
+            SetString(MtData.mtHeaderCenterLP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderInsideLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderInsideLP
@@ -1444,7 +1455,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderInsideLP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderInsideLP, Value.GetINICodes())
+            SetString(MtData.mtHeaderInsideLP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderOutsideRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderOutsideRP
@@ -1453,7 +1464,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderOutsideRP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderOutsideRP, Value.GetINICodes())
+            SetString(MtData.mtHeaderOutsideRP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderCenterRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderCenterRP
@@ -1462,7 +1473,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderCenterRP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderCenterRP, Value.GetINICodes())
+            SetString(MtData.mtHeaderCenterRP, Value.GetINICodes())
         End Set
     End Property
     Public Property HeaderInsideRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderInsideRP
@@ -1471,7 +1482,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_HeaderInsideRP = Value
-            SetString(DocumentMetadata.MtData.mtHeaderInsideRP, Value.GetINICodes())
+            SetString(MtData.mtHeaderInsideRP, Value.GetINICodes())
         End Set
     End Property
     Public Property FooterOutside As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterOutside
@@ -1480,7 +1491,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_FooterOutside = Value
-            SetString(DocumentMetadata.MtData.mtFooterOutside, Value.GetINICodes())
+            SetString(MtData.mtFooterOutside, Value.GetINICodes())
         End Set
     End Property
     Public Property FooterCenter As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterCenter
@@ -1489,7 +1500,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_FooterCenter = Value
-            SetString(DocumentMetadata.MtData.mtFooterCenter, Value.GetINICodes())
+            SetString(MtData.mtFooterCenter, Value.GetINICodes())
         End Set
     End Property
     Public Property FooterInside As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterInside
@@ -1498,7 +1509,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As Headers.HeaderContentsOptions)
             m_FooterInside = Value
-            SetString(DocumentMetadata.MtData.mtFooterInside, Value.GetINICodes())
+            SetString(MtData.mtFooterInside, Value.GetINICodes())
         End Set
     End Property
 
@@ -1509,7 +1520,7 @@ Public Class ClsDocPreferences
         End Get
         Set(ByVal Value As HeaderContentsEnum)
             m_HeaderReferenceHandling = Value
-            SetString(DocumentMetadata.MtData.mtHeaderReferenceHandling, CInt(Value).ToString)
+            SetString(MtData.mtHeaderReferenceHandling, CInt(Value).ToString)
         End Set
     End Property
 
@@ -1537,7 +1548,7 @@ Public Class ClsDocPreferences
         End Get
     End Property
 
-    Public Function BreakingChangeValue(ByVal breakingChange As BreakingChangesEnum) As Boolean
+    Public Function BreakingChangeValue(ByVal breakingChange As BreakingChangesEnum) As Boolean Implements Interfaces.IDocPreferences.BreakingChangeValue
         Return breakingChanges.GetValue(breakingChange)
     End Function
 
@@ -1617,7 +1628,7 @@ Public Class ClsDocPreferences
     ''' </summary>
     Public Function GetSavedPreferences() As System.Collections.Specialized.NameValueCollection
         Dim col As New System.Collections.Specialized.NameValueCollection()
-        For Each e As DocumentMetadata.MtData In [Enum].GetValues(GetType(DocumentMetadata.MtData))
+        For Each e As MtData In [Enum].GetValues(GetType(MtData))
             col.Set(ParameterName(e), GetParameterValue(e))
         Next
         Return col
@@ -1632,5 +1643,19 @@ Public Class ClsDocPreferences
         AlignTopOfColumnsOnly
         None
     End Enum
+
+    Private m_PADocPreferences As PADocPreferences
+
+    ''' <summary>
+    ''' The program's members that work on a document's preferences take them as PADocPreferences:
+    ''' they get the same document's preferences, read from the same metadata and ini file.
+    ''' </summary>
+    Public Shared Widening Operator CType(docPrefs As ClsDocPreferences) As PADocPreferences
+        If docPrefs Is Nothing Then Return Nothing
+        If docPrefs.m_PADocPreferences Is Nothing Then
+            docPrefs.m_PADocPreferences = New PADocPreferences(docPrefs.m_Scr, docPrefs.m_IdDoc, False, docPrefs.isSecondaryProjectPrefs, docPrefs.m_Job)
+        End If
+        Return docPrefs.m_PADocPreferences
+    End Operator
 End Class
 End Namespace

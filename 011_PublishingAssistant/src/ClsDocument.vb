@@ -24,14 +24,14 @@ Namespace PublishingAssistant
 Public Class ClsDocument
 	Implements IDisposable, Interfaces.IDocument
 
-	Public Property IdDoc As Document
+	Public Property IdDoc As Document Implements Interfaces.IDocument.IdDoc
 	''' <summary>
 	''' These document preferences are only once we have set them which is done initially
 	''' and as part of the CreateLibraryItems process (which ensures that documents with
 	''' older text library items are updated to use the latest (in CUSTOMTEXT.xml).
 	''' </summary>
 	Public DocPrefs As ClsDocPreferences
-	Public Property ScrText As ScrText
+	Public Property ScrText As ScrText Implements Interfaces.IDocument.ScrText
 	Public AdjustmentProps As AdjustmentProperties
 
 	Private mDocName As String ' Name of IDDoc
@@ -68,11 +68,11 @@ Public Class ClsDocument
 	End Property
 
 
-	Public Sub ProgressFormSetMax(ByVal max As Integer, ByVal msg As String)
+	Public Sub ProgressFormSetMax(ByVal max As Integer, ByVal msg As String) Implements Interfaces.IDocument.ProgressFormSetMax
 		PAGlobal.ProgressForm.ProgressSetMax(max, msg)
 	End Sub
 
-	Public Sub ProgressFormSetValue(ByVal value As Integer, ByVal hideCancelButton As Boolean)
+	Public Sub ProgressFormSetValue(ByVal value As Integer, ByVal hideCancelButton As Boolean) Implements Interfaces.IDocument.ProgressFormSetValue
 		PAGlobal.ProgressForm.ProgressSetValue(value, hideCancelButton)
 	End Sub
 
@@ -142,7 +142,7 @@ Public Class ClsDocument
 		' maybe we only need this if we need to track when the user saves a document.
 	End Sub
 
-	Public ReadOnly Property DocIsStudyBible() As Boolean
+	Public ReadOnly Property DocIsStudyBible() As Boolean Implements Interfaces.IDocument.DocIsStudyBible
 		Get
 			Return DocPrefs.StudyBible
 		End Get
@@ -364,7 +364,7 @@ Public Class ClsDocument
 			End If
             ' In the preset path, CreatePrimaryTextFrame is cleared only above CS4. In the
             ' no-preset path, it is always cleared.
-            If IDScriptVersion > IDVersion.CS4 Then
+            If IDScriptVersion > IDReleases.CS4 Then
                 ' This is now "problematic".  CreatePrimaryTextFrame must be false.
                 If iDesPreset.CreatePrimaryTextFrame Then
                 	iDesPreset.CreatePrimaryTextFrame = False  ' default for InDesign 7.0 is true
@@ -378,7 +378,7 @@ Public Class ClsDocument
 		IdDoc.ZeroPoint = {0, 0}
 
 		' capture current app version, use release version for this file type
-        If IDScriptVersion >= IDVersion.CS6 Then
+        If IDScriptVersion >= IDReleases.CS6 Then
         	' The script version is raised to the release number only around the SmartTextReflow
         	' access, then restored.
         	Dim saveVersion As Object = PAGlobal.IDApp.ScriptPreferences.Version
@@ -398,7 +398,7 @@ Public Class ClsDocument
 		' written.
 		IdDoc = OpenDocumentAndWindow(mIdDocFolder & "\" & mDocName)
 
-		If IDScriptVersion >= IDVersion.CS6 Then
+		If IDScriptVersion >= IDReleases.CS6 Then
 			If UI.TestMode Then
 				System.Threading.Thread.Sleep(1500)
 			End If
@@ -561,7 +561,7 @@ Public Class ClsDocument
 		End With
 
 		' Smart Text Reflow turn off
-        If IDScriptVersion >= IDVersion.CS6 Then
+        If IDScriptVersion >= IDReleases.CS6 Then
         	Dim saveVersion As Object = PAGlobal.IDApp.ScriptPreferences.Version
             PAGlobal.IDApp.ScriptPreferences.Version = PAGlobal.IDVersion.ReleaseNumber
             If IdDoc.TextPreferences.SmartTextReflow Then

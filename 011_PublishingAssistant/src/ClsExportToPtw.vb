@@ -145,7 +145,7 @@ Public Class ClsExportToPtw
 			' progress position.
 			savedDocsCount += 1
 
-			Application.DoEvents()
+			System.Windows.Forms.Application.DoEvents()
 			'close it if it is still open
 			If doc IsNot Nothing Then
 				IDUtilities.SaveDocument(doc.IdDoc, Nothing)
@@ -196,7 +196,7 @@ Public Class ClsExportToPtw
 		If (doc IsNot Nothing) AndAlso doc.IdDoc IsNot Nothing Then
 			IDUtilities.SaveDocument(doc.IdDoc, Nothing)
 			doc.IdDoc.Close(idSaveOptions.idYes, , , True)
-			Application.DoEvents()
+			System.Windows.Forms.Application.DoEvents()
 		End If
 
 		' Reopens the document that was active before the export started.

@@ -16,7 +16,7 @@ Public MustInherit Class ClsPageBase
 	Protected m_AdjustmentProps As AdjustmentProperties
 	Protected headerFrame As IDTextFrame
 	Protected footerFrame As IDTextFrame
-	Protected M_IntroFrame As IDTextFrame
+	Public M_IntroFrame As IDTextFrame
 	' The document colour named "note error", which marks notes that fail validation.
 	Protected m_ColorYellow As InDesign.Color
 

@@ -1115,7 +1115,7 @@ Public Class ClsSBDocument
         End If
     End Sub
 
-    Public Function HarvestFigureInformation() As String
+    Public Function HarvestFigureInformation() As String Implements Interfaces.IDocInterface.HarvestFigureInformation
         Return m_CommonDoc.HarvestFigureInformation()
     End Function
 
@@ -1523,7 +1523,7 @@ Public Class ClsSBDocument
         Return New Tuple(Of String, String)(errMsg, locErrMsg)
     End Function
 
-    Public Sub RebuildMarginalVerses(startPage As InDesign.Page, onePageOnly As Boolean)
+    Public Sub RebuildMarginalVerses(startPage As InDesign.Page, onePageOnly As Boolean) Implements Interfaces.IDocInterface.RebuildMarginalVerses
 
         m_CommonDoc.RebuildMarginalVerses(startPage, onePageOnly)
 
@@ -1539,7 +1539,7 @@ Public Class ClsSBDocument
 
     End Function
 
-    Public Sub ShowLibraryManager()
+    Public Sub ShowLibraryManager() Implements Interfaces.IDocInterface.ShowLibraryManager
 
         ' One manager form is kept per document and brought back instead of being opened again.
         If Not m_FrmLibraryManager Is Nothing Then

@@ -1211,7 +1211,7 @@ Public Module Common
         Cursor.Current = Cursors.Default
 
         ' Return True unless the adjustment was aborted.
-        Return Not (result = Windows.Forms.DialogResult.No)
+        Return Not (result = System.Windows.Forms.DialogResult.No)
     End Function
 
     Public Function ClickExportStyles(shiftKey As Boolean, controlKey As Boolean, altKey As Boolean)

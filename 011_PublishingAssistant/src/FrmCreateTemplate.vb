@@ -52,7 +52,7 @@ Namespace PublishingAssistant
             Dim basePath As String
             ' Jobs created from v2 on keep their files in the job folder. Older jobs use the
             ' project's InDesign subfolder.
-            If job.JobCreationPaVersion >= Releases.v2 Then
+            If job.JobCreationPaVersion >= JobCreatedTypes.PA2 Then
                 basePath = job.JobPath
             Else
                 basePath = Path.Combine(job.ScrText.Directory, "InDesign")

@@ -83,7 +83,7 @@ Public Class FrmDocSelector
         Set(ByVal value As List(Of String))
             If (value.Count > 0) Then
                 For Each sDoc As String In value
-                    SetListBoxListIndex(sDoc, Me.lstDocs, False)
+                    SetListBoxIndex(sDoc, Me.lstDocs, False)
                 Next
             End If
             ' Until OK is pressed, SelectedDocuments refers to the caller's list, so a Cancel

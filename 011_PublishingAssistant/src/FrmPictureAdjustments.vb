@@ -189,9 +189,9 @@ Public Class FrmPictureAdjustments
             ComboBoxHeight.Text = ""
             ComboBoxWidth.Items.AddRange(New Object() {"10", "20", "30", "40", "50", "60", "70", "80", "90", "100", "110", "120", "130", "140", "150", "160", "170", "180", "190", "200"})
             ComboBoxHeight.Items.AddRange(New Object() {"10", "20", "30", "40", "50", "60", "70", "80", "90", "100", "110", "120", "130", "140", "150", "160", "170", "180", "190", "200"})
-            SetComboListIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastXPercentage", "100"), ComboBoxWidth)
+            SetComboBoxIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastXPercentage", "100"), ComboBoxWidth)
             If Not CheckBoxMaintainAspectRatio.Checked Then
-                SetComboListIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastYPercentage", "100"), ComboBoxHeight)
+                SetComboBoxIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastYPercentage", "100"), ComboBoxHeight)
             Else
                 ' With aspect ratio kept, height mirrors width and the saved Y percentage is
                 ' ignored.
@@ -288,7 +288,7 @@ Public Class FrmPictureAdjustments
             ComboBoxWidth.Text = ""
             ComboBoxHeight.Text = ""
             ComboBoxWidth.Items.AddRange(New Object() {"1", "2"})
-            SetComboListIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastXColumns", "1"), ComboBoxWidth)
+            SetComboBoxIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastXColumns", "1"), ComboBoxWidth)
             ComboBoxHeight.Enabled = False
             m_IgnoreValueChange = False
         Else
@@ -311,7 +311,7 @@ Public Class FrmPictureAdjustments
             ComboBoxWidth.Text = ""
             ComboBoxHeight.Text = ""
             ComboBoxHeight.Items.AddRange(New Object() {"-5", "-4", "-3", "-2", "-1", "+0", "+1", "+2", "+3", "+4", "+5"})
-            SetComboListIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastYLines", "+0"), ComboBoxHeight)
+            SetComboBoxIndex(PAGlobal.AppSettings.GetSetting("PictureAdjustments", "PictureSize_LastYLines", "+0"), ComboBoxHeight)
             ComboBoxWidth.Enabled = False
             m_IgnoreValueChange = False
         Else

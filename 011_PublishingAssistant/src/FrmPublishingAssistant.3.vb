@@ -162,7 +162,7 @@ Partial Public Class FrmPublishingAssistant
                 ShowHideButtons()
             End If
             ShowIcons(ShowIconsToolStripMenuItem.Checked)
-            SplashScreen.CloseSplashScreen()
+            PAForms.PASplashScreen.CloseSplashScreen()
             DialogState.RestoreForm(Me, Bounds)
         Catch pae As PAException
             pae.ReportToUser()

@@ -34,7 +34,7 @@ Partial Public Class FrmPublishingAssistant
             .InitialDirectory = sFolder
             .Title = Localizer.Str("Select InDesign File")
             ' Any result other than Cancel is treated as a chosen file.
-            If .ShowDialog(Me) <> Windows.Forms.DialogResult.Cancel Then
+            If .ShowDialog(Me) <> System.Windows.Forms.DialogResult.Cancel Then
                 MsgBox("File Version = " & IDUtilities.GetIdFileReleaseName(.FileName))
                 sFolder = FileUtils.GetFolderName(.FileName)
             End If

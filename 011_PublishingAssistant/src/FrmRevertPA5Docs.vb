@@ -1,4 +1,5 @@
 Imports InDesign
+Imports NetLoc
 Imports Paratext.Data
 Imports Paratext.Base
 Imports PtxUtils
@@ -48,7 +49,7 @@ Public Class FrmRevertPA5Docs
         availableDocuments = New List(Of RevertableItem)
         ' The scan finishes before the list is filled. If it is cancelled, only the documents
         ' found so far are shown.
-        ExecuteOnSameThread(Localizer.Str("Scanning job for revertable documents..."), CancelModes.CancelVariesByHost, AddressOf ScanJobForRevertableDocs)
+        ProgressUtils.ExecuteOnSameThread(Localizer.Str("Scanning job for revertable documents..."), CancelModes.CancelVariesByHost, AddressOf ScanJobForRevertableDocs)
         For Each r In AvailableDocuments
             CheckedListBoxDocuments.Items.Add(r.IdDocFullName)
         Next
@@ -71,9 +72,9 @@ Public Class FrmRevertPA5Docs
                 ' because reverting replaces both files from their .bak copies.
                 If File.Exists(fileName) AndAlso File.Exists(fileName & ".bak") AndAlso File.Exists(filenameKey & ".bak") Then
                     ' newly added to prevent update to incompatible formats
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     thisDoc = IDApp.Open(fileName, True, idOpenOptions.idDefaultValue)
-                    Dim savedScriptVersionNumber = DocumentMetadata.Metadata(thisDoc)(MtData.ScriptVersion)
+                    Dim savedScriptVersionNumber = DocumentMetadata.Metadata(thisDoc)(MtData.mtPADataVersion)
                     If savedScriptVersionNumber = "" Then savedScriptVersionNumber = "0.0.0.0"
                     If UpdateInfo.CompareVersions(savedScriptVersionNumber, "6.2.0.0") < 0 Then  ' can revert only back to 5.0.50, but not forward to 6.1, 6.2, or 6.2
                         If UpdateInfo.CompareVersions(savedScriptVersionNumber, "5.0.50.0") >= 0 Then                     ' 5.0.x version that could be easily reverted
@@ -87,7 +88,7 @@ Public Class FrmRevertPA5Docs
                     If Not IsNothing(thisDoc) Then
                         thisDoc.Close(idSaveOptions.idAsk)
                         ' need this to set thisDoc to nothing
-                        Application.DoEvents()
+                        System.Windows.Forms.Application.DoEvents()
                         ' Clearing the reference keeps the Finally block from closing the same
                         ' document a second time.
                         thisDoc = Nothing
@@ -99,7 +100,7 @@ Public Class FrmRevertPA5Docs
             ' closing it.
             If Not IsNothing(thisDoc) Then
                 ThisDoc.Close(idSaveOptions.idAsk)
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
             End If
         End Try
     End Sub

@@ -40,5 +40,87 @@ Public Module Module1
         Return IDUtilities.SetFrameBottomToClosestBaselineGrid(frame, pg, mustMoveDown, mustMoveUp, isImage, docPrefs)
     End Function
 
+
+    ''' <summary>The ruler that conversions of point sizes and leadings use: the vertical one.</summary>
+    Public Const MEASUREMENT_PRECISION_POINTS As Integer = 2
+
+    ''' <summary>The composer the documents' text defaults use, by its locale-independent key.</summary>
+    Public Const HlComposer As String = "$ID/HL Composer"
+
+    ''' <summary>
+    ''' The figures (text in the "fig" character style) of an object, parsed and keyed "fig" + LinkID,
+    ''' added to figs (a new dictionary when figs is Nothing); figures that do not parse are left out.
+    ''' </summary>
+    Public Function GatherFigsInObject(obj As Object, job As Job, figs As Dictionary(Of String, Figure)) As Dictionary(Of String, Figure)
+        If figs Is Nothing Then figs = New Dictionary(Of String, Figure)
+        For Each figText As InDesign.TextStyleRange In IDUtilities.MyInDesignSearchForTextStyleRanges(obj, "fig", IDUtilities.IDParentUntilClassEncountered(Of InDesign.Document)(obj))
+            Dim fig As New Figure(figText, job)
+            If fig.Parse() Then figs("fig" & fig.LinkID) = fig
+        Next
+        Return figs
+    End Function
+
+    ''' <summary>
+    ''' Draws the rule between the body columns of a page, from ruleTop down to ruleBottom (-1: the
+    ''' top and bottom margins), when the job asks for column gutter rules; else Nothing.
+    ''' </summary>
+    Public Function CreateGutterRule(pg As InDesign.Page, idDoc As InDesign.Document, docPrefs As ClsDocPreferences, ruleBottom As Double, ruleTop As Double) As InDesign.GraphicLine
+        If docPrefs.NumberOfColumns <= 1 OrElse Not docPrefs.ColumnGutterRule Then Return Nothing
+        Dim pageBounds As Double() = pg.IDBounds()
+        If ruleTop < 0 Then ruleTop = pageBounds(0) + pg.MarginPreferences.IDTop()
+        If ruleBottom < 0 Then ruleBottom = pageBounds(2) - pg.MarginPreferences.IDBottom()
+        ' Left-hand pages carry the outside margin (MarginPreferences.Right) on their left.
+        Dim leftMargin As Double = If(pg.Side = InDesign.idPageSideOptions.idLeftHand, pg.MarginPreferences.IDRight(), pg.MarginPreferences.IDLeft())
+        Dim rightMargin As Double = If(pg.Side = InDesign.idPageSideOptions.idLeftHand, pg.MarginPreferences.IDLeft(), pg.MarginPreferences.IDRight())
+        Dim x As Double = (pageBounds(1) + leftMargin + pageBounds(3) - rightMargin) / 2
+        Dim rule As InDesign.GraphicLine = pg.GraphicLines.Add()
+        rule.GeometricBounds = New Double() {ruleTop, x, ruleBottom, x}
+        If IDUtilities.ApplyObjectStyleToObject(idDoc, rule, "GutterRule") Then
+            idDoc.ObjectStyles.IDItem("GutterRule").StrokeColor = idDoc.Swatches.Item("Black")
+            idDoc.ObjectStyles.IDItem("GutterRule").StrokeWeight = 0.5
+            idDoc.ObjectStyles.IDItem("GutterRule").EnableStroke = True
+        End If
+        rule.Label = "gutter"
+        rule.SendToBack()
+        Return rule
+    End Function
+
+    ''' <summary>Gives an illustration group its object style; its image rectangle keeps no right text-wrap offset.</summary>
+    Public Sub SetImageGroupStyle(grp As InDesign.Group, styleName As String, idDoc As InDesign.Document)
+        IDUtilities.ApplyObjectStyleToObject(idDoc, grp, styleName)
+        For i As Integer = 1 To grp.AllPageItems.Count
+            Dim item As Object = grp.AllPageItems.Item(i)
+            If IDO.AppliedObjectStyle(item).Name = "ImageRectangle" Then
+                Dim offsets As Double() = IDUtilities.MyTextWrapOffset(item.TextWrapPreferences.TextWrapOffset)
+                If offsets(2) <> 0 Then
+                    offsets(2) = 0
+                    item.TextWrapPreferences.TextWrapOffset = offsets
+                End If
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The job folder that holds a document (its FilePath), ending with a separator.</summary>
+    Public Function JobsInDesignPathFromDocPath(docFilePath As String) As String
+        Return docFilePath.TrimEnd("\"c, "/"c) & IO.Path.DirectorySeparatorChar
+    End Function
+
+    ''' <summary>
+    ''' A project whose encoding converter is a CC table or TECkit mapping cannot be worked on while
+    ''' InDesign runs as a 64-bit program (releases after CS6): True then, after telling the user
+    ''' when showMessage is set.
+    ''' </summary>
+    Public Function CheckForTeckitCc64BitModeProblem(scrTextName As String, showMessage As Boolean) As Boolean
+        Dim scr As Paratext.Data.ScrText = Paratext.Data.ScrTextCollection.Get(scrTextName)
+        If scr Is Nothing OrElse PAGlobal.IDVersion Is Nothing OrElse PAGlobal.IDVersion.IDRelease <= IDReleases.CS6 Then Return False
+        Dim converter As String = If(scr.Settings.EncodingConverter, "").ToLowerInvariant()
+        If Not (converter.Contains(".cct") OrElse converter.Contains(".tec")) Then Return False
+        If showMessage Then
+            Dim msg As String = "The project {0} uses the encoding converter {1}, which does not work while InDesign runs as a 64-bit program."
+            UI.TestableMessageBox(String.Format(msg, scrTextName, converter), String.Format(NetLoc.Localizer.Str(msg), scrTextName, converter),
+                                  NetLoc.Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
+        Return True
+    End Function
 End Module
 End Namespace

@@ -42,11 +42,11 @@ Friend Class ClsCONCDocument
         m_CommonDoc.ApplyDefaultMasterToAllPages()
     End Sub
 
-    Public Sub RebuildMarginalVerses(startPage As Page, onePageOnly As Boolean)
+    Public Sub RebuildMarginalVerses(startPage As Page, onePageOnly As Boolean) Implements Interfaces.IDocInterface.RebuildMarginalVerses
         MsgBox(Localizer.Str("Verses in the margin are not supported for concordances", "", "", ""), MsgBoxStyle.OkOnly Or CType(IIf(UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0), MsgBoxStyle))
     End Sub
 
-    Public Sub ShowLibraryManager()
+    Public Sub ShowLibraryManager() Implements Interfaces.IDocInterface.ShowLibraryManager
         Throw New NotImplementedException("Invalid library request for a concordance.")
     End Sub
 
@@ -95,7 +95,7 @@ Friend Class ClsCONCDocument
     Private Sub InsertIllustrations(startPage As Page) Implements Interfaces.IDocInterface.InsertIllustrations
     End Sub
 
-    Public Function HarvestFigureInformation() As String
+    Public Function HarvestFigureInformation() As String Implements Interfaces.IDocInterface.HarvestFigureInformation
         Return ""
     End Function
 
@@ -138,7 +138,7 @@ Friend Class ClsCONCDocument
         m_CommonDoc.Init(idDoc, docPreferences, scrText, adjustmentProperties, doc, idBook, job, ClsCommonDocumentProcedures.PageTypeClass.Concordance)
 
         ' This only warns; Init carries on.
-        If m_CommonDoc.DocPrefs.CJKLayout <> APGlobalEnums.LanguageOrientation.LeftToRight AndAlso Not IDUtilities.CJKIdInstalled() Then
+        If m_CommonDoc.DocPrefs.CJKLayout <> CJKLayoutEnum.Horizontal AndAlso Not IDUtilities.CJKIdInstalled() Then
             MsgBox(Localizer.Str("You must have InDesign Chinese or InDesign Japanese installed to typeset this project", "", "", ""), CType(IIf(UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0), MsgBoxStyle))
         End If
     End Sub
@@ -330,7 +330,7 @@ Friend Class ClsCONCDocument
         If m_CommonDoc.DocPrefs.FooterNotEmpty Then
             bounds(2) = pageBnds(2) - m_CommonDoc.DocPrefs.BottomMargin + (lineHeight + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
             bounds(0) = bounds(2) - lineHeight - UnitUtilities.ConvertUnits(1.0, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
-            If m_CommonDoc.DocPrefs.CJKLayout = APGlobalEnums.LanguageOrientation.Horizontal Then
+            If m_CommonDoc.DocPrefs.CJKLayout = CJKLayoutEnum.Horizontal Then
                 IDO.SetStoryOrientation(tf.ParentStory.StoryPreferences, idHorizontalOrVertical.idHorizontal)
             End If
             tf.TextFramePreferences.VerticalJustification = idVerticalJustification.idTopAlign

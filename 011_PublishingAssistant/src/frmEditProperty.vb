@@ -56,7 +56,7 @@ Public Class FrmEditProperty
                 ComboBoxPropertyValue.Items.Add(item)
             Next
 
-            SetComboListIndex(m_PropertyValue1, ComboBoxPropertyValue, True, " - ")
+            SetComboBoxIndex(m_PropertyValue1, ComboBoxPropertyValue, True, " - ")
             m_ShowingCombo = True
         Else
             ComboBoxPropertyValue.Visible = False

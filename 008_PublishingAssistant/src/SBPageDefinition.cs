@@ -16,7 +16,7 @@ using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.StudyBible
 {
-	public class SBPageDefinition : IXmlSerializable
+	public partial class SBPageDefinition : IXmlSerializable
 	{
 		private const string STUDY_BIBLE_PAGE_DEFINITION_NAME = "StudyBibleLayout";
 		public const string STUDY_BIBLE_CURRENT_VERSION_FILE_NAME = "StudyBibleLayout.xml"; // Global for reporting
@@ -131,6 +131,7 @@ namespace PublishingAssistant.StudyBible
 			}
 		}
 
+#if false // older copy: the old text layout is read by 011's SBPageDefinition60.Load (SBMigrationUtilities)
 		/// <summary>
 		/// Reads the old text format in three passes over the same text: frame lines, then
 		/// #CategoryDef lines, then the flag lines. Frames are parsed first so a missing body frame
@@ -227,10 +228,11 @@ namespace PublishingAssistant.StudyBible
 			}
 			return okay;
 		}
+#endif
 
-		public void UpdateCategoriesFromProject()
+		public void UpdateCategoriesFromProject(ScrText project)
 		{
-			foreach (var category in ParatextUtilities.ScanCurrentProjectForCategories())
+			foreach (var category in ParatextUtilities.ScanCurrentProjectForCategories(project, null))
 			{
 				if (CategoryDefs.All(cd => cd.Name != category))
 					CategoryDefs.Add(new SBCategory(category));
@@ -330,16 +332,12 @@ namespace PublishingAssistant.StudyBible
 			// if the XML version does not exist we convert an existing text version.
 			if (File.Exists(txtFile))
 			{
-				string content;
-				FileUtilities.MyReadFile(txtFile, out content, StringEncoders.UTF8);
-				var sbpd = new SBPageDefinition();
-				// Load's false result is ignored, so a text layout with a bad frame line or no
-				// body frame is still returned, with whatever parsed before the failure.
-				sbpd.Load(content);
-				// The old text format stores no category-to-frame links, so they are rebuilt from
-				// each frame's SFMs after loading.
-				sbpd.UpdateRestrictedCats();
-				return sbpd;
+				// 011 reads the old text layout with SBPageDefinition60 (SBMigrationUtilities), which
+				// writes it as the XML layout read above.
+				var pieces = new PathPieces(directory);
+				Utilities.Migration.SBMigrationUtilities.MigrateOldSBTextFile(pieces.Project, pieces.JobName);
+				if (File.Exists(xmlFile))
+					return InitializeFromFile(directory);
 			}
 
 			return null;
@@ -410,8 +408,8 @@ namespace PublishingAssistant.StudyBible
 				}
 
 				var gtef = "";
-				if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameTop ||
-				    frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameBottom)
+				if (frameProperties.GluePosition == GluePositionTypes.GpGlueToExistingFrameTop ||
+				    frameProperties.GluePosition == GluePositionTypes.GpGlueToExistingFrameBottom)
 					gtef = frameProperties.GlueToFrame;
 
 				if (frameProperties.SbfCols != 1 && frameProperties.SbfCols != 2)
@@ -429,7 +427,7 @@ namespace PublishingAssistant.StudyBible
 				{
 					switch (frameProperties.GluePosition)
 					{
-						case SBFrameProperties.GluePositionTypes.GpGlueToFrameAbove:
+						case GluePositionTypes.GpGlueToFrameAbove:
 							if (frameProperties.GlueToFrame == null)
 							{
 								retStr += "* " + string.Format(Localizer.Str("The frame named \"{0}\" does not have a glue-to-frame specified."), frameProperties.SbfName) + "\r\n";
@@ -456,7 +454,7 @@ namespace PublishingAssistant.StudyBible
 								}
 							}
 							break;
-						case SBFrameProperties.GluePositionTypes.GpGlueToFrameBelow:
+						case GluePositionTypes.GpGlueToFrameBelow:
 							if (frameProperties.GlueToFrame == null)
 							{
 								retStr += "* " + string.Format(Localizer.Str("The frame named \"{0}\" does not have a glue-to-frame specified."), frameProperties.SbfName) + "\r\n";
@@ -479,8 +477,8 @@ namespace PublishingAssistant.StudyBible
 								}
 							}
 							break;
-						case SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameTop:
-						case SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameBottom:
+						case GluePositionTypes.GpGlueToExistingFrameTop:
+						case GluePositionTypes.GpGlueToExistingFrameBottom:
 							// gtef is set only for glue-to-existing positions, so a frame here is
 							// glued to itself exactly when its own name equals its glue target.
 							if (frameProperties.GlueToFrame != "" && frameProperties.SbfName == gtef)
@@ -495,7 +493,7 @@ namespace PublishingAssistant.StudyBible
 							{
 								retStr += "* " + string.Format(Localizer.Str("The frame named \"{0}\" specifies custom sidebar \"{1}\" as its glue-to-frame. Custom sidebars cannot be set as glue-to-frames."), frameProperties.SbfName, frameProperties.GlueToFrame) + "\r\n";
 							}
-							else if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameTop)
+							else if (frameProperties.GluePosition == GluePositionTypes.GpGlueToExistingFrameTop)
 							{
 								var myGb = ConvertStringGBToDoubleGb(frameProperties.SbfGeometricBounds, pageUnits);
 								var gluedToGb = ConvertStringGBToDoubleGb(FrameDefs[frameProperties.GlueToFrame].SbfGeometricBounds, pageUnits);
@@ -507,7 +505,7 @@ namespace PublishingAssistant.StudyBible
 									retStr += "* " + string.Format(Localizer.Str("Since the frame named \"{0}\" is glued to the top of the frame named \"{1}\", they should have exactly the same top boundary."), frameProperties.SbfName, frameProperties.GlueToFrame) + "\r\n";
 								}
 							}
-							else if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameBottom)
+							else if (frameProperties.GluePosition == GluePositionTypes.GpGlueToExistingFrameBottom)
 							{
 								var myGb = ConvertStringGBToDoubleGb(frameProperties.SbfGeometricBounds, pageUnits);
 								var gluedToGb = ConvertStringGBToDoubleGb(FrameDefs[frameProperties.GlueToFrame].SbfGeometricBounds, pageUnits);
@@ -517,8 +515,8 @@ namespace PublishingAssistant.StudyBible
 								}
 							}
 							break;
-						case SBFrameProperties.GluePositionTypes.GpGlueToPageTop:
-						case SBFrameProperties.GluePositionTypes.GpGlueToPageBottom:
+						case GluePositionTypes.GpGlueToPageTop:
+						case GluePositionTypes.GpGlueToPageBottom:
 							// We have an extra frame definition we build to help with this test (since FrameDefs is read only)
 							var tmpfd = new SBFrameProperties {SbfName = "tmptmp"};
 							tmpfd.SbfGeometricBounds = new string[4];
@@ -529,7 +527,7 @@ namespace PublishingAssistant.StudyBible
 							if (!NothingBetweenBottomAndTopFramesVertically(frameProperties, tmpfd, FrameDefs, pageUnits, true))
 							{
 								// Glued to the page top, if there is something above this frame, that's not good
-								if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToPageTop)
+								if (frameProperties.GluePosition == GluePositionTypes.GpGlueToPageTop)
 								{
 									if (frameProperties.GrowToFrames.All(gtf => gtf.GrowToFrameName != tmpfd.SbfName))
 										retStr += "* " + string.Format(Localizer.Str("The frame named \"{0}\" is glued to the page top but it appears there is another frame above it."), frameProperties.SbfName) + "\r\n";
@@ -545,8 +543,8 @@ namespace PublishingAssistant.StudyBible
 							if (!NothingBetweenBottomAndTopFramesVertically(tmpfd, frameProperties, FrameDefs, pageUnits, true))
 							{
 								//Only applies to primary frames
-								if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToFrameBelow ||
-									frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToPageBottom)
+								if (frameProperties.GluePosition == GluePositionTypes.GpGlueToFrameBelow ||
+									frameProperties.GluePosition == GluePositionTypes.GpGlueToPageBottom)
 								{
 									if (frameProperties.GrowToFrames.All(gtf => gtf.GrowToFrameName != tmpfd.SbfName))							
 										retStr += "* " + string.Format(Localizer.Str("The frame named \"{0}\" is glued to the page bottom but it appears there is another frame below it."), frameProperties.SbfName) + "\r\n";
@@ -557,7 +555,7 @@ namespace PublishingAssistant.StudyBible
 
 					if (frameProperties.GrowToFrames.Count < 1)
 					{
-						if (frameProperties.GrowDirection == SBFrameProperties.GrowDirectionTypes.GdDown)
+						if (frameProperties.GrowDirection == GrowDirectionTypes.GdDown)
 						{
 							// Clone first so the test rectangle can be stretched from this frame's
 							// bottom edge to the page bottom without changing the real definition;
@@ -641,7 +639,7 @@ namespace PublishingAssistant.StudyBible
 									tmpFD.SbfGeometricBounds[3] = otherFrame.SbfGeometricBounds[3];
 								}
 							}
-							if (frameProperties.GrowDirection == SBFrameProperties.GrowDirectionTypes.GdDown)
+							if (frameProperties.GrowDirection == GrowDirectionTypes.GdDown)
 							{
 								// Make sure the grow-to frame is indeed below this one.
 								if (otherFrameGb[0] < tmpFdGB[2])
@@ -660,9 +658,9 @@ namespace PublishingAssistant.StudyBible
 
 							//Exclude the body frames on a given page just for the next test, to avoid getting false positives
 							//due to some stricter rules for frames directly above and below the body frame.
-							if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToFrameAbove ||
-								frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToPageTop ||
-								frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameTop)
+							if (frameProperties.GluePosition == GluePositionTypes.GpGlueToFrameAbove ||
+								frameProperties.GluePosition == GluePositionTypes.GpGlueToPageTop ||
+								frameProperties.GluePosition == GluePositionTypes.GpGlueToExistingFrameTop)
 							{
 								// Next make sure the grow-to frame does not have anything overlapping horizontally with this one.
 								if (!GbsAreDirectlyOverUnder(otherFrameGb, tmpFdGB))
@@ -690,8 +688,8 @@ namespace PublishingAssistant.StudyBible
 							}
 						}
 
-						if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToFrameAbove ||
-							frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToFrameBelow)
+						if (frameProperties.GluePosition == GluePositionTypes.GpGlueToFrameAbove ||
+							frameProperties.GluePosition == GluePositionTypes.GpGlueToFrameBelow)
 						{
 							if (frameProperties.GlueToFrame == growToFrame.GrowToFrameName)
 							{
@@ -710,8 +708,8 @@ namespace PublishingAssistant.StudyBible
 						if (NothingBetweenBottomAndTopFramesVertically(frameProperties, tmpFd, FrameDefs, pageUnits, false))
 						{
 							//Only applies to primary frames
-							if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToFrameBelow ||
-								frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToPageBottom)
+							if (frameProperties.GluePosition == GluePositionTypes.GpGlueToFrameBelow ||
+								frameProperties.GluePosition == GluePositionTypes.GpGlueToPageBottom)
 							{
 								if (frameProperties.GrowToFrames.All(gtf => gtf.GrowToFrameName != tmpFd.SbfName))
 								{
@@ -724,8 +722,8 @@ namespace PublishingAssistant.StudyBible
 						if (NothingBetweenBottomAndTopFramesVertically(tmpFd, frameProperties, FrameDefs, pageUnits, false))
 						{
 							//Only applies to primary frames
-							if (frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToFrameAbove ||
-								frameProperties.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToPageTop)
+							if (frameProperties.GluePosition == GluePositionTypes.GpGlueToFrameAbove ||
+								frameProperties.GluePosition == GluePositionTypes.GpGlueToPageTop)
 							{
 								if (frameProperties.GrowToFrames.All(gtf => gtf.GrowToFrameName != tmpFd.SbfName))
 								{
@@ -760,8 +758,8 @@ namespace PublishingAssistant.StudyBible
 			// is this target.
 			while (growDirection == currDef.GrowDirection)
 			{
-				if (currDef.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameBottom ||
-				    currDef.GluePosition == SBFrameProperties.GluePositionTypes.GpGlueToExistingFrameTop)
+				if (currDef.GluePosition == GluePositionTypes.GpGlueToExistingFrameBottom ||
+				    currDef.GluePosition == GluePositionTypes.GpGlueToExistingFrameTop)
 				{
 					return currDef.GlueToFrame;
 				}
@@ -913,8 +911,8 @@ namespace PublishingAssistant.StudyBible
 				{
 					// Only frames on the grow side count: below for downward growth, above for
 					// upward. Each frame must still truly intersect the test rectangle.
-					if (((frameDef.GrowDirection == SBFrameProperties.GrowDirectionTypes.GdUp && tmpGb[2] >= gb[0]) ||
-						(frameDef.GrowDirection == SBFrameProperties.GrowDirectionTypes.GdDown && tmpGb[0] <= gb[2])))
+					if (((frameDef.GrowDirection == GrowDirectionTypes.GdUp && tmpGb[2] >= gb[0]) ||
+						(frameDef.GrowDirection == GrowDirectionTypes.GdDown && tmpGb[0] <= gb[2])))
 					{
 						if (GeometryUtilities.GbIntersection(tmpGb, gb) != null)
 							ret.Add(tmpFd.SbfName, tmpFd);

@@ -67,7 +67,7 @@ namespace PublishingAssistant
 					srcScrText.Permissions.CreateFirstAdminUser();
 					srcScrText.Settings.MinParatextDataVersion = ParatextInfo.MinSupportedParatextDataVersion;
 					srcScrText.Settings.TranslationInfo =
-						new ProjectSettingsAccess.TranslationInformation(ProjectType.Auxiliary,
+						new Paratext.Data.ProjectSettingsAccess.TranslationInformation(ProjectType.Auxiliary,
 							job.ScrText.Name, job.ProjectGuid);
 
 					// save settings & set license				

@@ -7,6 +7,7 @@ using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
+using PublishingAssistant.Utilities;
 using static PublishingAssistant.Extensions.IDCollectionExtensions;
 using static PublishingAssistant.Extensions.IDPageExtensions;
 using static PublishingAssistant.Utilities.FileUtilities;

@@ -372,7 +372,7 @@ namespace PublishingAssistant.Documents
             // Custom spacing highlighting is turned on in every case except a job whose composer
             // starts with "Adobe World" running on a release before CS5.
             if ((Job.JobSpecs == null) || !Job.JobSpecs.GetValue("ppNRComposer").StartsWith("Adobe World", StringComparison.Ordinal)
-                 || PAGlobal.IDVersion.IDRelease >= IDVersionInfo.IDReleases.CS5)
+                 || PAGlobal.IDVersion.IDRelease >= IDReleases.CS5)
             {
                 IDDoc.TextPreferences.HighlightCustomSpacing = true;
             }

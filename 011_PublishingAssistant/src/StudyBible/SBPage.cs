@@ -19,6 +19,7 @@ using PAssetStatusType = PublishingAssistant.Extensions.IDExtensionsForSBAssets.
 using PAssetInNoteFrameThreadingType = PublishingAssistant.Extensions.IDExtensionsForSBAssets.InNoteFrameThreadingStatusType;
 using PAssetAdjustCycleStatusType = PublishingAssistant.Extensions.IDExtensionsForSBAssets.AdjustCycleStatusType;
 using PublishingAssistant.StudyBible;
+using SIL.Scripture;
 
 namespace PublishingAssistant.StudyBible
 {

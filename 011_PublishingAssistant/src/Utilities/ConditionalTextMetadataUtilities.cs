@@ -6,6 +6,7 @@ using Paratext.Data;
 using PublishingAssistant.Extensions;
 using NetLoc;
 using PublishingAssistant.PAForms;
+using PtxUtils;
 
 namespace PublishingAssistant.Utilities
 {

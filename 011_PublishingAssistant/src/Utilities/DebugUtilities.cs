@@ -14,6 +14,7 @@ using InDesign;
 using Paratext.Data;
 using Paratext.Data.ProblemReporter;
 using PtxUtils;
+using NetLoc;
 using IDApplication = InDesign.Application;
 
 namespace PublishingAssistant.Utilities

@@ -179,7 +179,7 @@ namespace Paratext.Data.Users
 		}
 
 		/// <summary>Takes a licence for the project (the registry server's answer).</summary>
-		public void UpdateLicense(ProjectLicense license, bool save, bool notify)
+		public void UpdateLicense(ProjectLicense license, bool save, bool notify = false)
 		{
 			License = license;
 		}

@@ -1,15 +1,30 @@
 // Replacement of outside code: a project's translation priorities and the passages chosen by books or by
 // priority, written from the callers in this repo (005 BookChooserForm, PrioritySelectionControl,
-// TranslationPrioritiesForm).
+// TranslationPrioritiesForm, NameAndDescriptionControl).
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Xml.Linq;
+using PtxUtils;
 using SIL.Scripture;
 
 namespace Paratext.Data.ProjectProgress
 {
+	public static class ProjectProgressUtils
+	{
+		/// <summary>The language to show a name in: the interface language when there is a name in it, else English, else the first (null when there are none).</summary>
+		public static string GetBestLanguage(SerializableStringDictionary namesByLanguage)
+		{
+			if (namesByLanguage == null || namesByLanguage.Count == 0)
+				return null;
+			string ui = NetLoc.Localizer.Default?.LanguageId;
+			if (ui != null && namesByLanguage.ContainsKey(ui))
+				return ui;
+			return namesByLanguage.ContainsKey("en") ? "en" : namesByLanguage.Keys.First();
+		}
+	}
+
 	/// <summary>A named priority that a project's passages can be given.</summary>
 	public class TranslationPriority
 	{

@@ -35,6 +35,15 @@ namespace Paratext.Data
 
 		private readonly string settingsFile;
 
+		/// <summary>
+		/// Opens the project of that name in the projects folder. The flags are the host's ways of loading a
+		/// project; there is one way here.
+		/// </summary>
+		public ScrText(string name, bool unused1, bool unused2, bool unused3, bool unused4)
+			: this(Path.Combine(ScrTextCollection.SettingsDirectory ?? "", name))
+		{
+		}
+
 		/// <summary>A view of other projects' data (a derived class gives its settings and text).</summary>
 		protected ScrText()
 		{
@@ -64,6 +73,8 @@ namespace Paratext.Data
 		public HexId Guid => Settings.Guid;
 
 		public string JoinedName => Name;
+
+		public string JoinedFullName => FullName;
 
 		public string JoinedNameAndFullName => Name + " - " + FullName;
 

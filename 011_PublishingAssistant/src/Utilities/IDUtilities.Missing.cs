@@ -27,7 +27,7 @@ namespace PublishingAssistant.Utilities
 		public const string HIDDEN_CAPTION_OSTYLE_NAME = "ImageHiddenCaption";
 		public const string IMAGE_GROUP_STYLE_NAME = "ImageGroup";
 		public const string IMAGE_GROUP_BOTTOM_STYLE_NAME = "ImageGroupAtBottomOfColumn";
-		public const string SBAR_IMAGE_GROUP_STYLE_NAME = "SBarImageGroup";
+		public const string SBAR_IMAGE_GROUP_STYLE_NAME = "sbar_ImageGroup"; // the base EsbNoteFrame gives its category styles
 		public const string DEFAULT_NOTE_FRAME_STYLE_NAME = "NoteFrame";
 		public const string DEFAULT_BODY_FRAME_STYLE_NAME = "BodyFrame";
 		public const string HEADER_FOOTER_FRAME_STYLE_NAME = "HeaderFooterFrame";

@@ -16,6 +16,7 @@ using PtxUtils;
 using SIL.Extensions;
 using SIL.Scripture;
 using PublishingAssistant.Extensions;
+using static PublishingAssistant.Utilities.SharingUtilities;
 using static PtxUtils.StringUtils;
 using static PtxUtils.ErrorUtils;
 using static PtxUtils.Alert;

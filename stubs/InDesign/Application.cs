@@ -23,7 +23,7 @@ namespace InDesign
 		{
 			Set(version, nameof(Version));
 			ScriptPreferences.Version = version.Split('.')[0] + ".0";
-			var language = new LanguageWithVendors { Parent = this };
+			var language = new LanguageWithVendors { Owner = this };
 			language.Set("English: USA", nameof(LanguageWithVendors.Name));
 			language.Set("en_US", nameof(LanguageWithVendors.IcuLocaleName));
 			TextDefaults.Set(language, nameof(TextDefault.AppliedLanguage));

@@ -40,7 +40,7 @@ namespace InDesign
 		{
 			if (Saving == idSaveOptions.idYes || SavingIn is string)
 				Save(SavingIn);
-			(Parent as Application)?.Documents.Remove(this);
+			(Owner as Application)?.Documents.Remove(this);
 		}
 
 		/// <summary>The whole document, without its link to the application, goes to the file.</summary>

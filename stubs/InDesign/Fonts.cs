@@ -15,7 +15,7 @@ namespace InDesign
 		{
 			get
 			{
-				if (!filled && Parent is Application)
+				if (!filled && Owner is Application)
 				{
 					filled = true;
 					using (var installed = new InstalledFontCollection())

@@ -44,15 +44,15 @@ namespace InDesign
 	public partial class Pages
 	{
 		internal override IList<Page> Items =>
-			Parent is Spread spread && spread.OwnerDocument != null
-				? spread.OwnerDocument.Pages.Items.Where(p => p.Parent == spread).ToList()
+			Owner is Spread spread && spread.OwnerDocument != null
+				? spread.OwnerDocument.Pages.Items.Where(p => p.Owner == spread).ToList()
 				: base.Items;
 
 		/// <summary>A new page at the end of the document (or of the master), in a spread of its own.</summary>
 		public Page Add(idLocationOptions At = idLocationOptions.idAtEnd, object Reference = null, object WithProperties = null)
 		{
-			var document = Parent as Document ?? (Parent as Spread)?.OwnerDocument;
-			if (document != null && Parent is Spread)
+			var document = Owner as Document ?? (Owner as Spread)?.OwnerDocument;
+			if (document != null && Owner is Spread)
 				return document.Pages.Add(At, Reference, WithProperties);
 			var page = new Page();
 			int at = base.Items.Count;
@@ -64,7 +64,7 @@ namespace InDesign
 			if (document != null)
 			{
 				var spread = document.Spreads.AddNew(new Spread());
-				page.Parent = spread;
+				page.Owner = spread;
 				page.AppliedMaster = document.MasterSpreads.Items.FirstOrDefault();
 				Renumber();
 			}
@@ -109,7 +109,7 @@ namespace InDesign
 		{
 			var document = OwnerDocument;
 			base.Delete();
-			(Parent as Spread)?.Delete();
+			(Owner as Spread)?.Delete();
 			document?.Pages.Renumber();
 		}
 	}
@@ -117,7 +117,7 @@ namespace InDesign
 	public partial class Spread
 	{
 		/// <summary>A spread's parent is its document.</summary>
-		public new Document Parent => (Document)base.Parent;
+		public new Document Parent => (Document)Owner;
 	}
 
 	public partial class MasterSpread
@@ -134,12 +134,12 @@ namespace InDesign
 	public partial class TextFrames
 	{
 		internal override IList<TextFrame> Items =>
-			Parent is Document document ? document.AllTextFrames.ToList() : base.Items;
+			Owner is Document document ? document.AllTextFrames.ToList() : base.Items;
 
 		/// <summary>A new empty frame with a story of its own (a document's new frames go on its first page).</summary>
 		public TextFrame Add(object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null)
 		{
-			if (Parent is Document document)
+			if (Owner is Document document)
 				return document.Pages.Items.First().TextFrames.Add(Layer, At, Reference);
 			var frame = AddNew(new TextFrame());
 			frame.GeometricBounds = new double[4];
@@ -163,7 +163,7 @@ namespace InDesign
 		/// <summary>The geometric bounds as numbers: top, left, bottom, right.</summary>
 		internal double[] Bounds => GeometricBounds as double[] ?? new double[4];
 
-		public Page ParentPage => Parent as Page;
+		public Page ParentPage => Owner as Page;
 
 		/// <summary>All of a story's text is in its first frame; the frames after it show none.</summary>
 		private TextRange Shown => ParentStory.FirstFrame == this

@@ -23,14 +23,17 @@ namespace InDesign
 			Id = nextId++;
 		}
 
-		/// <summary>The owner. A link to the application is not saved with a document.</summary>
 		/// <summary>The place of the object in the collection that holds it, from 0.</summary>
 		public virtual int Index => Container?.IndexOf(this) ?? 0;
 
-		public object Parent
+		/// <summary>The owner, of whatever type it is, as the host hands it.</summary>
+		public dynamic Parent => Owner;
+
+		/// <summary>The owner. A link to the application is not saved with a document.</summary>
+		internal object Owner
 		{
 			get => (object)application ?? parent;
-			internal set
+			set
 			{
 				application = value as Application;
 				parent = application == null ? value : null;
@@ -65,7 +68,7 @@ namespace InDesign
 		/// <summary>A copy of the object's properties, put beside it in its collection.</summary>
 		protected T Duplicated<T>() where T : ModelObject, new()
 		{
-			var copy = new T { Parent = Parent, Container = Container };
+			var copy = new T { Owner = Owner, Container = Container };
 			foreach (var pair in values)
 				copy.values[pair.Key] = pair.Value;
 			foreach (var pair in labels)
@@ -81,7 +84,7 @@ namespace InDesign
 			{
 				object o = this;
 				while (o is ModelObject m && !(o is Application))
-					o = m.Parent;
+					o = m.Owner;
 				return o as Application;
 			}
 		}
@@ -93,7 +96,7 @@ namespace InDesign
 			{
 				object o = this;
 				while (o is ModelObject m && !(o is Document))
-					o = m.Parent;
+					o = m.Owner;
 				return o as Document;
 			}
 		}
@@ -122,7 +125,7 @@ namespace InDesign
 			if (typeof(ModelObject).IsAssignableFrom(typeof(T)) && IsOwnedPart(typeof(T)))
 			{
 				var part = (ModelObject)Activator.CreateInstance(typeof(T));
-				part.Parent = this;
+				part.Owner = this;
 				values[name] = part;
 				return (T)(object)part;
 			}

@@ -84,7 +84,7 @@ namespace InDesign
 		{
 			if (item is ModelObject m)
 			{
-				m.Parent = Parent;
+				m.Owner = Owner;
 				m.Container = items;
 			}
 			items.Insert(at, item);

@@ -29,7 +29,7 @@ namespace InDesign
 			story = owner;
 			start = from;
 			length = count;
-			Parent = owner;
+			Owner = owner;
 			return (T)this;
 		}
 
@@ -162,7 +162,7 @@ namespace InDesign
 		void ITextCollection.Of(TextRange of)
 		{
 			range = of;
-			Parent = of;
+			Owner = of;
 		}
 
 		internal Story Story => range.OwnerStory;

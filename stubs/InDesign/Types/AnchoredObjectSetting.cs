@@ -5,8 +5,8 @@ namespace InDesign
 	public partial class AnchoredObjectSetting : ModelObject
 	{
 		public idAnchorPoint AnchorPoint { get => Get<idAnchorPoint>(); set => Set(value); }
-		public object AnchorXoffset { get => Get<object>(); set => Set(value); }
-		public object AnchorYoffset { get => Get<object>(); set => Set(value); }
+		public dynamic AnchorXoffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic AnchorYoffset { get => Get<object>(); set => Set((object)value); }
 		public idAnchorPosition AnchoredPosition { get => Get<idAnchorPosition>(); set => Set(value); }
 		public idHorizontalAlignment HorizontalAlignment { get => Get<idHorizontalAlignment>(); set => Set(value); }
 		public idAnchoredRelativeTo HorizontalReferencePoint { get => Get<idAnchoredRelativeTo>(); set => Set(value); }

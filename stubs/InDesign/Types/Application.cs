@@ -5,10 +5,10 @@ namespace InDesign
 	public partial class Application : ModelObject
 	{
 		public Book ActiveBook => Get<Book>();
-		public object ActiveWindow => Get<object>();
-		public object AllCharacterStyles => Get<object>();
-		public object AllObjectStyles => Get<object>();
-		public object AllParagraphStyles => Get<object>();
+		public dynamic ActiveWindow => Get<object>();
+		public dynamic AllCharacterStyles => Get<object>();
+		public dynamic AllObjectStyles => Get<object>();
+		public dynamic AllParagraphStyles => Get<object>();
 		public void ApplyShortcutSet(object arg1) => Record(nameof(ApplyShortcutSet));
 		public Books Books => Get<Books>();
 		public idNothingEnum ChangeGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
@@ -21,13 +21,13 @@ namespace InDesign
 		public DocumentPresets DocumentPresets => Get<DocumentPresets>();
 		public Documents Documents => Get<Documents>();
 		public idNothingEnum FindChangeGrepOptions { get => Get<idNothingEnum>(); set => Set(value); }
-		public object FindChangeObjectOptions { get => Get<object>(); set => Set(value); }
-		public object FindChangeTextOptions { get => Get<object>(); set => Set(value); }
+		public dynamic FindChangeObjectOptions { get => Get<object>(); set => Set((object)value); }
+		public dynamic FindChangeTextOptions { get => Get<object>(); set => Set((object)value); }
 		public idNothingEnum FindGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public object FindGrepPreferences { get => Get<object>(); set => Set(value); }
+		public dynamic FindGrepPreferences { get => Get<object>(); set => Set((object)value); }
 		public object FindKeyStrings(string arg1) => Call<object>(nameof(FindKeyStrings));
 		public idNothingEnum FindObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public object FindTextPreferences { get => Get<object>(); set => Set(value); }
+		public dynamic FindTextPreferences { get => Get<object>(); set => Set((object)value); }
 		public Fonts Fonts => Get<Fonts>();
 		public JPEGExportPreference JPEGExportPreferences => Get<JPEGExportPreference>();
 		public Libraries Libraries => Get<Libraries>();
@@ -39,7 +39,7 @@ namespace InDesign
 		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public void PublishTerminology(double arg1) => Record(nameof(PublishTerminology));
 		public ScriptPreference ScriptPreferences => Get<ScriptPreference>();
-		public object Selection => Get<object>();
+		public dynamic Selection => Get<object>();
 		public Swatches Swatches => Get<Swatches>();
 		public TaggedTextExportPreference TaggedTextExportPreferences => Get<TaggedTextExportPreference>();
 		public TaggedTextImportPreference TaggedTextImportPreferences => Get<TaggedTextImportPreference>();

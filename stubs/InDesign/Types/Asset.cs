@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Asset : ModelObject
 	{
-		public object AssetType => Get<object>();
-		public object Date => Get<object>();
+		public dynamic AssetType => Get<object>();
+		public dynamic Date => Get<object>();
 		public string Description { get => Get<string>(); set => Set(value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class BaselineFrameGridOption : ModelObject
 	{
-		public object BaselineFrameGridColor => Get<object>();
+		public dynamic BaselineFrameGridColor => Get<object>();
 		public double BaselineFrameGridIncrement { get => Get<double>(); set => Set(value); }
 		public idBaselineFrameGridRelativeOption BaselineFrameGridRelativeOption { get => Get<idBaselineFrameGridRelativeOption>(); set => Set(value); }
 		public double StartingOffsetForBaselineFrameGrid { get => Get<double>(); set => Set(value); }

@@ -9,11 +9,11 @@ namespace InDesign
 		public void Close(idSaveOptions arg1, string arg2, string arg3, bool arg4) => Record(nameof(Close));
 		public string FilePath => Get<string>();
 		public string FullName => Get<string>();
-		public object Modified => Get<object>();
+		public dynamic Modified => Get<object>();
 		public string Name => Get<string>();
 		public void Save(object arg1 = null, object arg2 = null, bool arg3 = default) => Record(nameof(Save));
-		public object Saved => Get<object>();
-		public object StyleSourceDocument => Get<object>();
+		public dynamic Saved => Get<object>();
+		public dynamic StyleSourceDocument => Get<object>();
 		public object UpdateAllNumbers() => Call<object>(nameof(UpdateAllNumbers));
 	}
 }

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class BookContent : ModelObject
 	{
-		public object Date => Get<object>();
-		public object DocumentPageRange => Get<object>();
+		public dynamic Date => Get<object>();
+		public dynamic DocumentPageRange => Get<object>();
 		public string FullName => Get<string>();
 		public void Move(idLocationOptions arg1, BookContent arg2) => Record(nameof(Move));
 		public string Name => Get<string>();

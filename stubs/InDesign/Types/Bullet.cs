@@ -4,9 +4,9 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Bullet : ModelObject
 	{
-		public object BulletsFont => Get<object>();
-		public object BulletsFontStyle => Get<object>();
-		public object CharacterType => Get<object>();
-		public object CharacterValue => Get<object>();
+		public dynamic BulletsFont => Get<object>();
+		public dynamic BulletsFontStyle => Get<object>();
+		public dynamic CharacterType => Get<object>();
+		public dynamic CharacterValue => Get<object>();
 	}
 }

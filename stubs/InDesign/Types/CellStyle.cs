@@ -4,23 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class CellStyle : ModelObject
 	{
-		public object AppliedParagraphStyle => Get<object>();
-		public object BasedOn => Get<object>();
-		public object BottomInset => Get<object>();
-		public object FillColor => Get<object>();
-		public object FillTint => Get<object>();
-		public object FirstBaselineOffset => Get<object>();
-		public object LeftInset => Get<object>();
-		public object MinimumFirstBaselineOffset => Get<object>();
+		public dynamic AppliedParagraphStyle => Get<object>();
+		public dynamic BasedOn => Get<object>();
+		public dynamic BottomInset => Get<object>();
+		public dynamic FillColor => Get<object>();
+		public dynamic FillTint => Get<object>();
+		public dynamic FirstBaselineOffset => Get<object>();
+		public dynamic LeftInset => Get<object>();
+		public dynamic MinimumFirstBaselineOffset => Get<object>();
 		public string Name => Get<string>();
-		public object OverprintFill => Get<object>();
-		public object ParagraphSpacingLimit => Get<object>();
-		public object RightInset => Get<object>();
-		public object RotationAngle => Get<object>();
-		public object TextBottomInset => Get<object>();
-		public object TextLeftInset => Get<object>();
-		public object TextRightInset => Get<object>();
-		public object TextTopInset => Get<object>();
-		public object VerticalJustification => Get<object>();
+		public dynamic OverprintFill => Get<object>();
+		public dynamic ParagraphSpacingLimit => Get<object>();
+		public dynamic RightInset => Get<object>();
+		public dynamic RotationAngle => Get<object>();
+		public dynamic TextBottomInset => Get<object>();
+		public dynamic TextLeftInset => Get<object>();
+		public dynamic TextRightInset => Get<object>();
+		public dynamic TextTopInset => Get<object>();
+		public dynamic VerticalJustification => Get<object>();
 	}
 }

@@ -5,17 +5,17 @@ namespace InDesign
 	public partial class Change : ModelObject
 	{
 		public void Accept() => Record(nameof(Accept));
-		public object ChangeType => Get<object>();
+		public dynamic ChangeType => Get<object>();
 		public Characters Characters => Get<Characters>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
 		public Lines Lines => Get<Lines>();
 		public Paragraphs Paragraphs => Get<Paragraphs>();
-		public object StoryOffset => Get<object>();
+		public dynamic StoryOffset => Get<object>();
 		public TextColumns TextColumns => Get<TextColumns>();
 		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
-		public object TextVariableInstances => Get<object>();
+		public dynamic TextVariableInstances => Get<object>();
 		public Texts Texts => Get<Texts>();
 		public string UserName => Get<string>();
 		public Words Words => Get<Words>();

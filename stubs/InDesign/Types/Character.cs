@@ -4,23 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Character : TextRange
 	{
-		public object AlignToBaseline => Get<object>();
-		public object AppliedCharacterStyle => Get<object>();
-		public object AppliedParagraphStyle => Get<object>();
-		public object AutoLeading => Get<object>();
-		public object DesiredGlyphScaling => Get<object>();
-		public object DesiredWordSpacing => Get<object>();
-		public object Leading => Get<object>();
+		public dynamic AlignToBaseline => Get<object>();
+		public dynamic AppliedCharacterStyle => Get<object>();
+		public dynamic AppliedParagraphStyle => Get<object>();
+		public dynamic AutoLeading => Get<object>();
+		public dynamic DesiredGlyphScaling => Get<object>();
+		public dynamic DesiredWordSpacing => Get<object>();
+		public dynamic Leading => Get<object>();
 		public int Length => Get<int>();
-		public object MaximumGlyphScaling => Get<object>();
-		public object MaximumWordSpacing => Get<object>();
-		public object MinimumGlyphScaling => Get<object>();
-		public object MinimumWordSpacing => Get<object>();
-		public object NoBreak => Get<object>();
-		public object PointSize => Get<object>();
-		public object Position => Get<object>();
+		public dynamic MaximumGlyphScaling => Get<object>();
+		public dynamic MaximumWordSpacing => Get<object>();
+		public dynamic MinimumGlyphScaling => Get<object>();
+		public dynamic MinimumWordSpacing => Get<object>();
+		public dynamic NoBreak => Get<object>();
+		public dynamic PointSize => Get<object>();
+		public dynamic Position => Get<object>();
 		public bool RubyFlag { get => Get<bool>(); set => Set(value); }
 		public string RubyString { get => Get<string>(); set => Set(value); }
-		public object Tracking => Get<object>();
+		public dynamic Tracking => Get<object>();
 	}
 }

@@ -6,9 +6,9 @@ namespace InDesign
 	{
 		public string ColorName() => Call<string>(nameof(ColorName));
 		public double[] ColorValue { get => Get<double[]>(); set => Set(value); }
-		public object Model => Get<object>();
+		public dynamic Model => Get<object>();
 		public string Name { get => Get<string>(); set => Set(value); }
-		public object ParentColorGroup => Get<object>();
+		public dynamic ParentColorGroup => Get<object>();
 		public idColorSpace Space { get => Get<idColorSpace>(); set => Set(value); }
 	}
 }

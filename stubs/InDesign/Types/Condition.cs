@@ -6,10 +6,10 @@ namespace InDesign
 	{
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public object IndicatorColor => Get<object>();
-		public object IndicatorMethod => Get<object>();
+		public dynamic IndicatorColor => Get<object>();
+		public dynamic IndicatorMethod => Get<object>();
 		public string Name => Get<string>();
-		public object UnderlineIndicatorAppearance => Get<object>();
+		public dynamic UnderlineIndicatorAppearance => Get<object>();
 		public bool Visible { get => Get<bool>(); set => Set(value); }
 	}
 }

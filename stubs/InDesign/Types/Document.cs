@@ -4,10 +4,10 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Document : ModelObject
 	{
-		public object ActiveLayer => Get<object>();
+		public dynamic ActiveLayer => Get<object>();
 		public EventListener AddEventListener(string arg1, string arg2, bool arg3) => Call<EventListener>(nameof(AddEventListener));
-		public Graphics AllGraphics => Get<Graphics>();
-		public PageItems AllPageItems => Get<PageItems>();
+		public Objects AllGraphics => Get<Objects>();
+		public Objects AllPageItems => Get<Objects>();
 		public ParagraphStyles AllParagraphStyles => Get<ParagraphStyles>();
 		public CJKGridPreference CJKGridPreferences => Get<CJKGridPreference>();
 		public CharacterStyles CharacterStyles => Get<CharacterStyles>();
@@ -23,8 +23,8 @@ namespace InDesign
 		public GridPreference GridPreferences => Get<GridPreference>();
 		public Groups Groups => Get<Groups>();
 		public void ImportStyles(idImportFormat arg1, string arg2, idGlobalClashResolutionStrategy arg3) => Record(nameof(ImportStyles));
-		public object Indexes => Get<object>();
-		public object Languages => Get<object>();
+		public dynamic Indexes => Get<object>();
+		public dynamic Languages => Get<object>();
 		public Layers Layers => Get<Layers>();
 		public LayoutWindows LayoutWindows => Get<LayoutWindows>();
 		public Links Links => Get<Links>();
@@ -40,14 +40,14 @@ namespace InDesign
 		public PreflightOption PreflightOptions => Get<PreflightOption>();
 		public void RemoveEventListener(string arg1, string arg2) => Record(nameof(RemoveEventListener));
 		public void RepeatedlySave() => Record(nameof(RepeatedlySave));
-		public object Sections => Get<object>();
+		public dynamic Sections => Get<object>();
 		public void Select(object arg1, idSelectionOptions arg2) => Record(nameof(Select));
-		public object Selection => Get<object>();
+		public dynamic Selection => Get<object>();
 		public void SetDefaultParaDirection(object arg1) => Record(nameof(SetDefaultParaDirection));
 		public Spreads Spreads => Get<Spreads>();
 		public Stories Stories => Get<Stories>();
 		public StoryPreference StoryPreferences => Get<StoryPreference>();
-		public object StoryWindows => Get<object>();
+		public dynamic StoryWindows => Get<object>();
 		public StrokeStyles StrokeStyles => Get<StrokeStyles>();
 		public Swatches Swatches => Get<Swatches>();
 		public TextDefault TextDefaults => Get<TextDefault>();
@@ -56,8 +56,8 @@ namespace InDesign
 		public TextPreference TextPreferences => Get<TextPreference>();
 		public TextVariables TextVariables => Get<TextVariables>();
 		public void Undo() => Record(nameof(Undo));
-		public object UndoHistory => Get<object>();
-		public object UndoName => Get<object>();
+		public dynamic UndoHistory => Get<object>();
+		public dynamic UndoName => Get<object>();
 		public ViewPreference ViewPreferences => Get<ViewPreference>();
 		public Windows Windows => Get<Windows>();
 		public object[] ZeroPoint { get => Get<object[]>(); set => Set(value); }

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class EPS : Graphic
 	{
-		public object GeometricBounds => Get<object>();
+		public dynamic GeometricBounds => Get<object>();
 		public Link ItemLink => Get<Link>();
 	}
 }

@@ -5,12 +5,12 @@ namespace InDesign
 	public partial class EndnoteTextFrame : PageItem
 	{
 		public double AbsoluteRotationAngle { get => Get<double>(); set => Set(value); }
-		public object AllPageItems => Get<object>();
+		public Objects AllPageItems => Get<Objects>();
 		public ObjectStyle AppliedObjectStyle { get => Get<ObjectStyle>(); set => Set(value); }
 		public Characters Characters => Get<Characters>();
-		public object Contents { get => Get<object>(); set => Set(value); }
+		public dynamic Contents { get => Get<object>(); set => Set((object)value); }
 		public TextFrame EndTextFrame => Get<TextFrame>();
-		public object FillColor { get => Get<object>(); set => Set(value); }
+		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
 		public double FillTint { get => Get<double>(); set => Set(value); }
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
@@ -18,12 +18,12 @@ namespace InDesign
 		public Lines Lines => Get<Lines>();
 		public void Move(object arg1, object arg2) => Record(nameof(Move));
 		public string Name { get => Get<string>(); set => Set(value); }
-		public object NextTextFrame { get => Get<object>(); set => Set(value); }
+		public dynamic NextTextFrame { get => Get<object>(); set => Set((object)value); }
 		public bool Overflows => Get<bool>();
 		public Paragraphs Paragraphs => Get<Paragraphs>();
 		public Page ParentPage => Get<Page>();
 		public object Place(string arg1, bool arg2) => Call<object>(nameof(Place));
-		public object PreviousTextFrame { get => Get<object>(); set => Set(value); }
+		public dynamic PreviousTextFrame { get => Get<object>(); set => Set((object)value); }
 		public void SendToBack(object arg1) => Record(nameof(SendToBack));
 		public TextFrame StartTextFrame => Get<TextFrame>();
 		public double StrokeWeight { get => Get<double>(); set => Set(value); }

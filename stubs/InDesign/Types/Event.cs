@@ -4,14 +4,14 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Event : ModelObject
 	{
-		public object Bubbles => Get<object>();
-		public object Cancelable => Get<object>();
-		public object CurrentTarget => Get<object>();
-		public object DefaultPrevented => Get<object>();
-		public object EventPhase => Get<object>();
-		public object EventType => Get<object>();
-		public object PropagationStopped => Get<object>();
-		public object Target => Get<object>();
-		public object TimeStamp => Get<object>();
+		public dynamic Bubbles => Get<object>();
+		public dynamic Cancelable => Get<object>();
+		public dynamic CurrentTarget => Get<object>();
+		public dynamic DefaultPrevented => Get<object>();
+		public dynamic EventPhase => Get<object>();
+		public dynamic EventType => Get<object>();
+		public dynamic PropagationStopped => Get<object>();
+		public dynamic Target => Get<object>();
+		public dynamic TimeStamp => Get<object>();
 	}
 }

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class EventListener : ModelObject
 	{
-		public object EventType => Get<object>();
-		public object Handler => Get<object>();
+		public dynamic EventType => Get<object>();
+		public dynamic Handler => Get<object>();
 		public string Name { get => Get<string>(); set => Set(value); }
 	}
 }

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class FindTextPreference : ModelObject
 	{
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
+		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
 		public string FindWhat { get => Get<string>(); set => Set(value); }
 	}
 }

@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Font : ModelObject
 	{
-		public object AllowPrinting => Get<object>();
+		public dynamic AllowPrinting => Get<object>();
 		public string FontFamily => Get<string>();
 		public string FontStyleName => Get<string>();
 		public string FontStyleNameNative => Get<string>();
-		public object FontType => Get<object>();
+		public dynamic FontType => Get<object>();
 		public string FullName => Get<string>();
 		public string FullNameNative => Get<string>();
 		public string Location => Get<string>();
 		public string Name => Get<string>();
 		public string PlatformName => Get<string>();
-		public object PostScriptName => Get<object>();
-		public object RestrictedPrinting => Get<object>();
+		public dynamic PostScriptName => Get<object>();
+		public dynamic RestrictedPrinting => Get<object>();
 		public idFontStatus Status => Get<idFontStatus>();
 	}
 }

@@ -4,16 +4,16 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Graphic : PageItem
 	{
-		public object AbsoluteRotationAngle => Get<object>();
-		public object AppliedObjectStyle => Get<object>();
-		public object FillColor => Get<object>();
-		public object FillTint => Get<object>();
-		public object GeometricBounds => Get<object>();
-		public object ImageTypeName => Get<object>();
-		public object ItemLayer => Get<object>();
-		public object ItemLink => Get<object>();
+		public dynamic AbsoluteRotationAngle => Get<object>();
+		public dynamic AppliedObjectStyle => Get<object>();
+		public dynamic FillColor => Get<object>();
+		public dynamic FillTint => Get<object>();
+		public dynamic GeometricBounds => Get<object>();
+		public dynamic ImageTypeName => Get<object>();
+		public dynamic ItemLayer => Get<object>();
+		public dynamic ItemLink => Get<object>();
 		public string Name => Get<string>();
 		public Page ParentPage => Get<Page>();
-		public object Visible => Get<object>();
+		public dynamic Visible => Get<object>();
 	}
 }

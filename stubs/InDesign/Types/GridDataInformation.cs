@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GridDataInformation : ModelObject
 	{
-		public object AppliedFont => Get<object>();
-		public object CharacterAki => Get<object>();
-		public object CharacterAlignment => Get<object>();
-		public object CharacterCountLocation => Get<object>();
-		public object CharacterCountSize => Get<object>();
-		public object FontStyle => Get<object>();
-		public object GridAlignment => Get<object>();
-		public object GridView => Get<object>();
-		public object HorizontalScale => Get<object>();
-		public object LineAki => Get<object>();
-		public object LineAlignment => Get<object>();
-		public object PointSize => Get<object>();
-		public object VerticalScale => Get<object>();
+		public dynamic AppliedFont => Get<object>();
+		public dynamic CharacterAki => Get<object>();
+		public dynamic CharacterAlignment => Get<object>();
+		public dynamic CharacterCountLocation => Get<object>();
+		public dynamic CharacterCountSize => Get<object>();
+		public dynamic FontStyle => Get<object>();
+		public dynamic GridAlignment => Get<object>();
+		public dynamic GridView => Get<object>();
+		public dynamic HorizontalScale => Get<object>();
+		public dynamic LineAki => Get<object>();
+		public dynamic LineAlignment => Get<object>();
+		public dynamic PointSize => Get<object>();
+		public dynamic VerticalScale => Get<object>();
 	}
 }

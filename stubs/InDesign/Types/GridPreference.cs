@@ -4,19 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GridPreference : ModelObject
 	{
-		public object BaselineColor => Get<object>();
+		public dynamic BaselineColor => Get<object>();
 		public double BaselineDivision { get => Get<double>(); set => Set(value); }
 		public idBaselineGridRelativeOption BaselineGridRelativeOption { get => Get<idBaselineGridRelativeOption>(); set => Set(value); }
-		public object BaselineGridShown => Get<object>();
+		public dynamic BaselineGridShown => Get<object>();
 		public double BaselineStart { get => Get<double>(); set => Set(value); }
-		public object BaselineViewThreshold => Get<object>();
-		public object DocumentGridShown => Get<object>();
-		public object DocumentGridSnapto => Get<object>();
-		public object GridColor => Get<object>();
-		public object GridsInBack => Get<object>();
-		public object HorizontalGridSubdivision => Get<object>();
-		public object HorizontalGridlineDivision => Get<object>();
-		public object VerticalGridSubdivision => Get<object>();
-		public object VerticalGridlineDivision => Get<object>();
+		public dynamic BaselineViewThreshold => Get<object>();
+		public dynamic DocumentGridShown => Get<object>();
+		public dynamic DocumentGridSnapto => Get<object>();
+		public dynamic GridColor => Get<object>();
+		public dynamic GridsInBack => Get<object>();
+		public dynamic HorizontalGridSubdivision => Get<object>();
+		public dynamic HorizontalGridlineDivision => Get<object>();
+		public dynamic VerticalGridSubdivision => Get<object>();
+		public dynamic VerticalGridlineDivision => Get<object>();
 	}
 }

@@ -4,15 +4,15 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Group : PageItem
 	{
-		public object AbsoluteRotationAngle => Get<object>();
-		public Graphics AllGraphics => Get<Graphics>();
-		public PageItems AllPageItems => Get<PageItems>();
+		public dynamic AbsoluteRotationAngle => Get<object>();
+		public Objects AllGraphics => Get<Objects>();
+		public Objects AllPageItems => Get<Objects>();
 		public ObjectStyle AppliedObjectStyle => Get<ObjectStyle>();
-		public object ArticleChildren => Get<object>();
-		public object FillColor => Get<object>();
-		public object FillTint => Get<object>();
+		public dynamic ArticleChildren => Get<object>();
+		public dynamic FillColor => Get<object>();
+		public dynamic FillTint => Get<object>();
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
-		public object ItemLayer => Get<object>();
+		public dynamic ItemLayer => Get<object>();
 		public object Move(double[] arg1, object arg2 = null) => Call<object>(nameof(Move));
 		public string Name { get => Get<string>(); set => Set(value); }
 		public Page ParentPage => Get<Page>();

@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
 		public Link ItemLink => Get<Link>();
-		public object Profile => Get<object>();
-		public object Space => Get<object>();
+		public dynamic Profile => Get<object>();
+		public dynamic Space => Get<object>();
 	}
 }

@@ -4,9 +4,9 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ImportedPage : Graphic
 	{
-		public object GeometricBounds => Get<object>();
-		public object ImportedPageCrop => Get<object>();
+		public dynamic GeometricBounds => Get<object>();
+		public dynamic ImportedPageCrop => Get<object>();
 		public Link ItemLink => Get<Link>();
-		public object PageNumber => Get<object>();
+		public dynamic PageNumber => Get<object>();
 	}
 }

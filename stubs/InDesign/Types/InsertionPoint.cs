@@ -4,26 +4,26 @@ namespace InDesign
 	[System.Serializable]
 	public partial class InsertionPoint : TextRange
 	{
-		public object AlignToBaseline => Get<object>();
-		public object AppliedCharacterStyle { get => Get<object>(); set => Set(value); }
-		public object AppliedNestedStyles => Get<object>();
-		public object AppliedParagraphStyle { get => Get<object>(); set => Set(value); }
-		public object AutoLeading => Get<object>();
-		public object Capitalization => Get<object>();
-		public object CharacterAlignment => Get<object>();
-		public object CharacterRotation => Get<object>();
-		public object DesiredGlyphScaling => Get<object>();
-		public object DesiredWordSpacing => Get<object>();
-		public object Leading => Get<object>();
+		public dynamic AlignToBaseline => Get<object>();
+		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedNestedStyles => Get<object>();
+		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic AutoLeading => Get<object>();
+		public dynamic Capitalization => Get<object>();
+		public dynamic CharacterAlignment => Get<object>();
+		public dynamic CharacterRotation => Get<object>();
+		public dynamic DesiredGlyphScaling => Get<object>();
+		public dynamic DesiredWordSpacing => Get<object>();
+		public dynamic Leading => Get<object>();
 		public int Length => Get<int>();
-		public object MaximumGlyphScaling => Get<object>();
-		public object MaximumWordSpacing => Get<object>();
-		public object MinimumGlyphScaling => Get<object>();
-		public object MinimumWordSpacing => Get<object>();
-		public object NoBreak { get => Get<object>(); set => Set(value); }
-		public object PointSize => Get<object>();
-		public object Position => Get<object>();
-		public object TextVariableInstances => Get<object>();
-		public object Tracking => Get<object>();
+		public dynamic MaximumGlyphScaling => Get<object>();
+		public dynamic MaximumWordSpacing => Get<object>();
+		public dynamic MinimumGlyphScaling => Get<object>();
+		public dynamic MinimumWordSpacing => Get<object>();
+		public dynamic NoBreak { get => Get<object>(); set => Set((object)value); }
+		public dynamic PointSize => Get<object>();
+		public dynamic Position => Get<object>();
+		public dynamic TextVariableInstances => Get<object>();
+		public dynamic Tracking => Get<object>();
 	}
 }

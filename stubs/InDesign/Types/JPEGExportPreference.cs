@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class JPEGExportPreference : ModelObject
 	{
-		public object AntiAlias => Get<object>();
-		public object EmbedColorProfile => Get<object>();
+		public dynamic AntiAlias => Get<object>();
+		public dynamic EmbedColorProfile => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public object ExportResolution => Get<object>();
-		public object ExportingSpread => Get<object>();
-		public object JPEGExportRange => Get<object>();
-		public object JPEGQuality => Get<object>();
-		public object JPEGRenderingStyle => Get<object>();
-		public object JpegColorSpace => Get<object>();
-		public object PageString => Get<object>();
-		public object SimulateOverprint => Get<object>();
-		public object UseDocumentBleeds => Get<object>();
+		public dynamic ExportResolution => Get<object>();
+		public dynamic ExportingSpread => Get<object>();
+		public dynamic JPEGExportRange => Get<object>();
+		public dynamic JPEGQuality => Get<object>();
+		public dynamic JPEGRenderingStyle => Get<object>();
+		public dynamic JpegColorSpace => Get<object>();
+		public dynamic PageString => Get<object>();
+		public dynamic SimulateOverprint => Get<object>();
+		public dynamic UseDocumentBleeds => Get<object>();
 	}
 }

@@ -4,10 +4,10 @@ namespace InDesign
 	[System.Serializable]
 	public partial class KinsokuTable : ModelObject
 	{
-		public object CantBeSeparatedChars => Get<object>();
-		public object CantBeginLineChars => Get<object>();
-		public object CantEndLineChars => Get<object>();
-		public object HangingPunctuationChars => Get<object>();
+		public dynamic CantBeSeparatedChars => Get<object>();
+		public dynamic CantBeginLineChars => Get<object>();
+		public dynamic CantEndLineChars => Get<object>();
+		public dynamic HangingPunctuationChars => Get<object>();
 		public string Name => Get<string>();
 	}
 }

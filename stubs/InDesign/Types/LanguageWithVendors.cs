@@ -4,17 +4,17 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LanguageWithVendors : ModelObject
 	{
-		public object DictionaryPaths => Get<object>();
-		public object DoubleQuotes => Get<object>();
+		public dynamic DictionaryPaths => Get<object>();
+		public dynamic DoubleQuotes => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public object HyphenationVendor => Get<object>();
-		public object HyphenationVendorList => Get<object>();
+		public dynamic HyphenationVendor => Get<object>();
+		public dynamic HyphenationVendorList => Get<object>();
 		public string IcuLocaleName => Get<string>();
 		public string Name => Get<string>();
-		public object SingleQuotes => Get<object>();
-		public object SpellingVendor => Get<object>();
-		public object SpellingVendorList => Get<object>();
-		public object ThesaurusVendor => Get<object>();
+		public dynamic SingleQuotes => Get<object>();
+		public dynamic SpellingVendor => Get<object>();
+		public dynamic SpellingVendorList => Get<object>();
+		public dynamic ThesaurusVendor => Get<object>();
 	}
 }

@@ -4,12 +4,12 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LayoutGridDataInformation : ModelObject
 	{
-		public object AppliedFont => Get<object>();
-		public object CharacterAki => Get<object>();
-		public object FontStyle => Get<object>();
-		public object HorizontalScale => Get<object>();
-		public object LineAki => Get<object>();
-		public object PointSize => Get<object>();
-		public object VerticalScale => Get<object>();
+		public dynamic AppliedFont => Get<object>();
+		public dynamic CharacterAki => Get<object>();
+		public dynamic FontStyle => Get<object>();
+		public dynamic HorizontalScale => Get<object>();
+		public dynamic LineAki => Get<object>();
+		public dynamic PointSize => Get<object>();
+		public dynamic VerticalScale => Get<object>();
 	}
 }

@@ -4,23 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LayoutWindow : ModelObject
 	{
-		public object ActiveLayer => Get<object>();
+		public dynamic ActiveLayer => Get<object>();
 		public Page ActivePage { get => Get<Page>(); set => Set(value); }
-		public object ActiveSpread => Get<object>();
-		public object Bounds => Get<object>();
+		public dynamic ActiveSpread => Get<object>();
+		public dynamic Bounds => Get<object>();
 		public string Name => Get<string>();
-		public object OverprintPreview => Get<object>();
-		public object PreserveColorNumbers => Get<object>();
-		public object ProofingProfile => Get<object>();
-		public object ProofingType => Get<object>();
-		public object ScreenMode => Get<object>();
-		public object Selection => Get<object>();
-		public object SelectionKeyObject => Get<object>();
-		public object SimulateInkBlack => Get<object>();
-		public object SimulatePaperWhite => Get<object>();
-		public object TransformReferencePoint { get => Get<object>(); set => Set(value); }
-		public object ViewDisplaySetting => Get<object>();
+		public dynamic OverprintPreview => Get<object>();
+		public dynamic PreserveColorNumbers => Get<object>();
+		public dynamic ProofingProfile => Get<object>();
+		public dynamic ProofingType => Get<object>();
+		public dynamic ScreenMode => Get<object>();
+		public dynamic Selection => Get<object>();
+		public dynamic SelectionKeyObject => Get<object>();
+		public dynamic SimulateInkBlack => Get<object>();
+		public dynamic SimulatePaperWhite => Get<object>();
+		public dynamic TransformReferencePoint { get => Get<object>(); set => Set((object)value); }
+		public dynamic ViewDisplaySetting => Get<object>();
 		public void Zoom(idZoomOptions arg1) => Record(nameof(Zoom));
-		public object ZoomPercentage => Get<object>();
+		public dynamic ZoomPercentage => Get<object>();
 	}
 }

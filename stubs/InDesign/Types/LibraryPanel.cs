@@ -4,13 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LibraryPanel : ModelObject
 	{
-		public object AssociatedLibrary => Get<object>();
+		public dynamic AssociatedLibrary => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public string Name => Get<string>();
-		public object Selection => Get<object>();
-		public object SortOrder { get => Get<object>(); set => Set(value); }
-		public object View => Get<object>();
-		public object Visible => Get<object>();
+		public dynamic Selection => Get<object>();
+		public dynamic SortOrder { get => Get<object>(); set => Set((object)value); }
+		public dynamic View => Get<object>();
+		public dynamic Visible => Get<object>();
 	}
 }

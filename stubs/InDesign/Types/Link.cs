@@ -4,19 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Link : ModelObject
 	{
-		public object AssetID => Get<object>();
-		public object AssetURL => Get<object>();
-		public object Edited => Get<object>();
-		public object EditingState => Get<object>();
-		public object FilePath => Get<object>();
-		public object LinkType => Get<object>();
+		public dynamic AssetID => Get<object>();
+		public dynamic AssetURL => Get<object>();
+		public dynamic Edited => Get<object>();
+		public dynamic EditingState => Get<object>();
+		public dynamic FilePath => Get<object>();
+		public dynamic LinkType => Get<object>();
 		public Links Links => Get<Links>();
 		public string Name => Get<string>();
-		public object Needed => Get<object>();
+		public dynamic Needed => Get<object>();
 		public Preferences Preferences => Get<Preferences>();
 		public string Size => Get<string>();
 		public idLinkStatus Status => Get<idLinkStatus>();
 		public void Update() => Record(nameof(Update));
-		public object VersionState => Get<object>();
+		public dynamic VersionState => Get<object>();
 	}
 }

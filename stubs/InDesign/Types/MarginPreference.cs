@@ -6,10 +6,10 @@ namespace InDesign
 	{
 		public double Bottom { get => Get<double>(); set => Set(value); }
 		public int ColumnCount { get => Get<int>(); set => Set(value); }
-		public object ColumnDirection { get => Get<object>(); set => Set(value); }
+		public dynamic ColumnDirection { get => Get<object>(); set => Set((object)value); }
 		public double ColumnGutter { get => Get<double>(); set => Set(value); }
 		public double[] ColumnsPositions { get => Get<double[]>(); set => Set(value); }
-		public object CustomColumns => Get<object>();
+		public dynamic CustomColumns => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public double Left { get => Get<double>(); set => Set(value); }

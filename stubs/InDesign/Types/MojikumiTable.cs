@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MojikumiTable : ModelObject
 	{
-		public object BasedOnMojikumiSet => Get<object>();
+		public dynamic BasedOnMojikumiSet => Get<object>();
 		public string Name => Get<string>();
-		public object OverrideMojikumiAkiList => Get<object>();
+		public dynamic OverrideMojikumiAkiList => Get<object>();
 	}
 }

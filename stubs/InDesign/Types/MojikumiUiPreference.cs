@@ -4,20 +4,20 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MojikumiUiPreference : ModelObject
 	{
-		public object LineEndAllOneEm => Get<object>();
-		public object LineEndAllOneHalfEm => Get<object>();
-		public object LineEndPeriodOneEm => Get<object>();
-		public object LineEndUkeNoFloat => Get<object>();
-		public object OneEmIndentLineEndAllNoFloat => Get<object>();
-		public object OneEmIndentLineEndAllOneEm => Get<object>();
-		public object OneEmIndentLineEndAllOneHalfEm => Get<object>();
-		public object OneEmIndentLineEndPeriodOneEm => Get<object>();
-		public object OneEmIndentLineEndUkeNoFloat => Get<object>();
-		public object OneEmIndentLineEndUkeOneHalfEm => Get<object>();
-		public object OneOrOneHalfEmIndentLineEndAllOneEm => Get<object>();
-		public object OneOrOneHalfEmIndentLineEndPeriodOneEm => Get<object>();
-		public object OneOrOneHalfEmIndentLineEndUkeNoFloat => Get<object>();
-		public object OneOrOneHalfEmIndentLineEndUkeOneHalfEm => Get<object>();
+		public dynamic LineEndAllOneEm => Get<object>();
+		public dynamic LineEndAllOneHalfEm => Get<object>();
+		public dynamic LineEndPeriodOneEm => Get<object>();
+		public dynamic LineEndUkeNoFloat => Get<object>();
+		public dynamic OneEmIndentLineEndAllNoFloat => Get<object>();
+		public dynamic OneEmIndentLineEndAllOneEm => Get<object>();
+		public dynamic OneEmIndentLineEndAllOneHalfEm => Get<object>();
+		public dynamic OneEmIndentLineEndPeriodOneEm => Get<object>();
+		public dynamic OneEmIndentLineEndUkeNoFloat => Get<object>();
+		public dynamic OneEmIndentLineEndUkeOneHalfEm => Get<object>();
+		public dynamic OneOrOneHalfEmIndentLineEndAllOneEm => Get<object>();
+		public dynamic OneOrOneHalfEmIndentLineEndPeriodOneEm => Get<object>();
+		public dynamic OneOrOneHalfEmIndentLineEndUkeNoFloat => Get<object>();
+		public dynamic OneOrOneHalfEmIndentLineEndUkeOneHalfEm => Get<object>();
 		public bool ShowSimpChineseDefault { get => Get<bool>(); set => Set(value); }
 		public bool ShowTradChineseDefault { get => Get<bool>(); set => Set(value); }
 	}

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NamedGrid : ModelObject
 	{
-		public object GridData => Get<object>();
+		public dynamic GridData => Get<object>();
 		public string Name => Get<string>();
 		public Preferences Preferences => Get<Preferences>();
 	}

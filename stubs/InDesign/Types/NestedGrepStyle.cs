@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NestedGrepStyle : ModelObject
 	{
-		public object AppliedCharacterStyle => Get<object>();
-		public object GrepExpression => Get<object>();
+		public dynamic AppliedCharacterStyle => Get<object>();
+		public dynamic GrepExpression => Get<object>();
 	}
 }

@@ -5,16 +5,16 @@ namespace InDesign
 	public partial class Note : ModelObject
 	{
 		public Characters Characters => Get<Characters>();
-		public object Collapsed => Get<object>();
+		public dynamic Collapsed => Get<object>();
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
 		public Lines Lines => Get<Lines>();
 		public string Name => Get<string>();
 		public Paragraphs Paragraphs => Get<Paragraphs>();
-		public object StoryOffset => Get<object>();
+		public dynamic StoryOffset => Get<object>();
 		public TextColumns TextColumns => Get<TextColumns>();
 		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
-		public object TextVariableInstances => Get<object>();
+		public dynamic TextVariableInstances => Get<object>();
 		public Texts Texts => Get<Texts>();
 		public string UserName => Get<string>();
 		public Words Words => Get<Words>();

@@ -4,35 +4,35 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PDFExportPreference : ModelObject
 	{
-		public object AcrobatCompatibility => Get<object>();
-		public object AppliedFlattenerPreset => Get<object>();
-		public object BleedBottom => Get<object>();
-		public object BleedInside => Get<object>();
-		public object BleedMarks => Get<object>();
-		public object BleedOutside => Get<object>();
-		public object BleedTop => Get<object>();
-		public object ColorBars => Get<object>();
-		public object ColorBitmapCompression => Get<object>();
-		public object ColorBitmapQuality => Get<object>();
-		public object ColorBitmapSampling => Get<object>();
-		public object ColorBitmapSamplingDPI => Get<object>();
-		public object ColorTileSize => Get<object>();
-		public object CompressionType => Get<object>();
-		public object CropImagesToFrames => Get<object>();
-		public object CropMarks => Get<object>();
+		public dynamic AcrobatCompatibility => Get<object>();
+		public dynamic AppliedFlattenerPreset => Get<object>();
+		public dynamic BleedBottom => Get<object>();
+		public dynamic BleedInside => Get<object>();
+		public dynamic BleedMarks => Get<object>();
+		public dynamic BleedOutside => Get<object>();
+		public dynamic BleedTop => Get<object>();
+		public dynamic ColorBars => Get<object>();
+		public dynamic ColorBitmapCompression => Get<object>();
+		public dynamic ColorBitmapQuality => Get<object>();
+		public dynamic ColorBitmapSampling => Get<object>();
+		public dynamic ColorBitmapSamplingDPI => Get<object>();
+		public dynamic ColorTileSize => Get<object>();
+		public dynamic CompressionType => Get<object>();
+		public dynamic CropImagesToFrames => Get<object>();
+		public dynamic CropMarks => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public object ExportGuidesAndGrids => Get<object>();
-		public object ExportLayers => Get<object>();
-		public object ExportWhichLayers => Get<object>();
-		public object OptimizePDF => Get<object>();
-		public object PDFColorSpace => Get<object>();
-		public object PageMarksOffset => Get<object>();
-		public object PageRange => Get<object>();
-		public object StandardsCompliance => Get<object>();
-		public object SubsetFontsBelow => Get<object>();
-		public object UseDocumentBleedWithPDF => Get<object>();
-		public object UseSecurity => Get<object>();
-		public object ViewPDF => Get<object>();
+		public dynamic ExportGuidesAndGrids => Get<object>();
+		public dynamic ExportLayers => Get<object>();
+		public dynamic ExportWhichLayers => Get<object>();
+		public dynamic OptimizePDF => Get<object>();
+		public dynamic PDFColorSpace => Get<object>();
+		public dynamic PageMarksOffset => Get<object>();
+		public dynamic PageRange => Get<object>();
+		public dynamic StandardsCompliance => Get<object>();
+		public dynamic SubsetFontsBelow => Get<object>();
+		public dynamic UseDocumentBleedWithPDF => Get<object>();
+		public dynamic UseSecurity => Get<object>();
+		public dynamic ViewPDF => Get<object>();
 	}
 }

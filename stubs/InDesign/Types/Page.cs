@@ -4,16 +4,16 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Page : ModelObject
 	{
-		public object AllGraphics => Get<object>();
-		public PageItems AllPageItems => Get<PageItems>();
+		public Objects AllGraphics => Get<Objects>();
+		public Objects AllPageItems => Get<Objects>();
 		public MasterSpread AppliedMaster { get => Get<MasterSpread>(); set => Set(value); }
-		public object AppliedSection => Get<object>();
+		public dynamic AppliedSection => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public GraphicLines GraphicLines => Get<GraphicLines>();
 		public Groups Groups => Get<Groups>();
 		public MarginPreference MarginPreferences => Get<MarginPreference>();
-		public object MasterPageItems => Get<object>();
+		public dynamic MasterPageItems => Get<object>();
 		public string Name => Get<string>();
 		public PageItems PageItems => Get<PageItems>();
 		public object Place(string arg1, double[] arg2, object arg3, bool arg4, bool arg5) => Call<object>(nameof(Place));

@@ -7,7 +7,7 @@ namespace InDesign
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public string Name => Get<string>();
-		public object Selection => Get<object>();
-		public object Visible => Get<object>();
+		public dynamic Selection => Get<object>();
+		public dynamic Visible => Get<object>();
 	}
 }

@@ -4,17 +4,17 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Polygon : PageItem
 	{
-		public object AbsoluteRotationAngle => Get<object>();
-		public object AllGraphics => Get<object>();
-		public object AllPageItems => Get<object>();
-		public object AppliedObjectStyle => Get<object>();
-		public object FillColor => Get<object>();
-		public object FillTint => Get<object>();
-		public object GeometricBounds => Get<object>();
-		public object ItemLayer => Get<object>();
+		public dynamic AbsoluteRotationAngle => Get<object>();
+		public Objects AllGraphics => Get<Objects>();
+		public Objects AllPageItems => Get<Objects>();
+		public dynamic AppliedObjectStyle => Get<object>();
+		public dynamic FillColor => Get<object>();
+		public dynamic FillTint => Get<object>();
+		public dynamic GeometricBounds => Get<object>();
+		public dynamic ItemLayer => Get<object>();
 		public string Name => Get<string>();
 		public Page ParentPage => Get<Page>();
 		public Polygons Polygons => Get<Polygons>();
-		public object Visible => Get<object>();
+		public dynamic Visible => Get<object>();
 	}
 }

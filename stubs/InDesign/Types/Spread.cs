@@ -4,15 +4,15 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Spread : ModelObject
 	{
-		public object AllGraphics => Get<object>();
-		public object AllPageItems => Get<object>();
-		public object AllowPageShuffle => Get<object>();
+		public Objects AllGraphics => Get<Objects>();
+		public Objects AllPageItems => Get<Objects>();
+		public dynamic AllowPageShuffle => Get<object>();
 		public MasterSpread AppliedMaster { get => Get<MasterSpread>(); set => Set(value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public GraphicLines GraphicLines => Get<GraphicLines>();
 		public Groups Groups => Get<Groups>();
-		public object Guides => Get<object>();
+		public dynamic Guides => Get<object>();
 		public string Name => Get<string>();
 		public PageItems PageItems => Get<PageItems>();
 		public Pages Pages => Get<Pages>();

@@ -4,27 +4,27 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Story : TextRange
 	{
-		public object AlignToBaseline => Get<object>();
-		public object AppliedCharacterStyle => Get<object>();
+		public dynamic AlignToBaseline => Get<object>();
+		public dynamic AppliedCharacterStyle => Get<object>();
 		public ParagraphStyle AppliedParagraphStyle { get => Get<ParagraphStyle>(); set => Set(value); }
-		public object AutoLeading => Get<object>();
+		public dynamic AutoLeading => Get<object>();
 		public Changes Changes => Get<Changes>();
-		public object DesiredGlyphScaling => Get<object>();
-		public object DesiredWordSpacing => Get<object>();
+		public dynamic DesiredGlyphScaling => Get<object>();
+		public dynamic DesiredWordSpacing => Get<object>();
 		public void Export(idExportFormat arg1, string arg2, bool arg3) => Record(nameof(Export));
-		public object Leading => Get<object>();
-		public object Length => Get<object>();
-		public object MaximumGlyphScaling => Get<object>();
-		public object MaximumWordSpacing => Get<object>();
-		public object MinimumGlyphScaling => Get<object>();
-		public object MinimumWordSpacing => Get<object>();
+		public dynamic Leading => Get<object>();
+		public dynamic Length => Get<object>();
+		public dynamic MaximumGlyphScaling => Get<object>();
+		public dynamic MaximumWordSpacing => Get<object>();
+		public dynamic MinimumGlyphScaling => Get<object>();
+		public dynamic MinimumWordSpacing => Get<object>();
 		public string Name => Get<string>();
-		public object NoBreak => Get<object>();
-		public object PointSize => Get<object>();
-		public object Position => Get<object>();
+		public dynamic NoBreak => Get<object>();
+		public dynamic PointSize => Get<object>();
+		public dynamic Position => Get<object>();
 		public Rectangles Rectangles => Get<Rectangles>();
 		public StoryPreference StoryPreferences => Get<StoryPreference>();
 		public bool TrackChanges { get => Get<bool>(); set => Set(value); }
-		public object Tracking => Get<object>();
+		public dynamic Tracking => Get<object>();
 	}
 }

@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public int FrameType { get => Get<int>(); set => Set(value); }
 		public bool OpticalMarginAlignment { get => Get<bool>(); set => Set(value); }
-		public object OpticalMarginSize { get => Get<object>(); set => Set(value); }
+		public dynamic OpticalMarginSize { get => Get<object>(); set => Set((object)value); }
 		public idStoryDirectionOptions StoryDirection { get => Get<idStoryDirectionOptions>(); set => Set(value); }
 		public idHorizontalOrVertical StoryOrientation { get => Get<idHorizontalOrVertical>(); set => Set(value); }
 	}

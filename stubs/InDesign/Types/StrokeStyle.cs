@@ -5,6 +5,6 @@ namespace InDesign
 	public partial class StrokeStyle : ModelObject
 	{
 		public string Name => Get<string>();
-		public object StrokeStyleType => Get<object>();
+		public dynamic StrokeStyleType => Get<object>();
 	}
 }

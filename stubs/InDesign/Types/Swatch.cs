@@ -5,6 +5,6 @@ namespace InDesign
 	public partial class Swatch : ModelObject
 	{
 		public string Name => Get<string>();
-		public object ParentColorGroup => Get<object>();
+		public dynamic ParentColorGroup => Get<object>();
 	}
 }

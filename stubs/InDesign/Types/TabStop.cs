@@ -5,10 +5,10 @@ namespace InDesign
 	public partial class TabStop : ModelObject
 	{
 		public idTabStopAlignment Alignment { get => Get<idTabStopAlignment>(); set => Set(value); }
-		public object AlignmentCharacter => Get<object>();
+		public dynamic AlignmentCharacter => Get<object>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public object Leader => Get<object>();
+		public dynamic Leader => Get<object>();
 		public object Position { get => Get<object>(); set => Set(value); }
 	}
 }

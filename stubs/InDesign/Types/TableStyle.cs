@@ -4,16 +4,16 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TableStyle : ModelObject
 	{
-		public object BasedOn => Get<object>();
-		public object ColumnFillsPriority => Get<object>();
-		public object FooterRegionSameAsBodyRegion => Get<object>();
-		public object HeaderRegionSameAsBodyRegion => Get<object>();
+		public dynamic BasedOn => Get<object>();
+		public dynamic ColumnFillsPriority => Get<object>();
+		public dynamic FooterRegionSameAsBodyRegion => Get<object>();
+		public dynamic HeaderRegionSameAsBodyRegion => Get<object>();
 		public string Name => Get<string>();
-		public object SpaceAfter => Get<object>();
-		public object SpaceBefore => Get<object>();
-		public object TextBottomInset => Get<object>();
-		public object TextLeftInset => Get<object>();
-		public object TextRightInset => Get<object>();
-		public object TextTopInset => Get<object>();
+		public dynamic SpaceAfter => Get<object>();
+		public dynamic SpaceBefore => Get<object>();
+		public dynamic TextBottomInset => Get<object>();
+		public dynamic TextLeftInset => Get<object>();
+		public dynamic TextRightInset => Get<object>();
+		public dynamic TextTopInset => Get<object>();
 	}
 }

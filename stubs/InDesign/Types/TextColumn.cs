@@ -4,11 +4,11 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextColumn : TextRange
 	{
-		public object AppliedCharacterStyle => Get<object>();
-		public object AppliedParagraphStyle => Get<object>();
+		public dynamic AppliedCharacterStyle => Get<object>();
+		public dynamic AppliedParagraphStyle => Get<object>();
 		public object FindGrep() => Call<object>(nameof(FindGrep));
 		public GraphicLines GraphicLines => Get<GraphicLines>();
-		public object NoBreak => Get<object>();
+		public dynamic NoBreak => Get<object>();
 		public idSpanColumnTypeOptions SpanColumnType => Get<idSpanColumnTypeOptions>();
 	}
 }

@@ -4,28 +4,28 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextPath : ModelObject
 	{
-		public object CenterBracket => Get<object>();
+		public dynamic CenterBracket => Get<object>();
 		public Characters Characters => Get<Characters>();
-		public object Contents => Get<object>();
-		public object EndBracket => Get<object>();
+		public dynamic Contents => Get<object>();
+		public dynamic EndBracket => Get<object>();
 		public TextFrame EndTextFrame => Get<TextFrame>();
-		public object FlipPathEffect => Get<object>();
+		public dynamic FlipPathEffect => Get<object>();
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
 		public Lines Lines => Get<Lines>();
 		public string Name => Get<string>();
 		public TextFrame NextTextFrame => Get<TextFrame>();
-		public object Overflows => Get<object>();
+		public dynamic Overflows => Get<object>();
 		public Paragraphs Paragraphs => Get<Paragraphs>();
 		public Story ParentStory => Get<Story>();
-		public object PathAlignment => Get<object>();
-		public object PathEffect => Get<object>();
-		public object PathSpacing => Get<object>();
+		public dynamic PathAlignment => Get<object>();
+		public dynamic PathEffect => Get<object>();
+		public dynamic PathSpacing => Get<object>();
 		public TextFrame PreviousTextFrame => Get<TextFrame>();
-		public object StartBracket => Get<object>();
+		public dynamic StartBracket => Get<object>();
 		public TextFrame StartTextFrame => Get<TextFrame>();
-		public object TextAlignment => Get<object>();
+		public dynamic TextAlignment => Get<object>();
 		public TextColumns TextColumns => Get<TextColumns>();
-		public object TextFrameIndex => Get<object>();
+		public dynamic TextFrameIndex => Get<object>();
 		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
 		public Texts Texts => Get<Texts>();
 		public Words Words => Get<Words>();

@@ -4,20 +4,20 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextStyleRange : TextRange
 	{
-		public object AlignToBaseline => Get<object>();
+		public dynamic AlignToBaseline => Get<object>();
 		public CharacterStyle AppliedCharacterStyle { get => Get<CharacterStyle>(); set => Set(value); }
-		public object AppliedParagraphStyle => Get<object>();
-		public object AutoLeading => Get<object>();
-		public object DesiredGlyphScaling => Get<object>();
-		public object DesiredWordSpacing => Get<object>();
-		public object Leading => Get<object>();
+		public dynamic AppliedParagraphStyle => Get<object>();
+		public dynamic AutoLeading => Get<object>();
+		public dynamic DesiredGlyphScaling => Get<object>();
+		public dynamic DesiredWordSpacing => Get<object>();
+		public dynamic Leading => Get<object>();
 		public int Length => Get<int>();
-		public object MaximumGlyphScaling => Get<object>();
-		public object MaximumWordSpacing => Get<object>();
-		public object MinimumGlyphScaling => Get<object>();
-		public object MinimumWordSpacing => Get<object>();
+		public dynamic MaximumGlyphScaling => Get<object>();
+		public dynamic MaximumWordSpacing => Get<object>();
+		public dynamic MinimumGlyphScaling => Get<object>();
+		public dynamic MinimumWordSpacing => Get<object>();
 		public bool NoBreak { get => Get<bool>(); set => Set(value); }
-		public object PointSize => Get<object>();
+		public dynamic PointSize => Get<object>();
 		public idPosition Position => Get<idPosition>();
 		public double Tracking { get => Get<double>(); set => Set(value); }
 	}

@@ -4,13 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextWrapPreference : ModelObject
 	{
-		public object ApplyToMasterPageOnly => Get<object>();
-		public object ContourOptions => Get<object>();
-		public object Inverse => Get<object>();
-		public object Paths => Get<object>();
+		public dynamic ApplyToMasterPageOnly => Get<object>();
+		public dynamic ContourOptions => Get<object>();
+		public dynamic Inverse => Get<object>();
+		public dynamic Paths => Get<object>();
 		public Preferences Preferences => Get<Preferences>();
 		public idTextWrapModes TextWrapMode { get => Get<idTextWrapModes>(); set => Set(value); }
 		public object TextWrapOffset { get => Get<object>(); set => Set(value); }
-		public object TextWrapSide => Get<object>();
+		public dynamic TextWrapSide => Get<object>();
 	}
 }

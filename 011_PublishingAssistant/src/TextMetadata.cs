@@ -14,6 +14,8 @@ namespace PublishingAssistant
 	public class TextMetadata
 	{
 		private readonly InDesign.HiddenText hiddenText;
+		/// <summary>The hidden (conditional) text holding the entry.</summary>
+		public InDesign.HiddenText HiddenText => hiddenText;
 		private readonly InDesign.Text text;
 		private readonly BreakingChanges breakingChanges;
 		private string previousChecksum;

@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using InDesign;
@@ -20,6 +21,10 @@ namespace PublishingAssistant.Utilities
 		/// <summary>The entries of all hidden conditions in a story, frame, paragraph, text, line or text style range.</summary>
 		public static List<TextMetadata> ExtractTextMetadata(this object o, BreakingChanges breakingChanges) =>
 			ConditionalTextMetadataUtilities.ExtractConditionalTextMetadataWithoutValidation(o, breakingChanges);
+
+		/// <summary>The entries before and after the given one in the story (null where there is none).</summary>
+		public static Tuple<TextMetadata, TextMetadata> GetAdjacentTextMetadata(Story story, TextMetadata textMetadata, BreakingChanges breakingChanges) =>
+			ConditionalTextMetadataUtilities.GetAdjacentHiddenTexts(story, textMetadata, textMetadata.HiddenText, breakingChanges);
 
 		/// <summary>The entries of one hidden condition (such as "HiddenNote") in o.</summary>
 		public static List<TextMetadata> ExtractTextMetadata(this object o, string conditionName, BreakingChanges breakingChanges) =>

@@ -357,7 +357,7 @@ namespace PublishingAssistant.Documents
 									// selected first.
 									IDO.ClearOverrides(PAGlobal.IDApp.IDSelection().FirstItem());
 									undoCount++;
-									IDO.MyApplyCharacterStyle(PAGlobal.IDApp.IDSelection().FirstItem(),
+									IDUtilities.MyApplyCharacterStyle(PAGlobal.IDApp.IDSelection().FirstItem(),
 										Document.CharacterStyles.IDItem("zpa-xb"));
 									undoCount++;
 								}
@@ -468,7 +468,7 @@ namespace PublishingAssistant.Documents
 				tf = tf.IDPreviousTextFrame();
 				if (tf.Lines.Count >= 1)
 				{
-					BodyKeywordsInFrame = IDO.MyInDesignSearchForTextStyleRanges(tf, "k", Document);
+					BodyKeywordsInFrame = IDUtilities.MyInDesignSearchForTextStyleRanges(tf, "k", Document);
 					if (BodyKeywordsInFrame.Count != 0) break;
 				}
 			}
@@ -481,7 +481,7 @@ namespace PublishingAssistant.Documents
 			// frame, so only book names in that span are counted.
 			originalPoint.Select(idSelectionOptions.idAddTo);
 
-			List<TextStyleRange> buch = IDO.MyInDesignSearchForTextStyleRanges(PAGlobal.IDApp.IDSelection().FirstItem(), "zpa-xb", Document);
+			List<TextStyleRange> buch = IDUtilities.MyInDesignSearchForTextStyleRanges(PAGlobal.IDApp.IDSelection().FirstItem(), "zpa-xb", Document);
 			if (buch.Count > 0)
 			{
 				bookName = buch.Last().IDContents();
@@ -562,8 +562,8 @@ namespace PublishingAssistant.Documents
 				return false;
 			}
 			PageHeaderFooterStrings(out var headerString, out var footerString, options);
-			return IDO.CheckMappedHeaderFooter(page, headerFrame, this.Job, headerString, true, out details)
-				   && IDO.CheckMappedHeaderFooter(page, footerFrame, this.Job, footerString, false, out details);
+			return IDUtilities.CheckMappedHeaderFooter(page, headerFrame, this.Job, headerString, true, out details)
+				   && IDUtilities.CheckMappedHeaderFooter(page, footerFrame, this.Job, footerString, false, out details);
 		}
 
 		protected override List<double[]> CalculateGutterRules()

@@ -123,6 +123,7 @@ namespace PublishingAssistant
 		public static void MySetTextWrapType(this object o, string twtype) => PublishingAssistant.Utilities.IDUtilities.MySetTextWrapType(o, twtype);
 		public static void MySetTextWrapType(this object o, idTextWrapModes tw) => PublishingAssistant.Utilities.IDUtilities.MySetTextWrapType(o, tw);
 		public static bool CheckMappedHeaderFooter(this Page page, IDTextFrame tf, Job job, string contents, bool isHeader, out string details) => PublishingAssistant.Utilities.IDUtilities.CheckMappedHeaderFooter(page, tf, job, contents, isHeader, out details);
+		public static bool CheckMappedHeaderFooter(this Page page, IDTextFrame tf, Job job, string contents, bool isHeader, out LocalizedString details) => PublishingAssistant.Utilities.IDUtilities.CheckMappedHeaderFooter(page, tf, job, contents, isHeader, out details);
 		public static double FrameDefaultLeadingInPoints(this IDTextFrame tf) => PublishingAssistant.Utilities.IDUtilities.FrameDefaultLeadingInPoints(tf);
 		public static Line GetLastLineInTf(this IDTextFrame tf) => PublishingAssistant.Utilities.IDUtilities.GetLastLineInTf(tf);
 		public static void FitFrameBottomToText(this IDTextFrame tf, Page pg, IDocPreferences docPreferences) => PublishingAssistant.Utilities.IDUtilities.FitFrameBottomToText(tf, pg, docPreferences);

@@ -514,5 +514,13 @@ namespace PublishingAssistant.Utilities
 			}
 			return spread.Pages.IDFirst();
 		}
+
+		/// <summary>As CheckMappedHeaderFooter with a text result, for the callers that take the details as a LocalizedString.</summary>
+		public static bool CheckMappedHeaderFooter(Page page, IDTextFrame tf, Job job, string contents, bool isHeader, out LocalizedString details)
+		{
+			bool result = CheckMappedHeaderFooter(page, tf, job, contents, isHeader, out string text);
+			details = new LocalizedString(text, text);
+			return result;
+		}
 }
 }

@@ -660,10 +660,10 @@ Public Class ClsDocPreferences
             ' means PA2. A JobSpecs.ini containing ppPA4Job=True means PA4. Anything else is taken
             ' as PA3.
             If m_PACreationVersion = 0 Then
-                If System.IO.File.Exists(System.IO.Path.Combine(Paratext.Data.ScrText.Directory, "InDesign", Me.Job.JobName & ".indb")) Then
+                If System.IO.File.Exists(System.IO.Path.Combine(Me.ScrText.Directory, "InDesign", Me.Job.JobName & ".indb")) Then
                     m_PACreationVersion = JobCreatedTypes.PA2
-                ElseIf System.IO.File.Exists(System.IO.Path.Combine(Paratext.Data.ScrText.Directory, "InDesign", Me.Job.JobName, "JobSpecs.ini")) Then
-                    Dim jobSpecsIniText As String = System.IO.File.ReadAllText(System.IO.Path.Combine(Paratext.Data.ScrText.Directory, "InDesign", Me.Job.JobName, "JobSpecs.ini"))
+                ElseIf System.IO.File.Exists(System.IO.Path.Combine(Me.ScrText.Directory, "InDesign", Me.Job.JobName, "JobSpecs.ini")) Then
+                    Dim jobSpecsIniText As String = System.IO.File.ReadAllText(System.IO.Path.Combine(Me.ScrText.Directory, "InDesign", Me.Job.JobName, "JobSpecs.ini"))
                     If jobSpecsIniText.Contains("ppPA4Job=True") Then
                         m_PACreationVersion = JobCreatedTypes.PA4
                     Else

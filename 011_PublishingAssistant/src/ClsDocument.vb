@@ -474,7 +474,7 @@ Public Class ClsDocument
 			ps.FontStyle = IdDoc.TextDefaults.FontStyle
 		Catch exc As System.Runtime.InteropServices.COMException
 			LogParameters(New Object() {"DocPrefs.DefaultFontName", DocPrefs.DefaultFontName, "IdDoc.TextDefaults.FontStyle", IdDoc.TextDefaults.FontStyle})
-			LogObject(ps)
+			PADebug.LogObject(ps)
 			LogException(exc)
             ' Only these three COM error codes fall back to Arial, after logging. Any other error
             ' is rethrown, also after logging.
@@ -678,5 +678,14 @@ Public Class ClsDocument
 			PAGlobal.ProgressForm.Close()
 		End If
 	End Sub
+
+	Private mPADocument As Documents.PADocument
+
+	''' <summary>Where the program's members take a document (PADocument), the VB hands over the program's document for the same InDesign document.</summary>
+	Public Shared Widening Operator CType(doc As ClsDocument) As Documents.PADocument
+		If doc Is Nothing Then Return Nothing
+		If doc.mPADocument Is Nothing Then doc.mPADocument = Documents.PADocument.CreatePADocument(doc.mJob, Nothing, doc.IdDoc)
+		Return doc.mPADocument
+	End Operator
 End Class
 End Namespace

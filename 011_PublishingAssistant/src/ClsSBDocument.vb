@@ -273,7 +273,7 @@ Public Class ClsSBDocument
     ''' Only a found library is cached. A Nothing result is looked up again on the next access, and
     ''' create matters only while nothing is cached.
     ''' </summary>
-    Friend ReadOnly Property AvailableItemsLibrary(Optional ByVal create As Boolean = False) As InDesign.Library
+    Default Friend ReadOnly Property AvailableItemsLibrary(ByVal create As Boolean) As InDesign.Library
         Get
             If m_AvailableItemsLibrary Is Nothing Then m_AvailableItemsLibrary = GetInDesignLibrary(m_AvailableItemsLibName, create)
             Return m_AvailableItemsLibrary
@@ -293,7 +293,7 @@ Public Class ClsSBDocument
         m_CommonDoc = New ClsCommonDocumentProcedures()
         m_CommonDoc.Init(idDoc, docPreferences, scrText, adjustmentProperties, doc, idBook, job, ClsCommonDocumentProcedures.PageTypeClass.StudyBible)
 
-        If m_CommonDoc.DocPrefs.CJKLayout <> ClsDocPreferences.CJKLayoutType.CJKLayout_None Then
+        If m_CommonDoc.DocPrefs.CJKLayout <> CJKLayoutEnum.Horizontal Then
             If Not IDUtilities.CJKIdInstalled() Then
                 MsgBox(Localizer.Str("You must have InDesign Chinese or InDesign Japanese installed to typeset this project"))
                 Trace.TraceInformation("~~~ {0}", "You must have InDesign Chinese or InDesign Japanese installed to typeset this project")
@@ -441,13 +441,13 @@ Public Class ClsSBDocument
             Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(Column)
 
             If Not tf Is Nothing Then
-                ' Frames without a label have no layout definition, so cls.Frame(tf.Label) would
+                ' Frames without a label have no layout definition, so cls.FrameDef(tf.Label) would
                 ' have nothing to look up.
                 If String.IsNullOrEmpty(tf.Label) Then Throw New PublishingAssistant.InvalidPADataException("This frame was not created by Publishing Assistant so it cannot be shrunk by Publishing Assistant.", Localizer.Str("This frame was not created by Publishing Assistant so it cannot be shrunk by Publishing Assistant."))
                 Dim cls As New ClsSBPage
                 cls.InitSbClass(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, SBPageDefs, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, Me, m_CommonDoc, False, False)
                 Dim sbf As New ClsSBFrame
-                sbf.Init(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, tf, cls.Frame(tf.Label), SBPageDefs.CategoryDefs, cls, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, False, m_CommonDoc.Job)
+                sbf.Init(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, tf, cls.FrameDef(tf.Label), SBPageDefs.CategoryDefs, cls, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, False, m_CommonDoc.Job)
                 Dim newTf As PublishingAssistant.PATextFrame
                 newTf = New PATextFrame(tf, m_CommonDoc.AdjustmentProps, m_CommonDoc.IdDoc, m_CommonDoc.DocPrefs, cls, False, sbf)
 
@@ -471,7 +471,7 @@ Public Class ClsSBDocument
                 Dim cls As New ClsSBPage
                 cls.InitSbClass(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, SBPageDefs, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, Me, m_CommonDoc, False, False)
                 Dim sbf As New ClsSBFrame
-                sbf.Init(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, tf, cls.Frame(tf.Label), SBPageDefs.CategoryDefs, cls, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, False, m_CommonDoc.Job)
+                sbf.Init(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, tf, cls.FrameDef(tf.Label), SBPageDefs.CategoryDefs, cls, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, False, m_CommonDoc.Job)
                 Dim newTf As PublishingAssistant.PATextFrame
                 newTf = New PATextFrame(tf, m_CommonDoc.AdjustmentProps, m_CommonDoc.IdDoc, m_CommonDoc.DocPrefs, cls, False, sbf)
 
@@ -494,7 +494,7 @@ Public Class ClsSBDocument
                 Dim cls As New ClsSBPage
                 cls.InitSbClass(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, SBPageDefs, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, Me, m_CommonDoc, False, False)
                 Dim sbf As New ClsSBFrame
-                sbf.Init(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, tf, cls.Frame(tf.Label), SBPageDefs.CategoryDefs, cls, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, False, m_CommonDoc.Job)
+                sbf.Init(m_CommonDoc.IdDoc, tf.ParentPage, m_CommonDoc.DocPrefs, tf, cls.FrameDef(tf.Label), SBPageDefs.CategoryDefs, cls, m_CommonDoc.AdjustmentProps, m_CommonDoc.ScrText, False, m_CommonDoc.Job)
                 Dim newTf As PublishingAssistant.PATextFrame
                 newTf = New PATextFrame(tf, m_CommonDoc.AdjustmentProps, m_CommonDoc.IdDoc, m_CommonDoc.DocPrefs, cls, False, sbf)
 
@@ -1207,7 +1207,7 @@ Public Class ClsSBDocument
             gb(2) = pg.IDBounds()(2) - m_CommonDoc.DocPrefs.BottomMargin + (leading + m_CommonDoc.DocPrefs.HeaderSpaceBelow)
             gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
             gb(0) = gb(2) - leading - UnitUtilities.ConvertUnits(1, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_CommonDoc.IdDoc)
-            If Me.m_CommonDoc.DocPrefs.CJKLayout = ClsDocPreferences.CJKLayoutType.CJKLayout_JapaneseCharacter Then
+            If Me.m_CommonDoc.DocPrefs.CJKLayout = CJKLayoutEnum.Vertical Then
                 Call IDO.SetStoryOrientation(tf.ParentStory.StoryPreferences, InDesign.idHorizontalOrVertical.idVertical)
             End If
             tf.TextFramePreferences.VerticalJustification = InDesign.idVerticalJustification.idTopAlign

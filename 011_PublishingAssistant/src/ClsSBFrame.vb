@@ -44,6 +44,8 @@ Namespace PublishingAssistant
         Private m_PgWidth As Double
         Private m_PgHeight As Double
         Private m_Job As Job
+        ' The page the frame is on, which holds the page definitions and the document's procedures.
+        Private ParentSbPage As ClsSBPage
         Private m_FramesGluedToMeAsExistingFrame As New List(Of ClsSBFrame)
         Private m_NameOfExistingFrameIAmGluedTo As String = ""
         Private pythonNoteProcessor As PythonNoteProcessor

@@ -25,7 +25,7 @@ Public Class FrmLibraryManager
         m_SBDoc = sbDoc
         ' Both libraries are read once here and kept for the life of the form.
         m_UsedLib = m_SBDoc.UsedItemsLibrary(False)
-        m_AvailableLib = m_SBDoc.DocumentLibrary(False)
+        m_AvailableLib = m_SBDoc.AvailableItemsLibrary(False)
     End Sub
 
     ''' <summary>

@@ -1,4 +1,5 @@
 Imports PublishingAssistant.Utilities
+Imports PublishingAssistant.Extensions
 
 Namespace PublishingAssistant
 ''' <summary>
@@ -66,15 +67,36 @@ Public Module Module1
     ''' </summary>
     Public Function CreateGutterRule(pg As InDesign.Page, idDoc As InDesign.Document, docPrefs As ClsDocPreferences, ruleBottom As Double, ruleTop As Double) As InDesign.GraphicLine
         If docPrefs.NumberOfColumns <= 1 OrElse Not docPrefs.ColumnGutterRule Then Return Nothing
-        Dim pageBounds As Double() = pg.IDBounds()
-        If ruleTop < 0 Then ruleTop = pageBounds(0) + pg.MarginPreferences.IDTop()
-        If ruleBottom < 0 Then ruleBottom = pageBounds(2) - pg.MarginPreferences.IDBottom()
-        ' Left-hand pages carry the outside margin (MarginPreferences.Right) on their left.
-        Dim leftMargin As Double = If(pg.Side = InDesign.idPageSideOptions.idLeftHand, pg.MarginPreferences.IDRight(), pg.MarginPreferences.IDLeft())
-        Dim rightMargin As Double = If(pg.Side = InDesign.idPageSideOptions.idLeftHand, pg.MarginPreferences.IDLeft(), pg.MarginPreferences.IDRight())
-        Dim x As Double = (pageBounds(1) + leftMargin + pageBounds(3) - rightMargin) / 2
-        Dim rule As InDesign.GraphicLine = pg.GraphicLines.Add()
-        rule.GeometricBounds = New Double() {ruleTop, x, ruleBottom, x}
+        Dim area As Double() = TextArea(pg)
+        If ruleTop < 0 Then ruleTop = area(0)
+        If ruleBottom < 0 Then ruleBottom = area(2)
+        Dim x As Double = (area(1) + area(3)) / 2
+        Return AddGutterRule(pg, idDoc, New Double() {ruleTop, x, ruleBottom, x})
+    End Function
+
+    ''' <summary>
+    ''' In a vertical layout the body columns lie one above the other: the rule between them runs
+    ''' across the text area, from ruleStart (-1: the left margin) to the right margin.
+    ''' </summary>
+    Public Function CreateGutterRuleHorizontal(pg As InDesign.Page, idDoc As InDesign.Document, docPrefs As ClsDocPreferences, ruleStart As Double) As InDesign.GraphicLine
+        If docPrefs.NumberOfColumns <= 1 OrElse Not docPrefs.ColumnGutterRule Then Return Nothing
+        Dim area As Double() = TextArea(pg)
+        If ruleStart < 0 Then ruleStart = area(1)
+        Dim y As Double = (area(0) + area(2)) / 2
+        Return AddGutterRule(pg, idDoc, New Double() {y, ruleStart, y, area(3)})
+    End Function
+
+    ''' <summary>The page's text area (top, left, bottom, right); left-hand pages carry the outside margin (MarginPreferences.Right) on their left.</summary>
+    Private Function TextArea(pg As InDesign.Page) As Double()
+        Dim b As Double() = pg.IDBounds()
+        Dim m As InDesign.MarginPreference = pg.MarginPreferences
+        Dim leftHand As Boolean = pg.Side = InDesign.idPageSideOptions.idLeftHand
+        Return New Double() {b(0) + m.IDTop(), b(1) + If(leftHand, m.IDRight(), m.IDLeft()), b(2) - m.IDBottom(), b(3) - If(leftHand, m.IDLeft(), m.IDRight())}
+    End Function
+
+    Private Function AddGutterRule(pg As InDesign.Page, idDoc As InDesign.Document, bounds As Double()) As InDesign.GraphicLine
+        Dim rule As InDesign.GraphicLine = pg.GraphicLines.Add(Type.Missing, InDesign.idLocationOptions.idUnknown, Type.Missing)
+        rule.GeometricBounds = bounds
         If IDUtilities.ApplyObjectStyleToObject(idDoc, rule, "GutterRule") Then
             idDoc.ObjectStyles.IDItem("GutterRule").StrokeColor = idDoc.Swatches.Item("Black")
             idDoc.ObjectStyles.IDItem("GutterRule").StrokeWeight = 0.5

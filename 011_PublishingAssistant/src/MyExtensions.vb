@@ -3,6 +3,7 @@ Imports vb = Microsoft.VisualBasic
 
 Namespace PublishingAssistant
 Public Module MyExtensions
+	<System.Runtime.CompilerServices.Extension>
 	Function Replace(str As String, oldValue As String, newValue As String, ignoreCase As Boolean) As String
 		If Not ignoreCase Then
 			Return vb.Replace(str, oldValue, newValue)
@@ -11,10 +12,12 @@ Public Module MyExtensions
 		End If
 	End Function
 
+	<System.Runtime.CompilerServices.Extension>
 	Public Function Contains(source As String, value As String, comparisonType As StringComparison) As Boolean
 		Return source.IndexOf(value, comparisonType) >= 0
 	End Function
 
+	<System.Runtime.CompilerServices.Extension>
 	Public Function MyAssociatedLibraryPanel(source As InDesign.Library) As InDesign.LibraryPanel
 		Try
 			' A library named "Bible.indl" maps to panel "Bible". A name without ".indl" makes

@@ -1058,7 +1058,7 @@ namespace PublishingAssistant
 				// still called, without using its result, so that the metadata field gets filled
 				// in.
 				bool showPageNumberArgument = GetBoolean(MtData.mtShowPageNumberFirstPage, resetPreferences, "Yes");
-				FirstPageHeaders = showPageNumberArgument ? FirstPageHeadersOptions.FooterPageNumber : FirstPageHeadersOptions.None;
+				FirstPageHeaders = showPageNumberArgument ? FirstPageHeadersOptions.FooterPageNumber : FirstPageHeadersOptions.NoHeaders;
 				GetEnum<FirstPageHeadersOptions>(MtData.mtFirstPageHeaders, resetPreferences, FirstPageHeaders); // Yes, No, Top, Empty, Footer
 			}
 			FootnotesOnSeparateLines = GetBoolean(MtData.mtNoteOnNewline, resetPreferences);

@@ -392,7 +392,7 @@ namespace PublishingAssistant.DocumentNotes
 				return;
 
 			// First update the available indesign library.
-			ParentSBDocument.UpdateLibraries(options.InAdjust ? UserActionType.AdjustButton : UserActionType.UpdateButton);
+			ParentSBDocument.UpdateLibraries(options.InAdjust ? UserActionType.Adjust : UserActionType.PlaceNotes);
 
 			// Then see if the file is there.
 			var availableItemsLibrary = ParentSBDocument.AvailableItemsLibrary(false);
@@ -485,7 +485,7 @@ namespace PublishingAssistant.DocumentNotes
 			var figFieldDict = this.FindFigFields();
 			var groups = this.FindIllustrationGroupInEFs();
 
-			if (figFieldDict.Any()) ParentSBDocument.UpdateLibraries(options.InAdjust ? UserActionType.AdjustButton : UserActionType.UpdateButton);
+			if (figFieldDict.Any()) ParentSBDocument.UpdateLibraries(options.InAdjust ? UserActionType.Adjust : UserActionType.PlaceNotes);
 
 			// This is a hash of the text as it was before the action. ReplaceAnchors compares it:
 			// the same hash restores the saved character indices, and a different hash re-anchors

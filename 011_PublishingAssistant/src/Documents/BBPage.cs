@@ -754,7 +754,7 @@ namespace PublishingAssistant.Documents
 			{
 				if (DocumentPreferences.NeedSpecialFirstPageFooterPageNumbers)
 					footerString = paDocument.Gatherer.CalculateCenteredPageNumberForFrames(page.Name);
-				else if (DocumentPreferences.FirstPageHeaders == FirstPageHeadersOptions.BlankFooters)
+				else if (DocumentPreferences.FirstPageHeaders == FirstPageHeadersOptions.NoHeaders)
 					footerString = "";
 
 				if (DocumentPreferences.FirstPageHeaders != FirstPageHeadersOptions.NormalHeaders)

@@ -630,7 +630,7 @@ namespace PublishingAssistant.Documents
 				{
 					footerString = paDocument.Gatherer.CalculateCenteredPageNumberForFrames(page.Name);
 				}
-				else if (DocumentPreferences.FirstPageHeaders == FirstPageHeadersOptions.SuppressHeaderAndFooter)
+				else if (DocumentPreferences.FirstPageHeaders == FirstPageHeadersOptions.NoHeaders)
 				{
 					footerString = "";
 				}

@@ -1533,7 +1533,7 @@ namespace PublishingAssistant.Documents
 					footerString = Headers.HeaderFooterDataGatherer.CalculateCenteredPageNumberForDiglotFrames(DocPreferencesPrimary, DocPreferencesSecondary,
 						page.Name, page.Side == InDesign.idPageSideOptions.idLeftHand);
 				}
-				else if (DocPreferencesPrimary.FirstPageHeaders == FirstPageHeadersOptions.NoHeaderOrPageNumbers)
+				else if (DocPreferencesPrimary.FirstPageHeaders == FirstPageHeadersOptions.NoHeaders)
 				{
 					footerString = "";
 				}

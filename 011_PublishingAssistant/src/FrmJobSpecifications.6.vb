@@ -230,7 +230,7 @@ Partial Public Class FrmJobSpecifications
 	''' </summary>
 	Private Sub RestoreSelection(combo As ComboBox)
 		m_ProcessingJobSelection = True
-		SetComboListIndex(CStr(combo.Tag), combo)
+		SetComboBoxIndex(CStr(combo.Tag), combo)
 		m_ProcessingJobSelection = False
 	End Sub
 
@@ -401,9 +401,9 @@ Partial Public Class FrmJobSpecifications
 			Dim idVersionRegion As String = ppIDVersionRegion.Text
 			SetSpecificationDefaults()
 			' Reset the project and InDesign version, which we want to use again.
-			SetComboListIndex(paratextProject, ppPtwProject, True)
-			SetComboListIndex(idVersion, ppIDVersion)
-			SetComboListIndex(idVersionRegion, ppIDVersionRegion)
+			SetComboBoxIndex(paratextProject, ppPtwProject, True)
+			SetComboBoxIndex(idVersion, ppIDVersion)
+			SetComboBoxIndex(idVersionRegion, ppIDVersionRegion)
 			m_Loading = False
 		End If
 

@@ -426,7 +426,7 @@ Partial Public Class FrmJobSpecifications
             ' Suppresses the click handler so that restoring the selection is not treated as a
             ' user choice.
             m_IgnoreClick = True
-            Dim foundIt = SetComboListIndex(currSelection, ppUseSavedStylesheet)
+            Dim foundIt = SetComboBoxIndex(currSelection, ppUseSavedStylesheet)
             m_IgnoreClick = False
             If Not foundIt Then ppUseSavedStylesheet.SelectedIndex = 0
             Return
@@ -576,7 +576,7 @@ Partial Public Class FrmJobSpecifications
                 If (name_.StartsWith("ppHeader") OrElse name_.StartsWith("ppFooter") OrElse name_ = "ppFnoteNumbering" OrElse name_ = "ppEFnoteNumbering" OrElse name_ = "ppXrefNumbering") AndAlso (m_Job.JobCreationPaVersion >= JobCreatedTypes.PA3) AndAlso (name_ <> "ppHeaderLabelsFontStyle") Then
                     SetComboListIndexByKey(value, CType(thisCtl, ComboBox))
                 Else
-                    SetComboListIndex(value, CType(thisCtl, ComboBox), True)
+                    SetComboBoxIndex(value, CType(thisCtl, ComboBox), True)
                 End If
             Else
                 thisCtl.Text = value

@@ -230,7 +230,7 @@ Partial Public Class FrmJobSpecifications
         m_Job = Nothing
         FormUtilities.FillPAProjectCombo(ppDiglotSecondaryProject)
         FormUtilities.FillPAProjectCombo(ppPtwProject, project)
-        If m_ScrText IsNot Nothing Then SetComboListIndex(jobName, ppTypesettingJob)
+        If m_ScrText IsNot Nothing Then SetComboBoxIndex(jobName, ppTypesettingJob)
         IsReady = True
         EnableDisableControls()
     End Sub

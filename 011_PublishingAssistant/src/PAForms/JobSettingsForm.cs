@@ -470,7 +470,7 @@ namespace PublishingAssistant.PAForms
 			// The dialog starts at the current folder. On cancel, SelectedPath keeps that value,
 			// so the text is unchanged.
 			FolderBrowserDialog1.SelectedPath = TextBoxOptionalIllustrationFolder.Text;
-			PAShowDialog(FolderBrowserDialog1);
+			FolderBrowserDialog1.PAShowDialog();
 			TextBoxOptionalIllustrationFolder.Text = FolderBrowserDialog1.SelectedPath;
 			FolderBrowserDialog1.Dispose();
 		}

@@ -30,3 +30,6 @@ using System.Runtime.InteropServices;
 #else
 [assembly: AssemblyFileVersion("6.1.105.68+Db13d")]
 #endif
+
+// The VB program (assembly App) subclasses PAForms.Controls.CategoryControl and reaches its internal controls.
+[assembly: InternalsVisibleTo("App")]

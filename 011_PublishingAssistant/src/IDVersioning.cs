@@ -49,7 +49,7 @@ namespace PublishingAssistant
 			this.idRegion = idRegion;
 		}
 
-		public IDApplicationVersion(string idRelease, string idRegion)
+		public IDApplicationVersion(string idRelease, string idRegion = "") // one argument: the VB and JobSpecificationsForm.3
 			: this(ParseRelease(idRelease), ParseRegion(idRegion))
 		{
 		}

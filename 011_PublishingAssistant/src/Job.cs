@@ -42,7 +42,7 @@ namespace PublishingAssistant
 
 		public string JobName { get; }
 		public ScrText ScrText { get; }
-		public PABook JobBook { get; private set; }
+		public PABook JobBook { get; set; } // the VB job specifications form sets it to the open document's book
 		public AdjustmentProperties AdjustmentProps { get; set; }
 
 		public string JobDirectory => jobDirectory ?? PathUtilities.GetJobDirectory(ScrText, JobName);
@@ -144,5 +144,24 @@ namespace PublishingAssistant
 		}
 
 		public override string ToString() => JobName;
-	}
+	
+		/// <summary>
+		/// The text of the stylesheet the job specifications name: "Current" is the job's
+		/// Current.txt, a name ending .isty (or .tb: tb_x.isty) that file in the styles and
+		/// templates folder; "None", "" or a missing file give "" (the VB job specifications form
+		/// reads it to load a template's specifications).
+		/// </summary>
+		public string ReadCurrentStylesheet(string templateName)
+		{
+			templateName = templateName ?? "";
+			string path = null;
+			if (templateName == "Current")
+				path = System.IO.Path.Combine(JobDirectory, "Current.txt");
+			else if (templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase))
+				path = System.IO.Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "tb_" + templateName.Substring(0, templateName.Length - 3) + ".isty");
+			else if (templateName.EndsWith(".isty", StringComparison.OrdinalIgnoreCase))
+				path = System.IO.Path.Combine(PathUtilities.StylesAndTemplatesDirectory, templateName);
+			return path != null && System.IO.File.Exists(path) ? System.IO.File.ReadAllText(path) : "";
+		}
+}
 }

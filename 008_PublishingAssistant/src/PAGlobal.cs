@@ -72,30 +72,13 @@ namespace PublishingAssistant
 		public static bool FindPreferencesWereReset = false;
 		#endregion
 
-		public static bool ProgressCancel = false;
+		// One cancel flag for the program: 011's CancelUtilities holds it (its CheckCancel is the
+		// later copy of these); the VB and 008's callers of PAGlobal's names reach it here.
+		public static bool ProgressCancel { get => Utilities.CancelUtilities.ProgressCancel; set => Utilities.CancelUtilities.ProgressCancel = value; }
 
-		/// <summary>
-		/// Throws only when cancel is set, and resets the flag first so the next operation starts
-		/// uncancelled.
-		/// </summary>
-		public static void CheckCancel()
-		{
-			if (SafeCheckCancel())
-			{
-				ProgressCancel = false;
-				throw new PACancelledException("User cancelled the operation.", Localizer.Str("User cancelled the operation."));
-			}
-		}
-		
-		/// <summary>
-		/// DoEvents lets the UI thread process a pending Cancel click before the flag is read;
-		/// without it a long loop on the UI thread would never see the click.
-		/// </summary>
-		public static bool SafeCheckCancel()
-		{
-			System.Windows.Forms.Application.DoEvents();
-			return ProgressCancel;
-		}
+		public static void CheckCancel() => Utilities.CancelUtilities.CheckCancel();
+
+		public static bool SafeCheckCancel() => Utilities.CancelUtilities.SafeCheckCancel();
 
 		public static DateTime UpdateDate
 		{

@@ -16,6 +16,7 @@ using PtxUtils;
 using SIL.Extensions;
 using SIL.Scripture;
 using PublishingAssistant.Extensions;
+using PublishingAssistant.Utilities;
 using static PublishingAssistant.Utilities.SharingUtilities;
 using static PtxUtils.StringUtils;
 using static PtxUtils.ErrorUtils;
@@ -648,7 +649,7 @@ namespace PublishingAssistant {
               FixRepositoryGuid(destinationPath, guidTuples);
           }
         }
-        CheckCancel();
+        CancelUtilities.CheckCancel();
         alreadyUpdated.Add(fileToSync.Key);
       }
       PAGlobal.ProgressForm?.ProgressSetMax(-1, "Send/Receiving: " + FriendlyName, Localizer.Str("Send/Receiving: ") + FriendlyName);
@@ -699,7 +700,7 @@ namespace PublishingAssistant {
           if (change.Value.Status == SharedDocumentStatus.Modified || change.Value.Status == SharedDocumentStatus.Added)
             Paratext.Data.FileUtils.CopyFile(sourcePath, destinationPath, true);
         }
-        CheckCancel();
+        CancelUtilities.CheckCancel();
       }
       PAGlobal.ProgressForm?.ProgressSetMax(-1, "Send/Receiving: " + FriendlyName, Localizer.Str("Send/Receiving: ") + FriendlyName);
       PAGlobal.ProgressForm?.ProgressSetValue(0, true);

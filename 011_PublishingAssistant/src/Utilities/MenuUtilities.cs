@@ -15,6 +15,7 @@ using PublishingAssistant.PAForms;
 using InDesign;
 using LibGit2Sharp;
 using NetLoc;
+using ProgressForm = PublishingAssistant.PAForms.ProgressForm;
 using static PublishingAssistant.PAGlobal;
 
 namespace PublishingAssistant.Utilities

@@ -339,7 +339,7 @@ nextPic:
         Dim fwgeo As Double
         Dim frame As IDTextFrame
         Dim geom() As Double
-        Dim origGeo As Object()
+        Dim origGeo As Object
         Dim maxFigWidth, vertOffset As Double
         Dim imageRect As InDesign.Rectangle
         Dim locPlaceResult As Object = Nothing

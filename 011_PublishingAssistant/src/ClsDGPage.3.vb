@@ -31,7 +31,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
                 ' Notes are inline in the body story, so this takes the body line just before the
                 ' first line of the note's text. Ending the body frame below that line pushes the
                 ' note's caller and everything after it off this page.
-                Dim cutLine As InDesign.Line = m_BodyFrame_Active.Lines.IDPrevious(pushedNote.NoteText.Lines.IDFirst)
+                Dim cutLine As InDesign.Line = m_BodyFrame_Active.Lines.IDPrevious(pushedNote.NoteText.StartOffset.Lines.IDFirst)
                 SetFrameBottom(m_BodyFrame_Active, GetBaseline(cutLine) + cutLine.Descent)
             End If
         End If
@@ -535,7 +535,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
         For i As Integer = secVCs.Count - 1 To 0 Step -1
             ' Matching chapter points must share a baseline within 2 ccM, converted to vertical
             ' document units.
-            If Not DoubleEquals(BLine(primVCs(i).InsertionPoint), BLine(secVCs(i).InsertionPoint), ConvertUnits(2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Return True
+            If Not DoubleEquals(BLine(primVCs(i).HiddenText), BLine(secVCs(i).HiddenText), ConvertUnits(2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Return True
         Next
         Return False
     End Function
@@ -556,7 +556,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
             Return True
         End If
         For i As Integer = vpPrim.Count - 1 To 0 Step -1
-            If Not DoubleEquals(BLine(vpPrim(i).InsertionPoint), BLine(vpSec(i).InsertionPoint), ConvertUnits(2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Return True
+            If Not DoubleEquals(BLine(vpPrim(i).HiddenText), BLine(vpSec(i).HiddenText), ConvertUnits(2, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)) Then Return True
         Next
         Return False
     End Function

@@ -46,7 +46,7 @@ Partial Public Class ClsDGPage
                     ' When one column holds no verse points, that column's frame ends after its
                     ' last intro ("i") paragraph. If no such paragraph is found, the frame is made
                     ' almost zero high.
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.InsertionPoint)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.HiddenText)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Secondary, 0.01)
                     Else
@@ -57,7 +57,7 @@ Partial Public Class ClsDGPage
                 Return Result
             ElseIf m_VersePoints_Primary.Any AndAlso Not m_VersePoints_Secondary.Any Then
                 If Left(m_BodyFrame_Secondary.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.InsertionPoint)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.HiddenText)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Primary, 0.01)
                     Else
@@ -105,10 +105,10 @@ Partial Public Class ClsDGPage
                 'if this tsr does not line up with the corresponding tsr in the other column,
                 'this diglot is hopelessly bassackwards.  Abort!
                 Return Result
-            ElseIf Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(PrimaryChaptersOnPage(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc),
-                                    UnitUtilities.ConvertUnits(BLine(SecondaryChaptersOnPage(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), 1) Then
+            ElseIf Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(PrimaryChaptersOnPage(r).HiddenText), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc),
+                                    UnitUtilities.ConvertUnits(BLine(SecondaryChaptersOnPage(r).HiddenText), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), 1) Then
                 'add space above the paragraph which is too high
-                Dim p As Paragraph = LineUpTSRs(PrimaryChaptersOnPage(r).InsertionPoint, SecondaryChaptersOnPage(r).InsertionPoint, True)
+                Dim p As Paragraph = LineUpTSRs(PrimaryChaptersOnPage(r).HiddenText, SecondaryChaptersOnPage(r).HiddenText, True)
                 ' Only spacer paragraphs are returned; a frame moved instead gives Nothing and is
                 ' not listed.
                 If Not IsNothing(p) Then
@@ -125,12 +125,12 @@ Partial Public Class ClsDGPage
     ''' Shortens the frame holding the chapter start so the chapter flows to the next frame.
     ''' </summary>
     Private Sub PushChapToNextPage(vpt As VersePoint)
-        Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(vpt.InsertionPoint)
+        Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(vpt.HiddenText)
 
         If IsNothing(tf) Then Exit Sub
 
 
-        Dim para As Paragraph = FindStartOfSection(vpt.InsertionPoint.Paragraphs.FirstItem)
+        Dim para As Paragraph = FindStartOfSection(vpt.HiddenText.Paragraphs.FirstItem)
         ' If headings are kept with the chapter, the cut is made at the top heading's baseline so
         ' the headings move along with the chapter.
         If Not IsNothing(para) Then
@@ -138,7 +138,7 @@ Partial Public Class ClsDGPage
             Exit Sub
         End If
 
-        para = vpt.InsertionPoint.Paragraphs.FirstItem
+        para = vpt.HiddenText.Paragraphs.FirstItem
         Dim PrevPara As Paragraph = GetPreviousParagraphInFrame(para, tf)
 
         Dim bl As Double
@@ -179,7 +179,7 @@ Partial Public Class ClsDGPage
                 'one col or the other is empty
                 'if either bodyframe ends with a list item then make sure they end part way down the page.
                 If Left(m_BodyFrame_Primary.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.InsertionPoint)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Secondary, m_VersePoints_Secondary.First.HiddenText)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Secondary, 0.01)
                     Else
@@ -190,7 +190,7 @@ Partial Public Class ClsDGPage
                 Return Result
             ElseIf m_VersePoints_Primary.Any AndAlso Not m_VersePoints_Secondary.Any Then
                 If Left(m_BodyFrame_Secondary.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
-                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.InsertionPoint)
+                    Dim LastPara As Paragraph = FindPreviousIntroPara(m_BodyFrame_Primary, m_VersePoints_Primary.First.HiddenText)
                     If LastPara Is Nothing Then
                         SetFrameHeight(m_BodyFrame_Primary, 0.01)
                     Else
@@ -224,18 +224,18 @@ Partial Public Class ClsDGPage
                primaries(r).Chapter <> secondaries(r).ChapterInOtherColVersification Then
                 Exit For
             End If
-            Dim pg1 As InDesign.Page = IDUtilities.MyParentPage(primaries(r).InsertionPoint)
+            Dim pg1 As InDesign.Page = IDUtilities.MyParentPage(primaries(r).HiddenText)
             If IsNothing(pg1) Then Return Result
-            Dim pg2 As InDesign.Page = IDUtilities.MyParentPage(secondaries(r).InsertionPoint)
+            Dim pg2 As InDesign.Page = IDUtilities.MyParentPage(secondaries(r).HiddenText)
             If IsNothing(pg2) Then Return Result
             ' Pages are compared by name, and a pair split across pages ends the alignment.
             If pg1.Name <> pg2.Name Then Return Result
 
-            If Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(primaries(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc),
-                                    UnitUtilities.ConvertUnits(BLine(secondaries(r).InsertionPoint), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), 1) Then
+            If Not DoubleEquals(UnitUtilities.ConvertUnits(BLine(primaries(r).HiddenText), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc),
+                                    UnitUtilities.ConvertUnits(BLine(secondaries(r).HiddenText), MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, m_IdDoc), 1) Then
 
                 'add space above the paragraph which is too high
-                Dim p As Paragraph = LineUpTSRs(primaries(r).InsertionPoint, secondaries(r).InsertionPoint, True)
+                Dim p As Paragraph = LineUpTSRs(primaries(r).HiddenText, secondaries(r).HiddenText, True)
                 If Not IsNothing(p) Then
                     Result.Add(p)
                 End If
@@ -266,7 +266,7 @@ Partial Public Class ClsDGPage
                     'we will keep this pair so skip over the rest of the match condition
                     If m_DocPrefs_Primary.DiglotAlignmentOption = ClsDocPreferences.DiglotAlignmentOptions.AlignChaptersAndSectionHeads AndAlso
                        (p.FirstVerse <> 1 OrElse s.FirstVerse <> 1) AndAlso
-                       (FindStartOfSection(p.InsertionPoint.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.InsertionPoint.Paragraphs.FirstItem) Is Nothing) Then
+                       (FindStartOfSection(p.HiddenText.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.HiddenText.Paragraphs.FirstItem) Is Nothing) Then
                     Else
                         found = True
                         Exit For
@@ -288,7 +288,7 @@ Partial Public Class ClsDGPage
                     'we will keep this pair so skip over the rest of the match condition
                     If m_DocPrefs_Primary.DiglotAlignmentOption = ClsDocPreferences.DiglotAlignmentOptions.AlignChaptersAndSectionHeads AndAlso
                        (p.FirstVerse <> 1 OrElse s.FirstVerse <> 1) AndAlso
-                       (FindStartOfSection(p.InsertionPoint.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.InsertionPoint.Paragraphs.FirstItem) Is Nothing) Then
+                       (FindStartOfSection(p.HiddenText.Paragraphs.FirstItem) Is Nothing OrElse FindStartOfSection(s.HiddenText.Paragraphs.FirstItem) Is Nothing) Then
                     Else
                         found = True
                         Exit For

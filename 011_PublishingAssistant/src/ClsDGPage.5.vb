@@ -24,7 +24,7 @@ Partial Public Class ClsDGPage
         Dim tsrs As List (Of Paragraph) = MyInDesignSearchForParagraphs (tf, paraStyle, m_IdDoc)
         For Each ch As Paragraph In tsrs
             Dim vp As New VersePoint 
-            vp.InsertionPoint = ch.Characters.IDFirst.TextStyleRanges.IDFirst
+            vp.HiddenText = ch.Characters.IDFirst.TextStyleRanges.IDFirst
             vp.Chapter = GetChapNumber(ch,versePoints) 
             vps.Add (vp)
         Next
@@ -35,7 +35,7 @@ Partial Public Class ClsDGPage
         For Each vp as VersePoint In versePoints
             ' This depends on versePoints being in page order. It returns the chapter of the first
             ' point whose baseline is at or below the item's, or Nothing when none is.
-            If GetBaseline(vp.InsertionPoint.Characters.FirstItem) >= GetBaseline(item.Characters.FirstItem) Then
+            If IDUtilities.GetBaseline(vp.HiddenText.Characters.FirstItem) >= IDUtilities.GetBaseline(item.Characters.FirstItem) Then
                 Return vp.Chapter.ToString 
             End If
         Next
@@ -60,10 +60,10 @@ Partial Public Class ClsDGPage
             If vp.FirstVerse = 1 Then
                 verseParas.Add (vp)
             Else
-                Dim para As Paragraph = DirectCast(vp.InsertionPoint.Paragraphs.FirstItem, Paragraph)
+                Dim para As Paragraph = DirectCast(vp.HiddenText.Paragraphs.FirstItem, Paragraph)
                 ' Only the first verse point of each paragraph is kept, which relies on
                 ' versePoints being in text order.
-                If verseParas.Count  > 0 AndAlso para.Index = verseParas.Last.InsertionPoint.Paragraphs.FirstItem.Index Then
+                If verseParas.Count  > 0 AndAlso para.Index = verseParas.Last.HiddenText.Paragraphs.FirstItem.Index Then
                     Continue For 'This isn't the first verse point in this paragraph, so we already have it
                 End If
                 Dim ctr As Integer = 1
@@ -72,7 +72,7 @@ Partial Public Class ClsDGPage
                 Do While String.IsNullOrWhiteSpace (para.Characters(ctr).Contents) OrElse para.Characters(ctr).AppliedCharacterStyle.Name.Startswith ("v")
                     ctr += 1
                 Loop
-                If ctr >= para.Characters.Count - vp.InsertionPoint.Characters.Count OrElse para.Characters(ctr).Index <> vp.InsertionPoint.Characters(1).Index Then
+                If ctr >= para.Characters.Count - vp.HiddenText.Characters.Count OrElse para.Characters(ctr).Index <> vp.HiddenText.Characters(1).Index Then
                     Continue For 'This verse number is part of the chapter number, not a verse number (so ignore it).
                 End If
                 verseParas.Add (vp)
@@ -111,7 +111,7 @@ Partial Public Class ClsDGPage
         vp.Chapter = c.Chapter 
         vp.FirstVerse = c.FirstVerse
         vp.LastVerse = c.LastVerse
-        vp.InsertionPoint = item
+        vp.HiddenText = item
         ' Only the first point found for a given chapter and first verse is kept. Later duplicates
         ' are dropped.
         If versePoints.Any (Function (x) x.Chapter = vp.Chapter AndAlso x.FirstVerse = vp.FirstVerse) Then Return
@@ -234,50 +234,15 @@ Partial Public Class ClsDGPage
     End Sub
 
     Private Function GatherNotesInActiveBodyFrame(Optional noteType As String = "") As List(Of PANote)
-        Dim ActiveInlineNotes As New List(Of PANote)
-        If Len(m_BodyFrame_Active.Contents) = 0 Then Return ActiveInlineNotes
-        Dim notes As List(Of TextStyleRange) = GetNotesInObject(m_BodyFrame_Active)
-        For Each note In notes
-            'Should be f or x followed by 4 digits
-            
-            If Not System.Text.RegularExpressions.Regex.IsMatch(note.Contents, "^[xf][0-9]{4}$") Then
-                Throw New InvalidPADataException(
-                    $"There is an invalid noteText on page {IDUtilities.MyParentPage(note).Name} which says ""{note.Contents}"". " + 
-                    "You can either fix it in the story editor or create the document again.",
-                    String.Format(Localizer.Str("There is an invalid noteText on page {0} which says ""{1}"". " + 
-                    "You can either fix it in the story editor or create the document again."), IDUtilities.MyParentPage(note).Name, note.Contents))
-            End If
-            
-            Dim panote As New PANote
-            panote.NoteType = StringUtilities.Left(note.Contents, 1)
-            ' The regex above guarantees the content is exactly five characters, so Left(..., 5)
-            ' takes the whole code. The id becomes up to five label characters, an underscore and
-            ' that code.
-            panote.NoteId = StringUtilities.Left(m_BodyFrame_Active.ParentStory.Label, 5) & "_" & StringUtilities.Left(note.Contents, 5)
-            ' Notes of a type that is not being typeset are left out, so they are never placed.
-            If (panote.NoteType = "f" AndAlso m_DocPrefs_Active.TypesetFNotes) _
-                OrElse (panote.NoteType = "x" AndAlso m_DocPrefs_Active.TypesetXRefs) Then
-                If TypeOf note Is TextStyleRange = False Then
-                    Dim ind As Integer = note.TextStyleRanges.FirstItem.index
-                    Dim arr As Object = note.Paragraphs.FirstItem.TextStyleRanges
-                    For ii As Integer = 1 To arr.count
-                        Dim item = arr.item(ii)
-                        If item.index = ind Then
-                            panote.NoteText = item
-                            Exit For
-                        End If
-                    Next
-                Else
-                    panote.NoteText = note
-                End If
-                ActiveInlineNotes.Add(panote)
-            End If
-        Next
-        If noteType <> "" Then
-            ' An empty noteType keeps every note. Otherwise only notes of that type are returned.
-            ActiveInlineNotes = ActiveInlineNotes.Where(Function(x) x.NoteType = noteType).ToList
-        End If
-        Return ActiveInlineNotes
+        If Len(m_BodyFrame_Active.Contents) = 0 Then Return New List(Of PANote)
+        ' The notes are found as the program marks them in the text (hidden note entries, "f0001"
+        ' or "x0001", keyed by the story label). Only the types being typeset are gathered, and
+        ' only noteType when one is given.
+        Dim types As New List(Of String)
+        If m_DocPrefs_Active.TypesetFNotes AndAlso (noteType = "" OrElse noteType = "f") Then types.Add("f")
+        If m_DocPrefs_Active.TypesetXRefs AndAlso (noteType = "" OrElse noteType = "x") Then types.Add("x")
+        If types.Count = 0 Then Return New List(Of PANote)
+        Return NoteUtilities.GatherNotesInObject(m_BodyFrame_Active, m_IdDoc, m_DocPrefs_Active, types.ToArray())
     End Function
 
     Private Function GetNotesInObject(ByVal inDesignObject As Object) As List(Of TextStyleRange)

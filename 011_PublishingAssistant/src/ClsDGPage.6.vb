@@ -70,7 +70,7 @@ LabelExit:
 		Return result
 	End Function
 
-	Private Sub ExpandParasUntilCallerPushedActiveCol(ByVal noteText As InDesign.TextStyleRange, _
+	Private Sub ExpandParasUntilCallerPushedActiveCol(ByVal noteText As TextMetadata, _
 												ByRef pageNeverChanged As Boolean)
 
 		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps)
@@ -90,7 +90,7 @@ LabelExit:
 		End If
 	End Sub
 
-	Private Function ExpandParasUntilCallerPushedActiveColInner(ByVal noteText As InDesign.TextStyleRange, _
+	Private Function ExpandParasUntilCallerPushedActiveColInner(ByVal noteText As TextMetadata, _
 												ByVal skip1stParaIfItSpans As Boolean) As Boolean
 		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps)
 		Dim pageNeverChanged As Boolean = True
@@ -101,7 +101,7 @@ LabelExit:
 				pageNeverChanged = False
 				'See if we bumped the caller to the next page.
 				Dim parentPage As InDesign.Page = Utilities.IDUtilities.MyParentPage _
-													(noteText.InsertionPoints.FirstItem)
+													(noteText.StartOffset)
 				If parentPage IsNot Nothing Then
 					If parentPage.Id <> m_Pg.Id Then
 						Exit Do
@@ -124,7 +124,7 @@ LabelExit:
 		Return pageNeverChanged
 	End Function
 
-	Private Function TryEnlargingNoteFrameToPushCallerActiveCol(ByVal noteText As InDesign.TextStyleRange) _
+	Private Function TryEnlargingNoteFrameToPushCallerActiveCol(ByVal noteText As TextMetadata) _
 												As Boolean
 		Dim wrapOffsets As Object = Nothing
 		Dim tWrap As Double
@@ -139,7 +139,7 @@ LabelExit:
 			m_NoteFrame_Active.TextWrapPreferences.TextWrapOffset = wrapOffsets
 			' The column must finish reflowing before the caller's page is read.
 			WaitForActiveColToSettle()
-			If PubAsstIDUtilities.MyParentPage(noteText.InsertionPoints.FirstItem).Name <> m_Pg.Name Then
+			If PubAsstIDUtilities.MyParentPage(noteText.StartOffset).Name <> m_Pg.Name Then
 				calledForResize = True
 				Exit For
 			End If
@@ -239,13 +239,13 @@ LabelExit:
 	Private Sub AddAPageIfMissingCallerIsPastEndOfDoc(ByVal note As PANote)
 		' The caller's end is in no frame. A page is added only when this is the document's last
 		' page.
-		If PubAsstIDUtilities.MyParentTextFrame(note.NoteText.InsertionPoints.LastItem) Is Nothing Then
+		If PubAsstIDUtilities.MyParentTextFrame(note.NoteText.StartOffset) Is Nothing Then
 			If m_Pg.Name = m_IdDoc.Pages.LastItem.Name Then
 				RaiseEvent NeedToAddPage(m_BodyFrame_Primary, m_BodyFrame_Secondary)
 			End If
 			PubAsstIDUtilities.MySetActivePage(m_Pg)
 			' This loop has no limit. It returns only once the caller's start lies in a frame.
-			Do Until PubAsstIDUtilities.MyParentTextFrame(note.NoteText.InsertionPoints.FirstItem) IsNot Nothing
+			Do Until PubAsstIDUtilities.MyParentTextFrame(note.NoteText.StartOffset) IsNot Nothing
 				Application.DoEvents()
 			Loop
 		End If
@@ -253,7 +253,7 @@ LabelExit:
 
 	Private Function NoteCallerOnPage(ByVal note As PANote) As Boolean
 		Dim result As Boolean = False
-		If PubAsstIDUtilities.MyParentPage(note.NoteText.InsertionPoints.FirstItem).Name = m_Pg.Name Then
+		If PubAsstIDUtilities.MyParentPage(note.NoteText.StartOffset).Name = m_Pg.Name Then
 			result = True
 		End If
 		Return result
@@ -380,7 +380,7 @@ LabelExit:
 		If Len(p.Contents) = 0 Then
 			Return False
 		Else
-			Dim notes As List(Of PANote) = GetNotesInObject(p)
+			Dim notes As List(Of PANote) = NoteUtilities.GatherNotesInObject(p, m_IdDoc, m_DocPrefs_Active, "f", "x")
 			Return notes.Count > 0
 		End If
 	End Function

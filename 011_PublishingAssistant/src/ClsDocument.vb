@@ -679,13 +679,5 @@ Public Class ClsDocument
 		End If
 	End Sub
 
-	Private mPADocument As Documents.PADocument
-
-	''' <summary>Where the program's members take a document (PADocument), the VB hands over the program's document for the same InDesign document.</summary>
-	Public Shared Widening Operator CType(doc As ClsDocument) As Documents.PADocument
-		If doc Is Nothing Then Return Nothing
-		If doc.mPADocument Is Nothing Then doc.mPADocument = Documents.PADocument.CreatePADocument(doc.mJob, Nothing, doc.IdDoc)
-		Return doc.mPADocument
-	End Operator
 End Class
 End Namespace

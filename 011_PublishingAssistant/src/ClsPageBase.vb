@@ -14,8 +14,8 @@ Public MustInherit Class ClsPageBase
 	Protected m_Job As Job
 	Protected m_DocPrefs As ClsDocPreferences
 	Protected m_AdjustmentProps As AdjustmentProperties
-	Protected headerFrame As IDTextFrame
-	Protected footerFrame As IDTextFrame
+	Public headerFrame As IDTextFrame
+	Public footerFrame As IDTextFrame
 	Public M_IntroFrame As IDTextFrame
 	' The document colour named "note error", which marks notes that fail validation.
 	Protected m_ColorYellow As InDesign.Color

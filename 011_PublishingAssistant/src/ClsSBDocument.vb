@@ -990,7 +990,7 @@ Public Class ClsSBDocument
             Throw New InvalidPADataException(eMsg, locMsg)
         End If
         Dim idStory As InDesign.Story = tf.ParentStory
-        Dim hiddenChapMarkers As List(Of InDesign.TextStyleRange) = IDUtilities.MyInDesignSearchForTextStyleRanges(idStory, "hiddenChapter", m_CommonDoc.IdDoc)
+        Dim hiddenChapMarkers As List(Of TextMetadata) = TextMetadataUtilities.ExtractTextMetadata(idStory, "HiddenChapter", New BreakingChanges(m_CommonDoc.DocPrefs))
         Dim sideBarNotes As List(Of PANote) = New List(Of PANote)()
 
         If SBPageDefs.ManualSideBars Then sideBarNotes = GatherNotesInObject(idStory, m_CommonDoc.IdDoc, m_CommonDoc.DocPrefs, "esb")

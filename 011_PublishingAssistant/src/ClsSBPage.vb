@@ -27,11 +27,11 @@ Public Class ClsSBPage
     Inherits ClsPageBase
     Implements Interfaces.ISBPage
 
-    Private M_SBPageDefs As SBPageDefinition
+    Friend M_SBPageDefs As SBPageDefinition
     Private m_GluedToExistingMappings As Dictionary(Of String, List(Of SBFrameProperties))
-    Private M_CommonDoc As ClsCommonDocumentProcedures
+    Friend M_CommonDoc As ClsCommonDocumentProcedures
     Private M_Scr As ScrText
-    Private M_ParentSbDoc As ClsSBDocument
+    Friend M_ParentSbDoc As ClsSBDocument
     ' The page's frames as the sidebar layout defines them; m_SBBodyFrame is the body among them.
     Private m_Frames As New List(Of ClsSBFrame)
     Private m_SBBodyFrame As ClsSBFrame
@@ -332,7 +332,7 @@ Public Class ClsSBPage
             If sbFrame Is Nothing Then Exit Sub
             Dim listOfNotes = GetNotesInCustomSidebarFrame(tf, m_IdDoc)
             If Not listOfNotes.Any Then Exit Sub
-            sbFrame.PlaceNotes(listOfNotes, M_ParentSbDoc.GetExternalNotes)
+            sbFrame.PlaceNotes(listOfNotes, M_ParentSbDoc.GetExternalNotes, resetValidationStatus, False)
         End If
     End Sub
 
@@ -350,29 +350,28 @@ Public Class ClsSBPage
     End Function
 
     ''' <summary>
-    ''' This collects notes styled noteId in a manual sidebar frame. Type and id come from the part
-    ''' after the first underscore.
+    ''' This collects the notes in a manual sidebar frame by their hidden note ids. Type and id come
+    ''' from the part after the first underscore.
     ''' </summary>
-    Private Shared Function GetNotesInCustomSidebarFrame(ByVal tf As IDTextFrame, ByVal iddoc As Document) As List(Of PANote)
+    Private Function GetNotesInCustomSidebarFrame(ByVal tf As IDTextFrame, ByVal iddoc As Document) As List(Of PANote)
         Dim listOfNote As New List(Of PANote)
-        Dim listOfTextStyleRanges As List(Of TextStyleRange) = IDUtilities.MyInDesignSearchForTextStyleRanges(tf, "noteId", iddoc)
-        For Each tsr As TextStyleRange In listOfTextStyleRanges
+        For Each tsr As TextMetadata In TextMetadataUtilities.ExtractTextMetadata(tf.ParentStory, "HiddenNote", New BreakingChanges(m_DocPrefs))
             Dim notetype As String
             Dim noteid As String
             Dim t As Integer
             Dim NoteObj As PANote
             Try
-                Dim parts() As String = tsr.IDContents.Split("_"c)
+                Dim parts() As String = tsr.Data.Split("_"c)
                 notetype = GetNoteType(parts(1))
                 noteid = GetNoteId(parts(1))
             Catch ex As ArgumentOutOfRangeException
-                MessageBox.Show(String.Format(Localizer.Str("Invalid NoteId found in sidebar frame: {0}."), tsr.Contents), Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
-                Trace.TraceInformation(String.Format("~~~ Invalid NoteId found in sidebar frame: {0}.", tsr.Contents))
+                MessageBox.Show(String.Format(Localizer.Str("Invalid NoteId found in sidebar frame: {0}."), tsr.Data), Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                Trace.TraceInformation(String.Format("~~~ Invalid NoteId found in sidebar frame: {0}.", tsr.Data))
                 Continue For
             End Try
             t = CInt(noteid)
             NoteObj = New PANote()
-            NoteObj.NoteId = tsr.IDContents.Trim
+            NoteObj.NoteId = tsr.Data.Trim
             NoteObj.NoteType = notetype
             NoteObj.NoteText = tsr
             listOfNote.Add(NoteObj)
@@ -1575,7 +1574,7 @@ Public Class ClsSBPage
                     w = m_Pg.IDBounds(3) - m_Pg.IDBounds(1)
 
                     w -= m_Pg.MarginPreferences.IDLeft + m_Pg.MarginPreferences.IDRight
-                    w = ConvertStringValueToUnits(de.SbfGeometricBounds.Item(3), IDUnitsToMeasuringUnits(m_IdDoc.ViewPreferences.HorizontalMeasurementUnits), w)
+                    w = ConvertStringValueToUnits(de.SbfGeometricBounds(3), IDUnitsToMeasuringUnits(m_IdDoc.ViewPreferences.HorizontalMeasurementUnits), w)
                     If de.SbfCols > 1 Then
                         w = (w - ConvertStringValueToUnits(de.Gutter, IDUnitsToMeasuringUnits(m_IdDoc.ViewPreferences.HorizontalMeasurementUnits), w)) / 2
                     Else

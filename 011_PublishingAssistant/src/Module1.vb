@@ -122,6 +122,36 @@ Public Module Module1
         Next
     End Sub
 
+    ''' <summary>
+    ''' Fills a list or combo box with the stylesheets a job can use: with templatesOnly the program's
+    ''' style templates and template bundles alone; else "None" first, then "Current" when the job
+    ''' folder holds current.txt, then those templates.
+    ''' </summary>
+    Public Sub PopulateStylesheetsControl(control As Object, job As Job, templatesOnly As Boolean)
+        control.Items.Clear()
+        If Not templatesOnly Then
+            control.Items.Add("None")
+            If IO.File.Exists(IO.Path.Combine(job.JobDirectory, "current.txt")) Then control.Items.Add("Current")
+        End If
+        Using templates As New ListBox()
+            FormUtilities.PopulateStylesheetsControl(templates, job)
+            For Each item As Object In templates.Items
+                control.Items.Add(item)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Places a figure's caption (with its reference) into the caption frame: the program's
+    ''' illustration of the same fig text does it.
+    ''' </summary>
+    Public Function CreateAndPlaceFigCaptionFile(job As Job, tf As IDTextFrame, fig As Figure, idDoc As InDesign.Document, docPrefs As ClsDocPreferences, pg As InDesign.Page) As Boolean
+        Dim parts As String() = fig.FigText.Split(New Char() {"|"c}, 2)
+        Dim illustration As New Illustrations.Illustration(parts(0), If(parts.Length > 1, parts(1), ""), job)
+        illustration.Parse()
+        Return IllustrationUtilities.CreateAndPlaceFigCaptionFile(job, tf, illustration, idDoc, docPrefs, pg)
+    End Function
+
     ''' <summary>The job folder that holds a document (its FilePath), ending with a separator.</summary>
     Public Function JobsInDesignPathFromDocPath(docFilePath As String) As String
         Return docFilePath.TrimEnd("\"c, "/"c) & IO.Path.DirectorySeparatorChar

@@ -413,7 +413,7 @@ Partial Public Class ClsDGPage
 				Exit Sub
 			ElseIf Left(tfbody.Paragraphs.LastItem.AppliedParagraphStyle.Name, 1) = "i" Then
 				'Active col has Intro text but no verses
-				Dim introPara As Paragraph = FindPreviousIntroPara(otherColTfBody, vpsonOtherColPage.First.InsertionPoint)
+				Dim introPara As Paragraph = FindPreviousIntroPara(otherColTfBody, vpsonOtherColPage.First.HiddenText)
 				If introPara Is Nothing Then
 					' Without an earlier intro paragraph the other column is collapsed to almost
 					' no height.
@@ -501,7 +501,7 @@ Partial Public Class ClsDGPage
 		End If
 
 		Dim newBound As Double
-		Dim ln As Line = DirectCast(vp.InsertionPoint.Lines.FirstItem, Line)
+		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
 		newBound = BLine(ln)
 		For i As Integer = 1 To addlLines
 			ln = DirectCast(IDUtilities.MyParentTextFrame(ln).Lines.NextItem(ln), Line)
@@ -609,7 +609,7 @@ Partial Public Class ClsDGPage
 	'Roughly calculate lines in CurrentCol after VP
 	Private Function LinesInColAfterVp(vp As VersePoint) As Integer
 
-		Dim ln As Line = DirectCast(vp.InsertionPoint.Lines.FirstItem, Line)
+		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
 
 		Dim LastLineIndexThisCol As Integer = _
 			IDUtilities.MyParentTextFrame(ln).Lines.LastItem.index
@@ -630,17 +630,17 @@ Partial Public Class ClsDGPage
 	'Roughly calculate lines in other col before VP
 	Private Function LinesInColBeforeVp(vp As VersePoint) As Integer
 
-		Dim ln As Line = DirectCast(vp.InsertionPoint.Lines.FirstItem, Line)
+		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
 		If TypeOf (ln.Parent) Is Cell Then
 			' A verse point inside a table cell triggers a warning that split tables balance
 			' poorly; counting still goes on.
-			WarningForm.ShowWarning(Localizer.Str("Publishing Assistant does not balance columns well " & _
-						"when a table is split onto multiple pages in a diglot. " & _
-						"You should manually verify and adjust each page with split tables."), _
-					"Publishing Assistant does not balance columns well " & _
+			WarningForm.ShowWarning("Publishing Assistant does not balance columns well " & _
 						"when a table is split onto multiple pages in a diglot. " & _
 						"You should manually verify and adjust each page with split tables.", _
-					Localizer.Str("Diglot Tables"), m_Job, "DiglotTableProblem")
+					Localizer.Str("Publishing Assistant does not balance columns well " & _
+						"when a table is split onto multiple pages in a diglot. " & _
+						"You should manually verify and adjust each page with split tables."), _
+					Localizer.Str("Diglot Tables"), MessageBoxButtons.OK, m_Job, WarningForm.WarningKey.TablesInDiglots)
 		End If
 
 		Dim firstLineIndexOtherCol As Integer = ln.Index
@@ -681,9 +681,9 @@ Partial Public Class ClsDGPage
 		Next
 
 		If nextVp IsNot Nothing Then
-			Dim lines As Lines = IDUtilities.MyParentTextFrame(vp.InsertionPoint).Lines
-			Dim vpLine As Line = CType(vp.InsertionPoint.Lines.FirstItem, Line)
-			Dim index As Int32 = nextVp.InsertionPoint.Lines.FirstItem.index
+			Dim lines As Lines = IDUtilities.MyParentTextFrame(vp.HiddenText).Lines
+			Dim vpLine As Line = CType(vp.HiddenText.Lines.FirstItem, Line)
+			Dim index As Int32 = nextVp.HiddenText.Lines.FirstItem.index
 			' Only the lines strictly between the two verse points' lines are counted.
 			Do While vpLine.Index < index
 				vpLine = DirectCast(lines.NextItem(vpLine), Line)
@@ -700,7 +700,7 @@ Partial Public Class ClsDGPage
 			Dim TfNext As IDTextFrame
 			' On the last page no next frame is looked at.
 			If PageValue(m_Pg) < PageValue(m_IdDoc.Pages.IDLast) Then
-				TfNext = IDUtilities.MyParentTextFrame(vp.InsertionPoint).IDNextTextFrame(True)
+				TfNext = IDUtilities.MyParentTextFrame(vp.HiddenText).IDNextTextFrame(True)
 				If TfNext.IsValid Then
 					versePointsNextColPage = GatherVersePointsInFrame(TfNext, hiddenCharstyle, curVrs, othVrs)
 				Else

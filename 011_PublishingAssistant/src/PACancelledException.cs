@@ -36,7 +36,7 @@ namespace PublishingAssistant
 
 	public class QuietPACancel : PAException
     {
-        public QuietPACancel(string englishMessage,
+        public QuietPACancel(string englishMessage = "",
             string localizedMessage = "") :
             base(englishMessage, localizedMessage)
         {

@@ -1231,7 +1231,7 @@ namespace PublishingAssistant.Documents
             });
         }
 
-        public virtual bool AdjustText(AdjustTextTypes adjustType, bool oneLineOnly)
+        public virtual bool AdjustText(AdjustTextTypes adjustType, bool oneLineOnly = false)
         {
             switch (adjustType)
             {

@@ -522,5 +522,15 @@ namespace PublishingAssistant.Utilities
 			details = new LocalizedString(text, text);
 			return result;
 		}
+
+		/// <summary>As TellUserColsAreNotBalanced, but logged in the operation's error list when it logs errors.</summary>
+		public static void TellUserColsAreNotBalanced(Document idDoc, Page page, OperationOptions options)
+		{
+			if (options != null && options.LogErrors)
+				options.LogError(idDoc.Name, page, $"The columns are not balanced on page \"{page.Name}\".",
+					string.Format(Localizer.Str("The columns are not balanced on page \"{0}\"."), page.Name));
+			else
+				TellUserColsAreNotBalanced(idDoc, page);
+		}
 }
 }

@@ -912,7 +912,7 @@ namespace PublishingAssistant.Utilities
 		#endregion
 
 		#region Open Project/Job/Inbox Folder
-		public static void OpenJobFolder(Job job)
+		public static void OpenJobFolder(Job job = null)
 		{
 			DebugUtilities.LogKeys("OpenJobFolder");
 			// With no job given, the job is taken from the open document or book, if there is one.
@@ -929,7 +929,7 @@ namespace PublishingAssistant.Utilities
 				Process.Start("explorer.exe", job.JobDirectory);
 		}
 
-		public static void OpenProjectFolder(Job job)
+		public static void OpenProjectFolder(Job job = null)
 		{
 			DebugUtilities.LogKeys("OpenProjectFolder");
 			if (job == null)
@@ -987,7 +987,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
-		public static void EditCurrentTxt(Job job)
+		public static void EditCurrentTxt(Job job = null)
 		{
 			EditCurrentTxt("EditCurrentTxt", job, 
 				jobDirectory =>
@@ -997,7 +997,7 @@ namespace PublishingAssistant.Utilities
 				});
 		}
 
-		public static void EditCurrentTxtChildren(Job job)
+		public static void EditCurrentTxtChildren(Job job = null)
 		{
 			EditCurrentTxt("EditCurrentTxtChildren", job,
 				jobDirectory =>
@@ -1012,7 +1012,7 @@ namespace PublishingAssistant.Utilities
 				});
 		}
 
-		public static void EditCurrentTxtAndChildren(Job job)
+		public static void EditCurrentTxtAndChildren(Job job = null)
 		{
 			EditCurrentTxt("EditCurrentTxtAndChildren", job,
 				jobDirectory =>

@@ -109,7 +109,7 @@ namespace PtxUtils
 		}
 
 		/// <summary>The object as XML, with no declaration and no namespace attributes.</summary>
-		public static string ToXmlString(object value)
+		public static string ToXmlString(this object value)
 		{
 			var namespaces = new XmlSerializerNamespaces();
 			namespaces.Add("", "");
@@ -119,8 +119,14 @@ namespace PtxUtils
 			return output.ToString();
 		}
 
-		public static T FromXmlString<T>(string xml) where T : class
+		/// <summary>
+		/// The object that the XML holds; for an empty text (nothing kept yet, as in a setting's
+		/// default), a new, empty one.
+		/// </summary>
+		public static T FromXmlString<T>(this string xml) where T : class
 		{
+			if (string.IsNullOrEmpty(xml))
+				return (T)Activator.CreateInstance(typeof(T));
 			using (var reader = new StringReader(xml))
 			{
 				try

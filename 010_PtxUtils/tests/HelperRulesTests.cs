@@ -1,3 +1,6 @@
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
 using NUnit.Framework;
 using PtxUtils.UI;
 
@@ -5,7 +8,8 @@ namespace PtxUtils
 {
 	/// <summary>
 	/// Verse numbers on one line become a range string; a text's script gives its language; a
-	/// combo box's items are found by the value they stand for.
+	/// combo box's items are found by the value they stand for; settings kept as XML text; CSS of
+	/// a language; the hint of an empty text box.
 	/// </summary>
 	[TestFixture]
 	public class HelperRulesTests
@@ -35,6 +39,44 @@ namespace PtxUtils
 				int index = list.LookupValueIndex("fr");
 				Assert.AreEqual("français", combo.Items[index].ToString());
 				Assert.AreEqual(-1, list.LookupValueIndex("de"));
+			}
+		}
+	
+
+		[Test]
+		public void FromXmlString_GivesANewObjectForEmptyText_AndReadsWhatToXmlStringWrote()
+		{
+			Assert.AreEqual(0, "".FromXmlString<SerializableDictionary<string, string>>().Count);
+			var keyboards = new SerializableDictionary<string, string> { ["guid:Notes"] = "fr-azerty" };
+			var read = keyboards.ToXmlString().FromXmlString<SerializableDictionary<string, string>>();
+			Assert.AreEqual("fr-azerty", read["guid:Notes"]);
+		}
+
+		[Test]
+		public void CreateCssForLanguage_GivesTheLanguageItsFontSizeAndDirection()
+		{
+			string css = CSSCreator.CreateCssForLanguage("he", "Ezra", 14, true, new string[0], false, false);
+			StringAssert.Contains("font-family: \"Ezra\";", css);
+			StringAssert.Contains("[lang='he'] { font-family:\"Ezra\"; font-size:14pt; direction:rtl; text-align:right; }", css);
+			css = CSSCreator.CreateCssForLanguage("en", "Charis", 11.5f, false, new string[0], true, true);
+			StringAssert.Contains("body, [lang='en'] { font-family:\"Charis\" !important; font-size:11.5pt !important; }", css);
+		}
+
+		[Test]
+		public void CreatePrompt_ShowsTheHintOnlyWhileTheBoxIsEmpty()
+		{
+			using (var form = new Form())
+			{
+				var box = new TextBox();
+				form.Controls.Add(box);
+				PromptHelper.CreatePrompt(box, "Text filter", Color.Gray, false);
+				form.Show();
+				var hint = box.Controls.OfType<Label>().Single();
+				Assert.IsTrue(hint.Visible);
+				box.Text = "abc";
+				Assert.IsFalse(hint.Visible);
+				box.Text = "";
+				Assert.IsTrue(hint.Visible);
 			}
 		}
 	}

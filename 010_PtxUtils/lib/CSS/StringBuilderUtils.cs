@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -30,6 +31,27 @@ namespace PtxUtils.CSS
 			AppendFace(sb, fontName, new[] { faces[1] }, null, "font-weight: bold;");
 			AppendFace(sb, fontName, new[] { faces[2] }, null, "font-style: italic;");
 			AppendFace(sb, fontName, new[] { faces[3] }, null, "font-weight: bold;", "font-style: italic;");
+			return sb;
+		}
+
+		/// <summary>
+		/// Appends the font declarations of a rule: the family, the OpenType features (a list
+		/// "tag=value,tag", in the quoting of CSS font-feature-settings) and language override when
+		/// given, and the size in points.
+		/// </summary>
+		public static StringBuilder AppendCssFontDetails(this StringBuilder sb, string fontName, float fontSize,
+			string fontFeatures = null, string language = null)
+		{
+			sb.Append(" font-family:\"" + fontName + "\";");
+			if (!string.IsNullOrEmpty(fontFeatures))
+			{
+				var features = fontFeatures.Split(',').Select(f => f.Split('='))
+					.Select(f => "\"" + f[0].Trim() + "\"" + (f.Length > 1 ? " " + f[1].Trim() : ""));
+				sb.Append(" -moz-font-feature-settings:" + string.Join(",", features) + ";");
+			}
+			if (!string.IsNullOrEmpty(language))
+				sb.Append(" -moz-font-language-override:\"" + language + "\";");
+			sb.Append(" font-size:" + fontSize.ToString(CultureInfo.InvariantCulture) + "pt;");
 			return sb;
 		}
 

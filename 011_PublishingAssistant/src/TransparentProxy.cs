@@ -486,7 +486,7 @@ namespace PublishingAssistant
 				return DoesComImplement(instance, fromType);
 			}
 			ErrorUtils.FirstTimeTraceFail("TransparentProxy 439");
-			return fromType.IsAssignableFrom(o.GetType());
+			return fromType.IsAssignableFrom(instance.GetType());
 		}
 
 		public string TypeName

@@ -488,7 +488,7 @@ namespace PublishingAssistant.Utilities
                 {
                     if (idRelease == IDReleases.None || idRegion == IDRegions.None) continue;
                     var idVersion = new IDApplicationVersion(idRelease, idRegion);
-                    if (Type.GetTypeFromProgID(idVersion.COMName) != null)
+                    if (TypeFromProgId(idVersion.COMName) != null)
                         installedVersions.Add(idVersion);
                 }
 

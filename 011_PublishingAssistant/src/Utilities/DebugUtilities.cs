@@ -322,7 +322,7 @@ namespace PublishingAssistant.Utilities
 		{
 			// COM wrappers all share this runtime type name, so the interface name is asked for
 			// instead.
-			if (o.GetType().FullName == "System.__ComObject")
+			if (o.GetType().FullName == "System.__ComObject" || System.Runtime.Remoting.RemotingServices.IsTransparentProxy(o))
 				return GetCOMObjectTypeName(o);
 
 			return o.GetType().Name;

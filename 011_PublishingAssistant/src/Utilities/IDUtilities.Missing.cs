@@ -532,5 +532,24 @@ namespace PublishingAssistant.Utilities
 			else
 				TellUserColsAreNotBalanced(idDoc, page);
 		}
+
+		/// <summary>
+		/// The COM class registered under the ProgId; where the runtime has no COM registry (Mono
+		/// throws NotImplementedException) the loaded class carrying that [ProgId].
+		/// </summary>
+		private static Type TypeFromProgId(string progId)
+		{
+			try
+			{
+				return Type.GetTypeFromProgID(progId);
+			}
+			catch (NotImplementedException)
+			{
+				return AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic)
+					.SelectMany(a => { try { return a.GetTypes(); } catch (System.Reflection.ReflectionTypeLoadException e) { return e.Types.Where(x => x != null).ToArray(); } })
+					.FirstOrDefault(x => x.GetCustomAttributes(typeof(System.Runtime.InteropServices.ProgIdAttribute), false)
+						.Cast<System.Runtime.InteropServices.ProgIdAttribute>().Any(p => string.Equals(p.Value, progId, StringComparison.OrdinalIgnoreCase)));
+			}
+		}
 }
 }

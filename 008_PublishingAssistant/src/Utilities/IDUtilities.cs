@@ -1036,7 +1036,7 @@ namespace PublishingAssistant.Utilities
                 PAGlobal.IDApp.Open(bookFilePath, true, idOpenOptions.idDefaultValue);
 
                 PAGlobal.AppSettings.SaveSetting("Current", "LastPtwProject", project.Settings.AnnotatedName);
-                PAGlobal.AppSettings.SaveSetting("Current", "LastParatextProjectGuid", project.Settings.Guid);
+                PAGlobal.AppSettings.SaveSetting("Current", "LastParatextProjectGuid", project.Settings.Guid.ToString());
                 PAGlobal.AppSettings.SaveSetting("Current", "LastTypesettingJob", jobName);
             }
             catch (COMException e)

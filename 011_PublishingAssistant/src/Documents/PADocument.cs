@@ -539,7 +539,7 @@ namespace PublishingAssistant.Documents
             void AddTextVariableToFrame(IDTextFrame frame, string variableName)
             {
                 var ip = frame.InsertionPoints.IDLast();
-                var tvInstance = ip.TextVariableInstances.Add(idAfter, ip);
+                var tvInstance = ip.TextVariableInstances.Add(idLocationOptions.idAfter, ip);
                 tvInstance.AssociatedTextVariable = IDDoc.TextVariables.IDItem(variableName);
             }
         }

@@ -66,13 +66,6 @@ namespace Paratext.Base
 		}
 
 		/// <summary>
-		/// The browser control the list is drawn in.
-		/// </summary>
-		[Browsable(false)]
-		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-		public HtmlEditorAdaptor HtmlEditor => _htmlEditor;
-
-		/// <summary>
 		/// The number of rows; setting it draws the list anew and drops selections past the end.
 		/// </summary>
 		[Browsable(false)]

@@ -30,6 +30,11 @@ namespace quavitra
 		/// <summary>True in a forms designer (DesignMode is not yet set while the constructor runs).</summary>
 		protected bool ReallyInDesignMode => LicenseManager.UsageMode == LicenseUsageMode.Designtime || DesignMode;
 
+		/// <summary>The browser control the content is drawn in; null in the designer.</summary>
+		[Browsable(false)]
+		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
+		public HtmlEditorAdaptor HtmlEditor => _htmlEditor;
+
 		public bool IsFirefox => _htmlEditor != null && _htmlEditor.IsFirefox;
 
 		protected internal bool ControlReady => _htmlEditor != null && _htmlEditor.IsReady && _htmlEditor.IsDocumentLoaded;

@@ -42,6 +42,9 @@ namespace PublishingAssistant
 
 		public string JobName { get; }
 		public ScrText ScrText { get; }
+		/// <summary>"Project \\ Job", as SharedJob.FriendlyName (the sharing forms show it).</summary>
+		public string FriendlyName => ScrText?.Name + " \\ " + JobName;
+
 		public PABook JobBook { get; set; } // the VB job specifications form sets it to the open document's book
 		public AdjustmentProperties AdjustmentProps { get; set; }
 

@@ -54,12 +54,15 @@ namespace PublishingAssistant.Geometry
         public Bounds WithTop(double top) => new Bounds(top, Left, Bottom, Right);
         public Bounds WithLeft(double left) => new Bounds(Top, left, Bottom, Right);
         public Bounds WithBottom(double bottom) => new Bounds(Top, Left, bottom, Right);
+        public Bounds WithRight(double right) => new Bounds(Top, Left, Bottom, right);
         public Bounds WithXs(double left, double right) => new Bounds(Top, left, Bottom, right);
         /// <summary>Keeps the top-left corner.</summary>
         public Bounds WithWidth(double width) => new Bounds(Top, Left, Bottom, Left + width);
         /// <summary>Keeps the top-left corner.</summary>
         public Bounds WithHeight(double height) => new Bounds(Top, Left, Top + height, Right);
         public Bounds WithSize(Size size) => WithWidth(size.Width).WithHeight(size.Height);
+        /// <summary>The width as the given percentage of this width (left edge kept).</summary>
+        public Bounds WithWidthPercent(double percent) => WithWidth(Width * percent / 100);
         public Bounds WithBottomLowerBy(double amount) => WithBottom(Bottom + amount);
         public Bounds MoveLowerEdgeDown(double amount) => WithBottom(Bottom + amount);
         public Bounds MoveLowerEdgeUp(double amount) => WithBottom(Bottom - amount);

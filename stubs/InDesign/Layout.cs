@@ -34,10 +34,6 @@ namespace InDesign
 			master.Pages.Add();
 			Pages.Add();
 		}
-
-		/// <summary>Every text frame on the document's pages and masters.</summary>
-		internal IEnumerable<TextFrame> AllTextFrames =>
-			Pages.Items.SelectMany(p => p.TextFrames.Items).Concat(MasterSpreads.Items.SelectMany(m => m.TextFrames.Items));
 	}
 
 	/// <summary>The pages of a document, a spread or a master spread.</summary>
@@ -94,7 +90,7 @@ namespace InDesign
 		public int DocumentOffset => (OwnerDocument?.Pages.Items.IndexOf(this)).GetValueOrDefault();
 
 		/// <summary>The page's bounds: top, left, bottom, right, from the document's page size.</summary>
-		public object Bounds
+		public double[] Bounds
 		{
 			get
 			{
@@ -103,6 +99,19 @@ namespace InDesign
 				double height = preferences == null || preferences.PageHeight == 0 ? 792 : preferences.PageHeight;
 				return new double[] { 0, 0, height, width };
 			}
+		}
+
+		/// <summary>
+		/// Places a file on the page with its top left at a point: a text file in a new text frame,
+		/// anything else as a graphic in a new rectangle. It answers what was placed.
+		/// </summary>
+		public object Place(string FileName, object PlacePoint = null, object DestinationLayer = null, bool ShowingOptions = false, bool Autoflowing = false, object WithProperties = null)
+		{
+			PageItem frame = TaggedText.IsText(FileName) ? (PageItem)TextFrames.Add(DestinationLayer) : Rectangles.Add(DestinationLayer);
+			frame.ItemBounds = new double[] { MarginPreferences.Top, MarginPreferences.Left, Bounds[2] - MarginPreferences.Bottom, Bounds[3] - MarginPreferences.Right };
+			if (PlacePoint != null)
+				frame.Move(PlacePoint);
+			return frame.Place(FileName, ShowingOptions, WithProperties);
 		}
 
 		public override void Delete()
@@ -130,20 +139,12 @@ namespace InDesign
 		}
 	}
 
-	/// <summary>The text frames of a page, spread or master; a document's are all of them.</summary>
 	public partial class TextFrames
 	{
-		internal override IList<TextFrame> Items =>
-			Owner is Document document ? document.AllTextFrames.ToList() : base.Items;
-
 		/// <summary>A new empty frame with a story of its own (a document's new frames go on its first page).</summary>
-		public TextFrame Add(object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null)
+		public TextFrame Add(object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null, object WithProperties = null)
 		{
-			if (Owner is Document document)
-				return document.Pages.Items.First().TextFrames.Add(Layer, At, Reference);
-			var frame = AddNew(new TextFrame());
-			frame.GeometricBounds = new double[4];
-			frame.Set(Layer as Layer ?? frame.OwnerDocument?.Layers.Items.FirstOrDefault(), nameof(TextFrame.ItemLayer));
+			var frame = Added(new TextFrame(), Layer);
 			var story = new Story();
 			frame.OwnerDocument?.Stories.AddNew(story);
 			story.Frames.Add(frame);
@@ -161,12 +162,10 @@ namespace InDesign
 	public partial class TextFrame
 	{
 		/// <summary>The geometric bounds as numbers: top, left, bottom, right.</summary>
-		internal double[] Bounds => GeometricBounds as double[] ?? new double[4];
-
-		public Page ParentPage => Owner as Page;
+		internal double[] Bounds => ItemBounds;
 
 		/// <summary>All of a story's text is in its first frame; the frames after it show none.</summary>
-		private TextRange Shown => ParentStory.FirstFrame == this
+		internal TextRange Shown => ParentStory.FirstFrame == this
 			? (TextRange)ParentStory
 			: TextRange.Make<Text>(ParentStory, ParentStory.Text.Length, 0);
 
@@ -187,7 +186,7 @@ namespace InDesign
 		public bool Overflows => false;
 
 		/// <summary>Places a file in the frame: its text becomes the story's text.</summary>
-		public object Place(string FileName, bool ShowingOptions = false, object WithProperties = null) =>
+		public override object Place(string FileName, bool ShowingOptions = false, object WithProperties = null) =>
 			ParentStory.Place(FileName, ShowingOptions, WithProperties);
 
 		public object PreviousTextFrame

@@ -2,6 +2,7 @@
 // Every host object keeps its properties in a property bag; collections and text are written by hand.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Runtime.Serialization;
 
@@ -45,6 +46,10 @@ namespace InDesign
 		private object parent;
 
 		public int Id { get; private set; }
+
+		/// <summary>Every page item within this object, at any depth, and the graphics among them.</summary>
+		public Objects AllPageItems => Objects.Of(PageItemTree.All(this).ToArray());
+		public Objects AllGraphics => Objects.Of(PageItemTree.All(this).OfType<Graphic>().ToArray());
 		public string Label { get => Get<string>(); set => Set(value); }
 
 		public void InsertLabel(string Key, string Value) => labels[Key] = Value ?? "";
@@ -111,6 +116,9 @@ namespace InDesign
 
 		internal bool TryGetValue(string name, out object value) => values.TryGetValue(name, out value);
 
+		/// <summary>An object's name, if it has one.</summary>
+		internal static string NameOf(object o) => o.GetType().GetProperty("Name")?.GetValue(o) as string;
+
 		/// <summary>
 		/// Reads a property. An unset string reads as empty; an unset collection or preferences
 		/// object is created on first use, as the host always has one; anything else reads as its
@@ -134,12 +142,15 @@ namespace InDesign
 
 		protected internal virtual void Set(object value, [CallerMemberName] string name = null) => values[name] = value;
 
+		/// <summary>Forgets a property's value: it reads as unset again.</summary>
+		protected void Clear(string name) => values.Remove(name);
+
 		/// <summary>Collections and preference objects belong to their owner and always exist.</summary>
 		private static bool IsOwnedPart(Type type)
 		{
 			var n = type.Name;
 			return type.BaseType != null && type.BaseType.IsGenericType
-				|| n.EndsWith("Preference") || n.EndsWith("Option") || n.EndsWith("Setting") || n.EndsWith("Default");
+				|| n.EndsWith("Preference") || n.EndsWith("Option") || n.EndsWith("Setting") || n.EndsWith("Default") || n.EndsWith("Information");
 		}
 
 		internal static T Convert<T>(object value)

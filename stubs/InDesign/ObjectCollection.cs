@@ -19,6 +19,12 @@ namespace InDesign
 		/// <summary>The items in order.</summary>
 		internal abstract IList List { get; }
 
+		/// <summary>The kind of item the collection holds.</summary>
+		internal abstract Type ItemType { get; }
+
+		/// <summary>Takes an item in at the end, as this collection's owner's.</summary>
+		internal abstract void Adopt(object item);
+
 		public int Count => List.Count;
 
 		public object this[object index]
@@ -49,6 +55,17 @@ namespace InDesign
 		public object PreviousItem(object obj) => this[Position(obj)];
 		public object[] Everything() => List.Cast<object>().ToArray();
 
+		/// <summary>The items from one item to another, both included; each end is an item, a number or a name.</summary>
+		public Objects ItemByRange(object From, object To) => Objects.Of(Range(From, To).ToArray());
+
+		internal virtual IEnumerable<object> Range(object from, object to)
+		{
+			int first = At(from), last = At(to);
+			return List.Cast<object>().Skip(Math.Min(first, last)).Take(Math.Abs(last - first) + 1);
+		}
+
+		private int At(object item) => Position(item is string || item is IConvertible ? this[item] : item);
+
 		public IEnumerator GetEnumerator() => List.Cast<object>().ToList().GetEnumerator();
 
 		private int Position(object obj)
@@ -58,8 +75,6 @@ namespace InDesign
 				throw new COMException("Object is not in the collection", 33794);
 			return at;
 		}
-
-		private static string NameOf(object o) => o.GetType().GetProperty("Name")?.GetValue(o) as string;
 	}
 
 	/// <summary>A collection of items of one type. Items are kept here unless a derived collection gathers them from elsewhere.</summary>
@@ -72,6 +87,10 @@ namespace InDesign
 		internal virtual IList<T> Items => items;
 
 		internal override IList List => (IList)Items;
+
+		internal override Type ItemType => typeof(T);
+
+		internal override void Adopt(object item) => Insert(items.Count, (T)item);
 
 		/// <summary>Adds a new item owned by this collection's owner and returns it.</summary>
 		internal TItem AddNew<TItem>(TItem item) where TItem : class, T

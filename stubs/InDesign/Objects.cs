@@ -5,13 +5,37 @@ namespace InDesign
 {
 	public partial class Objects
 	{
-		/// <summary>A list of the given objects (nulls left out), as the host answers some properties.</summary>
+		/// <summary>
+		/// A list of the given objects (nulls left out), as the host answers some properties. The
+		/// objects stay where they are: the list does not take them over.
+		/// </summary>
 		internal static Objects Of(params object[] items)
 		{
 			var result = new Objects();
 			foreach (var item in items.Where(i => i != null))
-				result.Insert(result.Count, item);
+				result.Items.Add(item);
 			return result;
+		}
+	}
+}
+
+namespace InDesign
+{
+	public partial class Library
+	{
+		/// <summary>The library's panel, made on first use.</summary>
+		public LibraryPanel AssociatedPanel
+		{
+			get
+			{
+				if (!TryGetValue(nameof(AssociatedPanel), out var panel))
+				{
+					panel = new LibraryPanel { Owner = this };
+					((LibraryPanel)panel).AssociatedLibrary = this;
+					Set(panel);
+				}
+				return (LibraryPanel)panel;
+			}
 		}
 	}
 }

@@ -6,6 +6,9 @@ namespace InDesign
 {
 	public partial class ScriptPreference
 	{
+		/// <summary>The host's scripts folder: "Scripts" beside the host.</summary>
+		public string ScriptsFolder => System.IO.Path.Combine(Application?.FilePath ?? "", "Scripts");
+
 		/// <summary>The scripting version: set as a number or text, read as text such as "19.0".</summary>
 		public object Version
 		{

@@ -39,6 +39,15 @@ namespace InDesign
 			formats.InsertRange(at, Enumerable.Repeat(format, added));
 		}
 
+		/// <summary>Inserts a copy of another story's text, with its formats.</summary>
+		internal void InsertCopy(int at, Story source, int start, int count)
+		{
+			var part = source.text.ToString(start, count);
+			var partFormats = source.formats.GetRange(start, count);
+			text.Insert(at, part);
+			formats.InsertRange(at, partFormats);
+		}
+
 		/// <summary>The format that new text at this place takes: the replaced text's, else the text before.</summary>
 		private Dictionary<string, object> FormatAt(int at, int count)
 		{

@@ -16,6 +16,10 @@ namespace InDesign
 	{
 		private readonly List<Tuple<string, string, string>> runs = new List<Tuple<string, string, string>>();
 
+		/// <summary>A text file (tagged or plain) is placed as text; any other file is a graphic.</summary>
+		internal static bool IsText(string fileName) =>
+			new[] { ".txt", ".tag", ".xtg", "" }.Contains(Path.GetExtension(fileName).ToLowerInvariant());
+
 		internal static TaggedText Read(string fileName)
 		{
 			var result = new TaggedText();

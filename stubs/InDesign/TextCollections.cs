@@ -57,5 +57,12 @@ namespace InDesign
 		{
 			yield return Tuple.Create(from, to - from);
 		}
+
+		/// <summary>One text, from where one end starts to where the other ends.</summary>
+		internal override IEnumerable<object> Range(object from, object to)
+		{
+			var span = Span(from, to);
+			yield return TextRange.Make<Text>(Story, span.Item1, span.Item2 - span.Item1);
+		}
 	}
 }

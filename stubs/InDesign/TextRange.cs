@@ -43,6 +43,7 @@ namespace InDesign
 		}
 
 		public Story ParentStory => OwnerStory;
+		public int Length => TextLength;
 		public override int Index => TextStart;
 
 		public Characters Characters => Collection<Characters>();
@@ -62,7 +63,7 @@ namespace InDesign
 		}
 
 		/// <summary>The frames that show this text: all of a story's text stands in its first frame.</summary>
-		public object ParentTextFrames => Objects.Of(OwnerStory.FirstFrame);
+		public dynamic ParentTextFrames => Objects.Of(OwnerStory.FirstFrame);
 
 		/// <summary>
 		/// Simple composition: each paragraph is one line, a line is as deep as its leading, and
@@ -117,16 +118,53 @@ namespace InDesign
 
 		public void ClearOverrides(object OverridesToClear = null) => OwnerStory.ClearFormatting(TextStart, TextLength, keepStyles: true);
 
+		/// <summary>
+		/// Copies the text, with its formatting, to a place: at the beginning of (or before) the
+		/// reference text, frame or story, or at its end (or after it).
+		/// </summary>
+		public Text Duplicate(idLocationOptions To = idLocationOptions.idAtEnd, object Reference = null)
+		{
+			var target = Reference is TextFrame frame ? frame.ParentStory : Reference as TextRange ?? OwnerStory;
+			int at = To == idLocationOptions.idAtBeginning || To == idLocationOptions.idBefore ? target.TextStart : target.TextEnd;
+			target.OwnerStory.InsertCopy(at, OwnerStory, TextStart, TextLength);
+			return Make<Text>(target.OwnerStory, at, TextLength);
+		}
+
+		/// <summary>Two text objects are the same when they are the same stretch of the same story, as the host's references are.</summary>
+		public override bool Equals(object obj) =>
+			obj is TextRange r && r.GetType() == GetType() && r.OwnerStory == OwnerStory && r.TextStart == TextStart && r.TextLength == TextLength;
+
+		public override int GetHashCode() => RuntimeHelpers.GetHashCode(OwnerStory) ^ TextStart;
+
 		public override void Delete() => Contents = "";
 		public void Remove() => Contents = "";
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 
-		/// <summary>Places a file at this text: a tagged-text file's text (or a plain text file's) replaces it.</summary>
+		/// <summary>
+		/// Places a file at this text: a tagged-text file's text (or a plain text file's) replaces
+		/// it; a graphic goes in a rectangle anchored here, in place of the text.
+		/// </summary>
 		public object Place(string FileName, bool ShowingOptions = false, object WithProperties = null)
 		{
-			TaggedText.Read(FileName).InsertInto(OwnerStory, TextStart, TextLength);
-			return new object[] { OwnerStory };
+			if (TaggedText.IsText(FileName))
+			{
+				TaggedText.Read(FileName).InsertInto(OwnerStory, TextStart, TextLength);
+				return new object[] { OwnerStory };
+			}
+			var story = OwnerStory;
+			int at = TextStart;
+			story.Replace(at, TextLength, "\uFFFC");
+			return Make<Character>(story, at, 1).Rectangles.Add().Place(FileName, ShowingOptions, WithProperties);
 		}
+
+		/// <summary>The rectangles anchored in this text.</summary>
+		public Rectangles Rectangles => Get<Rectangles>();
+
+		/// <summary>The text variables shown in this text.</summary>
+		public TextVariableInstances TextVariableInstances => Get<TextVariableInstances>();
+
+		/// <summary>Composes the text again: there is no composition here, so the call is recorded.</summary>
+		public void Recompose() => Record(nameof(Recompose));
 
 		protected internal override T Get<T>([CallerMemberName] string name = null)
 		{
@@ -167,7 +205,23 @@ namespace InDesign
 
 		internal Story Story => range.OwnerStory;
 
-		internal override IList<T> Items => Pieces(range.OwnerStory.Text, range.TextStart, range.TextEnd)
+		/// <summary>The pieces from where one end starts to where the other ends (the ends are text or numbers).</summary>
+		internal override IEnumerable<object> Range(object from, object to)
+		{
+			var span = Span(from, to);
+			return Items.Where(i => i.TextLength == 0 ? i.TextStart >= span.Item1 && i.TextStart <= span.Item2 : i.TextStart < span.Item2 && i.TextEnd > span.Item1);
+		}
+
+		/// <summary>Where one end (text or a number) starts and where the other ends.</summary>
+		internal Tuple<int, int> Span(object from, object to)
+		{
+			var first = from as TextRange ?? (TextRange)this[from];
+			var last = to as TextRange ?? (TextRange)this[to];
+			return Tuple.Create(first.TextStart, last.TextEnd);
+		}
+
+		/// <summary>The pieces of the text; a collection that belongs to no text (a table cell's, ...) has none.</summary>
+		internal override IList<T> Items => range == null ? new List<T>() : Pieces(range.OwnerStory.Text, range.TextStart, range.TextEnd)
 			.Select(p => TextRange.Make<T>(range.OwnerStory, p.Item1, p.Item2)).ToList();
 
 		/// <summary>The (start, length) of each piece that lies in [from, to) of the text.</summary>

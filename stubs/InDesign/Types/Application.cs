@@ -4,34 +4,30 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Application : ModelObject
 	{
-		public Book ActiveBook => Get<Book>();
-		public dynamic ActiveWindow => Get<object>();
-		public dynamic AllCharacterStyles => Get<object>();
-		public dynamic AllObjectStyles => Get<object>();
-		public dynamic AllParagraphStyles => Get<object>();
+		public Book ActiveBook { get => Get<Book>(); set => Set(value); }
+		public dynamic ActiveWindow { get => Get<object>(); set => Set((object)value); }
+		public dynamic AllCharacterStyles { get => Get<object>(); set => Set((object)value); }
+		public dynamic AllObjectStyles { get => Get<object>(); set => Set((object)value); }
+		public dynamic AllParagraphStyles { get => Get<object>(); set => Set((object)value); }
 		public void ApplyShortcutSet(object arg1) => Record(nameof(ApplyShortcutSet));
 		public Books Books => Get<Books>();
-		public idNothingEnum ChangeGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public idNothingEnum ChangeGrepPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public idNothingEnum ChangeObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public idNothingEnum ChangeTextPreferences { get => Get<idNothingEnum>(); set => Set(value); }
+		public dynamic ChangeGlyphPreferences { get => Get<object>(); set => Set((object)value); }
+		public dynamic ChangeGrepPreferences { get => Get<object>(); set => Set((object)value); }
+		public dynamic ChangeObjectPreferences { get => Get<object>(); set => Set((object)value); }
+		public dynamic ChangeTextPreferences { get => Get<object>(); set => Set((object)value); }
 		public CharacterStyles CharacterStyles => Get<CharacterStyles>();
 		public Colors Colors => Get<Colors>();
 		public DocumentPreference DocumentPreferences => Get<DocumentPreference>();
 		public DocumentPresets DocumentPresets => Get<DocumentPresets>();
 		public Documents Documents => Get<Documents>();
-		public idNothingEnum FindChangeGrepOptions { get => Get<idNothingEnum>(); set => Set(value); }
-		public dynamic FindChangeObjectOptions { get => Get<object>(); set => Set((object)value); }
-		public dynamic FindChangeTextOptions { get => Get<object>(); set => Set((object)value); }
-		public idNothingEnum FindGlyphPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public dynamic FindGrepPreferences { get => Get<object>(); set => Set((object)value); }
+		public dynamic FindChangeGrepOptions { get => Get<object>(); set => Set((object)value); }
+		public dynamic FindGlyphPreferences { get => Get<object>(); set => Set((object)value); }
 		public object FindKeyStrings(string arg1) => Call<object>(nameof(FindKeyStrings));
-		public idNothingEnum FindObjectPreferences { get => Get<idNothingEnum>(); set => Set(value); }
-		public dynamic FindTextPreferences { get => Get<object>(); set => Set((object)value); }
+		public dynamic FindObjectPreferences { get => Get<object>(); set => Set((object)value); }
 		public Fonts Fonts => Get<Fonts>();
 		public JPEGExportPreference JPEGExportPreferences => Get<JPEGExportPreference>();
 		public Libraries Libraries => Get<Libraries>();
-		public bool ModalState => Get<bool>();
+		public bool ModalState { get => Get<bool>(); set => Set(value); }
 		public ObjectStyles ObjectStyles => Get<ObjectStyles>();
 		public PDFExportPreference PDFExportPreferences => Get<PDFExportPreference>();
 		public PDFPlacePreference PDFPlacePreferences => Get<PDFPlacePreference>();
@@ -39,7 +35,7 @@ namespace InDesign
 		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public void PublishTerminology(double arg1) => Record(nameof(PublishTerminology));
 		public ScriptPreference ScriptPreferences => Get<ScriptPreference>();
-		public dynamic Selection => Get<object>();
+		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
 		public Swatches Swatches => Get<Swatches>();
 		public TaggedTextExportPreference TaggedTextExportPreferences => Get<TaggedTextExportPreference>();
 		public TaggedTextImportPreference TaggedTextImportPreferences => Get<TaggedTextImportPreference>();

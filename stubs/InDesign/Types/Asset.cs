@@ -4,13 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Asset : ModelObject
 	{
-		public dynamic AssetType => Get<object>();
-		public dynamic Date => Get<object>();
+		public dynamic AssetType { get => Get<object>(); set => Set((object)value); }
+		public dynamic Date { get => Get<object>(); set => Set((object)value); }
 		public string Description { get => Get<string>(); set => Set(value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public string Name { get => Get<string>(); set => Set(value); }
 		public object PlaceAsset(Document arg1) => Call<object>(nameof(PlaceAsset));
-		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
+		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 	}
 }

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class BaselineFrameGridOption : ModelObject
 	{
-		public dynamic BaselineFrameGridColor => Get<object>();
+		public dynamic BaselineFrameGridColor { get => Get<object>(); set => Set((object)value); }
 		public double BaselineFrameGridIncrement { get => Get<double>(); set => Set(value); }
 		public idBaselineFrameGridRelativeOption BaselineFrameGridRelativeOption { get => Get<idBaselineFrameGridRelativeOption>(); set => Set(value); }
 		public double StartingOffsetForBaselineFrameGrid { get => Get<double>(); set => Set(value); }

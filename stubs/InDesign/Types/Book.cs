@@ -7,13 +7,13 @@ namespace InDesign
 		public bool AutomaticPagination { get => Get<bool>(); set => Set(value); }
 		public BookContents BookContents => Get<BookContents>();
 		public void Close(idSaveOptions arg1, string arg2, string arg3, bool arg4) => Record(nameof(Close));
-		public string FilePath => Get<string>();
-		public string FullName => Get<string>();
-		public dynamic Modified => Get<object>();
-		public string Name => Get<string>();
+		public string FilePath { get => Get<string>(); set => Set(value); }
+		public string FullName { get => Get<string>(); set => Set(value); }
+		public bool Modified { get => Get<bool>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
 		public void Save(object arg1 = null, object arg2 = null, bool arg3 = default) => Record(nameof(Save));
-		public dynamic Saved => Get<object>();
-		public dynamic StyleSourceDocument => Get<object>();
+		public dynamic Saved { get => Get<object>(); set => Set((object)value); }
+		public dynamic StyleSourceDocument { get => Get<object>(); set => Set((object)value); }
 		public object UpdateAllNumbers() => Call<object>(nameof(UpdateAllNumbers));
 	}
 }

@@ -4,9 +4,9 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Bullet : ModelObject
 	{
-		public dynamic BulletsFont => Get<object>();
-		public dynamic BulletsFontStyle => Get<object>();
-		public dynamic CharacterType => Get<object>();
-		public dynamic CharacterValue => Get<object>();
+		public dynamic BulletsFont { get => Get<object>(); set => Set((object)value); }
+		public dynamic BulletsFontStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterType { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterValue { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,23 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class CellStyle : ModelObject
 	{
-		public dynamic AppliedParagraphStyle => Get<object>();
-		public dynamic BasedOn => Get<object>();
-		public dynamic BottomInset => Get<object>();
-		public dynamic FillColor => Get<object>();
-		public dynamic FillTint => Get<object>();
-		public dynamic FirstBaselineOffset => Get<object>();
-		public dynamic LeftInset => Get<object>();
-		public dynamic MinimumFirstBaselineOffset => Get<object>();
-		public string Name => Get<string>();
-		public dynamic OverprintFill => Get<object>();
-		public dynamic ParagraphSpacingLimit => Get<object>();
-		public dynamic RightInset => Get<object>();
-		public dynamic RotationAngle => Get<object>();
-		public dynamic TextBottomInset => Get<object>();
-		public dynamic TextLeftInset => Get<object>();
-		public dynamic TextRightInset => Get<object>();
-		public dynamic TextTopInset => Get<object>();
-		public dynamic VerticalJustification => Get<object>();
+		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic BasedOn { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic FillTint { get => Get<object>(); set => Set((object)value); }
+		public dynamic FirstBaselineOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic LeftInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumFirstBaselineOffset { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic OverprintFill { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphSpacingLimit { get => Get<object>(); set => Set((object)value); }
+		public dynamic RightInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic RotationAngle { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextBottomInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextLeftInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextRightInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextTopInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalJustification { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -5,19 +5,19 @@ namespace InDesign
 	public partial class Change : ModelObject
 	{
 		public void Accept() => Record(nameof(Accept));
-		public dynamic ChangeType => Get<object>();
+		public dynamic ChangeType { get => Get<object>(); set => Set((object)value); }
 		public Characters Characters => Get<Characters>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
 		public Lines Lines => Get<Lines>();
 		public Paragraphs Paragraphs => Get<Paragraphs>();
-		public dynamic StoryOffset => Get<object>();
+		public dynamic StoryOffset { get => Get<object>(); set => Set((object)value); }
 		public TextColumns TextColumns => Get<TextColumns>();
 		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
-		public dynamic TextVariableInstances => Get<object>();
+		public dynamic TextVariableInstances { get => Get<object>(); set => Set((object)value); }
 		public Texts Texts => Get<Texts>();
-		public string UserName => Get<string>();
+		public string UserName { get => Get<string>(); set => Set(value); }
 		public Words Words => Get<Words>();
 	}
 }

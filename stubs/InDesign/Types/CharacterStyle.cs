@@ -5,29 +5,28 @@ namespace InDesign
 	public partial class CharacterStyle : ModelObject
 	{
 		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
-		public dynamic AppliedLanguage => Get<object>();
-		public CharacterStyle BasedOn { get => Get<CharacterStyle>(); set => Set(value); }
+		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
 		public int BaselineShift { get => Get<int>(); set => Set(value); }
-		public dynamic Capitalization => Get<object>();
-		public dynamic CharacterAlignment => Get<object>();
-		public dynamic CharacterDirection => Get<object>();
-		public dynamic DigitsType => Get<object>();
+		public dynamic Capitalization { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
+		public dynamic DigitsType { get => Get<object>(); set => Set((object)value); }
 		public CharacterStyle Duplicate() => Duplicated<CharacterStyle>();
 		public idNothingEnum FillColor { get => Get<idNothingEnum>(); set => Set(value); }
-		public dynamic FontStyle => Get<object>();
+		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
 		public int HorizontalScale { get => Get<int>(); set => Set(value); }
-		public dynamic Imported => Get<object>();
-		public dynamic KerningMethod => Get<object>();
-		public dynamic Leading => Get<object>();
+		public dynamic Imported { get => Get<object>(); set => Set((object)value); }
+		public dynamic KerningMethod { get => Get<object>(); set => Set((object)value); }
+		public dynamic Leading { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
-		public dynamic NoBreak => Get<object>();
+		public dynamic NoBreak { get => Get<object>(); set => Set((object)value); }
 		public double PointSize { get => Get<double>(); set => Set(value); }
-		public dynamic Position => Get<object>();
-		public dynamic StrikeThru => Get<object>();
+		public dynamic Position { get => Get<object>(); set => Set((object)value); }
+		public dynamic StrikeThru { get => Get<object>(); set => Set((object)value); }
 		public idNothingEnum StrokeColor { get => Get<idNothingEnum>(); set => Set(value); }
 		public string ToString() => Call<string>(nameof(ToString));
-		public dynamic Tracking => Get<object>();
-		public dynamic Underline => Get<object>();
-		public dynamic VerticalScale => Get<object>();
+		public dynamic Tracking { get => Get<object>(); set => Set((object)value); }
+		public dynamic Underline { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
 	}
 }

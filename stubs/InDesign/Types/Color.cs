@@ -6,9 +6,9 @@ namespace InDesign
 	{
 		public string ColorName() => Call<string>(nameof(ColorName));
 		public double[] ColorValue { get => Get<double[]>(); set => Set(value); }
-		public dynamic Model => Get<object>();
+		public dynamic Model { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
-		public dynamic ParentColorGroup => Get<object>();
+		public dynamic ParentColorGroup { get => Get<object>(); set => Set((object)value); }
 		public idColorSpace Space { get => Get<idColorSpace>(); set => Set(value); }
 	}
 }

@@ -6,10 +6,10 @@ namespace InDesign
 	{
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic IndicatorColor => Get<object>();
-		public dynamic IndicatorMethod => Get<object>();
-		public string Name => Get<string>();
-		public dynamic UnderlineIndicatorAppearance => Get<object>();
+		public dynamic IndicatorColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic IndicatorMethod { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic UnderlineIndicatorAppearance { get => Get<object>(); set => Set((object)value); }
 		public bool Visible { get => Get<bool>(); set => Set(value); }
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Conditions : ObjectCollection<Condition>
 	{
-
+		public Condition Add(object WithProperties = null) => AddNew(new Condition());
 	}
 }

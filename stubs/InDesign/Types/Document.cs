@@ -4,16 +4,14 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Document : ModelObject
 	{
-		public dynamic ActiveLayer => Get<object>();
+		public dynamic ActiveLayer { get => Get<object>(); set => Set((object)value); }
 		public EventListener AddEventListener(string arg1, string arg2, bool arg3) => Call<EventListener>(nameof(AddEventListener));
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
 		public ParagraphStyles AllParagraphStyles => Get<ParagraphStyles>();
 		public CJKGridPreference CJKGridPreferences => Get<CJKGridPreference>();
 		public CharacterStyles CharacterStyles => Get<CharacterStyles>();
 		public Colors Colors => Get<Colors>();
 		public Conditions Conditions => Get<Conditions>();
-		public bool Converted => Get<bool>();
+		public bool Converted { get => Get<bool>(); set => Set(value); }
 		public DocumentPreference DocumentPreferences => Get<DocumentPreference>();
 		public void EnsureLayerExists(string arg1, bool arg2) => Record(nameof(EnsureLayerExists));
 		public EventListeners EventListeners => Get<EventListeners>();
@@ -23,8 +21,8 @@ namespace InDesign
 		public GridPreference GridPreferences => Get<GridPreference>();
 		public Groups Groups => Get<Groups>();
 		public void ImportStyles(idImportFormat arg1, string arg2, idGlobalClashResolutionStrategy arg3) => Record(nameof(ImportStyles));
-		public dynamic Indexes => Get<object>();
-		public dynamic Languages => Get<object>();
+		public dynamic Indexes { get => Get<object>(); set => Set((object)value); }
+		public dynamic Languages { get => Get<object>(); set => Set((object)value); }
 		public Layers Layers => Get<Layers>();
 		public LayoutWindows LayoutWindows => Get<LayoutWindows>();
 		public Links Links => Get<Links>();
@@ -32,6 +30,7 @@ namespace InDesign
 		public void LoadSwatches(string arg1) => Record(nameof(LoadSwatches));
 		public MarginPreference MarginPreferences => Get<MarginPreference>();
 		public MasterSpreads MasterSpreads => Get<MasterSpreads>();
+		public NamedGrids NamedGrids => Get<NamedGrids>();
 		public MetadataPreference MetadataPreferences => Get<MetadataPreference>();
 		public ObjectStyles ObjectStyles => Get<ObjectStyles>();
 		public PageItems PageItems => Get<PageItems>();
@@ -40,14 +39,14 @@ namespace InDesign
 		public PreflightOption PreflightOptions => Get<PreflightOption>();
 		public void RemoveEventListener(string arg1, string arg2) => Record(nameof(RemoveEventListener));
 		public void RepeatedlySave() => Record(nameof(RepeatedlySave));
-		public dynamic Sections => Get<object>();
-		public void Select(object arg1, idSelectionOptions arg2) => Record(nameof(Select));
-		public dynamic Selection => Get<object>();
+		public dynamic Sections { get => Get<object>(); set => Set((object)value); }
+		public void Select(object SelectableItems, object ExistingSelection = null) => Record(nameof(Select));
+		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
 		public void SetDefaultParaDirection(object arg1) => Record(nameof(SetDefaultParaDirection));
 		public Spreads Spreads => Get<Spreads>();
 		public Stories Stories => Get<Stories>();
 		public StoryPreference StoryPreferences => Get<StoryPreference>();
-		public dynamic StoryWindows => Get<object>();
+		public dynamic StoryWindows { get => Get<object>(); set => Set((object)value); }
 		public StrokeStyles StrokeStyles => Get<StrokeStyles>();
 		public Swatches Swatches => Get<Swatches>();
 		public TextDefault TextDefaults => Get<TextDefault>();
@@ -56,8 +55,8 @@ namespace InDesign
 		public TextPreference TextPreferences => Get<TextPreference>();
 		public TextVariables TextVariables => Get<TextVariables>();
 		public void Undo() => Record(nameof(Undo));
-		public dynamic UndoHistory => Get<object>();
-		public dynamic UndoName => Get<object>();
+		public dynamic UndoHistory { get => Get<object>(); set => Set((object)value); }
+		public dynamic UndoName { get => Get<object>(); set => Set((object)value); }
 		public ViewPreference ViewPreferences => Get<ViewPreference>();
 		public Windows Windows => Get<Windows>();
 		public object[] ZeroPoint { get => Get<object[]>(); set => Set(value); }

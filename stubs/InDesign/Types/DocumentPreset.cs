@@ -4,33 +4,33 @@ namespace InDesign
 	[System.Serializable]
 	public partial class DocumentPreset : ModelObject
 	{
-		public dynamic Bottom => Get<object>();
-		public dynamic ColumnCount => Get<object>();
-		public dynamic ColumnGutter => Get<object>();
+		public dynamic Bottom { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColumnCount { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColumnGutter { get => Get<object>(); set => Set((object)value); }
 		public bool CreatePrimaryTextFrame { get => Get<bool>(); set => Set(value); }
-		public dynamic DocumentBleedBottomOffset => Get<object>();
-		public dynamic DocumentBleedInsideOrLeftOffset => Get<object>();
-		public dynamic DocumentBleedOutsideOrRightOffset => Get<object>();
-		public dynamic DocumentBleedTopOffset => Get<object>();
-		public dynamic DocumentBleedUniformSize => Get<object>();
-		public dynamic DocumentSlugUniformSize => Get<object>();
+		public dynamic DocumentBleedBottomOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentBleedInsideOrLeftOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentBleedOutsideOrRightOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentBleedTopOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentBleedUniformSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentSlugUniformSize { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public bool FacingPages { get => Get<bool>(); set => Set(value); }
-		public dynamic Intent => Get<object>();
-		public dynamic Left => Get<object>();
-		public string Name => Get<string>();
-		public dynamic PageHeight => Get<object>();
-		public dynamic PageOrientation => Get<object>();
-		public dynamic PageSize => Get<object>();
-		public dynamic PageWidth => Get<object>();
-		public dynamic PagesPerDocument => Get<object>();
-		public dynamic Right => Get<object>();
-		public dynamic SlugBottomOffset => Get<object>();
-		public dynamic SlugInsideOrLeftOffset => Get<object>();
-		public dynamic SlugRightOrOutsideOffset => Get<object>();
-		public dynamic SlugTopOffset => Get<object>();
-		public dynamic StartPageNumber => Get<object>();
-		public dynamic Top => Get<object>();
+		public dynamic Intent { get => Get<object>(); set => Set((object)value); }
+		public dynamic Left { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic PageHeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageOrientation { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageWidth { get => Get<object>(); set => Set((object)value); }
+		public dynamic PagesPerDocument { get => Get<object>(); set => Set((object)value); }
+		public dynamic Right { get => Get<object>(); set => Set((object)value); }
+		public dynamic SlugBottomOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic SlugInsideOrLeftOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic SlugRightOrOutsideOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic SlugTopOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic StartPageNumber { get => Get<object>(); set => Set((object)value); }
+		public dynamic Top { get => Get<object>(); set => Set((object)value); }
 	}
 }

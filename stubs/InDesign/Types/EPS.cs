@@ -4,7 +4,5 @@ namespace InDesign
 	[System.Serializable]
 	public partial class EPS : Graphic
 	{
-		public dynamic GeometricBounds => Get<object>();
-		public Link ItemLink => Get<Link>();
 	}
 }

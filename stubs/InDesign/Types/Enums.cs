@@ -1,5 +1,5 @@
 // Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
-// Values are plain ordinals, except where the program relies on the host's numbers (see EnumValues.cs).
+// Values are plain ordinals, except where the program relies on the host's numbers.
 namespace InDesign
 {
 	public enum idAnchorPoint
@@ -25,6 +25,7 @@ namespace InDesign
 
 	public enum idAnchoredRelativeTo
 	{
+		idAnchorLocation = 4,
 		idColumnEdge = 1,
 		idPageMargins = 2,
 		idTextFrame = 3,
@@ -232,7 +233,9 @@ namespace InDesign
 
 	public enum idLinkStatus
 	{
+		idLinkMissing = 2,
 		idLinkOutOfDate = 1,
+		idNormal = 3,
 	}
 
 	public enum idListAlignment
@@ -342,6 +345,7 @@ namespace InDesign
 		idAll = 1,
 		idCharacterOnly = 2,
 		idOverrideAll = 3,
+		idParagraphOnly = 4,
 	}
 
 	public enum idPDFCrop
@@ -394,6 +398,7 @@ namespace InDesign
 
 	public enum idParagraphDirectionOptions
 	{
+		idLeftToRightDirection = 2,
 		idRightToLeftDirection = 1,
 	}
 
@@ -707,6 +712,7 @@ namespace InDesign
 
 	public enum idVerticallyRelativeTo
 	{
+		idAnchorLocation = 5,
 		idColumnEdge = 1,
 		idLineBaseline = 2,
 		idPageMargins = 3,

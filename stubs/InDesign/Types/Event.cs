@@ -4,14 +4,14 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Event : ModelObject
 	{
-		public dynamic Bubbles => Get<object>();
-		public dynamic Cancelable => Get<object>();
-		public dynamic CurrentTarget => Get<object>();
-		public dynamic DefaultPrevented => Get<object>();
-		public dynamic EventPhase => Get<object>();
-		public dynamic EventType => Get<object>();
-		public dynamic PropagationStopped => Get<object>();
-		public dynamic Target => Get<object>();
-		public dynamic TimeStamp => Get<object>();
+		public dynamic Bubbles { get => Get<object>(); set => Set((object)value); }
+		public dynamic Cancelable { get => Get<object>(); set => Set((object)value); }
+		public dynamic CurrentTarget { get => Get<object>(); set => Set((object)value); }
+		public dynamic DefaultPrevented { get => Get<object>(); set => Set((object)value); }
+		public dynamic EventPhase { get => Get<object>(); set => Set((object)value); }
+		public dynamic EventType { get => Get<object>(); set => Set((object)value); }
+		public dynamic PropagationStopped { get => Get<object>(); set => Set((object)value); }
+		public dynamic Target { get => Get<object>(); set => Set((object)value); }
+		public dynamic TimeStamp { get => Get<object>(); set => Set((object)value); }
 	}
 }

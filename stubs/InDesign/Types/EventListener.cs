@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class EventListener : ModelObject
 	{
-		public dynamic EventType => Get<object>();
-		public dynamic Handler => Get<object>();
+		public dynamic EventType { get => Get<object>(); set => Set((object)value); }
+		public dynamic Handler { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 	}
 }

@@ -5,7 +5,7 @@ namespace InDesign
 	public partial class FindChangeTextOption : ModelObject
 	{
 		public bool CaseSensitive { get => Get<bool>(); set => Set(value); }
-		public dynamic IgnoreDiacritics => Get<object>();
+		public dynamic IgnoreDiacritics { get => Get<object>(); set => Set((object)value); }
 		public bool SearchBackwards { get => Get<bool>(); set => Set(value); }
 		public bool WholeWord { get => Get<bool>(); set => Set(value); }
 	}

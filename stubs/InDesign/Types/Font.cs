@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Font : ModelObject
 	{
-		public dynamic AllowPrinting => Get<object>();
-		public string FontFamily => Get<string>();
-		public string FontStyleName => Get<string>();
-		public string FontStyleNameNative => Get<string>();
-		public dynamic FontType => Get<object>();
-		public string FullName => Get<string>();
-		public string FullNameNative => Get<string>();
-		public string Location => Get<string>();
-		public string Name => Get<string>();
-		public string PlatformName => Get<string>();
-		public dynamic PostScriptName => Get<object>();
-		public dynamic RestrictedPrinting => Get<object>();
-		public idFontStatus Status => Get<idFontStatus>();
+		public dynamic AllowPrinting { get => Get<object>(); set => Set((object)value); }
+		public string FontFamily { get => Get<string>(); set => Set(value); }
+		public string FontStyleName { get => Get<string>(); set => Set(value); }
+		public string FontStyleNameNative { get => Get<string>(); set => Set(value); }
+		public dynamic FontType { get => Get<object>(); set => Set((object)value); }
+		public string FullName { get => Get<string>(); set => Set(value); }
+		public string FullNameNative { get => Get<string>(); set => Set(value); }
+		public string Location { get => Get<string>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public string PlatformName { get => Get<string>(); set => Set(value); }
+		public dynamic PostScriptName { get => Get<object>(); set => Set((object)value); }
+		public dynamic RestrictedPrinting { get => Get<object>(); set => Set((object)value); }
+		public idFontStatus Status { get => Get<idFontStatus>(); set => Set(value); }
 	}
 }

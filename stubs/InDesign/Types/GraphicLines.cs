@@ -2,8 +2,9 @@
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class GraphicLines : ObjectCollection<GraphicLine>
+	public partial class GraphicLines : PageItemCollection<GraphicLine>
 	{
-		public GraphicLine Add(object arg1, idLocationOptions arg2, object arg3) => AddNew(new GraphicLine());
+		public GraphicLine Add(object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null, object WithProperties = null) =>
+			Added(new GraphicLine(), Layer);
 	}
 }

@@ -2,7 +2,7 @@
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class Graphics : ObjectCollection<object>
+	public partial class Graphics : PageItemCollection<Graphic>
 	{
 
 	}

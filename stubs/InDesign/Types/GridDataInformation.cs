@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GridDataInformation : ModelObject
 	{
-		public dynamic AppliedFont => Get<object>();
-		public dynamic CharacterAki => Get<object>();
-		public dynamic CharacterAlignment => Get<object>();
-		public dynamic CharacterCountLocation => Get<object>();
-		public dynamic CharacterCountSize => Get<object>();
-		public dynamic FontStyle => Get<object>();
-		public dynamic GridAlignment => Get<object>();
-		public dynamic GridView => Get<object>();
-		public dynamic HorizontalScale => Get<object>();
-		public dynamic LineAki => Get<object>();
-		public dynamic LineAlignment => Get<object>();
-		public dynamic PointSize => Get<object>();
-		public dynamic VerticalScale => Get<object>();
+		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterAki { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterCountLocation { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterCountSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic GridAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic GridView { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic LineAki { get => Get<object>(); set => Set((object)value); }
+		public dynamic LineAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic PointSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,19 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class GridPreference : ModelObject
 	{
-		public dynamic BaselineColor => Get<object>();
+		public dynamic BaselineColor { get => Get<object>(); set => Set((object)value); }
 		public double BaselineDivision { get => Get<double>(); set => Set(value); }
 		public idBaselineGridRelativeOption BaselineGridRelativeOption { get => Get<idBaselineGridRelativeOption>(); set => Set(value); }
-		public dynamic BaselineGridShown => Get<object>();
+		public dynamic BaselineGridShown { get => Get<object>(); set => Set((object)value); }
 		public double BaselineStart { get => Get<double>(); set => Set(value); }
-		public dynamic BaselineViewThreshold => Get<object>();
-		public dynamic DocumentGridShown => Get<object>();
-		public dynamic DocumentGridSnapto => Get<object>();
-		public dynamic GridColor => Get<object>();
-		public dynamic GridsInBack => Get<object>();
-		public dynamic HorizontalGridSubdivision => Get<object>();
-		public dynamic HorizontalGridlineDivision => Get<object>();
-		public dynamic VerticalGridSubdivision => Get<object>();
-		public dynamic VerticalGridlineDivision => Get<object>();
+		public dynamic BaselineViewThreshold { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentGridShown { get => Get<object>(); set => Set((object)value); }
+		public dynamic DocumentGridSnapto { get => Get<object>(); set => Set((object)value); }
+		public dynamic GridColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic GridsInBack { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalGridSubdivision { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalGridlineDivision { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalGridSubdivision { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalGridlineDivision { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -1,9 +1,21 @@
 // Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+using System.Linq;
+
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class Groups : ObjectCollection<Group>
+	public partial class Groups : PageItemCollection<Group>
 	{
-		public Group Add(object[] arg1) => AddNew(new Group());
+		/// <summary>A new group of the given page items, which move into it.</summary>
+		public Group Add(object GroupItems, object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null, object WithProperties = null)
+		{
+			var group = Added(new Group(), Layer);
+			foreach (var item in ((System.Collections.IEnumerable)GroupItems).OfType<PageItem>())
+			{
+				item.Container?.Remove(item);
+				PageItemTree.StoreFor(group, item.GetType()).Adopt(item);
+			}
+			return group;
+		}
 	}
 }

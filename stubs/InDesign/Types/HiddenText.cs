@@ -9,9 +9,9 @@ namespace InDesign
 		public Events Events => Get<Events>();
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
 		public Lines Lines => Get<Lines>();
-		public string Name => Get<string>();
+		public string Name { get => Get<string>(); set => Set(value); }
 		public Paragraphs Paragraphs => Get<Paragraphs>();
-		public InsertionPoint StoryOffset => Get<InsertionPoint>();
+		public InsertionPoint StoryOffset { get => Get<InsertionPoint>(); set => Set(value); }
 		public TextColumns TextColumns => Get<TextColumns>();
 		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
 		public Texts Texts => Get<Texts>();

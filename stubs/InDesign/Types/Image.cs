@@ -4,9 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Image : Graphic
 	{
-		public double[] GeometricBounds { get => Get<double[]>(); set => Set(value); }
-		public Link ItemLink => Get<Link>();
-		public dynamic Profile => Get<object>();
-		public dynamic Space => Get<object>();
+		public dynamic Profile { get => Get<object>(); set => Set((object)value); }
+		public dynamic Space { get => Get<object>(); set => Set((object)value); }
 	}
 }

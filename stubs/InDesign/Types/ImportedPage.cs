@@ -4,9 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ImportedPage : Graphic
 	{
-		public dynamic GeometricBounds => Get<object>();
-		public dynamic ImportedPageCrop => Get<object>();
-		public Link ItemLink => Get<Link>();
-		public dynamic PageNumber => Get<object>();
+		public dynamic ImportedPageCrop { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageNumber { get => Get<object>(); set => Set((object)value); }
 	}
 }

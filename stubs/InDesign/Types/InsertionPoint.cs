@@ -4,26 +4,5 @@ namespace InDesign
 	[System.Serializable]
 	public partial class InsertionPoint : TextRange
 	{
-		public dynamic AlignToBaseline => Get<object>();
-		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic AppliedNestedStyles => Get<object>();
-		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic AutoLeading => Get<object>();
-		public dynamic Capitalization => Get<object>();
-		public dynamic CharacterAlignment => Get<object>();
-		public dynamic CharacterRotation => Get<object>();
-		public dynamic DesiredGlyphScaling => Get<object>();
-		public dynamic DesiredWordSpacing => Get<object>();
-		public dynamic Leading => Get<object>();
-		public int Length => Get<int>();
-		public dynamic MaximumGlyphScaling => Get<object>();
-		public dynamic MaximumWordSpacing => Get<object>();
-		public dynamic MinimumGlyphScaling => Get<object>();
-		public dynamic MinimumWordSpacing => Get<object>();
-		public dynamic NoBreak { get => Get<object>(); set => Set((object)value); }
-		public dynamic PointSize => Get<object>();
-		public dynamic Position => Get<object>();
-		public dynamic TextVariableInstances => Get<object>();
-		public dynamic Tracking => Get<object>();
 	}
 }

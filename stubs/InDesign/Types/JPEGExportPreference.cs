@@ -4,18 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class JPEGExportPreference : ModelObject
 	{
-		public dynamic AntiAlias => Get<object>();
-		public dynamic EmbedColorProfile => Get<object>();
+		public dynamic AntiAlias { get => Get<object>(); set => Set((object)value); }
+		public dynamic EmbedColorProfile { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic ExportResolution => Get<object>();
-		public dynamic ExportingSpread => Get<object>();
-		public dynamic JPEGExportRange => Get<object>();
-		public dynamic JPEGQuality => Get<object>();
-		public dynamic JPEGRenderingStyle => Get<object>();
-		public dynamic JpegColorSpace => Get<object>();
-		public dynamic PageString => Get<object>();
-		public dynamic SimulateOverprint => Get<object>();
-		public dynamic UseDocumentBleeds => Get<object>();
+		public dynamic ExportResolution { get => Get<object>(); set => Set((object)value); }
+		public dynamic ExportingSpread { get => Get<object>(); set => Set((object)value); }
+		public dynamic JPEGExportRange { get => Get<object>(); set => Set((object)value); }
+		public dynamic JPEGQuality { get => Get<object>(); set => Set((object)value); }
+		public dynamic JPEGRenderingStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic JpegColorSpace { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageString { get => Get<object>(); set => Set((object)value); }
+		public dynamic SimulateOverprint { get => Get<object>(); set => Set((object)value); }
+		public dynamic UseDocumentBleeds { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,10 +4,10 @@ namespace InDesign
 	[System.Serializable]
 	public partial class KinsokuTable : ModelObject
 	{
-		public dynamic CantBeSeparatedChars => Get<object>();
-		public dynamic CantBeginLineChars => Get<object>();
-		public dynamic CantEndLineChars => Get<object>();
-		public dynamic HangingPunctuationChars => Get<object>();
-		public string Name => Get<string>();
+		public dynamic CantBeSeparatedChars { get => Get<object>(); set => Set((object)value); }
+		public dynamic CantBeginLineChars { get => Get<object>(); set => Set((object)value); }
+		public dynamic CantEndLineChars { get => Get<object>(); set => Set((object)value); }
+		public dynamic HangingPunctuationChars { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
 	}
 }

@@ -4,17 +4,17 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LanguageWithVendors : ModelObject
 	{
-		public dynamic DictionaryPaths => Get<object>();
-		public dynamic DoubleQuotes => Get<object>();
+		public dynamic DictionaryPaths { get => Get<object>(); set => Set((object)value); }
+		public dynamic DoubleQuotes { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic HyphenationVendor => Get<object>();
-		public dynamic HyphenationVendorList => Get<object>();
-		public string IcuLocaleName => Get<string>();
-		public string Name => Get<string>();
-		public dynamic SingleQuotes => Get<object>();
-		public dynamic SpellingVendor => Get<object>();
-		public dynamic SpellingVendorList => Get<object>();
-		public dynamic ThesaurusVendor => Get<object>();
+		public dynamic HyphenationVendor { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenationVendorList { get => Get<object>(); set => Set((object)value); }
+		public string IcuLocaleName { get => Get<string>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic SingleQuotes { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpellingVendor { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpellingVendorList { get => Get<object>(); set => Set((object)value); }
+		public dynamic ThesaurusVendor { get => Get<object>(); set => Set((object)value); }
 	}
 }

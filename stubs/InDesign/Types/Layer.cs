@@ -4,21 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Layer : ModelObject
 	{
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic GraphicLines => Get<object>();
+		public dynamic GraphicLines { get => Get<object>(); set => Set((object)value); }
 		public Groups Groups => Get<Groups>();
-		public dynamic IgnoreWrap => Get<object>();
-		public dynamic Locked => Get<object>();
+		public dynamic IgnoreWrap { get => Get<object>(); set => Set((object)value); }
+		public dynamic Locked { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public PageItems PageItems => Get<PageItems>();
 		public Polygons Polygons => Get<Polygons>();
-		public dynamic Printable => Get<object>();
+		public dynamic Printable { get => Get<object>(); set => Set((object)value); }
 		public Rectangles Rectangles => Get<Rectangles>();
-		public dynamic SplineItems => Get<object>();
+		public dynamic SplineItems { get => Get<object>(); set => Set((object)value); }
 		public TextFrames TextFrames => Get<TextFrames>();
-		public dynamic Visible => Get<object>();
+		public dynamic Visible { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Layers : ObjectCollection<Layer>
 	{
-
+		public Layer Add(object WithProperties = null) => AddNew(new Layer());
 	}
 }

@@ -4,12 +4,12 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LayoutGridDataInformation : ModelObject
 	{
-		public dynamic AppliedFont => Get<object>();
-		public dynamic CharacterAki => Get<object>();
-		public dynamic FontStyle => Get<object>();
-		public dynamic HorizontalScale => Get<object>();
-		public dynamic LineAki => Get<object>();
-		public dynamic PointSize => Get<object>();
-		public dynamic VerticalScale => Get<object>();
+		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterAki { get => Get<object>(); set => Set((object)value); }
+		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic LineAki { get => Get<object>(); set => Set((object)value); }
+		public dynamic PointSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
 	}
 }

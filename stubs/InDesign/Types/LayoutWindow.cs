@@ -4,23 +4,23 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LayoutWindow : ModelObject
 	{
-		public dynamic ActiveLayer => Get<object>();
+		public dynamic ActiveLayer { get => Get<object>(); set => Set((object)value); }
 		public Page ActivePage { get => Get<Page>(); set => Set(value); }
-		public dynamic ActiveSpread => Get<object>();
-		public dynamic Bounds => Get<object>();
-		public string Name => Get<string>();
-		public dynamic OverprintPreview => Get<object>();
-		public dynamic PreserveColorNumbers => Get<object>();
-		public dynamic ProofingProfile => Get<object>();
-		public dynamic ProofingType => Get<object>();
-		public dynamic ScreenMode => Get<object>();
-		public dynamic Selection => Get<object>();
-		public dynamic SelectionKeyObject => Get<object>();
-		public dynamic SimulateInkBlack => Get<object>();
-		public dynamic SimulatePaperWhite => Get<object>();
+		public dynamic ActiveSpread { get => Get<object>(); set => Set((object)value); }
+		public dynamic Bounds { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic OverprintPreview { get => Get<object>(); set => Set((object)value); }
+		public dynamic PreserveColorNumbers { get => Get<object>(); set => Set((object)value); }
+		public dynamic ProofingProfile { get => Get<object>(); set => Set((object)value); }
+		public dynamic ProofingType { get => Get<object>(); set => Set((object)value); }
+		public dynamic ScreenMode { get => Get<object>(); set => Set((object)value); }
+		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
+		public dynamic SelectionKeyObject { get => Get<object>(); set => Set((object)value); }
+		public dynamic SimulateInkBlack { get => Get<object>(); set => Set((object)value); }
+		public dynamic SimulatePaperWhite { get => Get<object>(); set => Set((object)value); }
 		public dynamic TransformReferencePoint { get => Get<object>(); set => Set((object)value); }
-		public dynamic ViewDisplaySetting => Get<object>();
+		public dynamic ViewDisplaySetting { get => Get<object>(); set => Set((object)value); }
 		public void Zoom(idZoomOptions arg1) => Record(nameof(Zoom));
-		public dynamic ZoomPercentage => Get<object>();
+		public dynamic ZoomPercentage { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -8,9 +8,9 @@ namespace InDesign
 		public void Close() => Record(nameof(Close));
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public string FilePath => Get<string>();
-		public string FullName => Get<string>();
-		public string Name => Get<string>();
+		public string FilePath { get => Get<string>(); set => Set(value); }
+		public string FullName { get => Get<string>(); set => Set(value); }
+		public string Name { get => Get<string>(); set => Set(value); }
 		public Asset Store(object arg1) => Call<Asset>(nameof(Store));
 	}
 }

@@ -4,13 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class LibraryPanel : ModelObject
 	{
-		public dynamic AssociatedLibrary => Get<object>();
+		public dynamic AssociatedLibrary { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public string Name => Get<string>();
-		public dynamic Selection => Get<object>();
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
 		public dynamic SortOrder { get => Get<object>(); set => Set((object)value); }
-		public dynamic View => Get<object>();
-		public dynamic Visible => Get<object>();
+		public dynamic View { get => Get<object>(); set => Set((object)value); }
+		public dynamic Visible { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,19 +4,19 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Link : ModelObject
 	{
-		public dynamic AssetID => Get<object>();
-		public dynamic AssetURL => Get<object>();
-		public dynamic Edited => Get<object>();
-		public dynamic EditingState => Get<object>();
-		public dynamic FilePath => Get<object>();
-		public dynamic LinkType => Get<object>();
+		public dynamic AssetID { get => Get<object>(); set => Set((object)value); }
+		public dynamic AssetURL { get => Get<object>(); set => Set((object)value); }
+		public dynamic Edited { get => Get<object>(); set => Set((object)value); }
+		public dynamic EditingState { get => Get<object>(); set => Set((object)value); }
+		public dynamic FilePath { get => Get<object>(); set => Set((object)value); }
+		public dynamic LinkType { get => Get<object>(); set => Set((object)value); }
 		public Links Links => Get<Links>();
-		public string Name => Get<string>();
-		public dynamic Needed => Get<object>();
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic Needed { get => Get<object>(); set => Set((object)value); }
 		public Preferences Preferences => Get<Preferences>();
-		public string Size => Get<string>();
-		public idLinkStatus Status => Get<idLinkStatus>();
+		public string Size { get => Get<string>(); set => Set(value); }
+		public idLinkStatus Status { get => Get<idLinkStatus>(); set => Set(value); }
 		public void Update() => Record(nameof(Update));
-		public dynamic VersionState => Get<object>();
+		public dynamic VersionState { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -9,7 +9,7 @@ namespace InDesign
 		public dynamic ColumnDirection { get => Get<object>(); set => Set((object)value); }
 		public double ColumnGutter { get => Get<double>(); set => Set(value); }
 		public double[] ColumnsPositions { get => Get<double[]>(); set => Set(value); }
-		public dynamic CustomColumns => Get<object>();
+		public dynamic CustomColumns { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public double Left { get => Get<double>(); set => Set(value); }

@@ -4,20 +4,18 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MasterSpread : ModelObject
 	{
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
-		public dynamic AppliedMaster => Get<object>();
-		public dynamic BaseName => Get<object>();
+		public dynamic AppliedMaster { get => Get<object>(); set => Set((object)value); }
+		public dynamic BaseName { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public Groups Groups => Get<Groups>();
-		public dynamic Guides => Get<object>();
-		public string Name => Get<string>();
-		public dynamic NamePrefix => Get<object>();
+		public dynamic Guides { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic NamePrefix { get => Get<object>(); set => Set((object)value); }
 		public PageItems PageItems => Get<PageItems>();
 		public Pages Pages => Get<Pages>();
 		public Preferences Preferences => Get<Preferences>();
-		public dynamic PrimaryTextFrame => Get<object>();
+		public dynamic PrimaryTextFrame { get => Get<object>(); set => Set((object)value); }
 		public TextFrames TextFrames => Get<TextFrames>();
 	}
 }

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MojikumiTable : ModelObject
 	{
-		public dynamic BasedOnMojikumiSet => Get<object>();
-		public string Name => Get<string>();
-		public dynamic OverrideMojikumiAkiList => Get<object>();
+		public dynamic BasedOnMojikumiSet { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic OverrideMojikumiAkiList { get => Get<object>(); set => Set((object)value); }
 	}
 }

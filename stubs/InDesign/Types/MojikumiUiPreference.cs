@@ -4,20 +4,20 @@ namespace InDesign
 	[System.Serializable]
 	public partial class MojikumiUiPreference : ModelObject
 	{
-		public dynamic LineEndAllOneEm => Get<object>();
-		public dynamic LineEndAllOneHalfEm => Get<object>();
-		public dynamic LineEndPeriodOneEm => Get<object>();
-		public dynamic LineEndUkeNoFloat => Get<object>();
-		public dynamic OneEmIndentLineEndAllNoFloat => Get<object>();
-		public dynamic OneEmIndentLineEndAllOneEm => Get<object>();
-		public dynamic OneEmIndentLineEndAllOneHalfEm => Get<object>();
-		public dynamic OneEmIndentLineEndPeriodOneEm => Get<object>();
-		public dynamic OneEmIndentLineEndUkeNoFloat => Get<object>();
-		public dynamic OneEmIndentLineEndUkeOneHalfEm => Get<object>();
-		public dynamic OneOrOneHalfEmIndentLineEndAllOneEm => Get<object>();
-		public dynamic OneOrOneHalfEmIndentLineEndPeriodOneEm => Get<object>();
-		public dynamic OneOrOneHalfEmIndentLineEndUkeNoFloat => Get<object>();
-		public dynamic OneOrOneHalfEmIndentLineEndUkeOneHalfEm => Get<object>();
+		public dynamic LineEndAllOneEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic LineEndAllOneHalfEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic LineEndPeriodOneEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic LineEndUkeNoFloat { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneEmIndentLineEndAllNoFloat { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneEmIndentLineEndAllOneEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneEmIndentLineEndAllOneHalfEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneEmIndentLineEndPeriodOneEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneEmIndentLineEndUkeNoFloat { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneEmIndentLineEndUkeOneHalfEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneOrOneHalfEmIndentLineEndAllOneEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneOrOneHalfEmIndentLineEndPeriodOneEm { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneOrOneHalfEmIndentLineEndUkeNoFloat { get => Get<object>(); set => Set((object)value); }
+		public dynamic OneOrOneHalfEmIndentLineEndUkeOneHalfEm { get => Get<object>(); set => Set((object)value); }
 		public bool ShowSimpChineseDefault { get => Get<bool>(); set => Set(value); }
 		public bool ShowTradChineseDefault { get => Get<bool>(); set => Set(value); }
 	}

@@ -4,8 +4,8 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NamedGrid : ModelObject
 	{
-		public dynamic GridData => Get<object>();
-		public string Name => Get<string>();
+		public GridDataInformation GridData => Get<GridDataInformation>();
+		public string Name { get => Get<string>(); set => Set(value); }
 		public Preferences Preferences => Get<Preferences>();
 	}
 }

@@ -4,6 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NamedGrids : ObjectCollection<NamedGrid>
 	{
-
+		public NamedGrid Add(object WithProperties = null) => AddNew(new NamedGrid());
 	}
 }

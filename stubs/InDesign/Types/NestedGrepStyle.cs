@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class NestedGrepStyle : ModelObject
 	{
-		public dynamic AppliedCharacterStyle => Get<object>();
-		public dynamic GrepExpression => Get<object>();
+		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic GrepExpression { get => Get<object>(); set => Set((object)value); }
 	}
 }

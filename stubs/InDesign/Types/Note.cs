@@ -5,18 +5,18 @@ namespace InDesign
 	public partial class Note : ModelObject
 	{
 		public Characters Characters => Get<Characters>();
-		public dynamic Collapsed => Get<object>();
+		public dynamic Collapsed { get => Get<object>(); set => Set((object)value); }
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
 		public InsertionPoints InsertionPoints => Get<InsertionPoints>();
 		public Lines Lines => Get<Lines>();
-		public string Name => Get<string>();
+		public string Name { get => Get<string>(); set => Set(value); }
 		public Paragraphs Paragraphs => Get<Paragraphs>();
-		public dynamic StoryOffset => Get<object>();
+		public dynamic StoryOffset { get => Get<object>(); set => Set((object)value); }
 		public TextColumns TextColumns => Get<TextColumns>();
 		public TextStyleRanges TextStyleRanges => Get<TextStyleRanges>();
-		public dynamic TextVariableInstances => Get<object>();
+		public dynamic TextVariableInstances { get => Get<object>(); set => Set((object)value); }
 		public Texts Texts => Get<Texts>();
-		public string UserName => Get<string>();
+		public string UserName { get => Get<string>(); set => Set(value); }
 		public Words Words => Get<Words>();
 	}
 }

@@ -8,62 +8,62 @@ namespace InDesign
 		public dynamic AnchorYoffset { get => Get<object>(); set => Set((object)value); }
 		public AnchoredObjectSetting AnchoredObjectSettings => Get<AnchoredObjectSetting>();
 		public idAnchorPosition AnchoredPosition { get => Get<idAnchorPosition>(); set => Set(value); }
+		public bool EnableFrameGridOptions { get => Get<bool>(); set => Set(value); }
 		public NamedGrid AppliedNamedGrid { get => Get<NamedGrid>(); set => Set(value); }
 		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic ApplyNextParagraphStyle => Get<object>();
-		public dynamic BasedOn { get => Get<object>(); set => Set((object)value); }
+		public dynamic ApplyNextParagraphStyle { get => Get<object>(); set => Set((object)value); }
 		public BaselineFrameGridOption BaselineFrameGridOptions => Get<BaselineFrameGridOption>();
-		public dynamic BottomLeftCornerOption => Get<object>();
-		public dynamic BottomLeftCornerRadius => Get<object>();
-		public dynamic BottomRightCornerOption => Get<object>();
-		public dynamic BottomRightCornerRadius => Get<object>();
+		public dynamic BottomLeftCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomRightCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomRightCornerRadius { get => Get<object>(); set => Set((object)value); }
 		public ObjectStyle ConfigureSBarImageGroupStyle() => Call<ObjectStyle>(nameof(ConfigureSBarImageGroupStyle));
 		public ObjectStyle Duplicate() => Duplicated<ObjectStyle>();
 		public bool EnableAnchoredObjectOptions { get => Get<bool>(); set => Set(value); }
-		public dynamic EnableExportTagging => Get<object>();
+		public dynamic EnableExportTagging { get => Get<object>(); set => Set((object)value); }
 		public bool EnableFill { get => Get<bool>(); set => Set(value); }
 		public bool EnableFrameFittingOptions { get => Get<bool>(); set => Set(value); }
-		public dynamic EnableObjectExportAltTextOptions => Get<object>();
-		public dynamic EnableObjectExportEpubOptions => Get<object>();
-		public dynamic EnableObjectExportTaggedPdfOptions => Get<object>();
+		public dynamic EnableObjectExportAltTextOptions { get => Get<object>(); set => Set((object)value); }
+		public dynamic EnableObjectExportEpubOptions { get => Get<object>(); set => Set((object)value); }
+		public dynamic EnableObjectExportTaggedPdfOptions { get => Get<object>(); set => Set((object)value); }
 		public bool EnableParagraphStyle { get => Get<bool>(); set => Set(value); }
 		public bool EnableStoryOptions { get => Get<bool>(); set => Set(value); }
 		public bool EnableStroke { get => Get<bool>(); set => Set(value); }
-		public dynamic EnableStrokeAndCornerOptions => Get<object>();
-		public dynamic EnableTextFrameAutoSizingOptions => Get<object>();
+		public dynamic EnableStrokeAndCornerOptions { get => Get<object>(); set => Set((object)value); }
+		public dynamic EnableTextFrameAutoSizingOptions { get => Get<object>(); set => Set((object)value); }
 		public bool EnableTextFrameBaselineOptions { get => Get<bool>(); set => Set(value); }
 		public bool EnableTextFrameGeneralOptions { get => Get<bool>(); set => Set(value); }
 		public bool EnableTextWrapAndOthers { get => Get<bool>(); set => Set(value); }
 		public bool EnableTransformAttributes { get => Get<bool>(); set => Set(value); }
-		public dynamic EndCap => Get<object>();
-		public dynamic EndJoin => Get<object>();
+		public dynamic EndCap { get => Get<object>(); set => Set((object)value); }
+		public dynamic EndJoin { get => Get<object>(); set => Set((object)value); }
 		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
-		public double FillTint => Get<double>();
-		public dynamic FillTransparencySettings => Get<object>();
+		public double FillTint { get => Get<double>(); set => Set(value); }
+		public dynamic FillTransparencySettings { get => Get<object>(); set => Set((object)value); }
 		public FrameFittingOption FrameFittingOptions => Get<FrameFittingOption>();
-		public dynamic GapColor => Get<object>();
-		public dynamic GapTint => Get<object>();
+		public dynamic GapColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic GapTint { get => Get<object>(); set => Set((object)value); }
 		public dynamic HorizontalAlignment { get => Get<object>(); set => Set((object)value); }
 		public idAnchoredRelativeTo HorizontalReferencePoint { get => Get<idAnchoredRelativeTo>(); set => Set(value); }
 		public void InsertAnchoredObject(InsertionPoint arg1) => Record(nameof(InsertAnchoredObject));
 		public string Name { get => Get<string>(); set => Set(value); }
-		public dynamic Nonprinting => Get<object>();
-		public dynamic OverprintFill => Get<object>();
+		public dynamic Nonprinting { get => Get<object>(); set => Set((object)value); }
+		public dynamic OverprintFill { get => Get<object>(); set => Set((object)value); }
 		public bool OverprintStroke { get => Get<bool>(); set => Set(value); }
 		public Preferences Preferences => Get<Preferences>();
 		public void ReleaseAnchoredObject() => Record(nameof(ReleaseAnchoredObject));
 		public StoryPreference StoryPreferences => Get<StoryPreference>();
-		public dynamic StrokeAlignment => Get<object>();
+		public dynamic StrokeAlignment { get => Get<object>(); set => Set((object)value); }
 		public dynamic StrokeColor { get => Get<object>(); set => Set((object)value); }
-		public dynamic StrokeTint => Get<object>();
+		public dynamic StrokeTint { get => Get<object>(); set => Set((object)value); }
 		public double StrokeWeight { get => Get<double>(); set => Set(value); }
 		public TextFramePreference TextFramePreferences => Get<TextFramePreference>();
 		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
-		public dynamic TopLeftCornerOption => Get<object>();
-		public dynamic TopLeftCornerRadius => Get<object>();
-		public dynamic TopRightCornerOption => Get<object>();
-		public dynamic TopRightCornerRadius => Get<object>();
-		public dynamic TransparencySettings => Get<object>();
+		public dynamic TopLeftCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic TopLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic TopRightCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic TopRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic TransparencySettings { get => Get<object>(); set => Set((object)value); }
 		public idVerticalAlignment VerticalAlignment { get => Get<idVerticalAlignment>(); set => Set(value); }
 		public idVerticallyRelativeTo VerticalReferencePoint { get => Get<idVerticallyRelativeTo>(); set => Set(value); }
 	}

@@ -4,7 +4,5 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PDF : Graphic
 	{
-		public dynamic GeometricBounds => Get<object>();
-		public Link ItemLink => Get<Link>();
 	}
 }

@@ -4,35 +4,35 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PDFExportPreference : ModelObject
 	{
-		public dynamic AcrobatCompatibility => Get<object>();
-		public dynamic AppliedFlattenerPreset => Get<object>();
-		public dynamic BleedBottom => Get<object>();
-		public dynamic BleedInside => Get<object>();
-		public dynamic BleedMarks => Get<object>();
-		public dynamic BleedOutside => Get<object>();
-		public dynamic BleedTop => Get<object>();
-		public dynamic ColorBars => Get<object>();
-		public dynamic ColorBitmapCompression => Get<object>();
-		public dynamic ColorBitmapQuality => Get<object>();
-		public dynamic ColorBitmapSampling => Get<object>();
-		public dynamic ColorBitmapSamplingDPI => Get<object>();
-		public dynamic ColorTileSize => Get<object>();
-		public dynamic CompressionType => Get<object>();
-		public dynamic CropImagesToFrames => Get<object>();
-		public dynamic CropMarks => Get<object>();
+		public dynamic AcrobatCompatibility { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedFlattenerPreset { get => Get<object>(); set => Set((object)value); }
+		public dynamic BleedBottom { get => Get<object>(); set => Set((object)value); }
+		public dynamic BleedInside { get => Get<object>(); set => Set((object)value); }
+		public dynamic BleedMarks { get => Get<object>(); set => Set((object)value); }
+		public dynamic BleedOutside { get => Get<object>(); set => Set((object)value); }
+		public dynamic BleedTop { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColorBars { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColorBitmapCompression { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColorBitmapQuality { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColorBitmapSampling { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColorBitmapSamplingDPI { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColorTileSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic CompressionType { get => Get<object>(); set => Set((object)value); }
+		public dynamic CropImagesToFrames { get => Get<object>(); set => Set((object)value); }
+		public dynamic CropMarks { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic ExportGuidesAndGrids => Get<object>();
-		public dynamic ExportLayers => Get<object>();
-		public dynamic ExportWhichLayers => Get<object>();
-		public dynamic OptimizePDF => Get<object>();
-		public dynamic PDFColorSpace => Get<object>();
-		public dynamic PageMarksOffset => Get<object>();
-		public dynamic PageRange => Get<object>();
-		public dynamic StandardsCompliance => Get<object>();
-		public dynamic SubsetFontsBelow => Get<object>();
-		public dynamic UseDocumentBleedWithPDF => Get<object>();
-		public dynamic UseSecurity => Get<object>();
-		public dynamic ViewPDF => Get<object>();
+		public dynamic ExportGuidesAndGrids { get => Get<object>(); set => Set((object)value); }
+		public dynamic ExportLayers { get => Get<object>(); set => Set((object)value); }
+		public dynamic ExportWhichLayers { get => Get<object>(); set => Set((object)value); }
+		public dynamic OptimizePDF { get => Get<object>(); set => Set((object)value); }
+		public dynamic PDFColorSpace { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageMarksOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic PageRange { get => Get<object>(); set => Set((object)value); }
+		public dynamic StandardsCompliance { get => Get<object>(); set => Set((object)value); }
+		public dynamic SubsetFontsBelow { get => Get<object>(); set => Set((object)value); }
+		public dynamic UseDocumentBleedWithPDF { get => Get<object>(); set => Set((object)value); }
+		public dynamic UseSecurity { get => Get<object>(); set => Set((object)value); }
+		public dynamic ViewPDF { get => Get<object>(); set => Set((object)value); }
 	}
 }

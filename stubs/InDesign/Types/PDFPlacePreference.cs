@@ -7,7 +7,7 @@ namespace InDesign
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public idPDFCrop PDFCrop { get => Get<idPDFCrop>(); set => Set(value); }
-		public dynamic PageNumber => Get<object>();
-		public dynamic TransparentBackground => Get<object>();
+		public dynamic PageNumber { get => Get<object>(); set => Set((object)value); }
+		public dynamic TransparentBackground { get => Get<object>(); set => Set((object)value); }
 	}
 }

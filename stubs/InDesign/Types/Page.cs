@@ -4,23 +4,20 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Page : ModelObject
 	{
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
 		public MasterSpread AppliedMaster { get => Get<MasterSpread>(); set => Set(value); }
-		public dynamic AppliedSection => Get<object>();
+		public dynamic AppliedSection { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public GraphicLines GraphicLines => Get<GraphicLines>();
 		public Groups Groups => Get<Groups>();
 		public MarginPreference MarginPreferences => Get<MarginPreference>();
-		public dynamic MasterPageItems => Get<object>();
-		public string Name => Get<string>();
+		public dynamic MasterPageItems { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
 		public PageItems PageItems => Get<PageItems>();
-		public object Place(string arg1, double[] arg2, object arg3, bool arg4, bool arg5) => Call<object>(nameof(Place));
 		public Preferences Preferences => Get<Preferences>();
 		public Rectangles Rectangles { get => Get<Rectangles>(); set => Set(value); }
-		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
-		public idPageSideOptions Side => Get<idPageSideOptions>();
+		public void Select(object ExistingSelection = null) => Record(nameof(Select));
+		public idPageSideOptions Side { get => Get<idPageSideOptions>(); set => Set(value); }
 		public string SloppyPageIndex() => Call<string>(nameof(SloppyPageIndex));
 		public TextFrames TextFrames => Get<TextFrames>();
 	}

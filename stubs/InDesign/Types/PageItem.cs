@@ -4,54 +4,48 @@ namespace InDesign
 	[System.Serializable]
 	public partial class PageItem : ModelObject
 	{
-		public dynamic AbsoluteFlip => Get<object>();
-		public dynamic AbsoluteHorizontalScale => Get<object>();
-		public dynamic AbsoluteVerticalScale => Get<object>();
-		public dynamic AllowOverrides => Get<object>();
+		public dynamic AbsoluteFlip { get => Get<object>(); set => Set((object)value); }
+		public dynamic AbsoluteHorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic AbsoluteVerticalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic AllowOverrides { get => Get<object>(); set => Set((object)value); }
 		public AnchoredObjectSetting AnchoredObjectSettings => Get<AnchoredObjectSetting>();
 		public void ApplyObjectStyle(ObjectStyle arg1, bool arg2, bool arg3) => Record(nameof(ApplyObjectStyle));
-		public dynamic BottomLeftCornerOption => Get<object>();
-		public dynamic BottomLeftCornerRadius => Get<object>();
-		public dynamic BottomRightCornerOption => Get<object>();
-		public dynamic BottomRightCornerRadius => Get<object>();
-		public void BringToFront(object arg1) => Record(nameof(BringToFront));
+		public dynamic BottomLeftCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomRightCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic BottomRightCornerRadius { get => Get<object>(); set => Set((object)value); }
 		public void ClearObjectStyleOverrides() => Record(nameof(ClearObjectStyleOverrides));
-		public dynamic ContentType => Get<object>();
+		public dynamic ContentType { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic FillTransparencySettings => Get<object>();
-		public object FindText(object arg1) => Call<object>(nameof(FindText));
+		public dynamic FillTransparencySettings { get => Get<object>(); set => Set((object)value); }
 		public void Fit(idFitOptions arg1) => Record(nameof(Fit));
-		public dynamic Flip => Get<object>();
+		public dynamic Flip { get => Get<object>(); set => Set((object)value); }
 		public Groups Groups => Get<Groups>();
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
-		public dynamic HorizontalLayoutConstraints => Get<object>();
-		public dynamic HorizontalScale => Get<object>();
-		public Images Images => Get<Images>();
-		public dynamic LocalDisplaySetting => Get<object>();
-		public dynamic Locked => Get<object>();
-		public dynamic Nonprinting => Get<object>();
-		public dynamic Overridden => Get<object>();
-		public dynamic OverriddenMasterPageItem => Get<object>();
+		public dynamic HorizontalLayoutConstraints { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic LocalDisplaySetting { get => Get<object>(); set => Set((object)value); }
+		public dynamic Nonprinting { get => Get<object>(); set => Set((object)value); }
+		public dynamic Overridden { get => Get<object>(); set => Set((object)value); }
+		public dynamic OverriddenMasterPageItem { get => Get<object>(); set => Set((object)value); }
 		public PageItems PageItems => Get<PageItems>();
-		public Story ParentStory => Get<Story>();
+		public Story ParentStory { get => Get<Story>(); set => Set(value); }
 		public void Recompose() => Record(nameof(Recompose));
 		public Rectangles Rectangles => Get<Rectangles>();
-		public dynamic RotationAngle => Get<object>();
-		public void Select(idSelectionOptions arg1) => Record(nameof(Select));
-		public dynamic ShearAngle => Get<object>();
+		public dynamic RotationAngle { get => Get<object>(); set => Set((object)value); }
+		public dynamic ShearAngle { get => Get<object>(); set => Set((object)value); }
 		public Tables Tables => Get<Tables>();
-		public dynamic TextFrameIndex => Get<object>();
+		public dynamic TextFrameIndex { get => Get<object>(); set => Set((object)value); }
 		public TextFramePreference TextFramePreferences => Get<TextFramePreference>();
 		public TextFrames TextFrames => Get<TextFrames>();
 		public TextWrapPreference TextWrapPreferences => Get<TextWrapPreference>();
-		public dynamic TopLeftCornerOption => Get<object>();
-		public dynamic TopLeftCornerRadius => Get<object>();
-		public dynamic TopRightCornerOption => Get<object>();
-		public dynamic TopRightCornerRadius => Get<object>();
-		public dynamic TransparencySettings => Get<object>();
-		public dynamic VerticalLayoutConstraints => Get<object>();
-		public dynamic VerticalScale => Get<object>();
-		public dynamic VisibleBounds => Get<object>();
+		public dynamic TopLeftCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic TopLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic TopRightCornerOption { get => Get<object>(); set => Set((object)value); }
+		public dynamic TopRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic TransparencySettings { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalLayoutConstraints { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
 	}
 }

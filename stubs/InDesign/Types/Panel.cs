@@ -6,8 +6,8 @@ namespace InDesign
 	{
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public string Name => Get<string>();
-		public dynamic Selection => Get<object>();
-		public dynamic Visible => Get<object>();
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
+		public dynamic Visible { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,177 +4,176 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ParagraphStyle : ModelObject
 	{
-		public bool AlignToBaseline => Get<bool>();
+		public bool AlignToBaseline { get => Get<bool>(); set => Set(value); }
 		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
-		public dynamic AppliedLanguage => Get<object>();
-		public double AutoLeading => Get<double>();
-		public dynamic AutoTcy => Get<object>();
-		public dynamic AutoTcyIncludeRoman => Get<object>();
-		public dynamic BalanceRaggedLines => Get<object>();
-		public ParagraphStyle BasedOn { get => Get<ParagraphStyle>(); set => Set(value); }
+		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
+		public double AutoLeading { get => Get<double>(); set => Set(value); }
+		public dynamic AutoTcy { get => Get<object>(); set => Set((object)value); }
+		public dynamic AutoTcyIncludeRoman { get => Get<object>(); set => Set((object)value); }
+		public dynamic BalanceRaggedLines { get => Get<object>(); set => Set((object)value); }
 		public int BaselineShift { get => Get<int>(); set => Set(value); }
-		public Bullet BulletChar => Get<Bullet>();
-		public dynamic BulletsAlignment => Get<object>();
-		public idListType BulletsAndNumberingListType => Get<idListType>();
-		public string BulletsTextAfter => Get<string>();
-		public dynamic BunriKinshi => Get<object>();
-		public dynamic Capitalization => Get<object>();
-		public dynamic CharacterDirection => Get<object>();
+		public Bullet BulletChar { get => Get<Bullet>(); set => Set(value); }
+		public dynamic BulletsAlignment { get => Get<object>(); set => Set((object)value); }
+		public idListType BulletsAndNumberingListType { get => Get<idListType>(); set => Set(value); }
+		public string BulletsTextAfter { get => Get<string>(); set => Set(value); }
+		public dynamic BunriKinshi { get => Get<object>(); set => Set((object)value); }
+		public dynamic Capitalization { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
 		public string Composer { get => Get<string>(); set => Set(value); }
-		public double DesiredGlyphScaling => Get<double>();
-		public dynamic DesiredLetterSpacing => Get<object>();
-		public double DesiredWordSpacing => Get<double>();
-		public dynamic DigitsType => Get<object>();
-		public dynamic DropCapCharacters => Get<object>();
-		public dynamic DropCapLines => Get<object>();
-		public dynamic DropCapStyle => Get<object>();
-		public dynamic DropcapDetail => Get<object>();
+		public double DesiredGlyphScaling { get => Get<double>(); set => Set(value); }
+		public dynamic DesiredLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public double DesiredWordSpacing { get => Get<double>(); set => Set(value); }
+		public dynamic DigitsType { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapCharacters { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapLines { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropcapDetail { get => Get<object>(); set => Set((object)value); }
 		public ParagraphStyle Duplicate() => Duplicated<ParagraphStyle>();
 		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
-		public dynamic FillTint => Get<object>();
-		public dynamic FirstLineIndent => Get<object>();
+		public dynamic FillTint { get => Get<object>(); set => Set((object)value); }
+		public dynamic FirstLineIndent { get => Get<object>(); set => Set((object)value); }
 		public string FontStyle { get => Get<string>(); set => Set(value); }
-		public bool GridAlignFirstLineOnly => Get<bool>();
-		public dynamic GridAlignment => Get<object>();
+		public bool GridAlignFirstLineOnly { get => Get<bool>(); set => Set(value); }
+		public dynamic GridAlignment { get => Get<object>(); set => Set((object)value); }
 		public int HorizontalScale { get => Get<int>(); set => Set(value); }
-		public dynamic HyphenWeight => Get<object>();
-		public bool HyphenateAcrossColumns => Get<bool>();
-		public dynamic HyphenateAfterFirst => Get<object>();
-		public dynamic HyphenateBeforeLast => Get<object>();
-		public bool HyphenateCapitalizedWords => Get<bool>();
-		public dynamic HyphenateLadderLimit => Get<object>();
-		public bool HyphenateLastWord => Get<bool>();
-		public dynamic HyphenateWordsLongerThan => Get<object>();
-		public bool Hyphenation => Get<bool>();
-		public dynamic HyphenationZone => Get<object>();
-		public bool IgnoreEdgeAlignment => Get<bool>();
-		public dynamic Imported => Get<object>();
+		public dynamic HyphenWeight { get => Get<object>(); set => Set((object)value); }
+		public bool HyphenateAcrossColumns { get => Get<bool>(); set => Set(value); }
+		public dynamic HyphenateAfterFirst { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateBeforeLast { get => Get<object>(); set => Set((object)value); }
+		public bool HyphenateCapitalizedWords { get => Get<bool>(); set => Set(value); }
+		public dynamic HyphenateLadderLimit { get => Get<object>(); set => Set((object)value); }
+		public bool HyphenateLastWord { get => Get<bool>(); set => Set(value); }
+		public dynamic HyphenateWordsLongerThan { get => Get<object>(); set => Set((object)value); }
+		public bool Hyphenation { get => Get<bool>(); set => Set(value); }
+		public dynamic HyphenationZone { get => Get<object>(); set => Set((object)value); }
+		public bool IgnoreEdgeAlignment { get => Get<bool>(); set => Set(value); }
+		public dynamic Imported { get => Get<object>(); set => Set((object)value); }
 		public dynamic Justification { get => Get<object>(); set => Set((object)value); }
-		public idKashidas Kashidas => Get<idKashidas>();
-		public bool KeepAllLinesTogether => Get<bool>();
-		public dynamic KeepFirstLines => Get<object>();
-		public dynamic KeepLastLines => Get<object>();
-		public bool KeepLinesTogether => Get<bool>();
-		public bool KeepRuleAboveInFrame => Get<bool>();
+		public idKashidas Kashidas { get => Get<idKashidas>(); set => Set(value); }
+		public bool KeepAllLinesTogether { get => Get<bool>(); set => Set(value); }
+		public dynamic KeepFirstLines { get => Get<object>(); set => Set((object)value); }
+		public dynamic KeepLastLines { get => Get<object>(); set => Set((object)value); }
+		public bool KeepLinesTogether { get => Get<bool>(); set => Set(value); }
+		public bool KeepRuleAboveInFrame { get => Get<bool>(); set => Set(value); }
 		public int KeepWithNext { get => Get<int>(); set => Set(value); }
-		public dynamic KeepWithPrevious => Get<object>();
-		public string KerningMethod => Get<string>();
-		public dynamic KinsokuHangType => Get<object>();
-		public dynamic KinsokuSet => Get<object>();
-		public dynamic KinsokuType => Get<object>();
-		public dynamic LastLineIndent => Get<object>();
+		public dynamic KeepWithPrevious { get => Get<object>(); set => Set((object)value); }
+		public string KerningMethod { get => Get<string>(); set => Set(value); }
+		public dynamic KinsokuHangType { get => Get<object>(); set => Set((object)value); }
+		public dynamic KinsokuSet { get => Get<object>(); set => Set((object)value); }
+		public dynamic KinsokuType { get => Get<object>(); set => Set((object)value); }
+		public dynamic LastLineIndent { get => Get<object>(); set => Set((object)value); }
 		public double Leading { get => Get<double>(); set => Set(value); }
-		public dynamic LeftIndent => Get<object>();
-		public bool Ligatures => Get<bool>();
-		public double MaximumGlyphScaling => Get<double>();
-		public dynamic MaximumLetterSpacing => Get<object>();
-		public double MaximumWordSpacing => Get<double>();
-		public bool MergeConsecutiveParaBorders => Get<bool>();
+		public dynamic LeftIndent { get => Get<object>(); set => Set((object)value); }
+		public bool Ligatures { get => Get<bool>(); set => Set(value); }
+		public double MaximumGlyphScaling { get => Get<double>(); set => Set(value); }
+		public dynamic MaximumLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public double MaximumWordSpacing { get => Get<double>(); set => Set(value); }
+		public bool MergeConsecutiveParaBorders { get => Get<bool>(); set => Set(value); }
 		public double MinimumGlyphScaling { get => Get<double>(); set => Set(value); }
 		public dynamic MinimumLetterSpacing { get => Get<object>(); set => Set((object)value); }
 		public double MinimumWordSpacing { get => Get<double>(); set => Set(value); }
-		public dynamic Mojikumi => Get<object>();
+		public dynamic Mojikumi { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public NestedGrepStyles NestedGrepStyles => Get<NestedGrepStyles>();
-		public dynamic NestedStyles => Get<object>();
+		public dynamic NestedStyles { get => Get<object>(); set => Set((object)value); }
 		public ParagraphStyle NextStyle { get => Get<ParagraphStyle>(); set => Set(value); }
-		public bool NoBreak => Get<bool>();
-		public dynamic NumberingAlignment => Get<object>();
-		public dynamic NumberingCharacterStyle => Get<object>();
-		public bool NumberingContinue => Get<bool>();
-		public string NumberingExpression => Get<string>();
-		public dynamic NumberingFormat => Get<object>();
-		public dynamic NumberingStartAt => Get<object>();
-		public bool OTFContextualAlternate => Get<bool>();
-		public bool OTFDiscretionaryLigature => Get<bool>();
-		public dynamic OTFFigureStyle => Get<object>();
-		public bool OTFFraction => Get<bool>();
-		public bool OTFOrdinal => Get<bool>();
-		public bool OTFSlashedZero => Get<bool>();
-		public dynamic OTFStylisticSets => Get<object>();
-		public bool OTFSwash => Get<bool>();
-		public bool OTFTitling => Get<bool>();
-		public dynamic ParagraphBorderBottomLeftCornerRadius => Get<object>();
-		public dynamic ParagraphBorderBottomLineWeight => Get<object>();
-		public dynamic ParagraphBorderBottomOffset => Get<object>();
-		public dynamic ParagraphBorderBottomOrigin => Get<object>();
-		public dynamic ParagraphBorderBottomRightCornerRadius => Get<object>();
-		public dynamic ParagraphBorderColor => Get<object>();
-		public bool ParagraphBorderDisplayIfSplits => Get<bool>();
-		public dynamic ParagraphBorderGapColor => Get<object>();
-		public dynamic ParagraphBorderLeftLineWeight => Get<object>();
-		public dynamic ParagraphBorderLeftOffset => Get<object>();
-		public bool ParagraphBorderOn => Get<bool>();
-		public dynamic ParagraphBorderRightLineWeight => Get<object>();
-		public dynamic ParagraphBorderRightOffset => Get<object>();
-		public dynamic ParagraphBorderTopLeftCornerRadius => Get<object>();
-		public dynamic ParagraphBorderTopLineWeight => Get<object>();
-		public dynamic ParagraphBorderTopOffset => Get<object>();
-		public dynamic ParagraphBorderTopOrigin => Get<object>();
-		public dynamic ParagraphBorderTopRightCornerRadius => Get<object>();
-		public dynamic ParagraphBorderWidth => Get<object>();
-		public idParagraphDirectionOptions ParagraphDirection => Get<idParagraphDirectionOptions>();
-		public dynamic ParagraphJustification => Get<object>();
-		public idCornerOptions ParagraphShadingBottomLeftCornerOption => Get<idCornerOptions>();
-		public dynamic ParagraphShadingBottomLeftCornerRadius => Get<object>();
-		public dynamic ParagraphShadingBottomOffset => Get<object>();
-		public dynamic ParagraphShadingBottomOrigin => Get<object>();
-		public idCornerOptions ParagraphShadingBottomRightCornerOption => Get<idCornerOptions>();
-		public dynamic ParagraphShadingBottomRightCornerRadius => Get<object>();
-		public bool ParagraphShadingClipToFrame => Get<bool>();
-		public dynamic ParagraphShadingColor => Get<object>();
-		public dynamic ParagraphShadingLeftOffset => Get<object>();
-		public bool ParagraphShadingOn => Get<bool>();
-		public dynamic ParagraphShadingRightOffset => Get<object>();
-		public dynamic ParagraphShadingTint => Get<object>();
-		public idCornerOptions ParagraphShadingTopLeftCornerOption => Get<idCornerOptions>();
-		public dynamic ParagraphShadingTopLeftCornerRadius => Get<object>();
-		public dynamic ParagraphShadingTopOffset => Get<object>();
-		public dynamic ParagraphShadingTopOrigin => Get<object>();
-		public idCornerOptions ParagraphShadingTopRightCornerOption => Get<idCornerOptions>();
-		public dynamic ParagraphShadingTopRightCornerRadius => Get<object>();
-		public dynamic ParagraphShadingWidth => Get<object>();
+		public bool NoBreak { get => Get<bool>(); set => Set(value); }
+		public dynamic NumberingAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic NumberingCharacterStyle { get => Get<object>(); set => Set((object)value); }
+		public bool NumberingContinue { get => Get<bool>(); set => Set(value); }
+		public string NumberingExpression { get => Get<string>(); set => Set(value); }
+		public dynamic NumberingFormat { get => Get<object>(); set => Set((object)value); }
+		public dynamic NumberingStartAt { get => Get<object>(); set => Set((object)value); }
+		public bool OTFContextualAlternate { get => Get<bool>(); set => Set(value); }
+		public bool OTFDiscretionaryLigature { get => Get<bool>(); set => Set(value); }
+		public dynamic OTFFigureStyle { get => Get<object>(); set => Set((object)value); }
+		public bool OTFFraction { get => Get<bool>(); set => Set(value); }
+		public bool OTFOrdinal { get => Get<bool>(); set => Set(value); }
+		public bool OTFSlashedZero { get => Get<bool>(); set => Set(value); }
+		public dynamic OTFStylisticSets { get => Get<object>(); set => Set((object)value); }
+		public bool OTFSwash { get => Get<bool>(); set => Set(value); }
+		public bool OTFTitling { get => Get<bool>(); set => Set(value); }
+		public dynamic ParagraphBorderBottomLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderBottomLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderBottomOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderBottomOrigin { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderBottomRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderColor { get => Get<object>(); set => Set((object)value); }
+		public bool ParagraphBorderDisplayIfSplits { get => Get<bool>(); set => Set(value); }
+		public dynamic ParagraphBorderGapColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderLeftLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderLeftOffset { get => Get<object>(); set => Set((object)value); }
+		public bool ParagraphBorderOn { get => Get<bool>(); set => Set(value); }
+		public dynamic ParagraphBorderRightLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderRightOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderTopLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderTopLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderTopOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderTopOrigin { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderTopRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphBorderWidth { get => Get<object>(); set => Set((object)value); }
+		public idParagraphDirectionOptions ParagraphDirection { get => Get<idParagraphDirectionOptions>(); set => Set(value); }
+		public dynamic ParagraphJustification { get => Get<object>(); set => Set((object)value); }
+		public idCornerOptions ParagraphShadingBottomLeftCornerOption { get => Get<idCornerOptions>(); set => Set(value); }
+		public dynamic ParagraphShadingBottomLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingBottomOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingBottomOrigin { get => Get<object>(); set => Set((object)value); }
+		public idCornerOptions ParagraphShadingBottomRightCornerOption { get => Get<idCornerOptions>(); set => Set(value); }
+		public dynamic ParagraphShadingBottomRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public bool ParagraphShadingClipToFrame { get => Get<bool>(); set => Set(value); }
+		public dynamic ParagraphShadingColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingLeftOffset { get => Get<object>(); set => Set((object)value); }
+		public bool ParagraphShadingOn { get => Get<bool>(); set => Set(value); }
+		public dynamic ParagraphShadingRightOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingTint { get => Get<object>(); set => Set((object)value); }
+		public idCornerOptions ParagraphShadingTopLeftCornerOption { get => Get<idCornerOptions>(); set => Set(value); }
+		public dynamic ParagraphShadingTopLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingTopOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingTopOrigin { get => Get<object>(); set => Set((object)value); }
+		public idCornerOptions ParagraphShadingTopRightCornerOption { get => Get<idCornerOptions>(); set => Set(value); }
+		public dynamic ParagraphShadingTopRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingWidth { get => Get<object>(); set => Set((object)value); }
 		public double PointSize { get => Get<double>(); set => Set(value); }
-		public dynamic Position => Get<object>();
-		public dynamic RightIndent => Get<object>();
-		public dynamic RubyAlignment => Get<object>();
-		public dynamic RubyFontStyle => Get<object>();
-		public bool RubyOpenTypePro => Get<bool>();
-		public dynamic RubyParentOverhangAmount => Get<object>();
-		public dynamic RubyParentSpacing => Get<object>();
+		public dynamic Position { get => Get<object>(); set => Set((object)value); }
+		public dynamic RightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RubyAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic RubyFontStyle { get => Get<object>(); set => Set((object)value); }
+		public bool RubyOpenTypePro { get => Get<bool>(); set => Set(value); }
+		public dynamic RubyParentOverhangAmount { get => Get<object>(); set => Set((object)value); }
+		public dynamic RubyParentSpacing { get => Get<object>(); set => Set((object)value); }
 		public bool RuleAbove { get => Get<bool>(); set => Set(value); }
-		public dynamic RuleAboveColor => Get<object>();
-		public dynamic RuleAboveLeftIndent => Get<object>();
+		public dynamic RuleAboveColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveLeftIndent { get => Get<object>(); set => Set((object)value); }
 		public double RuleAboveLineWeight { get => Get<double>(); set => Set(value); }
-		public dynamic RuleAboveOffset => Get<object>();
-		public dynamic RuleAboveRightIndent => Get<object>();
-		public dynamic RuleAboveTint => Get<object>();
+		public dynamic RuleAboveOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveRightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveTint { get => Get<object>(); set => Set((object)value); }
 		public dynamic RuleAboveType { get => Get<object>(); set => Set((object)value); }
 		public idRuleWidth RuleAboveWidth { get => Get<idRuleWidth>(); set => Set(value); }
 		public bool RuleBelow { get => Get<bool>(); set => Set(value); }
-		public dynamic RuleBelowColor => Get<object>();
-		public dynamic RuleBelowLeftIndent => Get<object>();
-		public dynamic RuleBelowLineWeight => Get<object>();
-		public dynamic RuleBelowOffset => Get<object>();
-		public dynamic RuleBelowRightIndent => Get<object>();
-		public dynamic RuleBelowTint => Get<object>();
-		public dynamic RuleBelowType => Get<object>();
-		public dynamic RuleBelowWidth => Get<object>();
-		public dynamic SameParaStyleSpacing => Get<object>();
-		public dynamic SingleWordJustification => Get<object>();
-		public dynamic Skew => Get<object>();
+		public dynamic RuleBelowColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowLeftIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowRightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowTint { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowType { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowWidth { get => Get<object>(); set => Set((object)value); }
+		public dynamic SameParaStyleSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic SingleWordJustification { get => Get<object>(); set => Set((object)value); }
+		public dynamic Skew { get => Get<object>(); set => Set((object)value); }
 		public int SpaceAfter { get => Get<int>(); set => Set(value); }
 		public int SpaceBefore { get => Get<int>(); set => Set(value); }
-		public dynamic SpanColumnType => Get<object>();
-		public dynamic StartParagraph => Get<object>();
-		public bool StrikeThru => Get<bool>();
-		public dynamic StrokeColor => Get<object>();
-		public dynamic StrokeWeight => Get<object>();
+		public dynamic SpanColumnType { get => Get<object>(); set => Set((object)value); }
+		public dynamic StartParagraph { get => Get<object>(); set => Set((object)value); }
+		public bool StrikeThru { get => Get<bool>(); set => Set(value); }
+		public dynamic StrokeColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic StrokeWeight { get => Get<object>(); set => Set((object)value); }
 		public TabStops TabStops => Get<TabStops>();
-		public double Tracking => Get<double>();
-		public bool TreatIdeographicSpaceAsSpace => Get<bool>();
-		public bool Underline => Get<bool>();
+		public double Tracking { get => Get<double>(); set => Set(value); }
+		public bool TreatIdeographicSpaceAsSpace { get => Get<bool>(); set => Set(value); }
+		public bool Underline { get => Get<bool>(); set => Set(value); }
 		public int VerticalScale { get => Get<int>(); set => Set(value); }
-		public dynamic YOffsetDiacritic => Get<object>();
+		public dynamic YOffsetDiacritic { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,17 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Polygon : PageItem
 	{
-		public dynamic AbsoluteRotationAngle => Get<object>();
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
-		public dynamic AppliedObjectStyle => Get<object>();
-		public dynamic FillColor => Get<object>();
-		public dynamic FillTint => Get<object>();
-		public dynamic GeometricBounds => Get<object>();
-		public dynamic ItemLayer => Get<object>();
-		public string Name => Get<string>();
-		public Page ParentPage => Get<Page>();
 		public Polygons Polygons => Get<Polygons>();
-		public dynamic Visible => Get<object>();
 	}
 }

@@ -2,7 +2,7 @@
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class Polygons : ObjectCollection<Polygon>
+	public partial class Polygons : PageItemCollection<Polygon>
 	{
 
 	}

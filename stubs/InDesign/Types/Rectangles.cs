@@ -2,8 +2,9 @@
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class Rectangles : ObjectCollection<Rectangle>
+	public partial class Rectangles : PageItemCollection<Rectangle>
 	{
-
+		public Rectangle Add(object Layer = null, idLocationOptions At = idLocationOptions.idUnknown, object Reference = null, object WithProperties = null) =>
+			Added(new Rectangle(), Layer);
 	}
 }

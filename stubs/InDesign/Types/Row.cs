@@ -4,27 +4,27 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Row : ModelObject
 	{
-		public dynamic AutoGrow => Get<object>();
+		public dynamic AutoGrow { get => Get<object>(); set => Set((object)value); }
 		public Cells Cells => Get<Cells>();
-		public int ColumnSpan => Get<int>();
+		public int ColumnSpan { get => Get<int>(); set => Set(value); }
 		public Columns Columns => Get<Columns>();
-		public dynamic Contents => Get<object>();
+		public dynamic Contents { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic FirstBaselineOffset => Get<object>();
-		public dynamic Height => Get<object>();
-		public dynamic KeepWithNextRow => Get<object>();
-		public dynamic MaximumHeight => Get<object>();
-		public dynamic MinimumFirstBaselineOffset => Get<object>();
-		public dynamic MinimumHeight => Get<object>();
-		public string Name => Get<string>();
-		public dynamic Overflows => Get<object>();
-		public dynamic ParagraphSpacingLimit => Get<object>();
-		public Column ParentColumn => Get<Column>();
-		public Row ParentRow => Get<Row>();
-		public int RowSpan => Get<int>();
+		public dynamic FirstBaselineOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic Height { get => Get<object>(); set => Set((object)value); }
+		public dynamic KeepWithNextRow { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumHeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumFirstBaselineOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumHeight { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic Overflows { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphSpacingLimit { get => Get<object>(); set => Set((object)value); }
+		public Column ParentColumn { get => Get<Column>(); set => Set(value); }
+		public Row ParentRow { get => Get<Row>(); set => Set(value); }
+		public int RowSpan { get => Get<int>(); set => Set(value); }
 		public Rows Rows => Get<Rows>();
-		public Row StartRow => Get<Row>();
-		public dynamic Width => Get<object>();
+		public Row StartRow { get => Get<Row>(); set => Set(value); }
+		public dynamic Width { get => Get<object>(); set => Set((object)value); }
 	}
 }

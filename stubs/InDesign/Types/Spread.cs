@@ -4,16 +4,14 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Spread : ModelObject
 	{
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
-		public dynamic AllowPageShuffle => Get<object>();
+		public dynamic AllowPageShuffle { get => Get<object>(); set => Set((object)value); }
 		public MasterSpread AppliedMaster { get => Get<MasterSpread>(); set => Set(value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public GraphicLines GraphicLines => Get<GraphicLines>();
 		public Groups Groups => Get<Groups>();
-		public dynamic Guides => Get<object>();
-		public string Name => Get<string>();
+		public dynamic Guides { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
 		public PageItems PageItems => Get<PageItems>();
 		public Pages Pages => Get<Pages>();
 		public Polygons Polygons => Get<Polygons>();

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class StrokeStyle : ModelObject
 	{
-		public string Name => Get<string>();
-		public dynamic StrokeStyleType => Get<object>();
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic StrokeStyleType { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,7 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Swatch : ModelObject
 	{
-		public string Name => Get<string>();
-		public dynamic ParentColorGroup => Get<object>();
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic ParentColorGroup { get => Get<object>(); set => Set((object)value); }
 	}
 }

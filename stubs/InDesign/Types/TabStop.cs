@@ -5,10 +5,10 @@ namespace InDesign
 	public partial class TabStop : ModelObject
 	{
 		public idTabStopAlignment Alignment { get => Get<idTabStopAlignment>(); set => Set(value); }
-		public dynamic AlignmentCharacter => Get<object>();
+		public dynamic AlignmentCharacter { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic Leader => Get<object>();
+		public dynamic Leader { get => Get<object>(); set => Set((object)value); }
 		public object Position { get => Get<object>(); set => Set(value); }
 	}
 }

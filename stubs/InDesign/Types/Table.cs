@@ -4,32 +4,30 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Table : ModelObject
 	{
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
-		public dynamic AppliedTableStyle => Get<object>();
-		public dynamic BodyRowCount => Get<object>();
+		public dynamic AppliedTableStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic BodyRowCount { get => Get<object>(); set => Set((object)value); }
 		public Cells Cells => Get<Cells>();
 		public Changes Changes => Get<Changes>();
-		public dynamic ColumnCount => Get<object>();
+		public dynamic ColumnCount { get => Get<object>(); set => Set((object)value); }
 		public Columns Columns => Get<Columns>();
-		public dynamic Contents => Get<object>();
+		public dynamic Contents { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic FooterRowCount => Get<object>();
+		public dynamic FooterRowCount { get => Get<object>(); set => Set((object)value); }
 		public Groups Groups => Get<Groups>();
-		public dynamic HeaderRowCount => Get<object>();
-		public dynamic Height => Get<object>();
+		public dynamic HeaderRowCount { get => Get<object>(); set => Set((object)value); }
+		public dynamic Height { get => Get<object>(); set => Set((object)value); }
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
-		public string Name => Get<string>();
+		public string Name { get => Get<string>(); set => Set(value); }
 		public PageItems PageItems => Get<PageItems>();
 		public Rectangles Rectangles => Get<Rectangles>();
 		public Rows Rows => Get<Rows>();
-		public dynamic SkipFirstHeader => Get<object>();
-		public dynamic SkipLastFooter => Get<object>();
-		public dynamic SpaceAfter => Get<object>();
-		public dynamic SpaceBefore => Get<object>();
-		public dynamic StoryOffset => Get<object>();
+		public dynamic SkipFirstHeader { get => Get<object>(); set => Set((object)value); }
+		public dynamic SkipLastFooter { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceAfter { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceBefore { get => Get<object>(); set => Set((object)value); }
+		public dynamic StoryOffset { get => Get<object>(); set => Set((object)value); }
 		public TextFrames TextFrames => Get<TextFrames>();
-		public dynamic Width => Get<object>();
+		public dynamic Width { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,16 +4,16 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TableStyle : ModelObject
 	{
-		public dynamic BasedOn => Get<object>();
-		public dynamic ColumnFillsPriority => Get<object>();
-		public dynamic FooterRegionSameAsBodyRegion => Get<object>();
-		public dynamic HeaderRegionSameAsBodyRegion => Get<object>();
-		public string Name => Get<string>();
-		public dynamic SpaceAfter => Get<object>();
-		public dynamic SpaceBefore => Get<object>();
-		public dynamic TextBottomInset => Get<object>();
-		public dynamic TextLeftInset => Get<object>();
-		public dynamic TextRightInset => Get<object>();
-		public dynamic TextTopInset => Get<object>();
+		public dynamic BasedOn { get => Get<object>(); set => Set((object)value); }
+		public dynamic ColumnFillsPriority { get => Get<object>(); set => Set((object)value); }
+		public dynamic FooterRegionSameAsBodyRegion { get => Get<object>(); set => Set((object)value); }
+		public dynamic HeaderRegionSameAsBodyRegion { get => Get<object>(); set => Set((object)value); }
+		public string Name { get => Get<string>(); set => Set(value); }
+		public dynamic SpaceAfter { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceBefore { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextBottomInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextLeftInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextRightInset { get => Get<object>(); set => Set((object)value); }
+		public dynamic TextTopInset { get => Get<object>(); set => Set((object)value); }
 	}
 }

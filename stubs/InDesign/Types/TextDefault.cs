@@ -4,77 +4,77 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextDefault : ModelObject
 	{
-		public dynamic AlignToBaseline => Get<object>();
-		public dynamic AppliedCharacterStyle => Get<object>();
+		public dynamic AlignToBaseline { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
-		public dynamic AppliedLanguage => Get<object>();
-		public dynamic AppliedParagraphStyle => Get<object>();
-		public dynamic AutoLeading => Get<object>();
-		public dynamic BaselineShift => Get<object>();
-		public dynamic Capitalization => Get<object>();
-		public dynamic CharacterAlignment => Get<object>();
-		public dynamic CharacterDirection => Get<object>();
-		public dynamic CharacterRotation => Get<object>();
+		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic AutoLeading { get => Get<object>(); set => Set((object)value); }
+		public dynamic BaselineShift { get => Get<object>(); set => Set((object)value); }
+		public dynamic Capitalization { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterRotation { get => Get<object>(); set => Set((object)value); }
 		public string Composer { get => Get<string>(); set => Set(value); }
-		public dynamic DesiredGlyphScaling => Get<object>();
-		public dynamic DesiredLetterSpacing => Get<object>();
-		public dynamic DesiredWordSpacing => Get<object>();
-		public dynamic DropCapCharacters => Get<object>();
-		public dynamic DropCapLines => Get<object>();
-		public dynamic DropCapStyle => Get<object>();
-		public dynamic FillColor => Get<object>();
-		public dynamic FirstLineIndent => Get<object>();
-		public dynamic FontStyle => Get<object>();
-		public dynamic GridAlignFirstLineOnly => Get<object>();
-		public dynamic HorizontalScale => Get<object>();
-		public dynamic HyphenWeight => Get<object>();
-		public dynamic HyphenateAcrossColumns => Get<object>();
-		public dynamic HyphenateAfterFirst => Get<object>();
-		public dynamic HyphenateBeforeLast => Get<object>();
-		public dynamic HyphenateCapitalizedWords => Get<object>();
-		public dynamic HyphenateLadderLimit => Get<object>();
-		public dynamic HyphenateLastWord => Get<object>();
-		public dynamic HyphenateWordsLongerThan => Get<object>();
-		public dynamic Hyphenation => Get<object>();
-		public dynamic HyphenationZone => Get<object>();
-		public dynamic IgnoreEdgeAlignment => Get<object>();
-		public dynamic Justification => Get<object>();
-		public dynamic KeepAllLinesTogether => Get<object>();
-		public dynamic KeepWithNext => Get<object>();
-		public dynamic KerningMethod => Get<object>();
+		public dynamic DesiredGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public dynamic DesiredLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic DesiredWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapCharacters { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapLines { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic FirstLineIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic GridAlignFirstLineOnly { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateAcrossColumns { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateAfterFirst { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateBeforeLast { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateCapitalizedWords { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateLadderLimit { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateLastWord { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenateWordsLongerThan { get => Get<object>(); set => Set((object)value); }
+		public dynamic Hyphenation { get => Get<object>(); set => Set((object)value); }
+		public dynamic HyphenationZone { get => Get<object>(); set => Set((object)value); }
+		public dynamic IgnoreEdgeAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic Justification { get => Get<object>(); set => Set((object)value); }
+		public dynamic KeepAllLinesTogether { get => Get<object>(); set => Set((object)value); }
+		public dynamic KeepWithNext { get => Get<object>(); set => Set((object)value); }
+		public dynamic KerningMethod { get => Get<object>(); set => Set((object)value); }
 		public double Leading { get => Get<double>(); set => Set(value); }
-		public dynamic LeftIndent => Get<object>();
-		public dynamic MaximumGlyphScaling => Get<object>();
-		public dynamic MaximumLetterSpacing => Get<object>();
-		public dynamic MaximumWordSpacing => Get<object>();
-		public dynamic MinimumGlyphScaling => Get<object>();
-		public dynamic MinimumLetterSpacing => Get<object>();
-		public dynamic MinimumWordSpacing => Get<object>();
-		public dynamic NoBreak => Get<object>();
-		public dynamic ParagraphDirection => Get<object>();
-		public dynamic ParagraphShadingColor => Get<object>();
-		public dynamic ParagraphShadingTint => Get<object>();
+		public dynamic LeftIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic NoBreak { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphDirection { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingTint { get => Get<object>(); set => Set((object)value); }
 		public double PointSize { get => Get<double>(); set => Set(value); }
-		public dynamic Position => Get<object>();
-		public dynamic RightIndent => Get<object>();
-		public dynamic RuleAbove => Get<object>();
-		public dynamic RuleAboveLeftIndent => Get<object>();
-		public dynamic RuleAboveLineWeight => Get<object>();
-		public dynamic RuleAboveOffset => Get<object>();
-		public dynamic RuleAboveRightIndent => Get<object>();
-		public dynamic RuleAboveWidth => Get<object>();
-		public dynamic RuleBelow => Get<object>();
-		public dynamic RuleBelowLeftIndent => Get<object>();
-		public dynamic RuleBelowLineWeight => Get<object>();
-		public dynamic RuleBelowOffset => Get<object>();
-		public dynamic RuleBelowRightIndent => Get<object>();
-		public dynamic RuleBelowWidth => Get<object>();
-		public dynamic SpaceAfter => Get<object>();
-		public dynamic SpaceBefore => Get<object>();
-		public dynamic StrikeThru => Get<object>();
+		public dynamic Position { get => Get<object>(); set => Set((object)value); }
+		public dynamic RightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAbove { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveLeftIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveRightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAboveWidth { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelow { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowLeftIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowLineWeight { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowRightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelowWidth { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceAfter { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceBefore { get => Get<object>(); set => Set((object)value); }
+		public dynamic StrikeThru { get => Get<object>(); set => Set((object)value); }
 		public TabStops TabStops => Get<TabStops>();
-		public dynamic Tracking => Get<object>();
-		public dynamic Underline => Get<object>();
-		public dynamic VerticalScale => Get<object>();
+		public dynamic Tracking { get => Get<object>(); set => Set((object)value); }
+		public dynamic Underline { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -2,7 +2,7 @@
 namespace InDesign
 {
 	[System.Serializable]
-	public partial class TextFrames : ObjectCollection<TextFrame>
+	public partial class TextFrames : PageItemCollection<TextFrame>
 	{
 
 	}

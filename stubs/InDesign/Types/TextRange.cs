@@ -3,44 +3,69 @@ namespace InDesign
 {
 	public abstract partial class TextRange
 	{
-		public Objects AllGraphics => Get<Objects>();
-		public Objects AllPageItems => Get<Objects>();
-		public dynamic AppliedConditions => Get<object>();
-		public dynamic AppliedFont => Get<object>();
-		public dynamic AppliedLanguage => Get<object>();
-		public dynamic Ascent => Get<object>();
-		public dynamic BaselineShift => Get<object>();
-		public dynamic CharacterDirection => Get<object>();
-		public dynamic Composer => Get<object>();
-		public dynamic Descent => Get<object>();
-		public dynamic DesiredLetterSpacing => Get<object>();
-		public dynamic DropCapCharacters => Get<object>();
-		public dynamic DropCapLines => Get<object>();
-		public dynamic DropCapStyle => Get<object>();
-		public dynamic EndHorizontalOffset => Get<object>();
+		public dynamic AlignToBaseline { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedConditions { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedNestedStyles { get => Get<object>(); set => Set((object)value); }
+		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic Ascent { get => Get<object>(); set => Set((object)value); }
+		public dynamic AutoLeading { get => Get<object>(); set => Set((object)value); }
+		public dynamic BaselineShift { get => Get<object>(); set => Set((object)value); }
+		public dynamic Capitalization { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
+		public dynamic CharacterRotation { get => Get<object>(); set => Set((object)value); }
+		public dynamic Composer { get => Get<object>(); set => Set((object)value); }
+		public dynamic Descent { get => Get<object>(); set => Set((object)value); }
+		public dynamic DesiredGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public dynamic DesiredLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic DesiredWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapCharacters { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapLines { get => Get<object>(); set => Set((object)value); }
+		public dynamic DropCapStyle { get => Get<object>(); set => Set((object)value); }
+		public dynamic EndHorizontalOffset { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic FillColor => Get<object>();
-		public dynamic FirstLineIndent => Get<object>();
-		public dynamic FontStyle => Get<object>();
+		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic FirstLineIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
 		public Groups Groups => Get<Groups>();
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
-		public dynamic HorizontalOffset => Get<object>();
-		public dynamic HorizontalScale => Get<object>();
-		public dynamic Hyphenation => Get<object>();
-		public dynamic IgnoreEdgeAlignment => Get<object>();
-		public dynamic Justification => Get<object>();
-		public int KeepWithNext => Get<int>();
-		public dynamic KeepWithPrevious => Get<object>();
-		public dynamic LeftIndent => Get<object>();
-		public dynamic MaximumLetterSpacing => Get<object>();
-		public dynamic MinimumLetterSpacing => Get<object>();
+		public dynamic HorizontalOffset { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic Hyphenation { get => Get<object>(); set => Set((object)value); }
+		public dynamic IgnoreEdgeAlignment { get => Get<object>(); set => Set((object)value); }
+		public dynamic Justification { get => Get<object>(); set => Set((object)value); }
+		public dynamic KeepFirstLines { get => Get<object>(); set => Set((object)value); }
+		public int KeepWithNext { get => Get<int>(); set => Set(value); }
+		public dynamic KeepWithPrevious { get => Get<object>(); set => Set((object)value); }
+		public dynamic KerningMethod { get => Get<object>(); set => Set((object)value); }
+		public dynamic LastLineIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic Leading { get => Get<object>(); set => Set((object)value); }
+		public dynamic LeftIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic MaximumWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumLetterSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic MinimumWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public dynamic NoBreak { get => Get<object>(); set => Set((object)value); }
 		public PageItems PageItems => Get<PageItems>();
-		public dynamic RightIndent => Get<object>();
-		public dynamic SpaceAfter => Get<object>();
-		public dynamic SpaceBefore => Get<object>();
+		public dynamic ParagraphShadingColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphShadingTint { get => Get<object>(); set => Set((object)value); }
+		public dynamic ParagraphDirection { get => Get<object>(); set => Set((object)value); }
+		public dynamic PointSize { get => Get<object>(); set => Set((object)value); }
+		public dynamic Position { get => Get<object>(); set => Set((object)value); }
+		public dynamic RightIndent { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleAbove { get => Get<object>(); set => Set((object)value); }
+		public dynamic RuleBelow { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceAfter { get => Get<object>(); set => Set((object)value); }
+		public dynamic SpaceBefore { get => Get<object>(); set => Set((object)value); }
 		public Tables Tables => Get<Tables>();
 		public TextFrames TextFrames => Get<TextFrames>();
-		public dynamic VerticalScale => Get<object>();
+		public dynamic Tracking { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
 	}
 }

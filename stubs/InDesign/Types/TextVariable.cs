@@ -8,7 +8,7 @@ namespace InDesign
 		public Events Events => Get<Events>();
 		public string Name { get => Get<string>(); set => Set(value); }
 		public Preferences Preferences => Get<Preferences>();
-		public dynamic VariableOptions => Get<object>();
+		public dynamic VariableOptions { get => Get<object>(); set => Set((object)value); }
 		public idVariableTypes VariableType { get => Get<idVariableTypes>(); set => Set(value); }
 	}
 }

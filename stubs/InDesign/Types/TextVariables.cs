@@ -5,6 +5,5 @@ namespace InDesign
 	public partial class TextVariables : ObjectCollection<TextVariable>
 	{
 		public TextVariable Add() => AddNew(new TextVariable());
-		public Objects ItemByRange(object arg1, object arg2) => Call<Objects>(nameof(ItemByRange));
 	}
 }

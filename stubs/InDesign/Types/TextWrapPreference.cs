@@ -4,13 +4,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextWrapPreference : ModelObject
 	{
-		public dynamic ApplyToMasterPageOnly => Get<object>();
-		public dynamic ContourOptions => Get<object>();
-		public dynamic Inverse => Get<object>();
-		public dynamic Paths => Get<object>();
+		public dynamic ApplyToMasterPageOnly { get => Get<object>(); set => Set((object)value); }
+		public dynamic ContourOptions { get => Get<object>(); set => Set((object)value); }
+		public dynamic Inverse { get => Get<object>(); set => Set((object)value); }
+		public dynamic Paths { get => Get<object>(); set => Set((object)value); }
 		public Preferences Preferences => Get<Preferences>();
 		public idTextWrapModes TextWrapMode { get => Get<idTextWrapModes>(); set => Set(value); }
 		public object TextWrapOffset { get => Get<object>(); set => Set(value); }
-		public dynamic TextWrapSide => Get<object>();
+		public dynamic TextWrapSide { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -4,6 +4,5 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Texts : TextCollection<Text>
 	{
-		public Objects ItemByRange(object arg1, object arg2) => Call<Objects>(nameof(ItemByRange));
 	}
 }

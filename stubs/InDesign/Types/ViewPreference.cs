@@ -4,20 +4,20 @@ namespace InDesign
 	[System.Serializable]
 	public partial class ViewPreference : ModelObject
 	{
-		public dynamic CursorKeyIncrement => Get<object>();
-		public dynamic GuideSnaptoZone => Get<object>();
-		public dynamic HorizontalCustomPoints => Get<object>();
+		public dynamic CursorKeyIncrement { get => Get<object>(); set => Set((object)value); }
+		public dynamic GuideSnaptoZone { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalCustomPoints { get => Get<object>(); set => Set((object)value); }
 		public idMeasurementUnits HorizontalMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
-		public dynamic PointsPerInch => Get<object>();
-		public dynamic PrintDialogMeasurementUnits => Get<object>();
+		public dynamic PointsPerInch { get => Get<object>(); set => Set((object)value); }
+		public dynamic PrintDialogMeasurementUnits { get => Get<object>(); set => Set((object)value); }
 		public dynamic RulerOrigin { get => Get<object>(); set => Set((object)value); }
-		public dynamic ShowFrameEdges => Get<object>();
-		public dynamic ShowNotes => Get<object>();
-		public dynamic ShowRulers => Get<object>();
+		public dynamic ShowFrameEdges { get => Get<object>(); set => Set((object)value); }
+		public dynamic ShowNotes { get => Get<object>(); set => Set((object)value); }
+		public dynamic ShowRulers { get => Get<object>(); set => Set((object)value); }
 		public idMeasurementUnits StrokeMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
 		public idMeasurementUnits TextSizeMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
 		public idMeasurementUnits TypographicMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
-		public dynamic VerticalCustomPoints => Get<object>();
+		public dynamic VerticalCustomPoints { get => Get<object>(); set => Set((object)value); }
 		public idMeasurementUnits VerticalMeasurementUnits { get => Get<idMeasurementUnits>(); set => Set(value); }
 	}
 }

@@ -1,0 +1,265 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+
+namespace InDesign
+{
+	/// <summary>A collection that keeps page items (frames, rectangles, groups, lines, graphics).</summary>
+	internal interface IItemStore
+	{
+		/// <summary>The items kept here, not gathered from elsewhere.</summary>
+		IEnumerable<ModelObject> Own { get; }
+	}
+
+	/// <summary>
+	/// The page items of one kind. A page, a spread, a group, a frame or a story keeps its own;
+	/// a document's, a layer's and a master spread's are gathered from their pages and spreads,
+	/// and a piece of text's are the items anchored in it.
+	/// </summary>
+	[Serializable]
+	public abstract class PageItemCollection<T> : ObjectCollection<T>, IItemStore where T : class
+	{
+		IEnumerable<ModelObject> IItemStore.Own => base.Items.Cast<ModelObject>();
+
+		internal override IList<T> Items =>
+			Owner is Document || Owner is Layer || Owner is TextRange && !(Owner is Story)
+				? PageItemTree.Direct((ModelObject)Owner).OfType<T>().ToList()
+				: base.Items;
+
+		/// <summary>
+		/// Adds a new item on its layer (the document's first when none is given). An item added
+		/// to a document or a layer goes on the document's first page; one added to a piece of
+		/// text is anchored there, in its story.
+		/// </summary>
+		internal TItem Added<TItem>(TItem item, object layer) where TItem : PageItem, T
+		{
+			item.Set(new double[4], nameof(PageItem.GeometricBounds));
+			if (Owner is TextRange text && !(text is Story))
+			{
+				item.Set(text.TextStart, PageItemTree.AnchorOffset);
+				PageItemTree.StoreFor(text.OwnerStory, typeof(TItem)).Adopt(item);
+				return item;
+			}
+			var document = Owner as Document ?? ((ModelObject)Owner).OwnerDocument;
+			item.ItemLayer = layer as Layer ?? Owner as Layer ?? document?.Layers.Items.FirstOrDefault();
+			if (Owner is Document || Owner is Layer)
+				PageItemTree.StoreFor(document.Pages.Items.First(), typeof(TItem)).Adopt(item);
+			else
+				Adopt(item);
+			return item;
+		}
+	}
+
+	/// <summary>The page items of all kinds, in the order they were made.</summary>
+	public partial class PageItems
+	{
+		internal override IList<object> Items => PageItemTree.Direct((ModelObject)Owner).Cast<object>().ToList();
+	}
+
+	/// <summary>Where page items are: what a holder keeps directly, and all that lies within it.</summary>
+	internal static class PageItemTree
+	{
+		/// <summary>The property that places an anchored item in its story's text.</summary>
+		internal const string AnchorOffset = "AnchorOffset";
+
+		/// <summary>The holder's own collection for items of that kind (a page's rectangles for a rectangle, ...).</summary>
+		internal static ObjectCollection StoreFor(ModelObject holder, Type itemType) =>
+			Stores(holder).Where(s => s.ItemType.IsAssignableFrom(itemType)).OrderByDescending(s => Depth(s.ItemType)).FirstOrDefault()
+			?? throw new InvalidOperationException(holder.GetType().Name + " cannot hold a " + itemType.Name);
+
+		private static int Depth(Type type) => type.BaseType == null ? 0 : 1 + Depth(type.BaseType);
+
+		private static IEnumerable<ObjectCollection> Stores(ModelObject holder) =>
+			holder.GetType().GetProperties()
+				.Where(p => typeof(IItemStore).IsAssignableFrom(p.PropertyType) && p.GetIndexParameters().Length == 0)
+				.Select(p => (ObjectCollection)p.GetValue(holder));
+
+		private static IEnumerable<ModelObject> OwnItems(ModelObject holder) =>
+			Stores(holder).Cast<IItemStore>().SelectMany(s => s.Own);
+
+		/// <summary>The items directly in a holder (not those within them), oldest first.</summary>
+		internal static IEnumerable<ModelObject> Direct(ModelObject holder)
+		{
+			IEnumerable<ModelObject> items;
+			switch (holder)
+			{
+				case Document document:
+					items = document.Spreads.Items.Concat<ModelObject>(document.Pages.Items)
+						.Concat(document.MasterSpreads.Items).Concat(document.MasterSpreads.Items.SelectMany(m => m.Pages.Items))
+						.SelectMany(OwnItems);
+					break;
+				case Layer layer:
+					items = Direct(layer.OwnerDocument).Where(i => i.TryGetValue(nameof(PageItem.ItemLayer), out var l) && l == layer);
+					break;
+				case Spread spread:
+					items = OwnItems(spread).Concat(spread.Pages.Items.SelectMany(OwnItems));
+					break;
+				case MasterSpread master:
+					items = OwnItems(master).Concat(master.Pages.Items.SelectMany(OwnItems));
+					break;
+				case Story story:
+					items = OwnItems(story);
+					break;
+				case TextFrame frame:
+					items = OwnItems(frame).Concat(frame.ParentStory?.FirstFrame == frame ? OwnItems(frame.ParentStory) : new ModelObject[0]);
+					break;
+				case TextRange text:
+					items = OwnItems(text.OwnerStory).Where(i => i.TryGetValue(AnchorOffset, out var at)
+						&& (int)at >= text.TextStart && (int)at <= Math.Max(text.TextStart, text.TextEnd - 1));
+					break;
+				default:
+					items = OwnItems(holder);
+					break;
+			}
+			return items.Where(i => !i.Deleted).OrderBy(i => i.Id);
+		}
+
+		/// <summary>Every item within a holder, at any depth: groups' items and frames' graphics too.</summary>
+		internal static IEnumerable<ModelObject> All(ModelObject holder) =>
+			Direct(holder).SelectMany(i => new[] { i }.Concat(All(i)));
+	}
+
+	/// <summary>The items of a frame that are graphics.</summary>
+	public partial class Images
+	{
+		internal override IList<Image> Items => ((PageItem)Owner).Graphics.Items.OfType<Image>().ToList();
+	}
+
+	public partial class Graphic
+	{
+		/// <summary>A graphic for a file, by the file's kind, linked to it.</summary>
+		internal static Graphic For(string fileName)
+		{
+			var extension = Path.GetExtension(fileName).ToLowerInvariant();
+			Graphic graphic = extension == ".pdf" ? new PDF() : extension == ".eps" || extension == ".ai" ? new EPS()
+				: extension == ".pct" || extension == ".pict" ? new PICT() : (Graphic)new Image();
+			var link = new Link { Owner = graphic };
+			link.Set(Path.GetFileName(fileName), nameof(Link.Name));
+			link.Set(Path.GetFullPath(fileName), nameof(Link.FilePath));
+			link.Set(File.Exists(fileName) ? idLinkStatus.idNormal : idLinkStatus.idLinkMissing, nameof(Link.Status));
+			graphic.Set(link, nameof(ItemLink));
+			graphic.Set(extension.TrimStart('.').ToUpperInvariant(), nameof(ImageTypeName));
+			return graphic;
+		}
+
+		public Link ItemLink => Get<Link>();
+	}
+
+	public partial class PageItem
+	{
+		public string Name { get => Get<string>(); set => Set(value); }
+		public bool Visible { get => !TryGetValue(nameof(Visible), out var v) || (bool)v; set => Set(value); }
+		public dynamic Locked { get => Get<object>(); set => Set((object)value); }
+		public dynamic ItemLayer { get => Get<object>(); set => Set((object)value); }
+		public ObjectStyle AppliedObjectStyle { get => Get<ObjectStyle>(); set => Set(value); }
+		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
+		public double FillTint { get => Get<double>(); set => Set(value); }
+		public dynamic StrokeColor { get => Get<object>(); set => Set((object)value); }
+		public dynamic StrokeWeight { get => Get<object>(); set => Set((object)value); }
+		public double AbsoluteRotationAngle { get => Get<double>(); set => Set(value); }
+		public Graphics Graphics => Get<Graphics>();
+		public Images Images => Get<Images>();
+
+		/// <summary>The page the item is on, through the groups, frames and text that hold it.</summary>
+		public Page ParentPage
+		{
+			get
+			{
+				object o = Owner;
+				while (o is ModelObject m && !(o is Page) && !(o is Document))
+					o = o is Story story ? story.FirstFrame : m.Owner;
+				return o as Page;
+			}
+		}
+
+		/// <summary>Top, left, bottom, right (set as any list of four numbers).</summary>
+		public dynamic GeometricBounds { get => ItemBounds; set => ItemBounds = ((Array)(object)value).Cast<object>().Select(v => System.Convert.ToDouble(v)).ToArray(); }
+
+		/// <summary>
+		/// Top, left, bottom, right, read as a copy. A group's are those of the items in it, and
+		/// setting them moves its items.
+		/// </summary>
+		internal double[] ItemBounds
+		{
+			get
+			{
+				var items = GroupItems;
+				if (items.Count == 0)
+					return (double[])(Get<double[]>(nameof(GeometricBounds)) ?? new double[4]).Clone();
+				var all = items.Select(i => i.ItemBounds).ToList();
+				return new[] { all.Min(b => b[0]), all.Min(b => b[1]), all.Max(b => b[2]), all.Max(b => b[3]) };
+			}
+			set
+			{
+				if (GroupItems.Count == 0)
+				{
+					Set(value, nameof(GeometricBounds));
+					return;
+				}
+				var old = ItemBounds;
+				Shift(value[1] - old[1], value[0] - old[0]);
+			}
+		}
+
+		public double[] VisibleBounds => ItemBounds;
+
+		/// <summary>The page items a group holds; none for other items.</summary>
+		private List<PageItem> GroupItems => this is Group ? PageItemTree.Direct(this).OfType<PageItem>().ToList() : new List<PageItem>();
+
+		/// <summary>Moves the item and what it holds by (dx, dy).</summary>
+		internal void Shift(double dx, double dy)
+		{
+			var items = GroupItems;
+			if (items.Count == 0)
+			{
+				var b = Get<double[]>(nameof(GeometricBounds)) ?? new double[4];
+				Set(new[] { b[0] + dy, b[1] + dx, b[2] + dy, b[3] + dx }, nameof(GeometricBounds));
+			}
+			foreach (var item in items.Concat(Graphics.Items.OfType<PageItem>()))
+				item.Shift(dx, dy);
+		}
+
+		/// <summary>
+		/// Moves the item to a page or spread (it keeps its place on the page), to a point [x, y]
+		/// (its top left goes there), or by [dx, dy].
+		/// </summary>
+		public void Move(object To = null, object By = null)
+		{
+			if (To is Page || To is Spread)
+			{
+				Container?.Remove(this);
+				PageItemTree.StoreFor((ModelObject)To, GetType()).Adopt(this);
+			}
+			else if (Point(To) is double[] point)
+			{
+				var b = ItemBounds;
+				Shift(point[0] - b[1], point[1] - b[0]);
+			}
+			if (Point(By) is double[] by)
+				Shift(by[0], by[1]);
+		}
+
+		private static double[] Point(object value) =>
+			value is Array a && a.Length == 2 ? a.Cast<object>().Select(v => System.Convert.ToDouble(v)).ToArray() : null;
+
+		public void Select(object ExistingSelection = null) => Record(nameof(Select));
+		public void BringToFront(object Reference = null) => Record(nameof(BringToFront));
+		public void SendToBack(object Reference = null) => Record(nameof(SendToBack));
+
+		/// <summary>
+		/// Places a file in the frame: a graphic (an image, a PDF or an EPS, by the file's kind)
+		/// that fills the frame, linked to the file. It answers the placed graphic.
+		/// </summary>
+		public virtual object Place(string FileName, bool ShowingOptions = false, object WithProperties = null)
+		{
+			foreach (var old in Graphics.Items.OfType<ModelObject>().ToList())
+				old.Delete();
+			var graphic = Graphic.For(FileName);
+			graphic.Set(ItemBounds, nameof(GeometricBounds));
+			Graphics.Adopt(graphic);
+			return new object[] { graphic };
+		}
+	}
+}

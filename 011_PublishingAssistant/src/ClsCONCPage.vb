@@ -563,7 +563,7 @@ Public Class ClsCONCPage : Inherits ClsPageBase
     If bIsFirstgPage Then
       ' check to see if there is anything in the FIRST column of the header.  (This page)
       Dim gb As Double() = Module1.DoubleArray(headerFrame.GeometricBounds)
-      If gb(2) > DirectCast(m_Pg.MarginPreferences.Top, Double) Then
+      If gb(2) > CDbl(m_Pg.MarginPreferences.Top) Then
         iBytRegLines = gb(0)
       End If
     End If
@@ -628,7 +628,7 @@ Public Class ClsCONCPage : Inherits ClsPageBase
     ' between the top and bottom margins.
     Dim gb As Double() = Module1.DoubleArray(headerFrame.GeometricBounds)
     gb(0) = CDbl(m_Pg.MarginPreferences.Top)
-    gb(2) = Module1.DoubleArray(m_Pg.Bounds)(2) - DirectCast(m_Pg.MarginPreferences.Bottom, Double)
+    gb(2) = Module1.DoubleArray(m_Pg.Bounds)(2) - CDbl(m_Pg.MarginPreferences.Bottom)
     m_ColumnBalanceFrame.GeometricBounds = gb
 
     ' While text overflows, halve the frame's height by moving its top edge down. For example, a

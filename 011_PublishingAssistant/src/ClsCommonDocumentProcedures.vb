@@ -154,6 +154,20 @@ Public Class ClsCommonDocumentProcedures
     End Sub
 
     ''' <summary>
+    ''' The object styles of an open document (the image styles alone with imageStylesOnly), from
+    ''' the preferences and job of the active PA document, which must be this document.
+    ''' </summary>
+    Public Shared Sub SetupObjectStyles(idDoc As InDesign.Document, imageStylesOnly As Boolean)
+        Dim doc As ClsDocument = Nothing
+        Dim book As PABook = Nothing
+        Dim job As Job = Nothing
+        If Not CheckAndGetActiveDocumentLocation(doc, book, job) OrElse doc.IdDoc.FullName <> idDoc.FullName Then
+            Throw New InvalidPADataException("The document is not an open Publishing Assistant document.", Localizer.Str("The document is not an open Publishing Assistant document."))
+        End If
+        IDUtilities.SetupObjectStyles(False, idDoc, doc.DocPrefs, job, imageStylesOnly)
+    End Sub
+
+    ''' <summary>
     ''' Labels the unlabelled text frames of a page as its body frames ("body" + column + "_" +
     ''' page name, counting down from the page's column count) and gives them the BodyFrame style.
     ''' </summary>

@@ -127,8 +127,8 @@ Public Class ClsExportStyles
         Dim scrText = m_Scr.GetText(New VerseRef(m_DocPrefs.GuessBookNum, 1, 1), False, True)
         PALog.Init()
         Dim IDStyleSheet = InDStylesheet4.CreateInDesignStylesheet(curSpecs, scrText, PAUtilities.GetSectionPrefix(docName), False)
-        Dim result As Tuple(Of Boolean, String) = PALog.Result()
-        If Not result.Item1 Then UI.TestableMessageBox(result.Item2, result.Item2, Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+        Dim result As Tuple(Of Boolean, String, String) = PALog.Result()
+        If Not result.Item1 Then UI.TestableMessageBox(result.Item2, result.Item3, Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Return IDStyleSheet
     End Function
 

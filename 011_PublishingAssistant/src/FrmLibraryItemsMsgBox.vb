@@ -1,6 +1,6 @@
 Imports NetLoc
 Imports System.Media
-Imports PublishingAssistant.InDesign
+Imports InDesign
 Imports PublishingAssistant.Utilities
 Imports PublishingAssistant.Extensions.IDExtensionsForSBAssets
 

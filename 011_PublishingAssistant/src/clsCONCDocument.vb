@@ -561,7 +561,7 @@ Friend Class ClsCONCDocument
             Else
                 ' In LTR each new column sits one width plus one gutter to the right of the
                 ' previous one. Example: left 36, width 264, gutter 12 gives 312.
-                bounds(1) = y + w + DirectCast(pg.MarginPreferences.ColumnGutter, Double)
+                bounds(1) = y + w + CDbl(pg.MarginPreferences.ColumnGutter)
                 bounds(3) = bounds(1) + w
             End If
             aTf.GeometricBounds = bounds
@@ -685,9 +685,9 @@ Friend Class ClsCONCDocument
         Dim bounds() As Double = Module1.DoubleArray(tf.GeometricBounds)
         bounds(0) = CDbl(pg.MarginPreferences.Top) 'do not use topMargin() as this gets affected by header frames
         If tfPreviousIntro Is Nothing AndAlso Not m_CommonDoc.DocPrefs.FooterContainsPageNumber Then
-            bounds(2) = Module1.DoubleArray(pg.Bounds)(2) - DirectCast(pg.MarginPreferences.Bottom, Double) - (m_CommonDoc.DocPrefs.BodyLineSize + m_CommonDoc.DocPrefs.HeaderSpaceBelow / 2)
+            bounds(2) = Module1.DoubleArray(pg.Bounds)(2) - CDbl(pg.MarginPreferences.Bottom) - (m_CommonDoc.DocPrefs.BodyLineSize + m_CommonDoc.DocPrefs.HeaderSpaceBelow / 2)
         Else
-            bounds(2) = Module1.DoubleArray(pg.Bounds)(2) - DirectCast(pg.MarginPreferences.Bottom, Double)
+            bounds(2) = Module1.DoubleArray(pg.Bounds)(2) - CDbl(pg.MarginPreferences.Bottom)
         End If
 
 

@@ -15,7 +15,6 @@ using Paratext.Base.SharedSettings;
 using Paratext.SubsystemInterfaces;
 using WeifenLuo.WinFormsUI.Docking;
 using Drawing2D = System.Drawing.Drawing2D;
-using RectangleExtender = PtxUtils.UI.RectangleExtender;
 using Settings = Paratext.Base.SharedSettings.Settings;
 
 namespace Paratext.Base.Themes.DockingTheme

@@ -36,6 +36,18 @@ namespace InDesign
 
 		public void SaveACopy(object To, bool Stationery = false) => Write(System.IO.Path.GetFullPath((string)To));
 
+		/// <summary>
+		/// Exports the document. Its markup (IDML) form is the document as saved, which opens
+		/// again; other forms need the host's renderer, so the call is recorded.
+		/// </summary>
+		public void Export(idExportFormat Format, string To, bool ShowingOptions = false, object Using = null, object VersionComments = null, bool ForceSave = false)
+		{
+			if (Format == idExportFormat.idIDML || Format == idExportFormat.idInDesignMarkup)
+				Write(Path.GetFullPath(To));
+			else
+				Record(nameof(Export) + " " + Format);
+		}
+
 		public void Close(idSaveOptions Saving = idSaveOptions.idAsk, object SavingIn = null, object VersionComments = null, bool ForceSave = false)
 		{
 			if (Saving == idSaveOptions.idYes || SavingIn is string)

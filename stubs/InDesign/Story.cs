@@ -24,7 +24,15 @@ namespace InDesign
 		internal string Text => text.ToString();
 		internal TextFrame FirstFrame => Frames.FirstOrDefault(f => !f.Deleted);
 
-		public TextFrames TextContainers => TextFrames;
+
+		/// <summary>Exports the story as tagged text; other forms need the host's renderer, so the call is recorded.</summary>
+		public void Export(idExportFormat Format, string To, bool ShowingOptions = false, object Using = null, object VersionComments = null, bool ForceSave = false)
+		{
+			if (Format == idExportFormat.idTaggedText)
+				TaggedText.Write(this, To);
+			else
+				Record(nameof(Export) + " " + Format);
+		}
 
 		/// <summary>No layout engine: the text never runs out of its frames.</summary>
 		public bool Overflows => false;

@@ -101,6 +101,37 @@ namespace InDesign
 
 		internal string Text => string.Concat(runs.Select(r => r.Item1));
 
+		/// <summary>
+		/// Writes a story as a tagged-text file (UTF-16, as the host's Unicode form): each
+		/// paragraph on a line that starts with its paragraph style, and the character styles of
+		/// its runs around them.
+		/// </summary>
+		internal static void Write(Story story, string fileName)
+		{
+			var result = new StringBuilder("<UNICODE-WIN>\r\n");
+			foreach (Paragraph paragraph in story.Paragraphs)
+			{
+				result.Append("<ParaStyle:" + StyleName(paragraph, nameof(Paragraph.AppliedParagraphStyle)) + ">");
+				foreach (var run in story.Runs(paragraph.TextStart, paragraph.TextEnd))
+				{
+					var text = TextRange.Make<Text>(story, run.Item1, run.Item2);
+					var charStyle = StyleName(text, nameof(Paragraph.AppliedCharacterStyle));
+					var escaped = Regex.Replace(text.Contents.TrimEnd('\r'), @"[<>\\]", @"\$0");
+					result.Append(charStyle == "" ? escaped : "<CharStyle:" + charStyle + ">" + escaped + "<CharStyle:>");
+				}
+				result.Append("\r\n");
+			}
+			File.WriteAllText(fileName, result.ToString(), Encoding.Unicode);
+		}
+
+		/// <summary>The name of the style applied to the text (none for no style or the default one).</summary>
+		private static string StyleName(TextRange text, string property)
+		{
+			text.OwnerStory.TryGetFormat(text.TextStart, text.TextLength, property, out var style);
+			var name = ModelObject.NameOf(style ?? "") ?? "";
+			return name == "[None]" ? "" : name;
+		}
+
 		/// <summary>Puts the text in the story in place of [at, at+count), with the named styles.</summary>
 		internal void InsertInto(Story story, int at, int count)
 		{

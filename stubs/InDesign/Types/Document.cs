@@ -16,7 +16,6 @@ namespace InDesign
 		public void EnsureLayerExists(string arg1, bool arg2) => Record(nameof(EnsureLayerExists));
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public void Export(idExportFormat arg1, string arg2) => Record(nameof(Export));
 		public Fonts Fonts => Get<Fonts>();
 		public GridPreference GridPreferences => Get<GridPreference>();
 		public Groups Groups => Get<Groups>();
@@ -24,6 +23,7 @@ namespace InDesign
 		public dynamic Indexes { get => Get<object>(); set => Set((object)value); }
 		public dynamic Languages { get => Get<object>(); set => Set((object)value); }
 		public Layers Layers => Get<Layers>();
+		public LayoutAdjustmentPreference LayoutAdjustmentPreferences => Get<LayoutAdjustmentPreference>();
 		public LayoutWindows LayoutWindows => Get<LayoutWindows>();
 		public Links Links => Get<Links>();
 		public void LoadMasters(string arg1, idGlobalClashResolutionStrategyForMasterPage arg2) => Record(nameof(LoadMasters));

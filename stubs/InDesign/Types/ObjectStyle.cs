@@ -8,6 +8,7 @@ namespace InDesign
 		public dynamic AnchorYoffset { get => Get<object>(); set => Set((object)value); }
 		public AnchoredObjectSetting AnchoredObjectSettings => Get<AnchoredObjectSetting>();
 		public idAnchorPosition AnchoredPosition { get => Get<idAnchorPosition>(); set => Set(value); }
+		public bool EnableDropshadowAndFeather { get => Get<bool>(); set => Set(value); }
 		public bool EnableFrameGridOptions { get => Get<bool>(); set => Set(value); }
 		public NamedGrid AppliedNamedGrid { get => Get<NamedGrid>(); set => Set(value); }
 		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
@@ -29,12 +30,14 @@ namespace InDesign
 		public bool EnableParagraphStyle { get => Get<bool>(); set => Set(value); }
 		public bool EnableStoryOptions { get => Get<bool>(); set => Set(value); }
 		public bool EnableStroke { get => Get<bool>(); set => Set(value); }
+		public bool EnableStrokeAndCornerEffects { get => Get<bool>(); set => Set(value); }
 		public dynamic EnableStrokeAndCornerOptions { get => Get<object>(); set => Set((object)value); }
 		public dynamic EnableTextFrameAutoSizingOptions { get => Get<object>(); set => Set((object)value); }
 		public bool EnableTextFrameBaselineOptions { get => Get<bool>(); set => Set(value); }
 		public bool EnableTextFrameGeneralOptions { get => Get<bool>(); set => Set(value); }
 		public bool EnableTextWrapAndOthers { get => Get<bool>(); set => Set(value); }
 		public bool EnableTransformAttributes { get => Get<bool>(); set => Set(value); }
+		public bool EnableTransparency { get => Get<bool>(); set => Set(value); }
 		public dynamic EndCap { get => Get<object>(); set => Set((object)value); }
 		public dynamic EndJoin { get => Get<object>(); set => Set((object)value); }
 		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
@@ -63,6 +66,7 @@ namespace InDesign
 		public dynamic TopLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
 		public dynamic TopRightCornerOption { get => Get<object>(); set => Set((object)value); }
 		public dynamic TopRightCornerRadius { get => Get<object>(); set => Set((object)value); }
+		public TransformAttributeOption TransformAttributeOptions => Get<TransformAttributeOption>();
 		public dynamic TransparencySettings { get => Get<object>(); set => Set((object)value); }
 		public idVerticalAlignment VerticalAlignment { get => Get<idVerticalAlignment>(); set => Set(value); }
 		public idVerticallyRelativeTo VerticalReferencePoint { get => Get<idVerticallyRelativeTo>(); set => Set(value); }

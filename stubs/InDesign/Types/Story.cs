@@ -5,7 +5,6 @@ namespace InDesign
 	public partial class Story : TextRange
 	{
 		public Changes Changes => Get<Changes>();
-		public void Export(idExportFormat arg1, string arg2, bool arg3) => Record(nameof(Export));
 		public string Name { get => Get<string>(); set => Set(value); }
 		public StoryPreference StoryPreferences => Get<StoryPreference>();
 		public bool TrackChanges { get => Get<bool>(); set => Set(value); }

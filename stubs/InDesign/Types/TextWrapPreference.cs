@@ -12,5 +12,6 @@ namespace InDesign
 		public idTextWrapModes TextWrapMode { get => Get<idTextWrapModes>(); set => Set(value); }
 		public object TextWrapOffset { get => Get<object>(); set => Set(value); }
 		public dynamic TextWrapSide { get => Get<object>(); set => Set((object)value); }
+		public idTextWrapModes TextWrapType { get => TextWrapMode; set => TextWrapMode = value; }
 	}
 }

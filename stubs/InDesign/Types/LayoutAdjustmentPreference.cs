@@ -1,0 +1,9 @@
+// Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+namespace InDesign
+{
+	[System.Serializable]
+	public partial class LayoutAdjustmentPreference : ModelObject
+	{
+		public bool EnableLayoutAdjustment { get => Get<bool>(); set => Set(value); }
+	}
+}

@@ -8,17 +8,18 @@ using NetLoc;
 using Paratext.Data;
 using PtxUtils;
 
-using PublishingAssistant.DocumentNotes;
 using PublishingAssistant.Documents;
 using PublishingAssistant.Extensions;
+using PublishingAssistant.Scripture;
 using PublishingAssistant.StudyBible;
 
 using static PublishingAssistant.Utilities.ReferenceUtilities;
 
+using InDesign = Interop.InDesign;
 
 namespace PublishingAssistant.Utilities
 {
-	public partial class NoteUtilities
+	public class NoteUtilities
 	{
 		/// <summary>
 		/// Cache entries are (note type key, frame contents, notes); the note list keeps null

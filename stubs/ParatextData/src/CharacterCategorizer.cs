@@ -70,6 +70,8 @@ namespace Paratext.Data
 
 		public string ToLower(string text) => text?.ToLowerInvariant();
 
+		public char ToLower(char c) => char.ToLowerInvariant(c);
+
 		public string ToUpper(string text) => text?.ToUpperInvariant();
 
 		/// <summary>

@@ -122,11 +122,8 @@ namespace Paratext.Data
 		/// <summary>Deletes a folder; any error only makes the answer false.</summary>
 		public static bool DeleteDirectory_ErrorMasked(string folder) => DeleteFolder(folder);
 
-		public static void SHDeleteFolderNoFallback(string folder)
-		{
-			if (Directory.Exists(folder))
-				Directory.Delete(folder, true);
-		}
+		/// <summary>Deletes a folder with its contents, trying no other way; false when it could not be deleted.</summary>
+		public static bool SHDeleteFolderNoFallback(string folder) => DeleteFolder(folder);
 
 		public static bool FilesExistInFolder(string folder, string pattern = "*") =>
 			Directory.Exists(folder) && Directory.EnumerateFiles(folder, pattern).Any();

@@ -64,11 +64,16 @@ namespace PtxUtils
 			return Show(null, text, caption, buttons, level, defaultButton);
 		}
 
-		public static AlertResult Show(IWin32Window owner, string text, string caption = null, AlertButtons buttons = AlertButtons.OK,
+		/// <summary>
+		/// Shows the alert over the owner: a window, or a component of one (a menu item's
+		/// window, a control's form); none when it is neither.
+		/// </summary>
+		public static AlertResult Show(object owner, string text, string caption = null, AlertButtons buttons = AlertButtons.OK,
 			AlertLevel level = AlertLevel.Info, AlertDefaultButton defaultButton = AlertDefaultButton.Button1)
 		{
 			System.Diagnostics.Trace.WriteLine("Alert (" + level + "): " + text);
-			return Implementation.ShowAlert(owner, text, caption ?? Application.ProductName, buttons, level, defaultButton);
+			var window = owner as IWin32Window ?? (owner as ToolStripItem)?.Owner?.FindForm();
+			return Implementation.ShowAlert(window, text, caption ?? Application.ProductName, buttons, level, defaultButton);
 		}
 
 		/// <summary>

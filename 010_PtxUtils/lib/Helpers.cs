@@ -155,6 +155,9 @@ namespace PtxUtils
 		public override int GetHashCode() => value.GetHashCode();
 
 		public override string ToString() => value.ToString();
+
+		/// <summary>The value's name in the user interface language (key: the enum's full name and the value's name).</summary>
+		public string LocalizedString() => NetLoc.Localizer.Str(NetLoc.Localizer.EnumToLok((System.Enum)(object)value));
 	}
 
 	/// <summary>

@@ -67,6 +67,9 @@ namespace PtxUtils.Progress
 
 		public static void InvokeOnUIThread(Action action) => Implementation.InvokeOnUIThread(action);
 
+		/// <summary>InvokeOnUIThread for a parameterless delegate of another type (ThreadStart, MethodInvoker).</summary>
+		public static void InvokeOnUIThread(Delegate method) => InvokeOnUIThread(ToAction(method));
+
 		public static void InvokeLaterOnUIThread(Action action) => Implementation.InvokeLaterOnUIThread(action);
 
 		/// <summary>
@@ -94,6 +97,13 @@ namespace PtxUtils.Progress
 				InvokeLaterOnUIThread(register);
 			return handler;
 		}
+
+		/// <summary>InvokeLaterOnIdle for a parameterless delegate of another type (ThreadStart, MethodInvoker).</summary>
+		public static EventHandler InvokeLaterOnIdle(Delegate method, EventHandler previous = null) =>
+			InvokeLaterOnIdle(ToAction(method), previous);
+
+		private static Action ToAction(Delegate method) =>
+			method as Action ?? (Action)Delegate.CreateDelegate(typeof(Action), method.Target, method.Method);
 
 		private static readonly Dictionary<object, BackgroundExecution> runningSingles = new Dictionary<object, BackgroundExecution>();
 

@@ -11,6 +11,13 @@ namespace InDesign
 	[System.Serializable]
 	public partial class TextVariableInstances : ObjectCollection<TextVariableInstance>
 	{
+		public new TextVariableInstance this[object index] => (TextVariableInstance)base[index];
+		public new TextVariableInstance ItemByName(string name) => (TextVariableInstance)base.ItemByName(name);
+		public new TextVariableInstance FirstItem() => (TextVariableInstance)base.FirstItem();
+		public new TextVariableInstance LastItem() => (TextVariableInstance)base.LastItem();
+		public new TextVariableInstance AnyItem() => (TextVariableInstance)base.AnyItem();
+		public new TextVariableInstance NextItem(object obj) => (TextVariableInstance)base.NextItem(obj);
+		public new TextVariableInstance PreviousItem(object obj) => (TextVariableInstance)base.PreviousItem(obj);
 		private TextRange Text => (TextRange)Owner;
 
 		internal override IList<TextVariableInstance> Items =>

@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using Paratext.Data;
 using Paratext.Data.ProjectComments;
 using Paratext.InternalShared.ProjectComments;
+using JetBrains.Annotations;
 using PtxUtils;
 using SIL.Scripture;
 

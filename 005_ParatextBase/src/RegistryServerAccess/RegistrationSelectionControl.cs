@@ -7,7 +7,6 @@ using NetLoc;
 using PtxUtils;
 using PtxUtils.Progress;
 using Paratext.Data;
-using Paratext.Data.InfrastructureFiles;
 using Paratext.Data.ProblemReporter;
 using Paratext.Data.RegistryServerAccess;
 using Paratext.Data.Users;

@@ -126,18 +126,29 @@ namespace InDesign
 		/// </summary>
 		protected internal virtual T Get<T>([CallerMemberName] string name = null)
 		{
-			if (values.TryGetValue(name, out var value))
+			bool part = typeof(ModelObject).IsAssignableFrom(typeof(T)) && IsOwnedPart(typeof(T));
+			if (values.TryGetValue(name, out var value) || !part && !OwnOnly.Contains(name) && TryInherited(name, out value))
 				return Convert<T>(value);
 			if (typeof(T) == typeof(string))
 				return (T)(object)"";
-			if (typeof(ModelObject).IsAssignableFrom(typeof(T)) && IsOwnedPart(typeof(T)))
+			if (part)
 			{
-				var part = (ModelObject)Activator.CreateInstance(typeof(T));
-				part.Owner = this;
-				values[name] = part;
-				return (T)(object)part;
+				var made = (ModelObject)Activator.CreateInstance(typeof(T));
+				made.Owner = this;
+				values[name] = made;
+				return (T)(object)made;
 			}
 			return default(T);
+		}
+
+		/// <summary>What an object never takes from elsewhere.</summary>
+		private static readonly HashSet<string> OwnOnly = new HashSet<string> { "Name", "Label", "BasedOn", "NextStyle", "Imported" };
+
+		/// <summary>A value that the object takes from elsewhere (its style, the host's settings) when it sets none.</summary>
+		protected internal virtual bool TryInherited(string name, out object value)
+		{
+			value = null;
+			return false;
 		}
 
 		protected internal virtual void Set(object value, [CallerMemberName] string name = null) => values[name] = value;

@@ -80,7 +80,7 @@ namespace InDesign
 		}
 
 		/// <summary>A style's own value, else the value of the style it is based on.</summary>
-		private static bool StyleValue(ModelObject style, string name, out object value)
+		internal static bool StyleValue(ModelObject style, string name, out object value)
 		{
 			for (int depth = 0; style != null && depth < 32; depth++)
 			{

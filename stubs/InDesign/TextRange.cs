@@ -171,7 +171,7 @@ namespace InDesign
 			var story = OwnerStory;
 			if (story == null)
 				return base.Get<T>(name);
-			if (story.TryGetFormat(TextStart, TextLength, name, out var value))
+			if (story.TryGetFormat(TextStart, TextLength, name, out var value) || HostDefaults.TryGetForText(story.OwnerDocument, name, out value))
 				return Convert<T>(value);
 			return base.Get<T>(name);
 		}

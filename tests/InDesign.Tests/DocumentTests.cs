@@ -66,7 +66,7 @@ namespace InDesign.Tests
 			var verse = (Paragraph)story.Paragraphs[2];
 			Assert.That(verse.AppliedParagraphStyle.Name, Is.EqualTo("p"));
 			Assert.That(((CharacterStyle)((Character)verse.Characters[1]).AppliedCharacterStyle).Name, Is.EqualTo("v"));
-			Assert.That(((Character)verse.Characters[2]).AppliedCharacterStyle, Is.Null);
+			Assert.That(((CharacterStyle)((Character)verse.Characters[2]).AppliedCharacterStyle).Name, Is.EqualTo("[None]"));
 			Assert.That(document.ParagraphStyles.ItemByName("s"), Is.Not.Null);
 		}
 	}

@@ -75,7 +75,7 @@ namespace InDesign
 		public dynamic Mojikumi { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public NestedGrepStyles NestedGrepStyles => Get<NestedGrepStyles>();
-		public dynamic NestedStyles { get => Get<object>(); set => Set((object)value); }
+		public NestedStyles NestedStyles => Get<NestedStyles>();
 		public ParagraphStyle NextStyle { get => Get<ParagraphStyle>(); set => Set(value); }
 		public bool NoBreak { get => Get<bool>(); set => Set(value); }
 		public dynamic NumberingAlignment { get => Get<object>(); set => Set((object)value); }

@@ -1,0 +1,76 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System.Collections.Generic;
+using System.Linq;
+
+namespace InDesign
+{
+	/// <summary>
+	/// The host's text settings before anything is set: what text, paragraph styles and text
+	/// defaults read when neither they nor their styles set a value. Text without a style has the
+	/// document's basic paragraph style and no character style ([None]).
+	/// </summary>
+	internal static class HostDefaults
+	{
+		private static readonly Dictionary<string, object> Text = new Dictionary<string, object>
+		{
+			["PointSize"] = 12.0, ["Leading"] = idLeading.idAuto, ["AutoLeading"] = 120.0,
+			["Tracking"] = 0.0, ["BaselineShift"] = 0.0, ["Skew"] = 0.0, ["YOffsetDiacritic"] = 0.0,
+			["HorizontalScale"] = 100.0, ["VerticalScale"] = 100.0,
+			["FirstLineIndent"] = 0.0, ["LastLineIndent"] = 0.0, ["LeftIndent"] = 0.0, ["RightIndent"] = 0.0,
+			["SpaceBefore"] = 0.0, ["SpaceAfter"] = 0.0, ["SameParaStyleSpacing"] = 0.0,
+			["DesiredWordSpacing"] = 100.0, ["MinimumWordSpacing"] = 80.0, ["MaximumWordSpacing"] = 133.0,
+			["DesiredLetterSpacing"] = 0.0, ["MinimumLetterSpacing"] = 0.0, ["MaximumLetterSpacing"] = 0.0,
+			["DesiredGlyphScaling"] = 100.0, ["MinimumGlyphScaling"] = 100.0, ["MaximumGlyphScaling"] = 100.0,
+			["FillTint"] = -1.0, ["StrokeTint"] = -1.0, ["StrokeWeight"] = 1.0,
+			["RuleAbove"] = false, ["RuleAboveLineWeight"] = 1.0, ["RuleAboveTint"] = -1.0, ["RuleAboveOffset"] = 0.0,
+			["RuleAboveLeftIndent"] = 0.0, ["RuleAboveRightIndent"] = 0.0,
+			["RuleBelow"] = false, ["RuleBelowLineWeight"] = 1.0, ["RuleBelowTint"] = -1.0, ["RuleBelowOffset"] = 0.0,
+			["RuleBelowLeftIndent"] = 0.0, ["RuleBelowRightIndent"] = 0.0,
+			["ParagraphShadingOn"] = false, ["ParagraphShadingTint"] = 20.0, ["ParagraphBorderOn"] = false,
+			["KeepFirstLines"] = 2, ["KeepLastLines"] = 2, ["KeepWithNext"] = 0, ["KeepWithPrevious"] = false,
+			["KeepLinesTogether"] = false, ["KeepAllLinesTogether"] = false,
+			["DropCapCharacters"] = 0, ["DropCapLines"] = 0,
+			["Hyphenation"] = true, ["HyphenateCapitalizedWords"] = true, ["HyphenateLastWord"] = true,
+			["HyphenateAcrossColumns"] = true, ["HyphenateAfterFirst"] = 2, ["HyphenateBeforeLast"] = 2,
+			["HyphenateLadderLimit"] = 3, ["HyphenateWordsLongerThan"] = 5, ["HyphenationZone"] = 36.0, ["HyphenWeight"] = 5,
+			["NoBreak"] = false, ["AlignToBaseline"] = false, ["StrikeThru"] = false, ["Underline"] = false,
+			["IgnoreEdgeAlignment"] = false, ["GridAlignFirstLineOnly"] = false,
+			["Justification"] = idJustification.idLeftAlign, ["SingleWordJustification"] = idSingleWordJustification.idLeftAlign,
+			["ParagraphDirection"] = idParagraphDirectionOptions.idLeftToRightDirection,
+			["ParagraphJustification"] = idParagraphJustificationOptions.idDefaultJustification,
+			["CharacterDirection"] = idCharacterDirectionOptions.idDefaultDirection,
+			["Capitalization"] = idCapitalization.idNormal, ["Position"] = idPosition.idNormal,
+			["DigitsType"] = idDigitsTypeOptions.idDefaultDigits, ["Kashidas"] = idKashidasOptions.idDefaultKashidas,
+			["OTFFigureStyle"] = idOTFFigureStyle.idDefaultValue, ["SpanColumnType"] = idSpanColumnTypeOptions.idSingleColumn,
+			["StartParagraph"] = idStartParagraph.idAnywhere, ["BulletsAndNumberingListType"] = idListType.idNoList,
+			["Composer"] = "Adobe Paragraph Composer", ["FontStyle"] = "Regular", ["KerningMethod"] = "Metrics",
+		};
+
+		internal static bool TryGet(string name, out object value) => Text.TryGetValue(name, out value);
+
+		/// <summary>A default for text: its styles when it has none, else the host's setting.</summary>
+		internal static bool TryGetForText(Document document, string name, out object value)
+		{
+			value = null;
+			if (name == nameof(Paragraph.AppliedParagraphStyle))
+				value = document?.ParagraphStyles.Items.FirstOrDefault(s => s.Name == "[Basic Paragraph]");
+			else if (name == nameof(Paragraph.AppliedCharacterStyle))
+				value = document?.CharacterStyles.Items.FirstOrDefault(s => s.Name == "[None]");
+			else
+				return TryGet(name, out value);
+			return value != null;
+		}
+	}
+
+	public partial class ParagraphStyle
+	{
+		/// <summary>A style's unset setting is that of the style it is based on, else the host's.</summary>
+		protected internal override bool TryInherited(string name, out object value) =>
+			Story.StyleValue(StyleBase.Get(this, null) as ModelObject, name, out value) || HostDefaults.TryGet(name, out value);
+	}
+
+	public partial class TextDefault
+	{
+		protected internal override bool TryInherited(string name, out object value) => HostDefaults.TryGet(name, out value);
+	}
+}

@@ -244,6 +244,21 @@ namespace InDesign
 		private static double[] Point(object value) =>
 			value is Array a && a.Length == 2 ? a.Cast<object>().Select(v => System.Convert.ToDouble(v)).ToArray() : null;
 
+		/// <summary>Applies an object style; the item's own settings stay unless overrides are cleared.</summary>
+		public void ApplyObjectStyle(ObjectStyle Using, bool ClearingOverrides = true, bool ClearingOverridesThroughRootObjectStyle = false)
+		{
+			AppliedObjectStyle = Using;
+			if (ClearingOverrides)
+				ClearObjectStyleOverrides();
+		}
+
+		/// <summary>The item's settings that override its object style are dropped: its fill and stroke.</summary>
+		public void ClearObjectStyleOverrides()
+		{
+			foreach (var name in new[] { nameof(FillColor), nameof(FillTint), nameof(StrokeColor), nameof(StrokeWeight) })
+				Clear(name);
+		}
+
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 		public void BringToFront(object Reference = null) => Record(nameof(BringToFront));
 		public void SendToBack(object Reference = null) => Record(nameof(SendToBack));

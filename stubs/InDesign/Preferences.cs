@@ -17,3 +17,22 @@ namespace InDesign
 		}
 	}
 }
+
+namespace InDesign
+{
+	/// <summary>The document's metadata: properties by namespace and path, kept with the document.</summary>
+	public partial class MetadataPreference
+	{
+		private readonly System.Collections.Generic.Dictionary<string, string> properties = new System.Collections.Generic.Dictionary<string, string>();
+
+		/// <summary>A property's value; "" when it has none.</summary>
+		public string GetProperty(string NamespaceURI, string Path) =>
+			properties.TryGetValue(NamespaceURI + "|" + Path, out var value) ? value : "";
+
+		public void SetProperty(string NamespaceURI, string Path, string Value) => properties[NamespaceURI + "|" + Path] = Value ?? "";
+
+		/// <summary>A container (bag, sequence) needs no room of its own: its items are properties under its path.</summary>
+		public void CreateContainerItem(string NamespaceURI, string Path, int Index = 0, idContainerType ContainerType = default) =>
+			Record(nameof(CreateContainerItem));
+	}
+}

@@ -4,7 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Color : ModelObject
 	{
-		public string ColorName() => Call<string>(nameof(ColorName));
 		public double[] ColorValue { get => Get<double[]>(); set => Set(value); }
 		public dynamic Model { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }

@@ -13,7 +13,6 @@ namespace InDesign
 		public Conditions Conditions => Get<Conditions>();
 		public bool Converted { get => Get<bool>(); set => Set(value); }
 		public DocumentPreference DocumentPreferences => Get<DocumentPreference>();
-		public void EnsureLayerExists(string arg1, bool arg2) => Record(nameof(EnsureLayerExists));
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public Fonts Fonts => Get<Fonts>();
@@ -38,11 +37,9 @@ namespace InDesign
 		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public PreflightOption PreflightOptions => Get<PreflightOption>();
 		public void RemoveEventListener(string arg1, string arg2) => Record(nameof(RemoveEventListener));
-		public void RepeatedlySave() => Record(nameof(RepeatedlySave));
 		public dynamic Sections { get => Get<object>(); set => Set((object)value); }
 		public void Select(object SelectableItems, object ExistingSelection = null) => Record(nameof(Select));
 		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
-		public void SetDefaultParaDirection(object arg1) => Record(nameof(SetDefaultParaDirection));
 		public Spreads Spreads => Get<Spreads>();
 		public Stories Stories => Get<Stories>();
 		public StoryPreference StoryPreferences => Get<StoryPreference>();

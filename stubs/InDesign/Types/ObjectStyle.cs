@@ -18,7 +18,6 @@ namespace InDesign
 		public dynamic BottomLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
 		public dynamic BottomRightCornerOption { get => Get<object>(); set => Set((object)value); }
 		public dynamic BottomRightCornerRadius { get => Get<object>(); set => Set((object)value); }
-		public ObjectStyle ConfigureSBarImageGroupStyle() => Call<ObjectStyle>(nameof(ConfigureSBarImageGroupStyle));
 		public ObjectStyle Duplicate() => Duplicated<ObjectStyle>();
 		public bool EnableAnchoredObjectOptions { get => Get<bool>(); set => Set(value); }
 		public dynamic EnableExportTagging { get => Get<object>(); set => Set((object)value); }

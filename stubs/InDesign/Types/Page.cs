@@ -18,7 +18,6 @@ namespace InDesign
 		public Rectangles Rectangles { get => Get<Rectangles>(); set => Set(value); }
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 		public idPageSideOptions Side { get => Get<idPageSideOptions>(); set => Set(value); }
-		public string SloppyPageIndex() => Call<string>(nameof(SloppyPageIndex));
 		public TextFrames TextFrames => Get<TextFrames>();
 	}
 }

@@ -9,12 +9,10 @@ namespace InDesign
 		public dynamic AbsoluteVerticalScale { get => Get<object>(); set => Set((object)value); }
 		public dynamic AllowOverrides { get => Get<object>(); set => Set((object)value); }
 		public AnchoredObjectSetting AnchoredObjectSettings => Get<AnchoredObjectSetting>();
-		public void ApplyObjectStyle(ObjectStyle arg1, bool arg2, bool arg3) => Record(nameof(ApplyObjectStyle));
 		public dynamic BottomLeftCornerOption { get => Get<object>(); set => Set((object)value); }
 		public dynamic BottomLeftCornerRadius { get => Get<object>(); set => Set((object)value); }
 		public dynamic BottomRightCornerOption { get => Get<object>(); set => Set((object)value); }
 		public dynamic BottomRightCornerRadius { get => Get<object>(); set => Set((object)value); }
-		public void ClearObjectStyleOverrides() => Record(nameof(ClearObjectStyleOverrides));
 		public dynamic ContentType { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();

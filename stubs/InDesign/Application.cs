@@ -54,10 +54,12 @@ namespace InDesign
 			set => Documents.MoveToEnd(value);
 		}
 
-		/// <summary>Opens a saved document (or returns it if it is open already).</summary>
+		/// <summary>Opens a saved document or book (or returns it if it is open already).</summary>
 		public object Open(object From, bool ShowingWindow = true, idOpenOptions OpenOption = default)
 		{
 			var path = Path.GetFullPath((string)From);
+			if (Path.GetExtension(path).Equals(".indb", StringComparison.OrdinalIgnoreCase))
+				return Books.Items.FirstOrDefault(b => b.FullName == path) ?? Books.AddNew(Book.Load(path));
 			var open = Documents.Items.FirstOrDefault(d => d.FullName == path);
 			if (open != null && OpenOption != idOpenOptions.idOpenCopy)
 				return open;

@@ -4,11 +4,7 @@ namespace InDesign
 	[System.Serializable]
 	public partial class BookContent : ModelObject
 	{
-		public dynamic Date { get => Get<object>(); set => Set((object)value); }
 		public dynamic DocumentPageRange { get => Get<object>(); set => Set((object)value); }
 		public string FullName { get => Get<string>(); set => Set(value); }
-		public void Move(idLocationOptions arg1, BookContent arg2) => Record(nameof(Move));
-		public string Name { get => Get<string>(); set => Set(value); }
-		public string Size { get => Get<string>(); set => Set(value); }
 	}
 }

@@ -11,6 +11,5 @@ namespace InDesign
 		public new BookContent AnyItem() => (BookContent)base.AnyItem();
 		public new BookContent NextItem(object obj) => (BookContent)base.NextItem(obj);
 		public new BookContent PreviousItem(object obj) => (BookContent)base.PreviousItem(obj);
-		public BookContent Add(string arg1, int arg2 = default) => AddNew(new BookContent());
 	}
 }

@@ -11,6 +11,5 @@ namespace InDesign
 		public new Book AnyItem() => (Book)base.AnyItem();
 		public new Book NextItem(object obj) => (Book)base.NextItem(obj);
 		public new Book PreviousItem(object obj) => (Book)base.PreviousItem(obj);
-		public Book Add(string arg1) => AddNew(new Book());
 	}
 }

@@ -24,7 +24,6 @@ namespace InDesign
 		public dynamic Position { get => Get<object>(); set => Set((object)value); }
 		public dynamic StrikeThru { get => Get<object>(); set => Set((object)value); }
 		public idNothingEnum StrokeColor { get => Get<idNothingEnum>(); set => Set(value); }
-		public string ToString() => Call<string>(nameof(ToString));
 		public dynamic Tracking { get => Get<object>(); set => Set((object)value); }
 		public dynamic Underline { get => Get<object>(); set => Set((object)value); }
 		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }

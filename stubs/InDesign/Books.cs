@@ -1,0 +1,86 @@
+// Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
+using System.IO;
+using System.Linq;
+using System.Runtime.Serialization.Formatters.Binary;
+
+namespace InDesign
+{
+	public partial class Books
+	{
+		/// <summary>A new book at that file (it is written when saved), or the book already open there.</summary>
+		public Book Add(string FullName)
+		{
+			var path = Path.GetFullPath(FullName);
+			return Items.FirstOrDefault(b => b.FullName == path) ?? AddNew(new Book { FullName = path });
+		}
+	}
+
+	/// <summary>A book: the list of its documents' files. Saving writes the list; opening reads it back.</summary>
+	public partial class Book
+	{
+		public string FullName { get => Get<string>(); internal set => Set(value); }
+		public string FilePath => Path.GetDirectoryName(FullName);
+		public string Name => Path.GetFileName(FullName);
+		public bool Modified { get; internal set; } = true;
+		public bool Saved => File.Exists(FullName);
+
+		public void Save(object To = null, object VersionComments = null, bool ForceSave = false)
+		{
+			if (To is string path)
+				FullName = Path.GetFullPath(path);
+			using (var stream = File.Create(FullName))
+				new BinaryFormatter().Serialize(stream, this);
+			Modified = false;
+		}
+
+		public void Close(idSaveOptions Saving = idSaveOptions.idAsk, object SavingIn = null, object VersionComments = null, bool ForceSave = false)
+		{
+			if (Saving == idSaveOptions.idYes || SavingIn is string)
+				Save(SavingIn);
+			(Owner as Application)?.Books.Remove(this);
+		}
+
+		/// <summary>Page numbers run on from document to document; with no layout engine there is nothing to renumber.</summary>
+		public object UpdateAllNumbers() => Call<object>(nameof(UpdateAllNumbers));
+
+		internal static Book Load(string path)
+		{
+			Book book;
+			using (var stream = File.OpenRead(path))
+				book = (Book)new BinaryFormatter().Deserialize(stream);
+			book.FullName = path;
+			book.Modified = false;
+			return book;
+		}
+	}
+
+	public partial class BookContents
+	{
+		/// <summary>A document file joins the book, at the end or at a place (from 0).</summary>
+		public BookContent Add(string FullName, int At = -1)
+		{
+			var content = new BookContent { FullName = Path.GetFullPath(FullName) };
+			Insert(At < 0 || At > Count ? Count : At, content);
+			return content;
+		}
+	}
+
+	public partial class BookContent
+	{
+		public string Name => Path.GetFileName(FullName);
+		public string Size => File.Exists(FullName) ? new FileInfo(FullName).Length + " bytes" : "";
+		public dynamic Date => File.Exists(FullName) ? File.GetLastWriteTime(FullName).ToString() : "";
+
+		/// <summary>Moves the document in the book: to its start or end, or before or after another.</summary>
+		public void Move(idLocationOptions To = idLocationOptions.idAtEnd, BookContent Reference = null)
+		{
+			var list = Container;
+			list.Remove(this);
+			int at = To == idLocationOptions.idAtBeginning ? 0
+				: Reference != null && list.Contains(Reference) ? list.IndexOf(Reference) + (To == idLocationOptions.idAfter ? 1 : 0)
+				: list.Count;
+			list.Insert(at, this);
+		}
+	}
+}

@@ -259,6 +259,20 @@ namespace InDesign
 				Clear(name);
 		}
 
+		/// <summary>
+		/// Fits the frame to what it holds: around its graphic, or (a text frame) down to the
+		/// depth of its text's lines.
+		/// </summary>
+		public void Fit(idFitOptions FitOptions)
+		{
+			var graphic = Graphics.Items.OfType<PageItem>().FirstOrDefault();
+			var b = ItemBounds;
+			if (graphic != null)
+				ItemBounds = graphic.ItemBounds;
+			else if (this is TextFrame frame && frame.ParentStory.FirstFrame == frame && frame.ParentStory.TextLength > 0)
+				ItemBounds = new[] { b[0], b[1], b[0] + frame.ParentStory.Depth(), b[3] };
+		}
+
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 		public void BringToFront(object Reference = null) => Record(nameof(BringToFront));
 		public void SendToBack(object Reference = null) => Record(nameof(SendToBack));

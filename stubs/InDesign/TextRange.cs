@@ -67,26 +67,30 @@ namespace InDesign
 
 		/// <summary>
 		/// Simple composition: each paragraph is one line, a line is as deep as its leading, and
-		/// the first baseline sits one leading below the frame's top.
+		/// a line's baseline sits its leading below the line before it (the first, below the top of
+		/// the story's first frame).
 		/// </summary>
 		public double Baseline
 		{
 			get
 			{
-				var frame = OwnerStory.FirstFrame;
+				var story = OwnerStory;
+				var frame = story.FirstFrame;
 				double top = frame == null ? 0 : frame.Bounds[0];
-				int line = OwnerStory.Text.Substring(0, TextStart).Count(c => c == '\r');
-				return top + (line + 1) * LineDepth();
+				return top + TextRange.Make<Text>(story, 0, Math.Min(TextStart + 1, story.TextLength)).Depth();
 			}
 		}
 
+		/// <summary>How deep the lines of this text are, one under the other.</summary>
+		internal double Depth() => Lines.Items.Sum(line => line.LineDepth());
+
+		/// <summary>A line's depth: its leading, or its automatic leading (a share of its point size).</summary>
 		internal double LineDepth()
 		{
 			var leading = Get<object>(nameof(Paragraph.Leading));
-			if (leading is double d && d > 0)
-				return d;
-			var size = Get<object>(nameof(Paragraph.PointSize));
-			return (size is double s && s > 0 ? s : 12) * 1.2;
+			if (leading is IConvertible && !(leading is Enum) && !(leading is string) && System.Convert.ToDouble(leading) > 0)
+				return System.Convert.ToDouble(leading);
+			return System.Convert.ToDouble(Get<object>(nameof(Paragraph.PointSize)) ?? 12.0) * System.Convert.ToDouble(Get<object>(nameof(Paragraph.AutoLeading)) ?? 120.0) / 100;
 		}
 
 		public void ApplyParagraphStyle(ParagraphStyle Using, bool ClearingOverrides = true)

@@ -17,7 +17,6 @@ namespace InDesign
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public dynamic FillTransparencySettings { get => Get<object>(); set => Set((object)value); }
-		public void Fit(idFitOptions arg1) => Record(nameof(Fit));
 		public dynamic Flip { get => Get<object>(); set => Set((object)value); }
 		public Groups Groups => Get<Groups>();
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();

@@ -907,7 +907,7 @@ namespace PublishingAssistant
 			PALog.Progress("CreateUSFMForBook", "text 6", text);
 			// Undo changes are applied after all markup is final, so the mapping sees plain USFM
 			// rather than tagged text.
-			text = ChangesTables.MapText(text, "UndoChanges", vrs, "Text");
+			text = ChangesTables.MapText(text, "UndoChanges", vrs.AllKeys.ToDictionary(key => key, key => vrs[key]), "Text");
 
 			// Remove Nonbreaking space and NarrowSpace
 			PALog.Progress("CreateUSFMForBook", "text 7", text);

@@ -54,7 +54,7 @@ namespace PublishingAssistant
         #region Init
         public static void Init(string path)
         {
-            filename = Path.Combine(path, "FontCatalog.xml");
+            filename = Path.Combine(path, "FontCatalog7.xml");
             if (File.Exists(filename))
             {
                 ErrorUtils.LogParameters("PAE-525", "path", path);
@@ -99,6 +99,15 @@ namespace PublishingAssistant
                 fullFontCatalog = new List<FontCatalogRegionItem>();
                 Trace.TraceError("##{0}", "# Error reading font catalog: " + ex.Message);
             }
+        }
+
+        /// <summary>
+        /// The catalog of every version as the catalog file holds it (a backup's copy of the file).
+        /// </summary>
+        public static List<FontCatalogRegionItem> Load(byte[] data)
+        {
+            using (var reader = XmlReader.Create(new MemoryStream(data)))
+                return (List<FontCatalogRegionItem>)new DataContractSerializer(typeof(List<FontCatalogRegionItem>)).ReadObject(reader);
         }
 
         #region FOR TESTING ONLY

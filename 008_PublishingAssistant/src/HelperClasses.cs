@@ -27,6 +27,10 @@ namespace PublishingAssistant
 		public int LastVerse;
 		public string Page;
 		public string Book;
+		public int SloppyPageIndex;
+		public string PublishableChapter;
+		public string PublishableFirstVerse;
+		public string PublishableLastVerse;
 
 		public HiddenChapter(string hiddenText, string pageNumber)
 		{
@@ -42,7 +46,7 @@ namespace PublishingAssistant
 			var fwdSlash = text.Split('|');
 			// Fields are chapter|verses|book; the chapter may be negative, the verses must start
 			// with a digit, the book must be three characters after trimming.
-			if (fwdSlash.Length != 3)
+			if (fwdSlash.Length != 3 && fwdSlash.Length != 5)
 				InvalidPADataException.InvalidHiddenChapter(text, page);
 			if (!Regex.IsMatch(fwdSlash[0], @"^-?\d+$"))
 				InvalidPADataException.InvalidHiddenChapter(text, page);
@@ -58,6 +62,22 @@ namespace PublishingAssistant
 			LastVerse = ParseUtilities.ParseLastVerse(fwdSlash[1]);
 			Book = fwdSlash[2];
 			Page = page;
+		}
+
+		/// <summary>
+		/// The later hidden chapter text "chapter|verses|book|publishable chapter|publishable verse" (\cp and \vp;
+		/// either may be empty). With the PublishableVerses breaking change the publishable numbers are shown where
+		/// they are given; otherwise, and in the three-field form, the chapter and verse numbers.
+		/// </summary>
+		public HiddenChapter(string hiddenText, int sloppyPageIndex, string pageName, PADocPreferences docPreferences)
+			: this(hiddenText, pageName)
+		{
+			SloppyPageIndex = sloppyPageIndex;
+			var fields = hiddenText.Split('\\')[0].Split('|');
+			var publishable = fields.Length == 5 && docPreferences.BreakingChangeValue(BreakingChangesEnum.PublishableVerses);
+			PublishableChapter = publishable && fields[3] != "" ? fields[3] : Chapter.ToString();
+			PublishableFirstVerse = publishable && fields[4] != "" ? fields[4] : FirstVerse.ToString();
+			PublishableLastVerse = publishable && fields[4] != "" ? fields[4] : LastVerse.ToString();
 		}
 
 		public HiddenChapter(TextStyleRange hiddenText, string pageNumber)

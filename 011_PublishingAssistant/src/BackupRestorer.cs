@@ -48,7 +48,7 @@ namespace PublishingAssistant
 
         private static int justInTimeDocumentCount;
         private static int justInTimeFileCount;
-        private static SerializableDictionary<string, FontCatalogRegionItem> restoredFullFontCatalog;
+        private static List<FontCatalogRegionItem> restoredFullFontCatalog;
 
         private static Unzip zipFile;
         private static List<ZipMember> projectZipEntries;
@@ -587,7 +587,7 @@ namespace PublishingAssistant
                             var pieces = new PathPieces(idFilePath);
                             if (pieces.JobName != null)
                             {
-                                var messageLine = DocumentMetadata.CheckForChangedMetadata(idFilePath);
+                                var messageLine = DocumentMetadata.CheckForChangedMetadata(idFilePath, false);
                                 if (messageLine.Length > 0)
                                 {
                                     metadataMessage += messageLine + Environment.NewLine;
@@ -857,7 +857,7 @@ namespace PublishingAssistant
                 primaryIDRegion = Regex.Match(primaryJobSpecs, "ppIDVersionRegion=(.*)").Groups[1].Value.Trim();
                 var lookupRelease = primaryIDRelease;
                 var idVersion = new IDApplicationVersion(primaryIDRelease, primaryIDRegion);
-                if (idVersion.IDRegion != IDApplicationVersion.IDRegions.IDWorld)
+                if (idVersion.IDRegion != IDRegions.None)
                 {
                     lookupRelease = idVersion.ReleaseName;
                 }
@@ -882,8 +882,8 @@ namespace PublishingAssistant
                         }
                     }
                     var restoredFontCatalogIndex = localIDVersion.FontCatalogKey;
-                    restoredFullFontCatalog.TryGetValue(restoredFontCatalogIndex, out FontCatalogRegionItem fontCatalogRegionItem);
-                    restoredFontCatalog = fontCatalogRegionItem != null ? fontCatalogRegionItem.Catalog : FontCatalog.GetLargestFontCatalog(restoredFullFontCatalog);
+                    var fontCatalogRegionItem = restoredFullFontCatalog.FirstOrDefault(item => item.Key == restoredFontCatalogIndex);
+                    restoredFontCatalog = fontCatalogRegionItem != null ? fontCatalogRegionItem.Value : FontCatalog.GetLargestFontCatalog(restoredFullFontCatalog);
                     if (!UI.TestMode)
                     {
                         var wasUpToDate = false;
@@ -895,7 +895,7 @@ namespace PublishingAssistant
                         }
                         if (!wasUpToDate)
                         {
-                            ourFontCatalog = (fullDatabaseWasUpToDate) ? FontUtilities.QuickForceFontCatalogUpdate(localIDVersion) : FontCatalog.GetLargestFontCatalog();
+                            ourFontCatalog = (fullDatabaseWasUpToDate) ? FontUtilities.ForceFontCatalogUpdate(localIDVersion) : FontCatalog.GetLargestFontCatalog();
                         }
                     }
                 }
@@ -918,7 +918,7 @@ namespace PublishingAssistant
         {
             justInTimeDocumentCount = 0;
             justInTimeFileCount = 0;
-            restoredFullFontCatalog = new SerializableDictionary<string, FontCatalogRegionItem>();
+            restoredFullFontCatalog = new List<FontCatalogRegionItem>();
             zipFile = new Unzip();
             var otherFilesList = new List<ZipMember>();
             projectZipEntries = new List<ZipMember>();
@@ -1024,7 +1024,7 @@ namespace PublishingAssistant
                             }
                             catch (Exception)
                             {
-                                restoredFullFontCatalog = new SerializableDictionary<string, FontCatalogRegionItem>();
+                                restoredFullFontCatalog = new List<FontCatalogRegionItem>();
                             }
                         }
                     }

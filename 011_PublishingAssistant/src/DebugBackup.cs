@@ -14,7 +14,7 @@ using ICursor = System.Windows.Forms.Cursor;
 using Cursors = System.Windows.Forms.Cursors;
 using SILUI = PtxUtils.UI;
 using IDFile = System.IO.File;
-using IDIllus = PublishingAssistant.Illustrations;
+using IDIllus = PublishingAssistant.Utilities;
 using IDRegex = System.Text.RegularExpressions.Regex;
 using Microsoft.Win32;
 using PADocument = PublishingAssistant.Documents.PADocument;

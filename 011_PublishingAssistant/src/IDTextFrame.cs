@@ -312,18 +312,21 @@ namespace PublishingAssistant
             return new IDTextFrame(settingThread);
         }
 
-        public IDTextFrame IDNextTextFrame()
+        /// <summary>
+        /// At the end of the thread: null, or with safe set a frame whose IsValid is false.
+        /// </summary>
+        public IDTextFrame IDNextTextFrame(bool safe = false)
         {
             // The local shadows the field. It holds the plain TextFrame, or the line throws for
             // endnote frames.
             InDesign.TextFrame textFrame = GetAsTextFrame() ?? throw new NotSupportedException("IDNextTextFrame is not supported for EndnoteTextFrames.");
-            return textFrame.IDNextTextFrame();
+            return textFrame.IDNextTextFrame() ?? (safe ? new IDTextFrame(null, true) : null);
         }
 
-        public IDTextFrame IDPreviousTextFrame()
+        public IDTextFrame IDPreviousTextFrame(bool safe = false)
         {
             InDesign.TextFrame textFrame = GetAsTextFrame() ?? throw new NotSupportedException("IDPreviousTextFrame is not supported for EndnoteTextFrames.");
-            return textFrame.IDPreviousTextFrame();
+            return textFrame.IDPreviousTextFrame() ?? (safe ? new IDTextFrame(null, true) : null);
         }
 
         public IDTextFrame IDStartTextFrame()

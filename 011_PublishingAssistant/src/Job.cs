@@ -62,8 +62,12 @@ namespace PublishingAssistant
 		public string DebugPath => DebugDirectory;
 		public HexId ProjectGuid => ScrText.Guid;
 
-		/// <summary>The job's specifications (JobSpecs.ini), read when first needed.</summary>
-		public JobSpecs JobSpecs => jobSpecs ?? (jobSpecs = new JobSpecs(JobName, ScrText, false));
+		/// <summary>The job's specifications (its JobSpecs.ini), read when first needed; callers that have just saved them set them.</summary>
+		public JobSpecs JobSpecs
+		{
+			get => jobSpecs ?? (jobSpecs = new JobSpecs(JobName, ScrText, false, JobSpecsPath));
+			set => jobSpecs = value;
+		}
 
 		/// <summary>The job's settings (JobSettings.xml), read when first needed.</summary>
 		public JobSettings JobSettings => jobSettings ?? (jobSettings = JobSettings.Load(this));

@@ -77,7 +77,7 @@ namespace PublishingAssistant
 
 			// Defaults for missing keys are filled in first so the upgrade steps below can index
 			// keys like "ppFontName" and "ppShowPageNumberFirstPage" directly.
-			BreakingChanges.SetMissingValues(vrs, save: false);
+			BreakingChanges.SetMissingValues(vrs, value: false);
 
 			// Each upgrade runs only while its breaking-change flag is unset and then sets it, so
 			// reloading an already upgraded job leaves user edits alone.
@@ -100,7 +100,7 @@ namespace PublishingAssistant
 				{
 					vrs["ppFirstPageHeaders"] = FirstPageHeadersOptions.NoHeaders.ToString();
 				}
-				BreakingChanges.SetValue(vrs, BreakingChangesEnum.FirstPageHeaders, save: true);
+				BreakingChanges.SetValue(vrs, BreakingChangesEnum.FirstPageHeaders, value: true);
 			}
 		}
 		private static void ProcessCallerFontFamilyChanges(Dictionary<string, string> vrs)
@@ -114,7 +114,7 @@ namespace PublishingAssistant
 				vrs["ppFNoteFormatCalleesLikeCallers"] = "No";
 				vrs["ppXRefFormatCalleesLikeCallers"] = "No";
 				vrs["ppEFNoteFormatCalleesLikeCallers"] = "No";
-				BreakingChanges.SetValue(vrs, BreakingChangesEnum.CallerFontFamily, save: true);
+				BreakingChanges.SetValue(vrs, BreakingChangesEnum.CallerFontFamily, value: true);
 			}
 			// This second flag reapplies only the "No" formatting, so jobs already past the first
 			// upgrade still get those three settings reset once.
@@ -123,7 +123,7 @@ namespace PublishingAssistant
 				vrs["ppFNoteFormatCalleesLikeCallers"] = "No";
 				vrs["ppXRefFormatCalleesLikeCallers"] = "No";
 				vrs["ppEFNoteFormatCalleesLikeCallers"] = "No";
-				BreakingChanges.SetValue(vrs, BreakingChangesEnum.CallerFontFamily2, save: true);
+				BreakingChanges.SetValue(vrs, BreakingChangesEnum.CallerFontFamily2, value: true);
 			}
 		}
 		private void ProcessOverrideCallersChanges(Dictionary<string, string> vrs)
@@ -176,7 +176,7 @@ namespace PublishingAssistant
 				vrs.Remove("ppOverrideFNoteCallers");
 				vrs.Remove("ppOverrideXRefCallers");
 				vrs.Remove("ppOverrideEFNoteCallers");
-				BreakingChanges.SetValue(vrs, BreakingChangesEnum.OverrideCallers, save: true);
+				BreakingChanges.SetValue(vrs, BreakingChangesEnum.OverrideCallers, value: true);
 			}
 		}
 

@@ -16,7 +16,7 @@ namespace PublishingAssistant.Extensions
 		/// little-endian machine.
 		/// </summary>
 		private static byte[] ReadOrderedBytes(this BinaryReader reader, int count, int byteOrderFlag)
-			=> byteOrderFlag == BIG_ENDIAN ? reader.ReadBytes(count).Reverse().ToArray() : reader.ReadBytes(count);
+			=> byteOrderFlag == BIG_ENDIAN ? reader.ReadBytes(count).AsEnumerable().Reverse().ToArray() : reader.ReadBytes(count);
 		public static int ReadInt32(this BinaryReader reader, int byteOrderFlag) => BitConverter.ToInt32(ReadOrderedBytes(reader, 4, byteOrderFlag), 0);
 	}
 }

@@ -1,5 +1,5 @@
 using System;
-using System.Collections.Specialized;
+using System.Collections.Generic;
 using SIL.Scripture;
 using PublishingAssistant.Interfaces;
 using PublishingAssistant.NumberScripts;
@@ -18,14 +18,14 @@ namespace PublishingAssistant.Headers
 		readonly string lastBookHeader;
 		readonly DocBookNameInfo firstBookNameInfo;
 		readonly DocBookNameInfo lastBookNameInfo;
-		readonly int firstChapter;
-		readonly int lastChapter;
-		readonly int firstVerse;
-		readonly int lastVerse;
+		readonly string firstChapter;
+		readonly string lastChapter;
+		readonly string firstVerse;
+		readonly string lastVerse;
 		readonly bool isLeft;
 		readonly CustomScriptData scripts;
 
-		public CustomReferencgalviTecer(string firstBookHeader, string lastBookHeader, int firstChapter, int lastChapter, int firstVerse, int lastVerse, IDocPreferences docPreferences, bool isLeft)
+		public CustomReferencgalviTecer(string firstBookHeader, string lastBookHeader, string firstChapter, string lastChapter, string firstVerse, string lastVerse, PADocPreferences docPreferences, bool isLeft)
 		{
 			this.firstBookHeader = firstBookHeader;
 			this.lastBookHeader = lastBookHeader;
@@ -36,22 +36,22 @@ namespace PublishingAssistant.Headers
 			this.docPreferences = docPreferences;
 			this.isLeft = isLeft;
 			scripts = new CustomScriptData(docPreferences);
-			firstBookNameInfo = docPreferences.BookNameInfos.BookNameInfo(firstBookHeader, docPreferences.Job);
-			lastBookNameInfo = docPreferences.BookNameInfos.BookNameInfo(lastBookHeader, docPreferences.Job);
+			firstBookNameInfo = docPreferences.BookNameInfos.BookNameInfo(firstBookHeader);
+			lastBookNameInfo = docPreferences.BookNameInfos.BookNameInfo(lastBookHeader);
 		}
 
 		/// <summary>
-		/// This constructor is for chapter titles. It covers a single book and chapter, and verse
-		/// -1, which makes every verse display empty.
+		/// This constructor is for chapter titles. It covers a single book (found by its code; its
+		/// header text names it) and chapter, and no verse, which makes every verse display empty.
 		/// </summary>
-		public CustomReferencgalviTecer(string bookHeader, int chapter, NameValueCollection vrs, DocBookNameData testingBookNames, Job job)
+		public CustomReferencgalviTecer(string bookCode, string bookHeader, string chapter, Dictionary<string, string> vrs, DocBookNameData testingBookNames, Job job)
 		{
 			firstBookHeader = bookHeader;
 			lastBookHeader = bookHeader;
 			firstChapter = chapter;
 			lastChapter = chapter;
-			firstVerse = -1;
-			lastVerse = -1;
+			firstVerse = "";
+			lastVerse = "";
 			isLeft = true;
 			scripts = new CustomScriptData(vrs);
 			// When job is null outside test mode, job.ScrText throws.
@@ -67,13 +67,13 @@ namespace PublishingAssistant.Headers
 			if (testingBookNames == null)
 			{
 				bookNames = new DocBookNameData();
-				bookNames.UnpackDocBookNamesMetaData(vrs.Get("ppBookNameInfos"));
+				bookNames.UnpackDocBookNamesMetaData(vrs["ppBookNameInfos"]);
 			}
 			else
 			{
 				bookNames = testingBookNames;
 			}
-			firstBookNameInfo = bookNames.BookNameInfo(bookHeader, job);
+			firstBookNameInfo = bookNames.BookNameInfo(bookCode);
 			lastBookNameInfo = firstBookNameInfo;
 		}
 
@@ -120,7 +120,7 @@ namespace PublishingAssistant.Headers
 			// Adjacent verses such as 4 and 5 use the consecutive separator; 4 and 9 use the
 			// non-consecutive one. The zero-width spaces (U+200B) allow a line break at the
 			// separator.
-			if (lastVerse == firstVerse + 1)
+			if (Follows(firstVerse, lastVerse))
 			{
 				return DisplayVerse(firstVerse) + "\u200B" + docPreferences.HeaderConsecutiveSeparator + "\u200B" + DisplayVerse(lastVerse);
 			}
@@ -273,7 +273,7 @@ namespace PublishingAssistant.Headers
 			{
 				return DisplayChapter(firstChapter);
 			}
-			if (firstChapter + 1 == lastChapter)
+			if (Follows(firstChapter, lastChapter))
 			{
 				return DisplayChapter(firstChapter) + "\u200B" + docPreferences.HeaderConsecutiveSeparator + "\u200B" + DisplayChapter(lastChapter);
 			}
@@ -346,13 +346,9 @@ namespace PublishingAssistant.Headers
 			{
 				nameOption = "s";
 			}
-			else if (docPreferences.BreakingChangeValue(BreakingChangesEnum.HeaderDefault))
-			{
-				nameOption = "h";	// default is Header
-			}
 			else
 			{
-				nameOption = "s";	// default is Short Name
+				nameOption = "h";	// default is Header
 			}
 		}
 
@@ -374,25 +370,30 @@ namespace PublishingAssistant.Headers
 		}
 
 
-		string DisplayVerse(int verse)
+		string DisplayVerse(string verse)
 		{
-			// Values of zero or below mean "none" and display as empty, which in turn removes the
-			// separator in DisplaySeparator.
-			if (verse <= 0)
+			// No number, or one of zero or below, means "none" and displays as empty, which in turn
+			// removes the separator in DisplaySeparator.
+			if (IsNone(verse))
 			{
 				return "";
 			}
-			return scripts.ConvertVerseNumber(verse.ToString());
+			return scripts.ConvertVerseNumber(verse);
 		}
 
-		string DisplayChapter(int chapter)
+		string DisplayChapter(string chapter)
 		{
-			if (chapter <= 0)
+			if (IsNone(chapter))
 			{
 				return "";
 			}
-			return scripts.ConvertChapterNumber(chapter.ToString());
+			return scripts.ConvertChapterNumber(chapter);
 		}
+
+		static bool IsNone(string number) => string.IsNullOrEmpty(number) || int.TryParse(number, out var n) && n <= 0;
+
+		// True when both are numbers and the last is the next one, such as 4 and 5.
+		static bool Follows(string first, string last) => int.TryParse(first, out var f) && int.TryParse(last, out var l) && l == f + 1;
 
 		static string DisplaySeparator(string separator, string following)
 		{

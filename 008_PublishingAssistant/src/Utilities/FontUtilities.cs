@@ -66,5 +66,19 @@ namespace PublishingAssistant.Utilities
 				return ret;
 			}
 		}
+
+		/// <summary>
+		/// The host's font of the family in the style (with no style, the family's first font);
+		/// null when the host does not know it.
+		/// </summary>
+		public static InDesign.Font AdobeFont(InDesign.Application idApp, string fontName, string fontStyle = null)
+		{
+			foreach (InDesign.Font font in idApp.Fonts.IDToList<InDesign.Font>())
+			{
+				if (font.FontFamily == fontName && (fontStyle == null || font.FontStyleName == fontStyle))
+					return font;
+			}
+			return null;
+		}
 	}
 }

@@ -1303,7 +1303,7 @@ namespace PublishingAssistant.Utilities
                 return 0;
             if (o is Line l) // includes anchored frames or inline graphics
             {
-                if (IDO.ParentTextFramesOrNothing(l).Count == 0)
+                if (IDO.ParentTextFramesOrNull(l).Count == 0)
                     return 0;
                 for (var i = 1; i <= l.TextStyleRanges.Count; i++)
                 {
@@ -1335,7 +1335,7 @@ namespace PublishingAssistant.Utilities
             }
             if (o is InsertionPoint ip)
             {
-                if (IDO.ParentTextFramesOrNothing(ip).Count == 0)
+                if (IDO.ParentTextFramesOrNull(ip).Count == 0)
                     return 0;
 
                 return InOverflow(ip)
@@ -1463,13 +1463,13 @@ namespace PublishingAssistant.Utilities
 
             if (obj is InsertionPoint ip)
             {
-                List<IDTextFrame> tfs = IDO.ParentTextFramesOrNothing(ip);
+                List<IDTextFrame> tfs = IDO.ParentTextFramesOrNull(ip);
                 return tfs?.Count > 0 ? tfs.First() : null;
             }
 
             try
             {
-                List<IDTextFrame> tfs = IDO.ParentTextFramesOrNothing(obj);
+                List<IDTextFrame> tfs = IDO.ParentTextFramesOrNull(obj);
                 return tfs?.Count > 0 ? tfs.First() : null;
             }
             catch (MissingMemberException)
@@ -1696,7 +1696,7 @@ namespace PublishingAssistant.Utilities
             if (doc.IdDoc.IDSelection().Count > 0)
             {
                 object obj = doc.IdDoc.IDSelection().IDFirst();
-                Paragraphs paragraphs = IDO.ParagraphsOrNothing(obj);
+                Paragraphs paragraphs = IDO.ParagraphsOrNull(obj);
 
                 if (paragraphs != null && paragraphs.Count == 1)
                 {
@@ -2693,6 +2693,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeats: 011 IDUtilities.2.cs holds the newer copies of these members (with the document preferences)
         public static bool ResetPara(Document idDoc, Paragraph idPara)
         {
             var props = new AdjustmentProperties(Path.Combine(idDoc.FilePath, "AdjustmentProps.ini"));
@@ -2831,6 +2832,7 @@ namespace PublishingAssistant.Utilities
 
             return true;
         }
+#endif
 
         public static bool FigureInColumn(Group figureGrp, IDTextFrame tf)
         {
@@ -3041,14 +3043,14 @@ namespace PublishingAssistant.Utilities
 
                 if (o is Page page) return page;
                 
-                List<IDTextFrame> tfs = IDO.ParentTextFramesOrNothing(o);
+                List<IDTextFrame> tfs = IDO.ParentTextFramesOrNull(o);
                 if (tfs != null)
                 {
                     if (tfs.Count == 0) return null;
                     return tfs.First().ParentPage;
                 }
 
-                Characters localTextPlusCharacter = IDO.CharactersOrNothing(o);
+                Characters localTextPlusCharacter = IDO.CharactersOrNull(o);
                 if (localTextPlusCharacter != null && localTextPlusCharacter.Count > 0)
                 {
                     List<IDTextFrame> tfs2 = localTextPlusCharacter.IDFirst().IDParentTextFrames();
@@ -3056,7 +3058,7 @@ namespace PublishingAssistant.Utilities
                     if (tfs2 != null) return tfs2.First().ParentPage;
                 }
 
-                InsertionPoint selectedLocation = IDO.StoryOffsetOrNothing(o);
+                InsertionPoint selectedLocation = IDO.StoryOffsetOrNull(o);
                 if (selectedLocation != null)
                 {
                     return MyParentPage(selectedLocation);
@@ -4128,7 +4130,7 @@ namespace PublishingAssistant.Utilities
                 return true;
             }
 
-            details = PAUtilities.FormatHeaderDifferences(tf.ParentStory.IDContents(), expected, isHeader);
+            details = PAUtilities.FormatHeaderDifferences(tf.ParentStory.IDContents(), expected, isHeader).Localized;
             return false;
         }
 

@@ -12,7 +12,6 @@ namespace PublishingAssistant.Utilities
 {
 	public partial class NoteUtilities
  	{
-#if false // repeats: Utilities/NoteUtilities.cs holds the newer copies of these members
 		static List<Tuple<string, string, List<NoteInfo>>> cachedNotes = new List<Tuple<string, string, List<NoteInfo>>>();
 
 		public static void ResetNotesCache()
@@ -245,7 +244,6 @@ namespace PublishingAssistant.Utilities
 			}
 			return ret.Trim();
 		}
-#endif
 
 		public static Asset AddSideBarFrameToLibrary(ESBNoteFrame esbNoteFrame, Library library, PALibraries.ManualInsertionItem manualInsertionItem)
 		{

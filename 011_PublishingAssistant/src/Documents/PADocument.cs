@@ -2105,6 +2105,16 @@ namespace PublishingAssistant.Documents
                 return FontUtilities.AdobeFont(PAGlobal.IDApp, defaultFontName, fontStyle);
             }
         }
+        /// <summary>
+        /// A CJK host offers the Chinese mojikumi sets beside the Japanese ones only when its
+        /// document is told to show them.
+        /// </summary>
+        private static void SetupDocumentForCJK(Document idDoc)
+        {
+            IDO.SetSimpleChineseDefault(idDoc.MojikumiUiPreferences, true);
+            IDO.SetTraditionalChineseDefault(idDoc.MojikumiUiPreferences, true);
+        }
+
         //Sets up the Appropriates fonts, style, and font sizes in all four corners of the applicable document
         private void SetupDefaultDocumentFontStyle()
         {

@@ -28,7 +28,7 @@ namespace PublishingAssistant.Documents
 	public abstract class PAPage
 	{
 		protected readonly PADocument paDocument;
-		protected readonly Page page;
+		protected Page page;
 		protected List<IDTextFrame> bodyFrames = new List<IDTextFrame>();
 		protected IDTextFrame headerFrame;
 		protected IDTextFrame footerFrame;
@@ -59,7 +59,7 @@ namespace PublishingAssistant.Documents
 		public AdjustmentProperties AdjustmentProps => paDocument.AdjustmentProps;
 		public ScrText Project => paDocument.ScrText;
 		protected BreakingChanges breakingChanges => paDocument.BreakingChanges;
-		public IDTextFrame IntroFrame { get; protected set; }
+		public IDTextFrame IntroFrame;
 		public virtual List<IDTextFrame> BodyFrames => bodyFrames;
 		/// <summary>The frame that holds the page's footnotes and cross references (none on pages without one).</summary>
 		protected virtual IDTextFrame NoteFrame => null;
@@ -210,7 +210,7 @@ namespace PublishingAssistant.Documents
 		}
 
 		/// <summary>Makes the (pasteboard) frame that holds the page's text variables ("textVariable").</summary>
-		public static IDTextFrame CreateTextVariableTextFrame(Page pg, InDesign.Document idDoc, PADocPreferences docPrefs, Job job, OperationOptions options)
+		public IDTextFrame CreateTextVariableTextFrame(Page pg, InDesign.Document idDoc, PADocPreferences docPrefs, Job job, OperationOptions options)
 		{
 			var existing = IDUtilities.GetFrameByLabel("textVariable", pg, true);
 			if (existing != null)
@@ -408,7 +408,7 @@ namespace PublishingAssistant.Documents
 		/// shorter than the notes.
 		/// </summary>
 		public bool RenumberNotes(string noteType, Dictionary<string, string> externalNotes, ScrText project, List<NoteInfo> notes,
-			PADocPreferences docPrefs, string prefix)
+			PADocPreferences docPrefs, string prefix = "")
 		{
 			var sequence = TaggedTextUtilities.GetDefaultCallerSequence(noteType, project).Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
 			if (sequence.Length == 0)
@@ -555,17 +555,76 @@ namespace PublishingAssistant.Documents
 				isWarning ? MessageBoxIcon.Warning : MessageBoxIcon.Question) == DialogResult.Yes;
 		}
 
-		/// <summary>Takes the object styles off an illustration's group and gives back the one it had.</summary>
-		protected ObjectStyle RemoveObjectStylesFromIllustration(InDesign.Group group)
+		/// <summary>
+		/// Records the object styles and text wrap of an illustration's group and caption, then takes
+		/// the object styles off the group and its items (their wrap then does not move the text while
+		/// the frames are fitted); ApplyObjectStylesForIllustration gives them back.
+		/// </summary>
+		protected IllustrationObjectStyle RemoveObjectStylesFromIllustration(InDesign.Group group)
 		{
-			var style = group.AppliedObjectStyle;
-			group.ApplyObjectStyle(Document.ObjectStyles.IDFirst(), true);
-			return style;
+			var noStyle = Document.ObjectStyles.IDFirst();
+			var saved = new IllustrationObjectStyle
+			{
+				GroupStyleName = group.AppliedObjectStyle.Name,
+				CaptionStyleName = group.TextFrames.IDFirst().AppliedObjectStyle.Name,
+				TextWrapType = IDUtilities.MyGetTextWrapType(group),
+				TextWrapOffset = group.TextWrapPreferences.IDTextWrapOffset()
+			};
+			if (saved.GroupStyleName != noStyle.Name)
+			{
+				IDUtilities.ApplyObjectStyleToObject(Document, group, noStyle);
+				IDUtilities.MySetTextWrapType(group, "idNone");
+			}
+			foreach (var item in group.AllPageItems.IDToList())
+			{
+				if (item is InDesign.Rectangle rectangle)
+					foreach (var graphic in rectangle.AllGraphics.IDToList())
+						IDUtilities.ApplyObjectStyleToObject(Document, graphic, noStyle);
+				IDUtilities.ApplyObjectStyleToObject(Document, item, noStyle);
+			}
+			return saved;
 		}
 
-		/// <summary>Gives an illustration's group the object style it had (or, given none, the one it has).</summary>
-		protected void ApplyObjectStylesForIllustration(InDesign.Group group, ObjectStyle style) =>
-			group.ApplyObjectStyle(style ?? group.AppliedObjectStyle, true);
+		/// <summary>
+		/// Gives an illustration's group what RemoveObjectStylesFromIllustration recorded (with none,
+		/// the group keeps its own), and its image, rectangle and caption their object styles; a
+		/// caption with no recorded style gets ImageEmptyCaption when empty, else keeps
+		/// ImageHiddenCaption or gets ImageCaption.
+		/// </summary>
+		protected void ApplyObjectStylesForIllustration(InDesign.Group group, IllustrationObjectStyle style)
+		{
+			if (style != null)
+			{
+				IDUtilities.ApplyObjectStyleToObject(Document, group, style.GroupStyleName);
+				IDUtilities.MySetTextWrapType(group, style.TextWrapType);
+				// A next-column wrap takes one offset.
+				if (group.TextWrapPreferences.TextWrapMode == idTextWrapModes.idNextColumnTextWrap)
+					group.TextWrapPreferences.TextWrapOffset = style.TextWrapOffset.First();
+				else
+					group.TextWrapPreferences.TextWrapOffset = style.TextWrapOffset;
+			}
+			var captionFound = false;
+			foreach (var item in group.AllPageItems.IDToList())
+			{
+				if (item is InDesign.Rectangle rectangle)
+				{
+					foreach (var graphic in rectangle.AllGraphics.IDToList())
+						IDUtilities.ApplyObjectStyleToObject(Document, graphic, "Image");
+					IDUtilities.ApplyObjectStyleToObject(Document, rectangle, "ImageRectangle");
+				}
+				else if (!captionFound && new IDTextFrame(item, true).IsValid)
+				{
+					var caption = new IDTextFrame(item);
+					var captionText = caption.ParentStory.IDContents();
+					var styleName = style?.CaptionStyleName ??
+						(captionText.Length == 0 || captionText == "\u2007" ? "ImageEmptyCaption"
+						: caption.AppliedObjectStyle.Name == "ImageHiddenCaption" ? "ImageHiddenCaption" : "ImageCaption");
+					IDUtilities.ApplyObjectStyleToObject(Document, item, styleName);
+					captionFound = true;
+				}
+			}
+			IDUtilities.RemoveRectangleBottomOffset(group);
+		}
 		#endregion
 
 		#region Checks
@@ -608,7 +667,7 @@ namespace PublishingAssistant.Documents
 		}
 
 		/// <summary>Puts the paragraphs of the page's body frames back to their styles' settings (tracking, spacing), undoing adjustments.</summary>
-		protected void ResetPageParasToDefaults(bool includeIntro = false)
+		public void ResetPageParasToDefaults(bool includeIntro = false)
 		{
 			var frames = includeIntro && IntroFrame != null ? BodyFrames.Concat(new[] { IntroFrame }) : BodyFrames;
 			foreach (var frame in frames.Where(f => f != null))
@@ -624,16 +683,20 @@ namespace PublishingAssistant.Documents
 				frame.ParentStory.Recompose();
 		}
 
-		/// <summary>A problem on the page: logged when errors are logged, else shown to the user on the page.</summary>
-		public void LogError(string englishMessage, string localizedMessage, string heading, OperationOptions options)
+		/// <summary>
+		/// A problem on the page: logged when errors are logged (true: the caller goes on checking),
+		/// else shown to the user on the page (false), as PADocument.LogError.
+		/// </summary>
+		public bool LogError(string englishMessage, string localizedMessage, string heading, OperationOptions options)
 		{
 			if (options.LogErrors)
 			{
 				options.LogError(Document.Name, page, englishMessage, localizedMessage);
-				return;
+				return true;
 			}
 			IDUtilities.MySetActivePage(page);
 			UI.TestableMessageBox(englishMessage, localizedMessage, heading, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+			return false;
 		}
 		#endregion
 	}

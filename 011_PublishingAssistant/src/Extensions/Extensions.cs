@@ -217,12 +217,15 @@ namespace PublishingAssistant.Extensions
 			/// AdjustCycleStatusType value.
 			/// </summary>
 			DoNotInsert = 3,
+			InAdjust = 4, // placed from the library inside an adjust cycle
+			UseBeforeAdjust = 5, // placed from the library outside one
 		}
 
 		public enum InNoteFrameThreadingStatusType
 		{
 			NoStatus,
 			InsertWithoutAsking,
+			NoAction,
 		}
 
 		public enum AssetStatusTypes // Stored in the asset's labels
@@ -230,6 +233,9 @@ namespace PublishingAssistant.Extensions
 			NoStatus = 0,
 			NoWarning = 1,
 			NotUsing = 2,
+			OnPageAlready = 3,
+			ReplacedByOtherAsset = 4,
+			InsertionNeeded = 5,
 		}
 
 		public enum AssetTypes // Stored in the asset's labels

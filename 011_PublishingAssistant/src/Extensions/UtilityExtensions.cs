@@ -20,6 +20,9 @@ namespace PublishingAssistant
 	/// </summary>
 	public static class UtilityExtensions
 	{
+		/// <summary>Hands the value to the function: x.Apply(f) is f(x), to work on a value inside an expression.</summary>
+		public static TResult Apply<T, TResult>(this T value, Func<T, TResult> function) => function(value);
+
 		// ListUtilities: the collection's items as a list of the given type
 		public static List<T> IDToList<T>(this Object idCollection) => PublishingAssistant.Utilities.ListUtilities.IDItemToList<T>(idCollection);
 
@@ -33,6 +36,10 @@ namespace PublishingAssistant
 		public static T IDParentUntilClassEncountered<T>(this Object o) => IDUtilities.IDParentUntilClassEncountered<T>(o);
 		public static void SetNoteFrameError(this IDTextFrame frame, Document idDoc) => IDUtilities.SetNoteFrameError(frame, idDoc);
 		public static Page GetParentFromSpread(this IDTextFrame frame) => IDUtilities.GetParentFromSpread(frame);
+		public static int SloppyPageIndex(this Page page) => IDUtilities.SloppyPageIndex(page);
+		public static Layer EnsureLayerExists(this Document idDoc, string name, bool hidden = false) => IDUtilities.EnsureLayerExists(idDoc, name, hidden);
+		public static void RepeatedlySave(this Document idDoc) => IDUtilities.RepeatedlySave(idDoc);
+		public static void SetDefaultParaDirection(this Document idDoc, PADocPreferences docPrefs) => IDUtilities.SetDefaultParaDirection(idDoc, docPrefs);
 		// PADebug
 		public static string PrintLine(this Object o) => PublishingAssistant.PADebug.PrintLine(o);
 		public static void LogObject(this Object o) => PublishingAssistant.PADebug.LogObject(o);

@@ -92,9 +92,9 @@ namespace PublishingAssistant.Headers
 		{
 			string returnValue = "";
 			CustomCodgalviTecer primaryCodgalviTecer = new CustomCodgalviTecer(primaryUserDefinedValues, primaryDocPreferences, isLeft,
-				primaryReferencgalviTecer, pageNumber, primaryScripts);
+				primaryReferencgalviTecer, pageNumber, primaryScripts, false);
 			CustomCodgalviTecer secondaryCodgalviTecer = new CustomCodgalviTecer(secondaryUserDefinedValues, secondaryDocPreferences, isLeft,
-				secondaryReferencgalviTecer, pageNumber, secondaryScripts, isSecondary: true);
+				secondaryReferencgalviTecer, pageNumber, secondaryScripts, diglotSecondary: true);
 			// Splitting on the capture group keeps each "<...>" code as its own element between
 			// the literal runs, and empty pieces between adjacent codes are dropped. For
 			// "<p.1>\t<bc.r.2>" this gives "<p.1>", "\t" and "<bc.r.2>".

@@ -16,7 +16,7 @@ namespace PublishingAssistant.Illustrations
 	/// Keyed by FullLinkID. AddIllustration and Extend build new collections and leave this one as
 	/// it is.
 	/// </summary>
-	public class IllustrationCollection : IEnumerable<(string, IllustrationInfo)>
+	public class IllustrationCollection : IEnumerable<(string key, IllustrationInfo info)>
 	{
 		public Dictionary<string, IllustrationInfo> IllustrationsDictionary { get; }
 		public string[] Keys => IllustrationsDictionary.Keys.ToArray();
@@ -126,7 +126,7 @@ namespace PublishingAssistant.Illustrations
 			return new IllustrationCollection(items);
 		}
 
-		public IEnumerator<(string, IllustrationInfo)> GetEnumerator()
+		public IEnumerator<(string key, IllustrationInfo info)> GetEnumerator()
 		{
 			foreach (KeyValuePair<string, IllustrationInfo> kvp in IllustrationsDictionary)
 			{

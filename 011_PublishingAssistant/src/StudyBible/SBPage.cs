@@ -1000,12 +1000,12 @@ namespace PublishingAssistant.StudyBible
                 & !(options.UseLibraryContent &&  PromptUserToPlaceAvailableLibraryItemsOnPage(options));
         }
 
-		public (IllustrationContext, object, Asset) PlaceLibraryItemOnPage(Asset asset, OperationOptions options)
+		public (IllustrationContext illustrationContext, object placedObject, Asset asset) PlaceLibraryItemOnPage(Asset asset, OperationOptions options)
         {
 			return LibraryUtilities.PlaceLibraryItemOnPage(asset, this, options);
 		}
 
-        public (IllustrationContext, Asset) PromptUserToPlaceLibraryItemOnPage(Asset asset, OperationOptions options)
+        public (IllustrationContext illustrationContext, Asset asset) PromptUserToPlaceLibraryItemOnPage(Asset asset, OperationOptions options)
         {
             try
             {

@@ -6,6 +6,7 @@ using System.Diagnostics;
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using InDesign;
 using NetLoc;
@@ -61,6 +62,30 @@ namespace PublishingAssistant.Utilities
 			idDoc.TextDefaults.ParagraphDirection = idParagraphDirectionOptions.idRightToLeftDirection;
 		}
 
+		/// <summary>
+		/// The Middle East host's justification method for every paragraph style, from the job's
+		/// Paragraph Justification: "Naskh", "Arabic" (the older method) or "Standard" (no kashidas).
+		/// </summary>
+		public static void SetIDMEParagraphJustification(Document idDoc, PADocPreferences docPrefs)
+		{
+			idParagraphJustificationOptions justification;
+			switch (docPrefs.ParagraphJustification)
+			{
+				case "Naskh":
+					justification = idParagraphJustificationOptions.idNaskhJustification;
+					break;
+				case "Arabic":
+					justification = idParagraphJustificationOptions.idArabicJustification;
+					break;
+				default:
+					justification = idParagraphJustificationOptions.idDefaultJustification;
+					break;
+			}
+			// "[No Paragraph Style]" cannot be changed.
+			foreach (var style in idDoc.IDAllParagraphStyles().Where(style => style.Name != "[No Paragraph Style]"))
+				style.ParagraphJustification = justification;
+		}
+
 		/// <summary>The illustration group object of the given group, or of the selected one when null; null when there is none.</summary>
 		public static IllustrationGroup GetActiveIllustrationGroupClass(Group group)
 		{
@@ -94,15 +119,35 @@ namespace PublishingAssistant.Utilities
 			return condition;
 		}
 
-		public static Layer EnsureLayerExists(Document idDoc, string name)
+		/// <summary>The layer of the name, added when missing (hidden: not shown, for the program's helper frames).</summary>
+		public static Layer EnsureLayerExists(Document idDoc, string name, bool hidden = false)
 		{
 			Layer layer = idDoc.Layers.IDItemOrNull(name);
 			if (layer == null)
 			{
 				layer = idDoc.Layers.Add();
 				layer.Name = name;
+				if (hidden)
+					layer.Visible = false;
 			}
 			return layer;
+		}
+
+		/// <summary>Saves the document where it is, trying again (ten times, a second apart) while the host refuses.</summary>
+		public static void RepeatedlySave(Document idDoc)
+		{
+			for (int attempt = 1; ; attempt++)
+			{
+				try
+				{
+					SaveDocument(idDoc);
+					return;
+				}
+				catch (COMException) when (attempt < 10)
+				{
+					IDBugFixUtilities.IDSleep(1000);
+				}
+			}
 		}
 
 		/// <summary>The character style of the name, created (when missing) with the font of the paragraph style.</summary>

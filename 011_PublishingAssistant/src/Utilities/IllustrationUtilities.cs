@@ -22,6 +22,7 @@ using PublishingAssistant.Extensions;
 using static PublishingAssistant.Extensions.IDCollectionExtensions;
 using static PublishingAssistant.Extensions.IDExtensionsForSBAssets;
 using PublishingAssistant.StudyBible;
+using PublishingAssistant.PALibraries;
 
 namespace PublishingAssistant.Utilities
 {

@@ -862,7 +862,7 @@ namespace PublishingAssistant.Utilities
 			IDObjectCache.ClearCache();
 			if (IDUtilities.IsIDAppRunning())
 			{
-				FontUtilities.QuickForceFontCatalogUpdate(IDVersion);
+				FontUtilities.ForceFontCatalogUpdate(IDVersion);
 				return;
 			}
 			throw new InvalidPADataException("InDesign must be open to rebuild the font catalog.",

@@ -13,7 +13,7 @@ namespace InDesign
 	/// proxy can stand for it, and is serializable so that a saved document is the object graph.
 	/// </summary>
 	[Serializable]
-	public abstract class ModelObject : MarshalByRefObject
+	public abstract partial class ModelObject : MarshalByRefObject
 	{
 		private static int nextId = 1;
 		private readonly Dictionary<string, object> values = new Dictionary<string, object>();

@@ -79,7 +79,7 @@ namespace InDesign
 
 	/// <summary>A collection of items of one type. Items are kept here unless a derived collection gathers them from elsewhere.</summary>
 	[Serializable]
-	public abstract class ObjectCollection<T> : ObjectCollection where T : class
+	public abstract partial class ObjectCollection<T> : ObjectCollection where T : class
 	{
 		private readonly List<T> items = new List<T>();
 

@@ -18,24 +18,3 @@ namespace InDesign
 		}
 	}
 }
-
-namespace InDesign
-{
-	public partial class Library
-	{
-		/// <summary>The library's panel, made on first use.</summary>
-		public LibraryPanel AssociatedPanel
-		{
-			get
-			{
-				if (!TryGetValue(nameof(AssociatedPanel), out var panel))
-				{
-					panel = new LibraryPanel { Owner = this };
-					((LibraryPanel)panel).AssociatedLibrary = this;
-					Set(panel);
-				}
-				return (LibraryPanel)panel;
-			}
-		}
-	}
-}

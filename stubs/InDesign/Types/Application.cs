@@ -6,9 +6,9 @@ namespace InDesign
 	{
 		public Book ActiveBook { get => Get<Book>(); set => Set(value); }
 		public dynamic ActiveWindow { get => Get<object>(); set => Set((object)value); }
-		public dynamic AllCharacterStyles { get => Get<object>(); set => Set((object)value); }
-		public dynamic AllObjectStyles { get => Get<object>(); set => Set((object)value); }
-		public dynamic AllParagraphStyles { get => Get<object>(); set => Set((object)value); }
+		public dynamic AllCharacterStyles => CharacterStyles;
+		public dynamic AllObjectStyles => ObjectStyles;
+		public dynamic AllParagraphStyles => ParagraphStyles;
 		public void ApplyShortcutSet(object arg1) => Record(nameof(ApplyShortcutSet));
 		public Books Books => Get<Books>();
 		public dynamic ChangeGlyphPreferences { get => Get<object>(); set => Set((object)value); }

@@ -10,7 +10,6 @@ namespace InDesign
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public string Name { get => Get<string>(); set => Set(value); }
-		public object PlaceAsset(Document arg1) => Call<object>(nameof(PlaceAsset));
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 	}
 }

@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public dynamic ActiveLayer { get => Get<object>(); set => Set((object)value); }
 		public EventListener AddEventListener(string arg1, string arg2, bool arg3) => Call<EventListener>(nameof(AddEventListener));
-		public ParagraphStyles AllParagraphStyles => Get<ParagraphStyles>();
+		public ParagraphStyles AllParagraphStyles => ParagraphStyles;
 		public CJKGridPreference CJKGridPreferences => Get<CJKGridPreference>();
 		public CharacterStyles CharacterStyles => Get<CharacterStyles>();
 		public Colors Colors => Get<Colors>();

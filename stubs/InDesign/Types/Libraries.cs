@@ -11,6 +11,5 @@ namespace InDesign
 		public new Library AnyItem() => (Library)base.AnyItem();
 		public new Library NextItem(object obj) => (Library)base.NextItem(obj);
 		public new Library PreviousItem(object obj) => (Library)base.PreviousItem(obj);
-		public Library Add(string arg1) => AddNew(new Library());
 	}
 }

@@ -6,7 +6,6 @@ namespace InDesign
 	{
 		public dynamic BaselineFrameGridOptions { get => Get<object>(); set => Set((object)value); }
 		public dynamic GridData { get => Get<object>(); set => Set((object)value); }
-		public object Override(Page arg1) => Call<object>(nameof(Override));
 		public idStrokeAlignment StrokeAlignment { get => Get<idStrokeAlignment>(); set => Set(value); }
 	}
 }

@@ -331,7 +331,7 @@ namespace PublishingAssistant.PAForms
         private void EnableDisableHarfBuzz()
         {
             if (ppNRComposer.SelectedItem.ToString().StartsWith("Adobe World-Ready") && 
-                UserSelectedIDRelease() >= InDesignUtils.IDRelease.ID15)
+                UserSelectedIDRelease() >= IDReleases.ID2020)
             {
                 // Even when the option is allowed, it stays off if it is listed as disabled.
                 ppHarfBuzz.Enabled = !disabledControlNames.Contains("ppHarfBuzz");
@@ -357,7 +357,7 @@ namespace PublishingAssistant.PAForms
                     desiredComposer = "Adobe World-Ready Paragraph Composer (CS4 and later)";
                 else if (LocaleUtilities.HyphenationLanguages[ppLanguage.Text].Item2 == ComposerEnum.Japanese)
                     desiredComposer = "Adobe Japanese Paragraph Composer";
-                else if (LocaleUtilities.HyphenationLanguages[ppLanguage.Text].Item2 == ComposerEnum.Single_Line)
+                else if (LocaleUtilities.HyphenationLanguages[ppLanguage.Text].Item2 == ComposerEnum.Adobe)
                     desiredComposer = "Adobe Paragraph Composer";
                 else
                     throw new NotSupportedException();

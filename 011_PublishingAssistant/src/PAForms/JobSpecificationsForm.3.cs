@@ -472,7 +472,7 @@ namespace PublishingAssistant.PAForms
             this.errorProviderForm.SetError(ppIDVersion, null);
             this.errorProviderForm.SetError(ppIDVersionRegion, null);
             IDApplicationVersion userSelected = UserSelectedIDVersion();
-            if (userSelected.IDRelease == IDReleases.Undefined)
+            if (userSelected.IDRelease == IDReleases.None)
             {
                 this.errorProviderForm.SetError(ppIDVersion,
                     NetLoc.Localizer.Str("An InDesign version must be specified."));
@@ -551,7 +551,7 @@ namespace PublishingAssistant.PAForms
             IDApplicationVersion selectedVersion = UserSelectedIDVersion();
             // Answering Cancel aborts with QuietPACancel. Answering No fails validation and marks
             // the version field. Answering Yes lets an older Middle East release continue.
-            if (selectedVersion.IDRegion == IDRegions.ME && selectedVersion.IDRelease < IDReleases.CC2024 &&
+            if (selectedVersion.IDRegion == IDRegions.ME && selectedVersion.IDRelease < IDReleases.ID2024 &&
                 LocaleUtilities.LooksLikeArabicScript(scrText))
             {
                 DialogResult dlgRslt = WarningForm.ShowWarning("It looks like this is an Arabic script typesetting job. " +

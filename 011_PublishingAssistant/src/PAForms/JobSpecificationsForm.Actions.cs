@@ -492,7 +492,7 @@ namespace PublishingAssistant.PAForms
 					{
 						if (SBUtilities.DeserializableFileExists(Job.JobDirectory))
 						{
-							if (GetSelectedJobType() == PublishingAssistant.PAForms.JobTypes.CustomLayoutStandard)
+							if (GetSelectedJobType() == JobTypes.CustomLayoutStandard)
 							{
 								string message = Localizer.Str("You already have a custom page layout description. Do you want to revert to the Standard Project default page layout description?");
 								result = UI.TestableMessageBox("You already have a custom page layout description. Do you want to revert to the Standard Project default page layout description?", message, Localizer.Str("Custom Layout"), MessageBoxButtons.YesNo, MessageBoxIcon.Question);
@@ -523,7 +523,7 @@ namespace PublishingAssistant.PAForms
 					SetupCategories(Job.ScrText);
 					// Categories are added and saved only when a reset really happened and the
 					// layout is the extended one.
-					if (reset && GetSelectedJobType() == PublishingAssistant.PAForms.JobTypes.CustomLayoutExtended)
+					if (reset && GetSelectedJobType() == JobTypes.CustomLayoutExtended)
 					{
 						AddCategoriesToDefault();
 						sbPageDef.SaveChanges(Job.JobDirectory);
@@ -532,7 +532,7 @@ namespace PublishingAssistant.PAForms
 
 				if (sbPageDef != null)
 				{
-					sbPageDef.ComplexLayout = GetSelectedJobType() == PublishingAssistant.PAForms.JobTypes.CustomLayoutExtended;
+					sbPageDef.ComplexLayout = GetSelectedJobType() == JobTypes.CustomLayoutExtended;
 				}
 
 			}

@@ -672,7 +672,7 @@ namespace PublishingAssistant.PAForms
 			// The third argument requires a strictly positive value when neither zero nor
 			// negatives are allowed. The fourth requires a non-negative value whenever negatives
 			// are not allowed.
-			return ValidateMeasurement(value, config.GetValidMeasuringUnits(), !config.PermitZero && !config.PermitNegative, !config.PermitNegative);
+			return Utilities.ParseUtilities.ValidateMeasurement(value, config.GetValidMeasuringUnits(), !config.PermitZero && !config.PermitNegative, !config.PermitNegative, false);
 		}
 
         private bool ValidateNumber(string specName)

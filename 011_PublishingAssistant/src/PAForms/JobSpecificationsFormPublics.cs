@@ -447,7 +447,7 @@ namespace PublishingAssistant.PAForms
 				if (!ValidateUISpecs(false, true))
 					return;
 
-				SaveChanges(userInitiatedSave: true);
+				SaveChanges(forceSave: true);
 			});
 		}
 

@@ -164,10 +164,15 @@ namespace InDesign
 		/// <summary>The geometric bounds as numbers: top, left, bottom, right.</summary>
 		internal double[] Bounds => ItemBounds;
 
-		/// <summary>All of a story's text is in its first frame; the frames after it show none.</summary>
-		internal TextRange Shown => ParentStory.FirstFrame == this
-			? (TextRange)ParentStory
-			: TextRange.Make<Text>(ParentStory, ParentStory.Text.Length, 0);
+		/// <summary>The stretch of its story that the frame shows (see Story.Compose).</summary>
+		internal TextRange Shown
+		{
+			get
+			{
+				var span = ParentStory.Compose().Shown(this);
+				return TextRange.Make<Text>(ParentStory, span.Item1, span.Item2);
+			}
+		}
 
 		public object Contents
 		{
@@ -183,7 +188,8 @@ namespace InDesign
 		public TextStyleRanges TextStyleRanges => Shown.TextStyleRanges;
 		public TextColumns TextColumns => Shown.TextColumns;
 		public Texts Texts => Shown.Texts;
-		public bool Overflows => false;
+		/// <summary>The last frame of a story overflows when some of the text finds no room.</summary>
+		public bool Overflows => ParentStory.Frames.LastOrDefault(f => !f.Deleted) == this && ParentStory.Overflows;
 
 		/// <summary>Places a file in the frame: its text becomes the story's text.</summary>
 		public override object Place(string FileName, bool ShowingOptions = false, object WithProperties = null) =>

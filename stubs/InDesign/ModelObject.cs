@@ -151,10 +151,17 @@ namespace InDesign
 			return false;
 		}
 
-		protected internal virtual void Set(object value, [CallerMemberName] string name = null) => values[name] = value;
+		protected internal virtual void Set(object value, [CallerMemberName] string name = null)
+		{
+			values[name] = value;
+			ModelChanges++;
+		}
+
+		/// <summary>Counts the changes to the model, so that what is worked out from it (composition) is worked out again.</summary>
+		internal static int ModelChanges;
 
 		/// <summary>Forgets a property's value: it reads as unset again.</summary>
-		protected void Clear(string name) => values.Remove(name);
+		protected internal void Clear(string name) => values.Remove(name);
 
 		/// <summary>Collections and preference objects belong to their owner and always exist.</summary>
 		private static bool IsOwnedPart(Type type)

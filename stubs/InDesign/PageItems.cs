@@ -147,6 +147,30 @@ namespace InDesign
 		public Link ItemLink => Get<Link>();
 	}
 
+	/// <summary>An item's anchoring in text (the settings belong to the item).</summary>
+	public partial class AnchoredObjectSetting
+	{
+		private PageItem Item => (PageItem)Owner;
+
+		/// <summary>The item goes into the text at the insertion point, anchored there.</summary>
+		public void InsertAnchoredObject(InsertionPoint InsertionPoint, object AnchoredPosition = null)
+		{
+			Item.Container?.Remove(Item);
+			Item.Set(InsertionPoint.TextStart, PageItemTree.AnchorOffset);
+			PageItemTree.StoreFor(InsertionPoint.OwnerStory, Item.GetType()).Adopt(Item);
+		}
+
+		/// <summary>The item leaves the text and stands on the page of the text's frame.</summary>
+		public void ReleaseAnchoredObject()
+		{
+			var page = Item.ParentPage;
+			Item.Container?.Remove(Item);
+			Item.Clear(PageItemTree.AnchorOffset);
+			if (page != null)
+				PageItemTree.StoreFor(page, Item.GetType()).Adopt(Item);
+		}
+	}
+
 	public partial class PageItem
 	{
 		public string Name { get => Get<string>(); set => Set(value); }
@@ -261,7 +285,7 @@ namespace InDesign
 
 		/// <summary>
 		/// Fits the frame to what it holds: around its graphic, or (a text frame) down to the
-		/// depth of its text's lines.
+		/// depth of its text's lines (the last frame of a story takes in the overset text too).
 		/// </summary>
 		public void Fit(idFitOptions FitOptions)
 		{
@@ -269,8 +293,13 @@ namespace InDesign
 			var b = ItemBounds;
 			if (graphic != null)
 				ItemBounds = graphic.ItemBounds;
-			else if (this is TextFrame frame && frame.ParentStory.FirstFrame == frame && frame.ParentStory.TextLength > 0)
-				ItemBounds = new[] { b[0], b[1], b[0] + frame.ParentStory.Depth(), b[3] };
+			else if (this is TextFrame frame && frame.ParentStory.TextLength > 0)
+			{
+				var story = frame.ParentStory;
+				var shown = frame.Shown;
+				var text = frame.Overflows ? TextRange.Make<Text>(story, shown.TextStart, story.TextLength - shown.TextStart) : shown;
+				ItemBounds = new[] { b[0], b[1], b[0] + text.Depth(), b[3] };
+			}
 		}
 
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));

@@ -34,11 +34,28 @@ namespace InDesign
 				Record(nameof(Export) + " " + Format);
 		}
 
-		/// <summary>No layout engine: the text never runs out of its frames.</summary>
-		public bool Overflows => false;
+		/// <summary>Some of the text finds no room in the story's frames.</summary>
+		public bool Overflows => Compose().Overset;
+
+		[NonSerialized]
+		private Composition composition;
+
+		/// <summary>
+		/// Simple composition: each paragraph is one line, as deep as its leading; lines fill the
+		/// story's frames in thread order, each frame taking the lines that fit in its height (its
+		/// width, for vertical text); the rest is overset. Worked out again after any change.
+		/// </summary>
+		internal Composition Compose()
+		{
+			var frames = Frames.Where(f => !f.Deleted).ToList();
+			if (composition == null || composition.Change != ModelObject.ModelChanges || !composition.Frames.SequenceEqual(frames))
+				composition = new Composition(this, frames);
+			return composition;
+		}
 
 		internal void Replace(int at, int count, string value)
 		{
+			ModelChanges++;
 			var format = FormatAt(at, count);
 			text.Remove(at, count);
 			formats.RemoveRange(at, count);
@@ -50,6 +67,7 @@ namespace InDesign
 		/// <summary>Inserts a copy of another story's text, with its formats.</summary>
 		internal void InsertCopy(int at, Story source, int start, int count)
 		{
+			ModelChanges++;
 			var part = source.text.ToString(start, count);
 			var partFormats = source.formats.GetRange(start, count);
 			text.Insert(at, part);
@@ -95,6 +113,7 @@ namespace InDesign
 
 		internal void SetFormat(int at, int count, string name, object value)
 		{
+			ModelChanges++;
 			if (count == 0 && at >= formats.Count)
 			{
 				trailing = new Dictionary<string, object>(trailing) { [name] = value };
@@ -107,6 +126,7 @@ namespace InDesign
 
 		internal void ClearFormatting(int at, int count, bool keepStyles = false)
 		{
+			ModelChanges++;
 			for (int i = at; i < at + count && i < formats.Count; i++)
 			{
 				formats[i] = keepStyles
@@ -131,5 +151,45 @@ namespace InDesign
 
 		private static bool Same(Dictionary<string, object> a, Dictionary<string, object> b) =>
 			ReferenceEquals(a, b) || a.Count == b.Count && a.All(kv => b.TryGetValue(kv.Key, out var v) && Equals(v, kv.Value));
+	}
+
+	/// <summary>Where a story's lines stand: the stretch of text each frame shows, and each line's depth in its frame.</summary>
+	internal class Composition
+	{
+		internal readonly int Change = ModelObject.ModelChanges;
+		internal readonly List<TextFrame> Frames;
+		private readonly Dictionary<TextFrame, Tuple<int, int>> shown = new Dictionary<TextFrame, Tuple<int, int>>();
+		private readonly List<Tuple<int, TextFrame, double>> lineBottoms = new List<Tuple<int, TextFrame, double>>();
+		internal bool Overset { get; }
+
+		internal Composition(Story story, List<TextFrame> frames)
+		{
+			Frames = frames;
+			var lines = story.Lines.Items;
+			int next = 0;
+			foreach (var frame in frames)
+			{
+				var b = frame.Bounds;
+				bool vertical = Equals(frame.ParentStory.StoryPreferences.Get<object>(nameof(StoryPreference.StoryOrientation)), idHorizontalOrVertical.idVertical);
+				double room = vertical ? b[3] - b[1] : b[2] - b[0], used = 0;
+				int start = next < lines.Count ? lines[next].TextStart : story.TextLength;
+				while (next < lines.Count && used + lines[next].LineDepth() <= room + 1e-6)
+				{
+					used += lines[next].LineDepth();
+					lineBottoms.Add(Tuple.Create(lines[next].TextStart, frame, used));
+					next++;
+				}
+				int end = next < lines.Count ? lines[next].TextStart : story.TextLength;
+				shown[frame] = Tuple.Create(start, end - start);
+			}
+			Overset = next < lines.Count;
+		}
+
+		/// <summary>The stretch (start, length) of the story that a frame shows.</summary>
+		internal Tuple<int, int> Shown(TextFrame frame) => shown.TryGetValue(frame, out var span) ? span : Tuple.Create(0, 0);
+
+		/// <summary>The frame that shows a place in the text, and how far below the frame's top its line's baseline is; no frame for overset text.</summary>
+		internal Tuple<TextFrame, double> LineOf(int at) =>
+			lineBottoms.Where(l => l.Item1 <= at).Select(l => Tuple.Create(l.Item2, l.Item3)).LastOrDefault();
 	}
 }

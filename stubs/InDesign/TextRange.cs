@@ -62,22 +62,31 @@ namespace InDesign
 			return c;
 		}
 
-		/// <summary>The frames that show this text: all of a story's text stands in its first frame.</summary>
-		public dynamic ParentTextFrames => Objects.Of(OwnerStory.FirstFrame);
+		/// <summary>The frames that show this text (none for overset text).</summary>
+		public dynamic ParentTextFrames
+		{
+			get
+			{
+				var composition = OwnerStory.Compose();
+				return Objects.Of(composition.Frames.Where(f =>
+				{
+					var span = composition.Shown(f);
+					return span.Item2 > 0 && span.Item1 < Math.Max(TextEnd, TextStart + 1) && span.Item1 + span.Item2 > TextStart;
+				}).ToArray());
+			}
+		}
 
 		/// <summary>
-		/// Simple composition: each paragraph is one line, a line is as deep as its leading, and
-		/// a line's baseline sits its leading below the line before it (the first, below the top of
-		/// the story's first frame).
+		/// The baseline of the text's line: as far below its frame's top as that line and the
+		/// lines above it in the frame are deep (see Story.Compose).
 		/// </summary>
 		public double Baseline
 		{
 			get
 			{
-				var story = OwnerStory;
-				var frame = story.FirstFrame;
-				double top = frame == null ? 0 : frame.Bounds[0];
-				return top + TextRange.Make<Text>(story, 0, Math.Min(TextStart + 1, story.TextLength)).Depth();
+				var line = OwnerStory.Compose().LineOf(TextStart);
+				var frame = line?.Item1 ?? OwnerStory.FirstFrame;
+				return (frame == null ? 0 : frame.Bounds[0]) + (line?.Item2 ?? 0);
 			}
 		}
 

@@ -10,8 +10,6 @@ namespace InDesign
 		public idAnchorPosition AnchoredPosition { get => Get<idAnchorPosition>(); set => Set(value); }
 		public idHorizontalAlignment HorizontalAlignment { get => Get<idHorizontalAlignment>(); set => Set(value); }
 		public idAnchoredRelativeTo HorizontalReferencePoint { get => Get<idAnchoredRelativeTo>(); set => Set(value); }
-		public void InsertAnchoredObject(InsertionPoint arg1) => Record(nameof(InsertAnchoredObject));
-		public void ReleaseAnchoredObject() => Record(nameof(ReleaseAnchoredObject));
 		public idVerticalAlignment VerticalAlignment { get => Get<idVerticalAlignment>(); set => Set(value); }
 		public idVerticallyRelativeTo VerticalReferencePoint { get => Get<idVerticallyRelativeTo>(); set => Set(value); }
 	}

@@ -29,6 +29,7 @@ namespace InDesign
 		public void LoadSwatches(string arg1) => Record(nameof(LoadSwatches));
 		public MarginPreference MarginPreferences => Get<MarginPreference>();
 		public MasterSpreads MasterSpreads => Get<MasterSpreads>();
+		public MojikumiUiPreference MojikumiUiPreferences => Get<MojikumiUiPreference>();
 		public NamedGrids NamedGrids => Get<NamedGrids>();
 		public MetadataPreference MetadataPreferences => Get<MetadataPreference>();
 		public ObjectStyles ObjectStyles => Get<ObjectStyles>();

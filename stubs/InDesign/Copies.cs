@@ -98,9 +98,9 @@ namespace InDesign
 		}
 	}
 
-	public partial class TextFrame
+	public partial class PageItem
 	{
-		/// <summary>A master page's frame, copied onto a page to be changed there.</summary>
+		/// <summary>A master page's item, copied onto a page to be changed there.</summary>
 		public object Override(Page DestinationPage)
 		{
 			var copy = CopyTo(DestinationPage);

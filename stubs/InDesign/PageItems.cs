@@ -302,6 +302,25 @@ namespace InDesign
 			}
 		}
 
+		/// <summary>Flips the item (its content is not drawn here, so only its flip is kept): flipping twice one way undoes it.</summary>
+		public void FlipItem(idFlip Flip, object Around = null)
+		{
+			bool horizontal = Is(idFlip.idHorizontal) ^ (Flip == idFlip.idHorizontal || Flip == idFlip.idBoth);
+			bool vertical = Is(idFlip.idVertical) ^ (Flip == idFlip.idVertical || Flip == idFlip.idBoth);
+			var flip = horizontal && vertical ? idFlip.idBoth : horizontal ? idFlip.idHorizontal : vertical ? idFlip.idVertical : idFlip.idNone;
+			Set(flip, nameof(this.Flip));
+			Set(flip, nameof(AbsoluteFlip));
+		}
+
+		/// <summary>An item is not flipped until it is.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = idFlip.idNone;
+			return name == nameof(Flip) || name == nameof(AbsoluteFlip);
+		}
+
+		private bool Is(idFlip part) => TryGetValue(nameof(Flip), out var flip) && ((idFlip)flip == part || (idFlip)flip == idFlip.idBoth);
+
 		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 		public void BringToFront(object Reference = null) => Record(nameof(BringToFront));
 		public void SendToBack(object Reference = null) => Record(nameof(SendToBack));

@@ -4,6 +4,5 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Rectangle : PageItem
 	{
-		public void FlipItem(idFlip arg1) => Record(nameof(FlipItem));
 	}
 }

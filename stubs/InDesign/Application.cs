@@ -27,6 +27,14 @@ namespace InDesign
 			language.Set("English: USA", nameof(LanguageWithVendors.Name));
 			language.Set("en_US", nameof(LanguageWithVendors.IcuLocaleName));
 			TextDefaults.Set(language, nameof(TextDefault.AppliedLanguage));
+			DocumentPreferences.FacingPages = true;
+			DocumentPreferences.PageWidth = 612.0;
+			DocumentPreferences.PageHeight = 792.0;
+			DocumentPresets.AddNew(new DocumentPreset
+			{
+				Name = "[Default]", FacingPages = true, PageWidth = 612.0, PageHeight = 792.0, PagesPerDocument = 1,
+				Top = 36.0, Bottom = 36.0, Left = 36.0, Right = 36.0, ColumnCount = 1, ColumnGutter = 12.0,
+			});
 		}
 
 		public string Version => Get<string>();

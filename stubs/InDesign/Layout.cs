@@ -7,13 +7,31 @@ namespace InDesign
 {
 	public partial class Documents
 	{
-		/// <summary>A new document with one page, the host's default styles, swatches, layer and master.</summary>
+		/// <summary>
+		/// A new document with one page, the host's default styles, swatches, layer and master,
+		/// its page size and margins from the preset (else the application's document settings).
+		/// </summary>
 		public Document Add(bool ShowingWindow = true, DocumentPreset DocumentPreset = null, object WithProperties = null)
 		{
 			var document = AddNew(new Document { Visible = ShowingWindow });
+			var preset = DocumentPreset ?? (Owner as Application)?.DocumentPresets.Items.FirstOrDefault();
+			var settings = (Owner as Application)?.DocumentPreferences;
+			document.DocumentPreferences.FacingPages = settings?.FacingPages ?? preset?.FacingPages ?? true;
+			document.DocumentPreferences.PageWidth = Number(DocumentPreset, nameof(DocumentPreset.PageWidth), settings?.PageWidth ?? 612.0);
+			document.DocumentPreferences.PageHeight = Number(DocumentPreset, nameof(DocumentPreset.PageHeight), settings?.PageHeight ?? 792.0);
+			var margins = document.MarginPreferences;
+			margins.Top = Number(preset, nameof(margins.Top), 36.0);
+			margins.Bottom = Number(preset, nameof(margins.Bottom), 36.0);
+			margins.Left = Number(preset, nameof(margins.Left), 36.0);
+			margins.Right = Number(preset, nameof(margins.Right), 36.0);
+			margins.ColumnCount = (int)Number(preset, nameof(margins.ColumnCount), 1);
+			margins.ColumnGutter = Number(preset, nameof(margins.ColumnGutter), 12.0);
 			document.SetUpDefaults();
 			return document;
 		}
+
+		private static double Number(ModelObject settings, string name, double otherwise) =>
+			settings != null && settings.TryGetValue(name, out var value) && value != null ? System.Convert.ToDouble(value) : otherwise;
 	}
 
 	public partial class Document
@@ -64,7 +82,13 @@ namespace InDesign
 				page.AppliedMaster = document.MasterSpreads.Items.FirstOrDefault();
 				Renumber();
 			}
-			page.MarginPreferences.Top = page.MarginPreferences.Bottom = page.MarginPreferences.Left = page.MarginPreferences.Right = 36.0;
+			var margins = document?.MarginPreferences;
+			page.MarginPreferences.Top = margins?.Top ?? 36.0;
+			page.MarginPreferences.Bottom = margins?.Bottom ?? 36.0;
+			page.MarginPreferences.Left = margins?.Left ?? 36.0;
+			page.MarginPreferences.Right = margins?.Right ?? 36.0;
+			page.MarginPreferences.ColumnCount = margins?.ColumnCount ?? 1;
+			page.MarginPreferences.ColumnGutter = margins?.ColumnGutter ?? 12.0;
 			if (document == null)
 				page.Named("A");
 			return page;

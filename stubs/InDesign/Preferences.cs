@@ -1,6 +1,7 @@
 // Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
 using System;
 using System.Globalization;
+using System.Linq;
 
 namespace InDesign
 {
@@ -34,5 +35,29 @@ namespace InDesign
 		/// <summary>A container (bag, sequence) needs no room of its own: its items are properties under its path.</summary>
 		public void CreateContainerItem(string NamespaceURI, string Path, int Index = 0, idContainerType ContainerType = default) =>
 			Record(nameof(CreateContainerItem));
+	}
+}
+
+namespace InDesign
+{
+	public partial class DocumentPreference
+	{
+		/// <summary>A document's page count: setting it adds pages at the end or takes them away from there.</summary>
+		public int PagesPerDocument
+		{
+			get => Owner is Document document ? document.Pages.Count : Get<int>();
+			set
+			{
+				if (!(Owner is Document document))
+				{
+					Set(value);
+					return;
+				}
+				while (document.Pages.Count < value)
+					document.Pages.Add();
+				while (document.Pages.Count > Math.Max(value, 1))
+					document.Pages.Items.Last().Delete();
+			}
+		}
 	}
 }

@@ -15,7 +15,6 @@ namespace InDesign
 		public idPageOrientation PageOrientation { get => Get<idPageOrientation>(); set => Set(value); }
 		public dynamic PageSize { get => Get<object>(); set => Set((object)value); }
 		public double PageWidth { get => Get<double>(); set => Set(value); }
-		public int PagesPerDocument { get => Get<int>(); set => Set(value); }
 		public dynamic StartPageNumber { get => Get<object>(); set => Set((object)value); }
 	}
 }

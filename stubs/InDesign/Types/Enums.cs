@@ -263,9 +263,6 @@ namespace InDesign
 
 	public enum idMeasurementUnits
 	{
-		IDUnitsToMeasuringUnits = 1,
-		RulerUnitsToText = 2,
-		ToString = 3,
 		idAgates = 2051106676,
 		idAmericanPoints = 1514238068,
 		idBai = 2051170665,

@@ -37,5 +37,10 @@ namespace Paratext.InternalShared.ScriptureEditor
 		/// Show all vernacular notes and their associated annotations and hovertext
 		/// </summary>
 		All = Footnotes | Crossrefs | ExFootnotes | ExCrossrefs,
+
+		/// <summary>
+		/// Show all notes whatever the view offers (a view that has no way to hide them)
+		/// </summary>
+		Always = All,
 	}
 }

@@ -117,6 +117,9 @@ namespace Adaptor
 
 		bool IsIPBeforeNewLine();
 
+		/// <summary>The element holding the start of the selection; null when there is none.</summary>
+		IHTMLElement GetSelectionAnchorElement();
+
 		string GetContextAfterSelection(int length, Func<string, string> fromWordBreakRulesWithin, Func<string, string> thisRoutineFailsForGecko);
 	}
 

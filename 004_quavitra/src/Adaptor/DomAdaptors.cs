@@ -63,15 +63,37 @@ namespace Adaptor
 		}
 	}
 
-	public class HTMLCommentAdaptor : HTMLDOMNodeAdaptor
+	/// <summary>A comment; seen as an element (named "!") where a markup pointer passes it.</summary>
+	public class HTMLCommentAdaptor : HTMLDOMNodeAdaptor, IHTMLElement
 	{
 		internal HTMLCommentAdaptor(FirefoxHtmlEditor adaptor, GeckoComment comment) : base(adaptor, comment)
 		{
 		}
+
+		public string tagName => "!";
+		public string id { get => null; set { } }
+		public string className { get => null; set { } }
+		public string innerHTML { get => ""; set { } }
+		public string innerTextLegacy { get => ""; set { } }
+		public string InnerText => "";
+		public string outerHTML => "<!--" + Node.TextContent + "-->";
+		public IHTMLElement parentElement => HTMLElementAdaptor.CreateElementAdaptor(m_firefoxHtmlEditor, Node.ParentNode as GeckoHtmlElement);
+		public IHTMLStyle style => null;
+		public IHTMLDocument2 document => m_firefoxHtmlEditor.HtmlDocument2;
+		public int offsetWidth => 0;
+		public int offsetHeight => 0;
+		public int offsetLeft => 0;
+		public int offsetTop => 0;
+		public string GetAttribute(string name) => null;
+		public object GetAttribute(string name, int flags) => DBNull.Value;
+		public void SetAttribute(string name, string value) { }
+		public bool HasAttribute(string name) => false;
+		public void RemoveAttribute(string name) { }
+		public void scrollIntoView(bool alignToTop) { }
 	}
 
 	/// <summary>A Gecko element seen as an IHTMLElement.</summary>
-	public class HTMLElementAdaptor : HTMLDOMNodeAdaptor, IHTMLElement
+	public class HTMLElementAdaptor : HTMLDOMNodeAdaptor, IHTMLElement, IHTMLElement2
 	{
 		public readonly GeckoHtmlElement m_wrappedElement;
 
@@ -129,6 +151,13 @@ namespace Adaptor
 		public int offsetTop => m_wrappedElement.OffsetTop;
 
 		public string GetAttribute(string name) => m_wrappedElement.GetAttribute(name);
+
+		public object GetAttribute(string name, int flags) => (object)m_wrappedElement.GetAttribute(name) ?? DBNull.Value;
+
+		public string InnerText => m_wrappedElement.TextContent;
+
+		public IHTMLElementCollection GetElementsByTagName(string tagName) =>
+			new HTMLElementCollectionAdaptor(m_wrappedElement.GetElementsByTagName(tagName).OfType<GeckoHtmlElement>().Select(e => CreateElementAdaptor(m_firefoxHtmlEditor, e)));
 
 		public void SetAttribute(string name, string value) => m_wrappedElement.SetAttribute(name, value);
 
@@ -217,6 +246,8 @@ namespace Adaptor
 		public void SetFontFamily(string family) => style.SetPropertyValue("font-family", family);
 
 		public void SetFontWeight(string weight) => style.SetPropertyValue("font-weight", weight);
+
+		public string GetVisibility() => style.GetPropertyValue("visibility");
 	}
 
 	public class HTMLElementCollectionAdaptor : IHTMLElementCollection
@@ -284,7 +315,7 @@ namespace Adaptor
 	}
 
 	/// <summary>The editor's document seen as an IHTMLDocument2.</summary>
-	public class HtmlDocumentAdaptor : IHTMLDocument2
+	public partial class HtmlDocumentAdaptor : IHTMLDocument2
 	{
 		public HtmlDocumentAdaptor(FirefoxHtmlEditor adaptor)
 		{
@@ -305,6 +336,21 @@ namespace Adaptor
 			if (document == null)
 				return null;
 			return new HTMLStyleSheetsCollectionAdaptor(document.GetElementsByTagName("style").OfType<GeckoHtmlElement>().Select(e => new HTMLStyleSheetAdaptor(e)));
+		}
+	}
+
+	public partial class HtmlDocumentAdaptor
+	{
+		/// <summary>The elements an XPath of the form //TAG or //TAG[@attribute='value'] selects.</summary>
+		public System.Collections.IEnumerable GetAll(string xpath)
+		{
+			var match = System.Text.RegularExpressions.Regex.Match(xpath, @"^//(\w+)(?:\[@([\w-]+)='([^']*)'\])?$");
+			var document = FirefoxHtmlEditor.GeckoDom();
+			if (!match.Success || document == null)
+				return Enumerable.Empty<IHTMLElement>();
+			return document.GetElementsByTagName(match.Groups[1].Value).OfType<GeckoHtmlElement>()
+				.Where(e => !match.Groups[2].Success || e.GetAttribute(match.Groups[2].Value) == match.Groups[3].Value)
+				.Select(e => HTMLElementAdaptor.CreateElementAdaptor(FirefoxHtmlEditor, e)).ToList();
 		}
 	}
 
@@ -398,6 +444,14 @@ namespace Adaptor
 		public bool DoesSelectionOrInsertionPointExist() => Range != null;
 
 		public bool DoesSelectionRangeExist() => Range != null && !Range.Collapsed;
+
+		public IHTMLElement GetSelectionAnchorElement()
+		{
+			var node = Range?.StartContainer;
+			while (node != null && !(node is GeckoHtmlElement))
+				node = node.ParentNode;
+			return HTMLElementAdaptor.CreateElementAdaptor(editor, (GeckoHtmlElement)node);
+		}
 
 		/// <summary>True when a line break follows the insertion point.</summary>
 		public bool IsIPBeforeNewLine()

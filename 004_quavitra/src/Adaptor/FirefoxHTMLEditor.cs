@@ -1782,9 +1782,23 @@ namespace Adaptor
 
 
 		private PerformAfterPaint _performAfterPaint;
+		/// <summary>Runs the action now when the document is ready, else once it has loaded.</summary>
 		public void Perform(Action action)
 		{
-			throw new NotImplementedException();
+			if (IsReady)
+			{
+				action();
+				return;
+			}
+			ReadyStateChangedHandler whenReady = null;
+			whenReady = (s, e) =>
+			{
+				if (!IsReady)
+					return;
+				ReadyStateChanged -= whenReady;
+				action();
+			};
+			ReadyStateChanged += whenReady;
 		}
 
 		public void PerformAfterPainted(Action action)

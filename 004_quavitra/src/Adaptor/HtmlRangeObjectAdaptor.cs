@@ -26,6 +26,8 @@ namespace Adaptor
 
 		public int Length { get; private set; }
 
+		internal FirefoxHtmlEditor Editor => m_firefoxHtmlEditor;
+
 		private GeckoHtmlElement Body => m_firefoxHtmlEditor.GeckoDom()?.Body;
 
 		/// <summary>All the text the offsets count in.</summary>
@@ -237,23 +239,69 @@ namespace Adaptor
 	/// <summary>A position in the document: a character offset and the node point it stands for.</summary>
 	public class MarkupPointerAdaptor : IMarkupPointer
 	{
-		private readonly FirefoxHtmlEditor editor;
+		private int offset;
+		private bool offsetKnown;
 
 		public MarkupPointerAdaptor(FirefoxHtmlEditor editor)
 		{
-			this.editor = editor;
+			Editor = editor;
 		}
 
-		public int Offset { get; private set; }
+		internal FirefoxHtmlEditor Editor { get; }
+
+		/// <summary>Characters of body text before the pointer.</summary>
+		public int Offset
+		{
+			get
+			{
+				if (!offsetKnown && Node != null)
+				{
+					offset = HtmlRangeObjectAdaptor.TextOffsetOf(Node.OwnerDocument?.Body, Node, NodeOffset);
+					offsetKnown = true;
+				}
+				return offset;
+			}
+		}
 
 		public object Position { get; private set; }
 
+		internal GeckoNode Node => (Position as Tuple<GeckoNode, uint>)?.Item1;
+
+		internal uint NodeOffset => (Position as Tuple<GeckoNode, uint>)?.Item2 ?? 0;
+
 		public void SetLocation(int offset, object position)
 		{
-			Offset = offset;
+			this.offset = offset;
+			offsetKnown = true;
 			Position = position;
 		}
 
-		public bool IsLeftOf(IMarkupPointer other) => Offset < ((MarkupPointerAdaptor)other).Offset;
+		/// <summary>Moves the pointer to a boundary point: a character of a text node or a child index of an element.</summary>
+		internal void MoveTo(GeckoNode node, uint nodeOffset)
+		{
+			Position = Tuple.Create(node, nodeOffset);
+			offsetKnown = false;
+		}
+
+		public bool IsLeftOf(IMarkupPointer other)
+		{
+			var pointer = (MarkupPointerAdaptor)other;
+			if (Node == null || pointer.Node == null)
+				return Offset < pointer.Offset;
+			var point = (Node as GeckoDocument ?? Node.OwnerDocument).CreateRange();
+			point.SetStart(Node, NodeOffset);
+			point.SetEnd(Node, NodeOffset);
+			return point.ComparePoint(pointer.Node, pointer.NodeOffset) > 0;
+		}
+
+		public void IsLeftOf(IMarkupPointer other, ref bool result) => result = IsLeftOf(other);
+
+		public void CurrentScope(out IHTMLElement scope)
+		{
+			var node = Node;
+			while (node != null && !(node is GeckoHtmlElement))
+				node = node.ParentNode;
+			scope = HTMLElementAdaptor.CreateElementAdaptor(Editor, (GeckoHtmlElement)node);
+		}
 	}
 }

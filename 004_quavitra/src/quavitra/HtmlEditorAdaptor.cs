@@ -97,6 +97,10 @@ namespace quavitra
 		public bool SetSelectionItalic() => editor.SetSelectionItalic();
 		public void ScrollIntoViewWithContext(IHTMLTxtRange range, int contextLines) => editor.ScrollIntoViewWithContext(range, contextLines);
 		public void Print(bool preview, Action finishedPrinting = null) => editor.Print(preview, finishedPrinting);
+		public void Perform(Action action) => editor.Perform(action);
+
+		/// <summary>Where the selection is on the screen (the document is not laid out: the editor's top left).</summary>
+		public Point SelectionScreenLocation => PointToScreen(Point.Empty);
 		#endregion
 
 		protected override void OnGotFocus(EventArgs e)

@@ -31,6 +31,8 @@ namespace quavitra
 		void SetFontFamily(string family);
 
 		void SetFontWeight(string weight);
+
+		string GetVisibility();
 	}
 
 	public interface IHTMLElement
@@ -63,6 +65,12 @@ namespace quavitra
 		int offsetTop { get; }
 
 		string GetAttribute(string name);
+
+		/// <summary>The attribute's value, or DBNull.Value when the element has no such attribute.</summary>
+		object GetAttribute(string name, int flags);
+
+		/// <summary>The element's text.</summary>
+		string InnerText { get; }
 
 		void SetAttribute(string name, string value);
 
@@ -152,6 +160,9 @@ namespace quavitra
 		IHTMLElement GetActiveElement();
 
 		IHTMLStyleSheetsCollection GetStyleSheets();
+
+		/// <summary>The elements an XPath of the form //TAG or //TAG[@attribute='value'] selects.</summary>
+		System.Collections.IEnumerable GetAll(string xpath);
 	}
 
 	public interface IHTMLEventObj
@@ -185,6 +196,11 @@ namespace quavitra
 
 	public interface IMarkupPointer
 	{
+		/// <summary>The element that contains the pointer.</summary>
+		void CurrentScope(out IHTMLElement scope);
+
+		/// <summary>Sets result to whether this pointer lies before <paramref name="other"/> in the document.</summary>
+		void IsLeftOf(IMarkupPointer other, ref bool result);
 	}
 
 	public interface IMarkupContainer

@@ -72,6 +72,25 @@ namespace InDesign
 			return document;
 		}
 
+		/// <summary>
+		/// A handler (a script file) for an event of the document. The stand-in has no user
+		/// working in the host, so no event comes: the listener is kept only.
+		/// </summary>
+		public EventListener AddEventListener(string EventType, object Handler, bool Captures = false)
+		{
+			var listener = EventListeners.AddNew(new EventListener());
+			listener.EventType = EventType;
+			listener.Handler = Handler;
+			return listener;
+		}
+
+		public void RemoveEventListener(string EventType, object Handler, bool Captures = false)
+		{
+			foreach (var listener in EventListeners.Items.Where(l => Equals(l.Get<object>(nameof(EventListener.EventType)), EventType)
+				&& Equals(l.Get<object>(nameof(EventListener.Handler)), Handler)).ToList())
+				listener.Delete();
+		}
+
 		/// <summary>The paragraph style of that name, made when there is none (as a tagged-text import does).</summary>
 		internal ParagraphStyle ParagraphStyleNamed(string name) =>
 			ParagraphStyles.Items.FirstOrDefault(s => s.Name == name) ?? ParagraphStyles.AddNew(new ParagraphStyle { Name = name });

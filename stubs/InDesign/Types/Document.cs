@@ -5,7 +5,6 @@ namespace InDesign
 	public partial class Document : ModelObject
 	{
 		public dynamic ActiveLayer { get => Get<object>(); set => Set((object)value); }
-		public EventListener AddEventListener(string arg1, string arg2, bool arg3) => Call<EventListener>(nameof(AddEventListener));
 		public ParagraphStyles AllParagraphStyles => ParagraphStyles;
 		public CJKGridPreference CJKGridPreferences => Get<CJKGridPreference>();
 		public CharacterStyles CharacterStyles => Get<CharacterStyles>();
@@ -37,7 +36,6 @@ namespace InDesign
 		public Pages Pages => Get<Pages>();
 		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public PreflightOption PreflightOptions => Get<PreflightOption>();
-		public void RemoveEventListener(string arg1, string arg2) => Record(nameof(RemoveEventListener));
 		public dynamic Sections { get => Get<object>(); set => Set((object)value); }
 		public void Select(object SelectableItems, object ExistingSelection = null) => Record(nameof(Select));
 		public dynamic Selection { get => Get<object>(); set => Set((object)value); }

@@ -2,6 +2,7 @@
 // in this repo (ScrText.Settings.LanguageID.Id/.Code/.Iso639Name, ScrText.Language.*, LanguageIdHelper).
 using System;
 using System.Collections.Generic;
+using System.Linq;
 
 namespace Paratext.Data.Languages
 {
@@ -93,8 +94,8 @@ namespace Paratext.Data.Languages
 		public string FontName => scrText.Settings.DefaultFont;
 		public float FontSize => scrText.Settings.DefaultFontSize;
 		public string FontFeatures => scrText.Settings.DefaultFontFeatures;
-		/// <summary>Word-forming characters beyond the letters (settings "ValidCharacters", space separated).</summary>
-		public string Characters => Setting("ValidCharacters", "");
+		/// <summary>The language's characters (setting "ValidCharacters", space separated).</summary>
+		public LanguageCharacters Characters => new LanguageCharacters(Setting("ValidCharacters", ""));
 		/// <summary>Callers of footnotes, e.g. "a b c" (setting "FootnoteCallers").</summary>
 		public string FootnoteCallers => Setting("FootnoteCallers", "a b c d e f g h i j k l m n o p q r s t u v w x y z");
 		public string CrossReferenceCallers => Setting("CrossReferenceCallers", "*");
@@ -124,6 +125,25 @@ namespace Paratext.Data.Languages
 				}
 			}
 		}
+	}
+
+	/// <summary>A language's valid characters, its letters split by case.</summary>
+	public class LanguageCharacters
+	{
+		public LanguageCharacters(string validCharacters)
+		{
+			WordFormingCharacters = string.Concat((validCharacters ?? "").Where(c => !char.IsWhiteSpace(c)));
+		}
+
+		/// <summary>All the valid characters (the project's categorizer counts them as word-forming).</summary>
+		public string WordFormingCharacters { get; }
+
+		public string LowerCaseLetters => Letters(char.IsLower);
+		public string UpperCaseLetters => Letters(char.IsUpper);
+		/// <summary>The letters that have no case (e.g. Arabic, Hebrew, Chinese).</summary>
+		public string NoCaseLetters => Letters(c => !char.IsLower(c) && !char.IsUpper(c));
+
+		private string Letters(Func<char, bool> ofKind) => string.Concat(WordFormingCharacters.Where(c => char.IsLetter(c) && ofKind(c)));
 	}
 }
 

@@ -292,7 +292,7 @@ namespace Paratext.Data
 		}
 
 		public CharacterCategorizer CharacterCategorizer =>
-			characterCategorizer ?? (characterCategorizer = new CharacterCategorizer(Language.Characters, Settings.WordMedialPunctuation));
+			characterCategorizer ?? (characterCategorizer = new CharacterCategorizer(Language.Characters.WordFormingCharacters, Settings.WordMedialPunctuation));
 
 		public override string ToString() => Name;
 	}

@@ -243,7 +243,7 @@ Partial Public Class ClsBBPage
 	Private Function NotesHaveChanged(col2 As PAColumn, ByRef nothingLeftToTry As Boolean, col1Save As PAColumn, col2Save As PAColumn,
 								firstParaSpanned As SpannedPara, ByRef skipLastParaIfItSpans As Boolean, ByRef skipFirstParaIfItSpans As Boolean,
 								ByRef skipToNextLoop As Boolean, ByRef colsWereReset As Boolean, ByRef needToVerifyNotes As Boolean) As Boolean
-		Dim currentPageNotes As List(Of PANote) = Nothing
+		Dim currentPageNotes As List(Of NoteInfo) = Nothing
 		GatherNotesOnPage(currentPageNotes, "")
 
 		'now need to make sure notes haven't lost any onscreen information.
@@ -409,7 +409,7 @@ Partial Public Class ClsBBPage
 	Private Function BalanceOneColWithoutChangingNotes(byShrinking As Boolean, idCol As IDTextFrame, ByRef colSave As PAColumn, noteFrameIsInThisCol As Boolean) As Boolean
 		Dim success As Boolean
 		Dim colBottom As Object = Nothing
-		Dim currentPageNotes As List(Of PANote) = Nothing
+		Dim currentPageNotes As List(Of NoteInfo) = Nothing
 		Dim needToVerifyNotes As Boolean = False
 		Dim skipFirstParaIfItSpans, colsWereReset As Boolean
 		Dim firstParaSpanned As SpannedPara = Nothing

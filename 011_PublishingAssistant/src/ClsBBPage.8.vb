@@ -71,8 +71,8 @@ Partial Public Class ClsBBPage
     End Sub
 
     ''' <summary>The notes (of noteType, or all when it is empty) whose callers stand in the page's body frames.</summary>
-    Private Sub GatherNotesOnPage(ByRef notes As List(Of PANote), noteType As String)
-        notes = New List(Of PANote)
+    Private Sub GatherNotesOnPage(ByRef notes As List(Of NoteInfo), noteType As String)
+        notes = New List(Of NoteInfo)
         Dim types As String() = If(noteType = "", New String() {"f", "x"}, New String() {noteType})
         For Each frame As IDTextFrame In BodyFrames
             If frame IsNot Nothing Then notes.AddRange(NoteUtilities.GatherNotesInObject(frame, m_IdDoc, m_DocPrefs, types))

@@ -24,7 +24,7 @@ Partial Public Class ClsBBPage
     Private m_FigImages As New List(Of Object)
     Private m_InlineFigs As New Dictionary(Of String, Figure)
     ' The notes whose callers stand in the body frames, as the notes were last placed.
-    Private m_NotesReferencedInBodyFrames As New List(Of PANote)
+    Private m_NotesReferencedInBodyFrames As New List(Of NoteInfo)
     Private NeedToRecalculateGutterRule As Boolean
     ' The page's margins in ruler units (mirrored on left-hand pages).
     Private m_PgTop, m_PgBottom, m_PgLeft, m_PgRight As Double

@@ -413,7 +413,7 @@ Public Class ClsCommonDocumentProcedures
     ''' of each note (where a hidden callee keeps no caller). False when the project has no sequence.
     ''' </summary>
     Public Function RenumberNotes(noteType As String, externalNotes As Dictionary(Of String, String), scr As Paratext.Data.ScrText,
-                                  notes As List(Of PANote), hideCallee As Boolean, frameName As String) As Boolean
+                                  notes As List(Of NoteInfo), hideCallee As Boolean, frameName As String) As Boolean
         Dim sequence As String() = TaggedTextUtilities.GetDefaultCallerSequence(noteType, scr).Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         If sequence.Length = 0 Then Return False
         For i As Integer = 0 To notes.Count - 1

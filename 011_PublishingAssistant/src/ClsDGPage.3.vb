@@ -22,7 +22,7 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
     Private Function AdjustNotesActiveCol(ByRef noteWasPushed As Boolean, _
         Optional ByVal doNotShrink As Boolean = False) As Boolean
 
-        Dim pushedNote As PANote = AdjustNotesActiveColInner(noteWasPushed, doNotShrink)
+        Dim pushedNote As NoteInfo = AdjustNotesActiveColInner(noteWasPushed, doNotShrink)
 
         If pushedNote IsNot Nothing Then
             GatherNoteIdsInActiveNoteFrame()
@@ -46,10 +46,10 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
     ''' noteWasPushed is false unless the caller of the last note ended up outside the last line.
     ''' </summary>
     Private Function AdjustNotesActiveColInner(ByRef noteWasPushed As Boolean, _
-        ByVal doNotShrink As Boolean) As PANote
+        ByVal doNotShrink As Boolean) As NoteInfo
 
         Dim wasEmptied As Boolean
-        Dim lastNote As PANote = Nothing
+        Dim lastNote As NoteInfo = Nothing
         Dim callerIsInLastLine As Boolean
         noteWasPushed = False
         callerIsInLastLine = False

@@ -233,15 +233,15 @@ Partial Public Class ClsDGPage
         ActiveInlineNotes = GatherNotesInActiveBodyFrame
     End Sub
 
-    Private Function GatherNotesInActiveBodyFrame(Optional noteType As String = "") As List(Of PANote)
-        If Len(m_BodyFrame_Active.Contents) = 0 Then Return New List(Of PANote)
+    Private Function GatherNotesInActiveBodyFrame(Optional noteType As String = "") As List(Of NoteInfo)
+        If Len(m_BodyFrame_Active.Contents) = 0 Then Return New List(Of NoteInfo)
         ' The notes are found as the program marks them in the text (hidden note entries, "f0001"
         ' or "x0001", keyed by the story label). Only the types being typeset are gathered, and
         ' only noteType when one is given.
         Dim types As New List(Of String)
         If m_DocPrefs_Active.TypesetFNotes AndAlso (noteType = "" OrElse noteType = "f") Then types.Add("f")
         If m_DocPrefs_Active.TypesetXRefs AndAlso (noteType = "" OrElse noteType = "x") Then types.Add("x")
-        If types.Count = 0 Then Return New List(Of PANote)
+        If types.Count = 0 Then Return New List(Of NoteInfo)
         Return NoteUtilities.GatherNotesInObject(m_BodyFrame_Active, m_IdDoc, m_DocPrefs_Active, types.ToArray())
     End Function
 
@@ -254,15 +254,15 @@ Partial Public Class ClsDGPage
     End Function
 
     Private Sub GatherNoteIdsInActiveNoteFrame()
-        ActiveNotesInNoteFrame = New List(Of PANote)
+        ActiveNotesInNoteFrame = New List(Of NoteInfo)
         Dim tsrs As TextStyleRanges = m_NoteFrame_Active.ParentStory.TextStyleRanges
         Dim ts As TextStyleRange
-        Dim nt As PANote
+        Dim nt As NoteInfo
         Dim ctr As Integer
         For ctr = 1 To tsrs.Count
             ts = DirectCast(tsrs(ctr), TextStyleRange)
             If ts.AppliedCharacterStyle.Name = "noteId" Then
-                nt = New PANote
+                nt = New NoteInfo
                 nt.NoteId = CType(ts.Contents, String)
                 If nt.NoteId.Length < 7 Then
                     Dim msg As String = $"The note identifiers are corrupted in the frame named ""{m_NoteFrame_Active.Label}"" on page ""{m_NoteFrame_Active.ParentPage.Name}"". You could try placing notes again on this page or creating the document again."
@@ -278,7 +278,7 @@ Partial Public Class ClsDGPage
         Next
     End Sub
 
-    Private Sub CreateNotePlaceFileActiveCol(ByVal inlineNotesToPlace As List(Of PANote))
+    Private Sub CreateNotePlaceFileActiveCol(ByVal inlineNotesToPlace As List(Of NoteInfo))
 
         ' The file is overwritten on each call. The Unicode encoding is UTF-16 little-endian,
         ' which matches the <UNICODE-WIN> header written first.
@@ -309,7 +309,7 @@ Partial Public Class ClsDGPage
                 AddedAfterFnote = False
 
                 ' All footnotes are written before any cross-references, whatever the input order.
-                For Each panote As PANote In inlineNotesToPlace
+                For Each panote As NoteInfo In inlineNotesToPlace
                     If panote.NoteType = "f" Then
                         ' With separate lines, every footnote starts its own paragraph with a
                         ' return between them. Otherwise all footnotes share one paragraph.
@@ -338,7 +338,7 @@ Partial Public Class ClsDGPage
                 Next
                 'Now add xref notes
                 x = False 'If the xref style hasn't gone in yet, this will be false
-                For Each panote As PANote In inlineNotesToPlace
+                For Each panote As NoteInfo In inlineNotesToPlace
                     If panote.NoteType = "x" Then
                         'Need to add xref style if not previously applied
                         If Not x Then

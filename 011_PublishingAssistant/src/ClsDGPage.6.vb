@@ -51,7 +51,7 @@ Partial Public Class ClsDGPage
 			' frame.
 			If ActiveInlineNotes.Count = ActiveNotesInNoteFrame.Count Then
 				For Each note In ActiveInlineNotes
-					Dim thisNote As PANote = note
+					Dim thisNote As NoteInfo = note
 					If (Not (ActiveNotesInNoteFrame.Any(Function(x) x.NoteId = thisNote.NoteId))) Then
 						GoTo LabelExit
 					End If
@@ -171,7 +171,7 @@ LabelExit:
 		End If
 	End Sub
 
-	Private Function GetNoteTextActiveCol(ByVal note As PANote) As String
+	Private Function GetNoteTextActiveCol(ByVal note As NoteInfo) As String
 		'Populate contentsDict the first time.
 		Dim contentsDict As Dictionary(Of String, String) = Nothing
 		' The external notes are fetched once and cached. Only the first five characters of the
@@ -236,7 +236,7 @@ LabelExit:
 		End If
 	End Sub
 
-	Private Sub AddAPageIfMissingCallerIsPastEndOfDoc(ByVal note As PANote)
+	Private Sub AddAPageIfMissingCallerIsPastEndOfDoc(ByVal note As NoteInfo)
 		' The caller's end is in no frame. A page is added only when this is the document's last
 		' page.
 		If PubAsstIDUtilities.MyParentTextFrame(note.NoteText.StartOffset) Is Nothing Then
@@ -251,7 +251,7 @@ LabelExit:
 		End If
 	End Sub
 
-	Private Function NoteCallerOnPage(ByVal note As PANote) As Boolean
+	Private Function NoteCallerOnPage(ByVal note As NoteInfo) As Boolean
 		Dim result As Boolean = False
 		If PubAsstIDUtilities.MyParentPage(note.NoteText.StartOffset).Name = m_Pg.Name Then
 			result = True
@@ -259,17 +259,17 @@ LabelExit:
 		Return result
 	End Function
 
-	Private Function RemoveNotesFromActiveNoteFrameUntilLastCallerOnPage() As PANote
+	Private Function RemoveNotesFromActiveNoteFrameUntilLastCallerOnPage() As NoteInfo
 		'This is only called when we know that a NoteFrame overflows.
 		'This sub sets noteframe text and may change if a caller falls off the page
 		'Then we return that note so the caller can shift it to next page
 		GatherNotesInActiveCol()
-		Dim AllNotes As List(Of PANote) = ActiveNotesInNoteFrame
-		Dim XNote As PANote
+		Dim AllNotes As List(Of NoteInfo) = ActiveNotesInNoteFrame
+		Dim XNote As NoteInfo
 		' Sorted descending on the four characters from index 7, so notes are removed starting
 		' from the highest key. Ids need at least 11 characters.
-		Dim SortedNotes As List(Of PANote) = (From n As PANote In AllNotes Order By n.NoteId.Substring(7, 4) Descending).ToList
-		For Each n As PANote In SortedNotes
+		Dim SortedNotes As List(Of NoteInfo) = (From n As NoteInfo In AllNotes Order By n.NoteId.Substring(7, 4) Descending).ToList
+		For Each n As NoteInfo In SortedNotes
 			PAGlobal.CheckCancel()
 			'BUG 1829 requires adding this WaitForActiveColToSettle() or InDesign could crash.
 			WaitForActiveColToSettle()
@@ -309,9 +309,9 @@ LabelExit:
 		Return Nothing
 	End Function
 
-	Private Sub RemoveNoteFromActiveNoteFrame(ByVal note As PANote)
+	Private Sub RemoveNoteFromActiveNoteFrame(ByVal note As NoteInfo)
 		'This proc does not set story text color
-		Dim notesToPlace As List(Of PANote) = (From x As PANote In ActiveNotesInNoteFrame _
+		Dim notesToPlace As List(Of NoteInfo) = (From x As NoteInfo In ActiveNotesInNoteFrame _
 								Where x.NoteId <> note.NoteId).ToList
 		CreateNotePlaceFileActiveCol(notesToPlace)
 		m_NoteFrame_Active.ParentStory.Contents = ""
@@ -334,7 +334,7 @@ LabelExit:
 		Dim couldAcceptCaller As Boolean
 		Dim splitPara As SpannedPara = Nothing
 		' The baseline count of notes. A larger count later means shrinking pulled a caller back.
-		Dim origNotes As List(Of PANote) = GatherNotesInActiveBodyFrame("")
+		Dim origNotes As List(Of NoteInfo) = GatherNotesInActiveBodyFrame("")
 		'Note we will ignore this header paragraph situation and not populate splittara if header para spans. (bug 1668)
 		Dim firstParaContaingNotesAdtjusted As Boolean = ParaContainsNotes(m_BodyFrame_Active.Paragraphs.FirstItem) OrElse
 					m_DocPrefs_Primary.HeaderIncludeVerseNumber
@@ -346,7 +346,7 @@ LabelExit:
 		Do
 			bodyColShrunk = col.Shrink(firstParaContaingNotesAdtjusted, False, resumeParaNum, False)
 			If Not bodyColShrunk Then
-				Dim newNotes As List(Of PANote) = GatherNotesInActiveBodyFrame("")
+				Dim newNotes As List(Of NoteInfo) = GatherNotesInActiveBodyFrame("")
 				'we have shrunk to a size where we have no more room to shrink
 				couldAcceptCaller = origNotes.Count < newNotes.Count
 				Exit Do
@@ -367,7 +367,7 @@ LabelExit:
 					firstParaContaingNotesAdtjusted = True
 				End If
 			End If
-			Dim newNotes_ As List(Of PANote) = GatherNotesInActiveBodyFrame("")
+			Dim newNotes_ As List(Of NoteInfo) = GatherNotesInActiveBodyFrame("")
 			If origNotes.Count < newNotes_.Count Then
 				couldAcceptCaller = True
 				Exit Do
@@ -380,12 +380,12 @@ LabelExit:
 		If Len(p.Contents) = 0 Then
 			Return False
 		Else
-			Dim notes As List(Of PANote) = NoteUtilities.GatherNotesInObject(p, m_IdDoc, m_DocPrefs_Active, "f", "x")
+			Dim notes As List(Of NoteInfo) = NoteUtilities.GatherNotesInObject(p, m_IdDoc, m_DocPrefs_Active, "f", "x")
 			Return notes.Count > 0
 		End If
 	End Function
 
-	Private Sub TryShrinkingToAdjustNotesActiveCol(ByRef noteToPush As PANote)
+	Private Sub TryShrinkingToAdjustNotesActiveCol(ByRef noteToPush As NoteInfo)
 		'This proc tries to shrink the Activecol until the last note falls to the next page. 
 		'we pass noteToPush by reference to keep our options open.
 

@@ -14,10 +14,10 @@ Partial Public Class ClsDGPage
 
     Protected m_VersePoints_Primary As New List(Of VersePoint)
     Protected m_VersePoints_Secondary As New List(Of VersePoint)
-    Protected m_InlineNotes_Primary As New List(Of PANote)
-    Protected m_InlineNotes_Secondary As New List(Of PANote)
-    Protected m_NotesInNoteFrame_Primary As New List(Of PANote)
-    Protected m_NotesInNoteFrame_Secondary As New List(Of PANote)
+    Protected m_InlineNotes_Primary As New List(Of NoteInfo)
+    Protected m_InlineNotes_Secondary As New List(Of NoteInfo)
+    Protected m_NotesInNoteFrame_Primary As New List(Of NoteInfo)
+    Protected m_NotesInNoteFrame_Secondary As New List(Of NoteInfo)
     Protected m_GutterRules As New List(Of InDesign.GraphicLine)
     Protected m_NotesPlaceFile As String = ""
     Protected m_DefaultNotesLeadingInPointsPrimaryNotes As Double = 0
@@ -60,8 +60,8 @@ Partial Public Class ClsDGPage
         m_NoteFrame_Primary = Nothing
         headerFrame = Nothing
         footerFrame = Nothing
-        m_InlineNotes_Primary = New List(Of PANote)
-        m_NotesInNoteFrame_Primary = New List(Of PANote)
+        m_InlineNotes_Primary = New List(Of NoteInfo)
+        m_NotesInNoteFrame_Primary = New List(Of NoteInfo)
         m_GutterRules = New List(Of InDesign.GraphicLine)
          With m_Pg
             Dim noOfAllPageItem = .AllPageItems.Count

@@ -991,7 +991,7 @@ Public Class ClsSBDocument
         End If
         Dim idStory As InDesign.Story = tf.ParentStory
         Dim hiddenChapMarkers As List(Of TextMetadata) = TextMetadataUtilities.ExtractTextMetadata(idStory, "HiddenChapter", New BreakingChanges(m_CommonDoc.DocPrefs))
-        Dim sideBarNotes As List(Of PANote) = New List(Of PANote)()
+        Dim sideBarNotes As List(Of NoteInfo) = New List(Of NoteInfo)()
 
         If SBPageDefs.ManualSideBars Then sideBarNotes = GatherNotesInObject(idStory, m_CommonDoc.IdDoc, m_CommonDoc.DocPrefs, "esb")
         Dim bodyFigures As Dictionary(Of String, Figure) = GatherFigsInObject(idStory, m_CommonDoc.Job, Nothing)
@@ -1007,7 +1007,7 @@ Public Class ClsSBDocument
             End If
         End If
 
-        For Each sideBarNote As PANote In sideBarNotes
+        For Each sideBarNote As NoteInfo In sideBarNotes
             Dim mii As ManualInsertionItem = New ManualInsertionItem()
             Dim lastReference As String
 

@@ -355,9 +355,9 @@ Namespace PublishingAssistant
             Return False
         End Function
 
-        Private Shared Function GetNotes(ByVal notes As List(Of PANote), ByVal notetype As String) As List(Of PANote)
-            Dim ret As New List(Of PANote)
-            For Each note As PANote In notes
+        Private Shared Function GetNotes(ByVal notes As List(Of NoteInfo), ByVal notetype As String) As List(Of NoteInfo)
+            Dim ret As New List(Of NoteInfo)
+            For Each note As NoteInfo In notes
                 If note.NoteType = notetype Then
                     ret.Add(note)
                 End If
@@ -365,7 +365,7 @@ Namespace PublishingAssistant
             Return ret
         End Function
 
-        Public Sub PlaceNotes(ByVal inlineNotes As List(Of PANote),
+        Public Sub PlaceNotes(ByVal inlineNotes As List(Of NoteInfo),
                               ByVal externalNotes As Dictionary(Of String, String),
                               ByVal resetValidationStatus As Boolean,
                               Optional ByVal forcePlace As Boolean = False)
@@ -382,7 +382,7 @@ Namespace PublishingAssistant
             ' Notes are renumbered per frame only for note types this frame's SFM list includes.
             If m_DocPrefs.FnoteRenumberingOptions = NoteRenumberingOptions.Page Then
                 If m_FProps.SbfSfms.Any(Function(sfm) sfm.SFMName = "f") Then
-                    Dim footNotes As List(Of PANote) = GetNotes(inlineNotes, "f")
+                    Dim footNotes As List(Of NoteInfo) = GetNotes(inlineNotes, "f")
                     If footNotes.Any Then
                         ' If renumbering fails, nothing is placed and the frame keeps its previous
                         ' notes. The same applies to the "ef" and "x" checks below.
@@ -394,7 +394,7 @@ Namespace PublishingAssistant
 
             If m_DocPrefs.EFnoteRenumberingOptions = NoteRenumberingOptions.Page Then
                 If m_FProps.SbfSfms.Any(Function(sfm) sfm.SFMName = "ef") Then
-                    Dim eNotes As List(Of PANote) = GetNotes(inlineNotes, "ef")
+                    Dim eNotes As List(Of NoteInfo) = GetNotes(inlineNotes, "ef")
                     If eNotes.Any Then
                         If Not ParentSbPage.M_CommonDoc.RenumberNotes("ef", externalNotes, m_Scr, eNotes, m_DocPrefs.HideFnoteCallee, Name) Then _
                            Exit Sub
@@ -404,7 +404,7 @@ Namespace PublishingAssistant
 
             If m_DocPrefs.XrefRenumberingOptions = NoteRenumberingOptions.Page Then
                 If m_FProps.SbfSfms.Any(Function(sfm) sfm.SFMName = "x") Then
-                    Dim crossRefs As List(Of PANote) = GetNotes(inlineNotes, "x")
+                    Dim crossRefs As List(Of NoteInfo) = GetNotes(inlineNotes, "x")
                     If crossRefs.Any Then
                         If Not ParentSbPage.M_CommonDoc.RenumberNotes("x", externalNotes, m_Scr, crossRefs, m_DocPrefs.HideXrefCallee, Name) Then _
                             Exit Sub
@@ -761,7 +761,7 @@ Namespace PublishingAssistant
             Return m_TextFrame.BalanceCols()
         End Function
 
-        Private Function AdjustGlueToFrame(ByVal inlineNotes As List(Of PANote),
+        Private Function AdjustGlueToFrame(ByVal inlineNotes As List(Of NoteInfo),
                                            ByVal externalNotes As Dictionary(Of String, String)) As Boolean
             Return m_GlueToFrame.AdjustFrame(inlineNotes, externalNotes)
         End Function
@@ -772,14 +772,14 @@ Namespace PublishingAssistant
             Next gf
         End Sub
 
-        Private Sub AdjustAllGluedToMeAsExisting(ByVal inlineNotes As List(Of PANote),
+        Private Sub AdjustAllGluedToMeAsExisting(ByVal inlineNotes As List(Of NoteInfo),
                                                  ByVal externalNotes As Dictionary(Of String, String))
             For Each gf As ClsSBFrame In m_FramesGluedToMeAsExistingFrame
                 gf.AdjustFrame(inlineNotes, externalNotes)
             Next gf
         End Sub
 
-        Public Function AdjustFrame(ByVal inlineNotes As List(Of PANote),
+        Public Function AdjustFrame(ByVal inlineNotes As List(Of NoteInfo),
                                     ByVal externalNotes As Dictionary(Of String, String)) As Boolean
             Dim ok As Boolean = True
 
@@ -1262,7 +1262,7 @@ Namespace PublishingAssistant
             m_TextFrame.RefreshTextColumns()
         End Sub
 
-        Public Function ValidateFrameNotes(ByVal showStatus As Boolean, ByVal inlineNotes As List(Of PANote), Optional ByRef problemList As String = Nothing) As Boolean
+        Public Function ValidateFrameNotes(ByVal showStatus As Boolean, ByVal inlineNotes As List(Of NoteInfo), Optional ByRef problemList As String = Nothing) As Boolean
             If Name.Equals("body", StringComparison.OrdinalIgnoreCase) Then Return True
 
             Const dontCheckForOverflows As Boolean = False
@@ -1318,7 +1318,7 @@ Namespace PublishingAssistant
             Return Not Overflows
         End Function
 
-        Private Function ValidateNotes(ByVal inlineNotes As List(Of PANote), Optional ByRef problemList As String = Nothing) As Boolean
+        Private Function ValidateNotes(ByVal inlineNotes As List(Of NoteInfo), Optional ByRef problemList As String = Nothing) As Boolean
             Dim ok As Boolean = True
             For Each noteId As String In GatherNoteIDsInFrame()
                 ' A leading object replacement character on the id is dropped, so the id matches
@@ -2077,17 +2077,17 @@ Namespace PublishingAssistant
             End If
         End Function
 
-        Public Shared Function SortNotes(ByVal notes As List(Of PANote),
+        Public Shared Function SortNotes(ByVal notes As List(Of NoteInfo),
                                          ByVal externalNotes As Dictionary(Of String, String),
-                                         ByVal sortConfig As List(Of List(Of Tuple(Of String, String)))) As List(Of PANote)
-            Dim orderedItems As New List(Of PANote)
+                                         ByVal sortConfig As List(Of List(Of Tuple(Of String, String)))) As List(Of NoteInfo)
+            Dim orderedItems As New List(Of NoteInfo)
             'Get the ordered list of note combinations from the Job spec file
             'If there is no sort configuration, order the notes as they come
 
             If sortConfig Is Nothing OrElse sortConfig.Count = 0 Then
                 orderedItems.AddRange(notes)
             Else
-                For Each i As PANote In notes
+                For Each i As NoteInfo In notes
                     Dim sExternalNote As String = ""
                     ' Every inline note must have an external entry. Otherwise sorting stops with
                     ' an error asking for the document to be rebuilt.
@@ -2108,7 +2108,7 @@ Namespace PublishingAssistant
                         'we don't have it.  Leave it out.
                     Else
                         For idxSorted As Integer = 0 To orderedItems.Count - 1
-                            Dim j As PANote = orderedItems(idxSorted)
+                            Dim j As NoteInfo = orderedItems(idxSorted)
                             Dim sNote2Cat As String = TaggedTextUtilities.GetCategoryName(externalNotes(j.NoteId))
                             Dim sNote2Type As String = j.NoteType
                             Dim tNote2 As New Tuple(Of String, String)(sNote2Type, sNote2Cat)
@@ -2167,7 +2167,7 @@ Namespace PublishingAssistant
             End If
         End Function
 
-        Private Function CreateNotePlaceFile(ByVal inlineNotes As List(Of PANote),
+        Private Function CreateNotePlaceFile(ByVal inlineNotes As List(Of NoteInfo),
                                              ByVal externalNotes As Dictionary(Of String, String),
                                              ByRef catFound As Boolean,
                                              ByRef createNoteFileHash As Integer) As Boolean
@@ -2195,7 +2195,7 @@ Namespace PublishingAssistant
 
         End Function
 
-        Protected Function GenerateNoteTaggedText(ByVal inlineNotes As List(Of PANote),
+        Protected Function GenerateNoteTaggedText(ByVal inlineNotes As List(Of NoteInfo),
                                                   ByVal externalNotes As Dictionary(Of String, String),
                                                   ByRef aNoteWasWritten As Boolean,
                                                   ByRef catFound As Boolean,
@@ -2212,9 +2212,9 @@ Namespace PublishingAssistant
             Dim sbNoteInputToFile As String = ""
             Dim sbNotesInputToFile As String = ""
 
-            Dim sortedNotes As List(Of PANote) = SortNotes(inlineNotes, externalNotes, m_FProps.NoteConfiguration)
+            Dim sortedNotes As List(Of NoteInfo) = SortNotes(inlineNotes, externalNotes, m_FProps.NoteConfiguration)
 
-            For Each curNote As PANote In sortedNotes
+            For Each curNote As NoteInfo In sortedNotes
                 If simplifyForTesting OrElse NoteTypeIsMine(curNote, externalNotes) Then
 
                     'Resolve the Category that this note is in (if any)
@@ -2574,7 +2574,7 @@ Namespace PublishingAssistant
             End If
         End Sub
 
-        Private Function NoteTypeIsMine(ByVal note As PANote, ByVal externalNotes As Dictionary(Of String, String)) As Boolean
+        Private Function NoteTypeIsMine(ByVal note As NoteInfo, ByVal externalNotes As Dictionary(Of String, String)) As Boolean
             Dim sCatsInNote As List(Of String)
 
             If Not externalNotes.ContainsKey(note.NoteId) Then _

@@ -36,7 +36,7 @@ Public Class ClsSBPage
     Private m_Frames As New List(Of ClsSBFrame)
     Private m_SBBodyFrame As ClsSBFrame
     Private m_BodyFrames As List(Of IDTextFrame)
-    Private m_InlineNotes As List(Of PANote)
+    Private m_InlineNotes As List(Of NoteInfo)
     Private m_AdjProps As AdjustmentProperties
     Private m_CreateAsPrevPage As Boolean
     ''' <summary>
@@ -353,13 +353,13 @@ Public Class ClsSBPage
     ''' This collects the notes in a manual sidebar frame by their hidden note ids. Type and id come
     ''' from the part after the first underscore.
     ''' </summary>
-    Private Function GetNotesInCustomSidebarFrame(ByVal tf As IDTextFrame, ByVal iddoc As Document) As List(Of PANote)
-        Dim listOfNote As New List(Of PANote)
+    Private Function GetNotesInCustomSidebarFrame(ByVal tf As IDTextFrame, ByVal iddoc As Document) As List(Of NoteInfo)
+        Dim listOfNote As New List(Of NoteInfo)
         For Each tsr As TextMetadata In TextMetadataUtilities.ExtractTextMetadata(tf.ParentStory, "HiddenNote", New BreakingChanges(m_DocPrefs))
             Dim notetype As String
             Dim noteid As String
             Dim t As Integer
-            Dim NoteObj As PANote
+            Dim NoteObj As NoteInfo
             Try
                 Dim parts() As String = tsr.Data.Split("_"c)
                 notetype = GetNoteType(parts(1))
@@ -370,7 +370,7 @@ Public Class ClsSBPage
                 Continue For
             End Try
             t = CInt(noteid)
-            NoteObj = New PANote()
+            NoteObj = New NoteInfo()
             NoteObj.NoteId = tsr.Data.Trim
             NoteObj.NoteType = notetype
             NoteObj.NoteText = tsr
@@ -1004,7 +1004,7 @@ Public Class ClsSBPage
     Public Function ValidateAllFrames(ByRef errorList As String, ByVal updateHeader As Boolean, ByVal validateHeader As Boolean) As Boolean Implements Interfaces.ISBPage.ValidateAllFrames
 
         Dim success As Boolean = True
-        Dim Notes As List(Of PANote) = GatherNotesInBodyFrame()
+        Dim Notes As List(Of NoteInfo) = GatherNotesInBodyFrame()
         For Each fr As ClsSBFrame In m_Frames
             CheckCancel()
             If LCase(fr.Name) <> "body" Then
@@ -1021,7 +1021,7 @@ Public Class ClsSBPage
         End If
 
         Dim str As String = ""
-        For Each n As PANote In Notes
+        For Each n As NoteInfo In Notes
             ' Each body note with an external-note entry adds its text to the message.
             If ExternalNotes.ContainsKey(n.NoteId) Then str &= vbCrLf & vbTab & ExternalNotes(n.NoteId)
         Next
@@ -1209,7 +1209,7 @@ Public Class ClsSBPage
     ''' This builds a pipe-separated list of every SFM name across the frame definitions (names a
     ''' and b give "a|b") and gathers the matching notes from the body.
     ''' </summary>
-    Private Function GatherNotesInBodyFrame() As List(Of PANote)
+    Private Function GatherNotesInBodyFrame() As List(Of NoteInfo)
         Dim s As String = ""
         For Each de As SBFrameProperties In M_SBPageDefs.FrameDefs.Values
             For Each sfm As SBSfm In de.SbfSfms
@@ -1698,7 +1698,7 @@ Public Class ClsSBPage
     ''' <summary>
     ''' This builds a sidebar for one esb note. Any sbar frame already on the page is deleted first.
     ''' </summary>
-    Private Function CreateEsbNoteFrame(esbNote As PANote, esbDef As SBFrameProperties, externalNotes As Dictionary(Of String, String)) As Group
+    Private Function CreateEsbNoteFrame(esbNote As NoteInfo, esbDef As SBFrameProperties, externalNotes As Dictionary(Of String, String)) As Group
         Dim sbtf As IDTextFrame = GetFrameByLabel("sbar", m_Pg, False)
         If sbtf IsNot Nothing Then sbtf.Delete()
         sbtf = m_Pg.TextFrames.IDAdd()
@@ -1711,7 +1711,7 @@ Public Class ClsSBPage
 
         sbf.AssignObjectStyle(sbf.Name, M_SBPageDefs.FrameDefs)
 
-        Dim listOfNotes As New List(Of PANote)
+        Dim listOfNotes As New List(Of NoteInfo)
         listOfNotes.Add(esbNote)
 
         IDUtilities.MySetTextWrapType(sbtf, "idBoundingBoxTextWrap")
@@ -1743,7 +1743,7 @@ Public Class ClsSBPage
     End Function
 
     Public Function AddManualSidebarToPage(ByVal mii As ManualInsertionItem, externalNotes As Dictionary(Of String, String)) As Group
-        Dim esbNote As PANote = mii.NoteItem
+        Dim esbNote As NoteInfo = mii.NoteItem
         Dim sbdef As SBFrameProperties = M_SBPageDefs.FrameDefs("sbar")
         Dim grp As Group = CreateEsbNoteFrame(esbNote, sbdef, externalNotes)
 

@@ -292,7 +292,7 @@ Partial Public Class ClsDGPage
 		End If
 	End Sub
 
-	Private Property ActiveInlineNotes() As List(Of PANote)
+	Private Property ActiveInlineNotes() As List(Of NoteInfo)
 		Get
 			If m_ActiveCol = ClsDGPage.DGCols.DGPrimary Then
 				Return m_InlineNotes_Primary
@@ -300,7 +300,7 @@ Partial Public Class ClsDGPage
 				Return m_InlineNotes_Secondary
 			End If
 		End Get
-		Set(value As List(Of PANote))
+		Set(value As List(Of NoteInfo))
 			If m_ActiveCol = ClsDGPage.DGCols.DGPrimary Then
 				m_InlineNotes_Primary = value
 			Else
@@ -309,7 +309,7 @@ Partial Public Class ClsDGPage
 		End Set
 	End Property
 
-	Private Property ActiveNotesInNoteFrame() As List(Of PANote)
+	Private Property ActiveNotesInNoteFrame() As List(Of NoteInfo)
 		Get
 			If m_ActiveCol = ClsDGPage.DGCols.DGPrimary Then
 				Return m_NotesInNoteFrame_Primary
@@ -318,7 +318,7 @@ Partial Public Class ClsDGPage
 			End If
 		End Get
 
-		Set(value As List(Of PANote))
+		Set(value As List(Of NoteInfo))
 			If m_ActiveCol = ClsDGPage.DGCols.DGPrimary Then
 				m_NotesInNoteFrame_Primary = value
 			Else

@@ -7,13 +7,11 @@ using System.Text;
 namespace PtxUtils
 {
 	/// <summary>
-	/// An ini file on disk: Load reads it, Read/Write/Remove work on the loaded lines and Save
-	/// writes them back to Filename.
+	/// An ini file on disk: Load reads it, the lines' Read/Write/Remove work on what was loaded
+	/// (values going through Escape/Unescape) and Save writes them back to Filename.
 	/// </summary>
-	public class IniFile
+	public class IniFile : IniLines
 	{
-		private readonly IniLines lines = new IniLines();
-
 		public IniFile(string filename)
 		{
 			Filename = filename;
@@ -27,45 +25,33 @@ namespace PtxUtils
 			Load(File.Exists(Filename) ? File.ReadAllLines(Filename) : new string[0]);
 		}
 
-		protected void Load(IEnumerable<string> iniLines)
-		{
-			lines.Load(iniLines);
-		}
-
 		public void Save()
 		{
-			lines.Save(Filename);
+			Save(Filename);
 		}
 
 		/// <summary>Starts the section empty, replacing any keys it had.</summary>
 		public void Create(string section)
 		{
-			lines.WriteSection(section, Enumerable.Empty<KeyValuePair<string, string>>());
+			WriteSection(section, Enumerable.Empty<KeyValuePair<string, string>>());
 		}
 
 		/// <summary>The value of the key in the section; defaultValue (null unless given) when it has none.</summary>
-		public string Read(string section, string key, string defaultValue = null)
+		public override string Read(string section, string key, string defaultValue = null)
 		{
-			var value = lines.Read(section, key);
+			var value = base.Read(section, key);
 			return value == null ? defaultValue : Unescape(value);
 		}
 
-		public void Write(string section, string key, string value)
+		public override void Write(string section, string key, string value)
 		{
-			lines.Write(section, key, Escape(value ?? ""));
+			base.Write(section, key, Escape(value ?? ""));
 		}
 
-		public IEnumerable<KeyValuePair<string, string>> ReadSection(string section)
+		public override IEnumerable<KeyValuePair<string, string>> ReadSection(string section)
 		{
-			return lines.ReadSection(section).Select(p => new KeyValuePair<string, string>(p.Key, Unescape(p.Value))).ToList();
+			return base.ReadSection(section).Select(p => new KeyValuePair<string, string>(p.Key, Unescape(p.Value))).ToList();
 		}
-
-		public void Remove(string section, string key)
-		{
-			lines.Remove(section, key);
-		}
-
-		public override string ToString() => lines.ToString();
 
 		protected virtual string Escape(string value) => value;
 

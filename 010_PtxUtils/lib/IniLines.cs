@@ -48,14 +48,14 @@ namespace PtxUtils
 		}
 
 		/// <summary>The value of the key, or defaultValue when the section or key is missing.</summary>
-		public string Read(string section, string key, string defaultValue = null)
+		public virtual string Read(string section, string key, string defaultValue = null)
 		{
 			int index = FindKey(section, key);
 			return index < 0 ? defaultValue : SplitLine(lines[index]).Value;
 		}
 
 		/// <summary>The keys and values of the section, in file order (empty when there is no such section).</summary>
-		public IEnumerable<KeyValuePair<string, string>> ReadSection(string section)
+		public virtual IEnumerable<KeyValuePair<string, string>> ReadSection(string section)
 		{
 			int start = FindSection(section);
 			if (start < 0)
@@ -68,7 +68,7 @@ namespace PtxUtils
 		}
 
 		/// <summary>Sets the key's value, adding the section and key where missing.</summary>
-		public void Write(string section, string key, string value)
+		public virtual void Write(string section, string key, string value)
 		{
 			int index = FindKey(section, key);
 			if (index >= 0)

@@ -43,6 +43,7 @@ namespace InDesign
 			["DigitsType"] = idDigitsTypeOptions.idDefaultDigits, ["Kashidas"] = idKashidasOptions.idDefaultKashidas,
 			["OTFFigureStyle"] = idOTFFigureStyle.idDefaultValue, ["SpanColumnType"] = idSpanColumnTypeOptions.idSingleColumn,
 			["StartParagraph"] = idStartParagraph.idAnywhere, ["BulletsAndNumberingListType"] = idListType.idNoList,
+			["AppliedConditions"] = new object[0],
 			["Composer"] = "Adobe Paragraph Composer", ["FontStyle"] = "Regular", ["KerningMethod"] = "Metrics",
 		};
 

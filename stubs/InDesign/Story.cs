@@ -57,11 +57,13 @@ namespace InDesign
 		{
 			ModelChanges++;
 			var format = FormatAt(at, count);
+			int before = text.Length;
 			text.Remove(at, count);
 			formats.RemoveRange(at, count);
 			text.Insert(at, value.Replace("\r\n", "\r").Replace('\n', '\r'));
 			int added = text.Length - (formats.Count);
 			formats.InsertRange(at, Enumerable.Repeat(format, added));
+			MoveHidden(at, count, text.Length - before + count);
 		}
 
 		/// <summary>Inserts a copy of another story's text, with its formats.</summary>
@@ -72,6 +74,7 @@ namespace InDesign
 			var partFormats = source.formats.GetRange(start, count);
 			text.Insert(at, part);
 			formats.InsertRange(at, partFormats);
+			MoveHidden(at, 0, count);
 		}
 
 		/// <summary>The format that new text at this place takes: the replaced text's, else the text before.</summary>

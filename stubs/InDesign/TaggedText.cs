@@ -9,12 +9,13 @@ using System.Text.RegularExpressions;
 namespace InDesign
 {
 	/// <summary>
-	/// Reads a tagged-text file (or a plain text file) for Place: its text, and the paragraph and
-	/// character styles that its ParaStyle and CharStyle tags name. Other tags are passed over.
+	/// Reads a tagged-text file (or a plain text file) for Place: its text, the paragraph and
+	/// character styles that its ParaStyle and CharStyle tags name, and the conditions that its
+	/// cConditionalText tags name. Other tags are passed over.
 	/// </summary>
 	internal class TaggedText
 	{
-		private readonly List<Tuple<string, string, string>> runs = new List<Tuple<string, string, string>>();
+		private readonly List<Tuple<string, string, string, string>> runs = new List<Tuple<string, string, string, string>>();
 
 		/// <summary>A text file (tagged or plain) is placed as text; any other file is a graphic.</summary>
 		internal static bool IsText(string fileName) =>
@@ -36,14 +37,14 @@ namespace InDesign
 				if (tagged)
 					result.ReadTaggedLine(lines[i], end);
 				else
-					result.runs.Add(Tuple.Create(lines[i] + end, (string)null, (string)null));
+					result.runs.Add(Tuple.Create(lines[i] + end, (string)null, (string)null, (string)null));
 			}
 			return result;
 		}
 
 		private void ReadTaggedLine(string line, string end)
 		{
-			string paraStyle = null, charStyle = null;
+			string paraStyle = null, charStyle = null, condition = null;
 			var text = new StringBuilder();
 			for (int i = 0; i < line.Length; i++)
 			{
@@ -61,8 +62,13 @@ namespace InDesign
 						paraStyle = tag.Substring(10);
 					else if (tag.StartsWith("CharStyle:"))
 					{
-						Flush(text, paraStyle, charStyle);
+						Flush(text, paraStyle, charStyle, condition);
 						charStyle = tag.Substring(10) == "" ? null : tag.Substring(10);
+					}
+					else if (tag.StartsWith("cConditionalText:"))
+					{
+						Flush(text, paraStyle, charStyle, condition);
+						condition = tag.Substring(17) == "" ? null : tag.Substring(17);
 					}
 					else if (Regex.IsMatch(tag, @"^0x[0-9A-Fa-f]+$"))
 						text.Append(char.ConvertFromUtf32(Convert.ToInt32(tag.Substring(2), 16)));
@@ -73,7 +79,7 @@ namespace InDesign
 				}
 			}
 			text.Append(end);
-			Flush(text, paraStyle, charStyle);
+			Flush(text, paraStyle, charStyle, condition);
 		}
 
 		/// <summary>The closing bracket of a tag; tags may hold tags, and escaped brackets.</summary>
@@ -92,10 +98,10 @@ namespace InDesign
 			return line.Length - 1;
 		}
 
-		private void Flush(StringBuilder text, string paraStyle, string charStyle)
+		private void Flush(StringBuilder text, string paraStyle, string charStyle, string condition)
 		{
 			if (text.Length > 0)
-				runs.Add(Tuple.Create(text.ToString(), paraStyle, charStyle));
+				runs.Add(Tuple.Create(text.ToString(), paraStyle, charStyle, condition));
 			text.Clear();
 		}
 
@@ -117,7 +123,12 @@ namespace InDesign
 					var text = TextRange.Make<Text>(story, run.Item1, run.Item2);
 					var charStyle = StyleName(text, nameof(Paragraph.AppliedCharacterStyle));
 					var escaped = Regex.Replace(text.Contents.TrimEnd('\r'), @"[<>\\]", @"\$0");
-					result.Append(charStyle == "" ? escaped : "<CharStyle:" + charStyle + ">" + escaped + "<CharStyle:>");
+					if (charStyle != "")
+						escaped = "<CharStyle:" + charStyle + ">" + escaped + "<CharStyle:>";
+					text.OwnerStory.TryGetFormat(text.TextStart, text.TextLength, nameof(Paragraph.AppliedConditions), out var conditions);
+					foreach (var condition in (conditions as object[] ?? new object[0]).OfType<Condition>())
+						escaped = "<cConditionalText:" + condition.Name + ">" + escaped + "<cConditionalText:>";
+					result.Append(escaped);
 				}
 				result.Append("\r\n");
 			}
@@ -144,8 +155,11 @@ namespace InDesign
 					story.SetFormat(position, run.Item1.Length, nameof(Paragraph.AppliedParagraphStyle), document.ParagraphStyleNamed(run.Item2));
 				if (run.Item3 != null && document != null)
 					story.SetFormat(position, run.Item1.Length, nameof(Paragraph.AppliedCharacterStyle), document.CharacterStyleNamed(run.Item3));
+				if (run.Item4 != null && document != null)
+					story.SetFormat(position, run.Item1.Length, nameof(Paragraph.AppliedConditions), new object[] { document.ConditionNamed(run.Item4) });
 				position += run.Item1.Length;
 			}
+			story.UpdateHiddenTexts();
 		}
 	}
 }

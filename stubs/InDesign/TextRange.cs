@@ -39,7 +39,13 @@ namespace InDesign
 		public string Contents
 		{
 			get => OwnerStory.Text.Substring(TextStart, TextLength);
-			set => OwnerStory.Replace(TextStart, TextLength, value ?? "");
+			set
+			{
+				// The text object then stands for the new text, as the host's does.
+				int before = OwnerStory.TextLength;
+				OwnerStory.Replace(TextStart, TextLength, value ?? "");
+				length += OwnerStory.TextLength - before;
+			}
 		}
 
 		public Story ParentStory => OwnerStory;
@@ -127,6 +133,7 @@ namespace InDesign
 		{
 			var others = RemovingOthers ? new object[0] : Get<object[]>("AppliedConditions") ?? new object[0];
 			Set(others.Concat(new object[] { Using }).ToArray(), "AppliedConditions");
+			OwnerStory.UpdateHiddenTexts();
 		}
 
 		public void ClearOverrides(object OverridesToClear = null) => OwnerStory.ClearFormatting(TextStart, TextLength, keepStyles: true);

@@ -10,6 +10,5 @@ namespace InDesign
 		public dynamic IndicatorMethod { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public dynamic UnderlineIndicatorAppearance { get => Get<object>(); set => Set((object)value); }
-		public bool Visible { get => Get<bool>(); set => Set(value); }
 	}
 }

@@ -64,9 +64,9 @@ Partial Public Class FrmJobSpecifications
 
     Private Sub DeleteJobToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteJobToolStripMenuItem.Click
         Using frmDeleteJob As New FrmDeleteJob(If(m_ScrText Is Nothing, "", m_ScrText.Name), ppTypesettingJob)
-            UI.uiDeleteJob = frmDeleteJob
+            UI.DeleteJobHook = frmDeleteJob
             frmDeleteJob.ShowDialog(Me)
-            UI.uiDeleteJob = Nothing
+            UI.DeleteJobHook = Nothing
         End Using
         ' When the form's own job was deleted, the form has no job left.
         If ppTypesettingJob.SelectedIndex = -1 Then m_Job = Nothing

@@ -505,7 +505,7 @@ Partial Public Class FrmJobSpecifications
 		Dim mustSetUpPod As Boolean = mustShowDialog OrElse Not ValidatePODSize() OrElse Not ValidatePODMargins()
 		If mustSetUpPod Then
 			result = False
-			Dim calculator = New PODCalculator(m_CustomPODWidth, m_CustomPODHeight)
+			Dim calculator = New Archiving.PODCalculator(m_CustomPODWidth, m_CustomPODHeight)
 			Using frm As New FrmNewPODSettings(calculator)
 				SetupPODSettingsForm(frm, calculator)
 				Dim choice As DialogResult = frm.ShowDialog()
@@ -550,7 +550,7 @@ Partial Public Class FrmJobSpecifications
 		Return result
 	End Function
 
-	Private Sub SetupPODSettingsForm(frm As FrmNewPODSettings, calculator As PODCalculator)
+	Private Sub SetupPODSettingsForm(frm As FrmNewPODSettings, calculator As Archiving.PODCalculator)
 		' Set "Current edge" controls.
 		frm.txtCustomWidth.Text = m_CustomPODWidth
 		frm.txtCustomHeight.Text = m_CustomPODHeight

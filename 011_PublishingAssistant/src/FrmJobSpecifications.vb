@@ -192,18 +192,22 @@ Partial Public Class FrmJobSpecifications
     ''' </summary>
     Private readOnlyJob As String
 
-    Public Sub New(job As Job, loc As NetLoc.ParatextLocalizer)
+    Public Sub New()
         ' This call is required by the designer.
         InitializeComponent()
 
         ' NetLoc overrides the captions of the controls, so this must come after InitializeComponent.
         NetLoc.ParatextLocalizer.Ctrl(Me)
         Icon = PaIcon
-        m_Job = job
-        m_Localizer = loc
         noIDFontCatalog = New SortedDictionary(Of String, FontFamilyItem)
         breakingChanges = New BreakingChanges()
         m_SelectedBooks = New BookSet()
+    End Sub
+
+    Public Sub New(job As Job, loc As NetLoc.ParatextLocalizer)
+        Me.New()
+        m_Job = job
+        m_Localizer = loc
     End Sub
 
     ''' <summary>

@@ -321,7 +321,7 @@ namespace InDesign
 
 		private bool Is(idFlip part) => TryGetValue(nameof(Flip), out var flip) && ((idFlip)flip == part || (idFlip)flip == idFlip.idBoth);
 
-		public void Select(object ExistingSelection = null) => Record(nameof(Select));
+		public void Select(object ExistingSelection = null) => Selections.Select(OwnerDocument?.Selected, this, ExistingSelection);
 		public void BringToFront(object Reference = null) => Record(nameof(BringToFront));
 		public void SendToBack(object Reference = null) => Record(nameof(SendToBack));
 

@@ -158,7 +158,7 @@ namespace InDesign
 
 		public override void Delete() => Contents = "";
 		public void Remove() => Contents = "";
-		public void Select(object ExistingSelection = null) => Record(nameof(Select));
+		public void Select(object ExistingSelection = null) => Selections.Select(OwnerDocument?.Selected, this, ExistingSelection);
 
 		/// <summary>
 		/// Places a file at this text: a tagged-text file's text (or a plain text file's) replaces

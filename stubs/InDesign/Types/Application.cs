@@ -35,7 +35,6 @@ namespace InDesign
 		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public void PublishTerminology(double arg1) => Record(nameof(PublishTerminology));
 		public ScriptPreference ScriptPreferences => Get<ScriptPreference>();
-		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
 		public Swatches Swatches => Get<Swatches>();
 		public TaggedTextExportPreference TaggedTextExportPreferences => Get<TaggedTextExportPreference>();
 		public TaggedTextImportPreference TaggedTextImportPreferences => Get<TaggedTextImportPreference>();

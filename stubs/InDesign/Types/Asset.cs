@@ -10,6 +10,5 @@ namespace InDesign
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public string Name { get => Get<string>(); set => Set(value); }
-		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 	}
 }

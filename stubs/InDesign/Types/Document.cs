@@ -37,8 +37,6 @@ namespace InDesign
 		public ParagraphStyles ParagraphStyles => Get<ParagraphStyles>();
 		public PreflightOption PreflightOptions => Get<PreflightOption>();
 		public dynamic Sections { get => Get<object>(); set => Set((object)value); }
-		public void Select(object SelectableItems, object ExistingSelection = null) => Record(nameof(Select));
-		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
 		public Spreads Spreads => Get<Spreads>();
 		public Stories Stories => Get<Stories>();
 		public StoryPreference StoryPreferences => Get<StoryPreference>();

@@ -5,7 +5,6 @@ namespace InDesign
 	public partial class Application : ModelObject
 	{
 		public Book ActiveBook { get => Get<Book>(); set => Set(value); }
-		public dynamic ActiveWindow { get => Get<object>(); set => Set((object)value); }
 		public dynamic AllCharacterStyles => CharacterStyles;
 		public dynamic AllObjectStyles => ObjectStyles;
 		public dynamic AllParagraphStyles => ParagraphStyles;

@@ -5,8 +5,6 @@ namespace InDesign
 	public partial class LayoutWindow : ModelObject
 	{
 		public dynamic ActiveLayer { get => Get<object>(); set => Set((object)value); }
-		public Page ActivePage { get => Get<Page>(); set => Set(value); }
-		public dynamic ActiveSpread { get => Get<object>(); set => Set((object)value); }
 		public dynamic Bounds { get => Get<object>(); set => Set((object)value); }
 		public string Name { get => Get<string>(); set => Set(value); }
 		public dynamic OverprintPreview { get => Get<object>(); set => Set((object)value); }

@@ -16,7 +16,6 @@ namespace InDesign
 		public PageItems PageItems => Get<PageItems>();
 		public Preferences Preferences => Get<Preferences>();
 		public Rectangles Rectangles { get => Get<Rectangles>(); set => Set(value); }
-		public void Select(object ExistingSelection = null) => Record(nameof(Select));
 		public idPageSideOptions Side { get => Get<idPageSideOptions>(); set => Set(value); }
 		public TextFrames TextFrames => Get<TextFrames>();
 	}

@@ -15,8 +15,8 @@ namespace InDesign
 
 	/// <summary>
 	/// The page items of one kind. A page, a spread, a group, a frame or a story keeps its own;
-	/// a document's, a layer's and a master spread's are gathered from their pages and spreads,
-	/// and a piece of text's are the items anchored in it.
+	/// a document's and a layer's are gathered from its pages and spreads, a spread's take in its
+	/// pages' too, and a piece of text's are the items anchored in it.
 	/// </summary>
 	[Serializable]
 	public abstract class PageItemCollection<T> : ObjectCollection<T>, IItemStore where T : class
@@ -24,7 +24,7 @@ namespace InDesign
 		IEnumerable<ModelObject> IItemStore.Own => base.Items.Cast<ModelObject>();
 
 		internal override IList<T> Items =>
-			Owner is Document || Owner is Layer || Owner is TextRange && !(Owner is Story)
+			Owner is Document || Owner is Layer || Owner is Spread || Owner is MasterSpread || Owner is TextRange && !(Owner is Story)
 				? PageItemTree.Direct((ModelObject)Owner).OfType<T>().ToList()
 				: base.Items;
 

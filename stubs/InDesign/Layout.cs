@@ -200,7 +200,7 @@ namespace InDesign
 
 		public object Contents
 		{
-			get => Shown.Contents;
+			get => Shown.ContentText;
 			set => Shown.Contents = value as string ?? value?.ToString() ?? "";
 		}
 

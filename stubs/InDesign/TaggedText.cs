@@ -122,7 +122,7 @@ namespace InDesign
 				{
 					var text = TextRange.Make<Text>(story, run.Item1, run.Item2);
 					var charStyle = StyleName(text, nameof(Paragraph.AppliedCharacterStyle));
-					var escaped = Regex.Replace(text.Contents.TrimEnd('\r'), @"[<>\\]", @"\$0");
+					var escaped = Regex.Replace(text.ContentText.TrimEnd('\r'), @"[<>\\]", @"\$0");
 					if (charStyle != "")
 						escaped = "<CharStyle:" + charStyle + ">" + escaped + "<CharStyle:>";
 					text.OwnerStory.TryGetFormat(text.TextStart, text.TextLength, nameof(Paragraph.AppliedConditions), out var conditions);

@@ -36,17 +36,21 @@ namespace InDesign
 		internal static T Make<T>(Story owner, int from, int count) where T : TextRange, new() =>
 			new T().Bind<T>(owner, from, count);
 
-		public string Contents
+		/// <summary>The text (the host's Variant: it takes any value, as its text).</summary>
+		public dynamic Contents
 		{
-			get => OwnerStory.Text.Substring(TextStart, TextLength);
+			get => ContentText;
 			set
 			{
 				// The text object then stands for the new text, as the host's does.
 				int before = OwnerStory.TextLength;
-				OwnerStory.Replace(TextStart, TextLength, value ?? "");
+				OwnerStory.Replace(TextStart, TextLength, ((object)value)?.ToString() ?? "");
 				length += OwnerStory.TextLength - before;
 			}
 		}
+
+		/// <summary>The text, as a string.</summary>
+		internal string ContentText => OwnerStory.Text.Substring(TextStart, TextLength);
 
 		public Story ParentStory => OwnerStory;
 		public int Length => TextLength;

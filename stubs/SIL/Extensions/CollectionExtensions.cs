@@ -13,6 +13,19 @@ namespace SIL.Extensions
 				collection.Add(item);
 		}
 
+		/// <summary>The place (from 0) of the first item that fits, -1 when none does.</summary>
+		public static int IndexOf<T>(this IEnumerable<T> source, Func<T, bool> predicate)
+		{
+			int index = 0;
+			foreach (T item in source)
+			{
+				if (predicate(item))
+					return index;
+				index++;
+			}
+			return -1;
+		}
+
 		/// <summary>The element with the greatest key (the first of equal ones); throws on an empty sequence.</summary>
 		public static T MaxBy<T, TKey>(this IEnumerable<T> source, Func<T, TKey> keySelector)
 		{

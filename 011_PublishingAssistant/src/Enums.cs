@@ -82,6 +82,7 @@ namespace PublishingAssistant
         DGNone = 0,
         DGPrimary = 1,
         DGSecondary = 2,
+        NoIP = 3, // no insertion point to tell the column (DGDocument then takes both)
     }
 
     /// <summary>

@@ -9,6 +9,7 @@ namespace PublishingAssistant
 		Book,
 		Chapter,
 		Page,
-		HideCallers
+		HideCallers,
+		SequencePerBook
 	}
 }

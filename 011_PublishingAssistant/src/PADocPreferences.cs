@@ -1033,9 +1033,9 @@ namespace PublishingAssistant
 			m_HasFooter = (GetBoolean(MtData.mtHasFooter, resetPreferences));
 			if (GetString(MtData.mtHeaderReferenceHandling, resetPreferences) ==
 				"PartialVerseNo")
-				m_HeaderReferenceHandling = HeaderContentsEnum.ContainsChapterAndPartialVerse;
+				m_HeaderReferenceHandling = HeaderContentsEnum.PartialVerseNo;
 			else
-				m_HeaderReferenceHandling = HeaderContentsEnum.ContainsChapterAndWholeVerse;
+				m_HeaderReferenceHandling = HeaderContentsEnum.PartialVerseYes;
 			m_PADataVersion = GetString(MtData.mtPADataVersion, resetPreferences);
 			m_PAProgramVersion = GetString(MtData.mtPAProgramVersion, resetPreferences);
 			m_PageNumberScriptName = GetString(MtData.mtPageNumberScriptName, resetPreferences);

@@ -576,11 +576,11 @@ namespace PublishingAssistant
 						colsAreAlreadyBal = textColumnSet.BalanceCols(true);		// BT-1981 Synchronize shouldn't be needed.
 					}
 					else if (firstParagraphContainsNotes && 
-							!previousSBPage.ValidateAllFrames(null, doPreferAutofit: false, false, options))		// BT-2918 previously applied for only first pass.
+							!previousSBPage.ValidateAllFrames(null, false, false, options))		// BT-2918 previously applied for only first pass.
 					{
 						firstSpannedParagraph.ResetToInitialValues();				// ******* THIS IS CORRECT HERE! Needed and works.
 						RefreshTextColumns();
-						previousSBPage.ValidateAllFrames(null, doPreferAutofit: false, false, options);
+						previousSBPage.ValidateAllFrames(null, false, false, options);
 						// redo it because the text columns are changed
 						colsAreAlreadyBal = textColumnSet.BalanceCols(true);		// BT-1981 Synchronize shouldn't be needed.
 					}

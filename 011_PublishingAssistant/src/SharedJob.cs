@@ -935,7 +935,7 @@ namespace PublishingAssistant {
       bookDocumentsValidated = true;
     }
 
-    public void SendReceiveWithProgressBar(List<SharedSetChangeInformation> setsToSync)
+    public void SendReceiveWithProgressBar(List<SharedSetChangeInformation> setsToSync = null)
     {
       using (var form = PAForms.ProgressForm.Reinitialize()) {
         form.Show();

@@ -34,6 +34,16 @@ namespace PublishingAssistant
 			writtenFullContents = FullContents;
 		}
 
+		/// <summary>An entry read from the text alone ("previous:checksum:Type:Subtype:Data"), with no hidden text to write back to.</summary>
+		public TextMetadata(string fullContents)
+		{
+			var parts = fullContents.Split(new[] { ':' }, 3);
+			previousChecksum = parts[0];
+			checksum = parts.ElementAtOrDefault(1) ?? "";
+			Contents = parts.ElementAtOrDefault(2) ?? "";
+			writtenFullContents = FullContents;
+		}
+
 		/// <summary>The entry without its checksums: "Type:Subtype:Data".</summary>
 		public string Contents { get; private set; }
 

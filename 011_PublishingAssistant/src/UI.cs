@@ -19,7 +19,7 @@ namespace PublishingAssistant
 /// </summary>
 public static class UI
 {
-	public static PublishingAssistant.PAForms.JobSpecificationsForm JobSpecificationsHook = null;
+	public static Form JobSpecificationsHook = null; // the C# or the VB job specifications form while it is open
   public static Form BackupJobHook = null;
   public static Form DeleteJobHook = null;
   public static Form CreateTemplateHook = null;

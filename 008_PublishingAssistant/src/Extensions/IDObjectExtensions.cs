@@ -43,6 +43,7 @@ namespace PublishingAssistant.Extensions
 		/***/
 
 		public static BookContent IDAddDocument(this Book b, Document d) => b.BookContents.Add(d.FullName, -1);
+		public static BookContent IDAddDocument(this Book b, string fullName) => b.BookContents.Add(fullName, -1);
 
 		/***/
 
@@ -259,6 +260,13 @@ namespace PublishingAssistant.Extensions
 		/***/
 
 		public static ParagraphStyle IDAppliedParagraphStyle(this Paragraph o) => (ParagraphStyle)o.AppliedParagraphStyle;
+		public static double IDBaseline(this Paragraph o) => (double)o.Baseline;
+		// The accessors of further host types the program reads the same way
+		public static double[] IDGeometricBounds(this Image o) => IDClassUtilities.DoubleArray(o.GeometricBounds);
+		public static ParagraphStyle IDAppliedParagraphStyle(this MatchParagraphStylePreference o) => (ParagraphStyle)o.AppliedParagraphStyle;
+		public static CharacterStyle IDAppliedCharacterStyle(this MatchCharacterStylePreference o) => (CharacterStyle)o.AppliedCharacterStyle;
+		public static ParagraphStyle IDAppliedParagraphStyle(this Story o) => (ParagraphStyle)o.AppliedParagraphStyle;
+		public static List<IDTextFrame> IDParentTextFrames(this TextColumn o) => IDTextFrame.IDTextFrames((Objects)o.ParentTextFrames);
 		public static string IDContents(this Paragraph o) => o.Contents.ToString();
 		public static CharacterStyle IDDropCapStyle(this Paragraph o) => (CharacterStyle)o.DropCapStyle;
 		public static List<IDTextFrame> IDParentTextFrames(this Paragraph o) => IDTextFrame.IDTextFrames((Objects)o.ParentTextFrames);
@@ -402,6 +410,20 @@ namespace PublishingAssistant.Extensions
 
 		public static double IDBaseline(this TextColumn o) => (double)o.Baseline;
 		public static string IDContents(this TextColumn o) => o.Contents.ToString();
+		/// <summary>
+		/// The column's text area: from the top of its first line (its baseline less its ascent) to
+		/// the baseline of its last line, between the outer horizontal offsets of its characters
+		/// (in the document's units; which side comes first does not matter, so right-to-left text
+		/// gives the same bounds).
+		/// </summary>
+		public static Geometry.Bounds GetBounds(this TextColumn o, Document document, PADocPreferences docPreferences)
+		{
+			var first = o.Lines.IDFirst();
+			var last = o.Lines.IDLast();
+			var start = (double)o.InsertionPoints.IDFirst().HorizontalOffset;
+			var end = (double)o.InsertionPoints.IDLast().HorizontalOffset;
+			return Geometry.Bounds.FromCoords((double)first.Baseline - (double)first.Ascent, Math.Min(start, end), (double)last.Baseline, Math.Max(start, end));
+		}
 
 		/***/
 

@@ -902,7 +902,7 @@ namespace PublishingAssistant.Documents
             }
 
             if (options.HandleHeaders)
-                UpdateHeaders(pg, true, options.SetOnePageOnly(true));
+                UpdateHeaders(pg, true, options.SetOnePageOnly(true), pageToAdjust);
 
             // An empty page other than the first is deleted. pg and pageToAdjust then point to the
             // previous page, and the caller continues from there. The first page is never deleted.

@@ -475,7 +475,7 @@ namespace PublishingAssistant.Documents
 			{
 				switch (DocPreferencesPrimary.DiglotAlignmentOption)
 				{
-					case PADocPreferences.DiglotAlignmentOptions.AlignChaptersOnly:
+					case PADocPreferences.DiglotAlignmentOptions.AlignChapters:
 						{
 							extraSpaceParas = BalanceChaptersOnPage(options);
 							break;
@@ -622,7 +622,7 @@ namespace PublishingAssistant.Documents
 					// An option with no case here leaves extraSpaceParas untouched.
 					switch (DocPreferencesPrimary.DiglotAlignmentOption)
 					{
-						case PADocPreferences.DiglotAlignmentOptions.AlignChaptersOnly:
+						case PADocPreferences.DiglotAlignmentOptions.AlignChapters:
 							{
 								extraSpaceParas = BalanceChaptersOnPage(options);
 								break;
@@ -1835,7 +1835,7 @@ namespace PublishingAssistant.Documents
 		/// </summary>
 		private bool ChaptersNeedToBeBalanced()
 		{
-			if (DocPreferencesPrimary.DiglotAlignmentOption != PADocPreferences.DiglotAlignmentOptions.AlignChaptersOnly)
+			if (DocPreferencesPrimary.DiglotAlignmentOption != PADocPreferences.DiglotAlignmentOptions.AlignChapters)
 				return false;
 
 			GatherVersePointsOnPage();

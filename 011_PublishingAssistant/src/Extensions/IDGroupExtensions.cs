@@ -17,7 +17,7 @@ namespace PublishingAssistant.Extensions
 
         public static Geometry.Bounds GetBounds(this Group o) => Geometry.Bounds.FromIDBounds(o.IDGeometricBounds());
 
-        public static Group IDAdd(this Groups o, object[] items) => (Group)IDO.GroupAdd(o, items);
+        public static Group IDAdd(this Groups o, params object[] items) => (Group)IDO.GroupAdd(o, items);
 
         public static bool InESBNoteFrame(this Group group) => FindContainingESBNoteFrame(group) != null;
 

@@ -29,6 +29,7 @@ namespace PublishingAssistant
 		// IDUtilities members called on frames and text (IDUtilities.Missing.cs and others)
 		public static void SetStoryDirection(this IDTextFrame frame, PADocPreferences docPrefs) => IDUtilities.SetStoryDirection(frame, docPrefs);
 		public static bool SetFrameBottomToClosestBaselineGrid(this IDTextFrame frame, Page page, bool mustMoveDown, bool mustMoveUp, bool isImage, Interfaces.IDocPreferences docPrefs) => IDUtilities.SetFrameBottomToClosestBaselineGrid(frame, page, mustMoveDown, mustMoveUp, isImage, docPrefs);
+		public static bool SetFrameBottomToClosestBaselineGrid(this Group frame, Page page, bool mustMoveDown, bool mustMoveUp, bool isImage, Interfaces.IDocPreferences docPrefs) => IDUtilities.SetFrameBottomToClosestBaselineGrid(frame, page, mustMoveDown, mustMoveUp, isImage, docPrefs);
 		public static void FitFrameBottomToContent(this IDTextFrame frame, Page page, Interfaces.IDocPreferences docPrefs) => IDUtilities.FitFrameBottomToContent(frame, page, docPrefs);
 		public static bool IsFrameThreaded(this IDTextFrame frame) => IDUtilities.IsFrameThreaded(frame);
 		public static IEnumerable<Paragraph> GetParagraphsInFrameByStyleName(this IDTextFrame frame, string styleName) => IDUtilities.GetParagraphsInFrameByStyleName(frame, styleName);
@@ -50,6 +51,10 @@ namespace PublishingAssistant
 		public static string UnlocalizeReference(this string reference, PADocPreferences docPrefs) => ReferenceUtilities.UnlocalizeReference(reference, docPrefs);
 		public static string GetLabelPrefix(this string storyLabel) => IDTextUtilities.GetLabelPrefix(storyLabel);
 		// UnitUtilities: a value in points / ruler units of the document
+		public static MeasuringUnits IDUnitsToMeasuringUnits(this idMeasurementUnits units) => UnitUtilities.IDUnitsToMeasuringUnits(units);
+		public static string RulerUnitsToText(this idMeasurementUnits units) => UnitUtilities.RulerUnitsToText(units);
+		/// <summary>The name of a fill or stroke: a color's, else the swatch's.</summary>
+		public static string ColorName(this object color) => color is InDesign.Color c ? c.Name : ((Swatch)color).Name;
 		public static double ToPoints(this double rulerUnits, Document idDoc) => UnitUtilities.ConvertUnits(rulerUnits, MeasuringUnits.MuRulerUnits, MeasuringUnits.MuPoints, 2, idDoc);
 		public static double ToRulerUnits(this double points, Document idDoc) => UnitUtilities.ConvertUnits(points, MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, idDoc);
 
@@ -58,6 +63,7 @@ namespace PublishingAssistant
 		public static string Contents(this Object o) => PublishingAssistant.IDO.Contents(o);
 		public static object FirstItem(this Object o) => PublishingAssistant.IDO.FirstItem(o);
 		public static double[] GeometricBounds(this Object o) => PublishingAssistant.IDO.GeometricBounds(o);
+		public static Geometry.Bounds GetBounds(this Object o) => PublishingAssistant.IDO.GetBounds(o);
 		public static int Id(this Object o) => PublishingAssistant.IDO.Id(o);
 		public static InDesign.Link ItemLink(this Object o) => PublishingAssistant.IDO.ItemLink(o);
 		public static string Label(this Object o) => PublishingAssistant.IDO.Label(o);
@@ -150,7 +156,7 @@ namespace PublishingAssistant
 		public static bool PrettyDarnClose(this Bounds a, Bounds b) => PublishingAssistant.Utilities.MathUtilities.PrettyDarnClose(a, b);
 		public static bool PrettyDarnClose(this Bounds a, Bounds b, double tolerance) => PublishingAssistant.Utilities.MathUtilities.PrettyDarnClose(a, b, tolerance);
 		public static double PrettyDarnCloseFloor(this double a) => PublishingAssistant.Utilities.MathUtilities.PrettyDarnCloseFloor(a);
-		public static double ModulusFit(this double start, double max, double step) => PublishingAssistant.Utilities.MathUtilities.ModulusFit(start, max, step);
+		public static double ModulusFit(this double start, double max, double step, double tolerance = 0.0000000001) => PublishingAssistant.Utilities.MathUtilities.ModulusFit(start, max, step, tolerance);
 		// PAUtilities
 		public static bool ObjectDisconnectedOrNoRPCServer(this COMException e) => PublishingAssistant.Utilities.PAUtilities.ObjectDisconnectedOrNoRPCServer(e);
 		public static void UseVariable(this object o) => PublishingAssistant.Utilities.PAUtilities.UseVariable(o);

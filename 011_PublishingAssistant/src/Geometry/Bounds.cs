@@ -48,6 +48,7 @@ namespace PublishingAssistant.Geometry
         public static Bounds Default() => new Bounds(0, 0, 0, 0);
 
         public double[] ToArray() => new[] { Top, Left, Bottom, Right };
+        public static explicit operator double[](Bounds bounds) => bounds.ToArray();
         #endregion
 
         #region Public methods
@@ -63,6 +64,7 @@ namespace PublishingAssistant.Geometry
         public Bounds WithSize(Size size) => WithWidth(size.Width).WithHeight(size.Height);
         /// <summary>The width as the given percentage of this width (left edge kept).</summary>
         public Bounds WithWidthPercent(double percent) => WithWidth(Width * percent / 100);
+        public Bounds WithHeightPercent(double percent) => WithHeight(Height * percent / 100);
         public Bounds WithBottomLowerBy(double amount) => WithBottom(Bottom + amount);
         public Bounds MoveLowerEdgeDown(double amount) => WithBottom(Bottom + amount);
         public Bounds MoveLowerEdgeUp(double amount) => WithBottom(Bottom - amount);

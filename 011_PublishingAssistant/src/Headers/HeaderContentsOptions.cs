@@ -15,6 +15,11 @@ namespace PublishingAssistant.Headers
 		private readonly HeaderContentsEnum enumValue;
 		private readonly string stringValue;
 
+		/// <summary>No contents (None), until the document's preferences are read.</summary>
+		public HeaderContentsOptions() : this(HeaderContentsEnum.None)
+		{
+		}
+
 		/// <summary>
 		/// Constructor for an enumerated option.
 		/// </summary>

@@ -110,7 +110,7 @@ namespace PublishingAssistant.Illustrations
             // the settings
 
             // Hide the caption
-            CaptionUtilities.SetupHiddenCaptionParagraphStyle(document);
+            CaptionUtilities.SetupHiddenCaptionObjectStyle(document);
             IDUtilities.ApplyObjectStyleToObject(document, this.CaptionFrame, "ImageHiddenCaption");
             CaptionFrame.SetFrameHeightToMinimumAllowedSize();
 

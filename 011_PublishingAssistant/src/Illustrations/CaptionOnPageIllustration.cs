@@ -84,7 +84,7 @@ namespace PublishingAssistant.Illustrations
             illustrationBounds.SetOn(imageRectangle);
             imageRectangle.Fit(idFitOptions.idFrameToContent);
 
-            CaptionUtilities.SetupHiddenCaptionParagraphStyle(document);
+            CaptionUtilities.SetupHiddenCaptionObjectStyle(document);
             // The hidden object style must be applied before the frame is shrunk; IsHidden depends
             // on this exact style name.
             IDUtilities.ApplyObjectStyleToObject(document, CaptionFrame, "ImageHiddenCaption");

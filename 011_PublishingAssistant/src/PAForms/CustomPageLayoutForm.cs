@@ -409,7 +409,9 @@ namespace PublishingAssistant.PAForms
 				UnitUtilities.ConvertStringValueToUnits(ppMarginBottom.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters);
 
 			// The text height used here is the page height minus only the top and bottom margins.
-			return pageDefinition.ValidateFrameDefinitions(pageWMMs, textHMMs, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters);
+			// The page definition gives its problems in the user's language only.
+			var problems = pageDefinition.ValidateFrameDefinitions(pageWMMs, textHMMs, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters);
+			return Tuple.Create(problems, problems);
 		}
 
 		private bool FrameDefIsCustomSBar(SBFrameProperties fd)

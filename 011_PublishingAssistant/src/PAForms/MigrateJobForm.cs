@@ -401,7 +401,7 @@ namespace PublishingAssistant.PAForms
                 PAGlobal.AppSettings.SaveSetting("Current", "LastParatextProjectGuid", newScrText.Guid.Id);
                 PAGlobal.AppSettings.SaveSetting("Current", "LastTypesettingJob", newJobName);
 
-                UI.UI.TestableMessageBox(
+                UI.TestableMessageBox(
                     "Migration Successful",
                     NetLoc.Localizer.Str("Migration Successful"),
                     NetLoc.Localizer.Str("Job Migration"),

@@ -81,7 +81,7 @@ namespace PublishingAssistant.PAForms
                 EnableDisableIllustrationsGroup();
                 // A handle of -1 puts the window above all non-topmost windows; the flags keep its
                 // position and size unchanged.
-                WindowUtilities.SetWindowPos(Handle.ToInt32(), -1, 0, 0, 0, 0, (int)WindowUtilities.WindowPosition.SWP_NOMOVE | (int)WindowUtilities.WindowPosition.SWP_NOSIZE);
+                WindowUtilities.SetWindowPos(Handle.ToInt32(), -1, 0, 0, 0, 0, WindowUtilities.SWP_NO_MOVE | WindowUtilities.SWP_NO_SIZE);
 
                 uiProxyHost.Text = PAGlobal.AppSettings.ProxyHost;
                 // A saved port always comes back as digits, so a blank port shown earlier

@@ -28,11 +28,11 @@ namespace PublishingAssistant.PAForms
         /// index 0, so these properties are only read after it has run.
         /// </summary>
         private TableOfContents.ContentCode firstCode =>
-            ((ListItem)uiFirstComboBox.SelectedItem).Key;
+            (TableOfContents.ContentCode)((ListItem)uiFirstComboBox.SelectedItem).Key;
         private TableOfContents.ContentCode secondCode =>
-            ((ListItem)uiSecondComboBox.SelectedItem).Key;
+            (TableOfContents.ContentCode)((ListItem)uiSecondComboBox.SelectedItem).Key;
         private TableOfContents.ContentCode thirdCode =>
-            ((ListItem)uiThirdComboBox.SelectedItem).Key;
+            (TableOfContents.ContentCode)((ListItem)uiThirdComboBox.SelectedItem).Key;
         /// <summary>
         /// This maps each code to its display label, and the label doubles as the column header in
         /// the data grid. It is filled in LoadForm, so the code properties and lookups are only

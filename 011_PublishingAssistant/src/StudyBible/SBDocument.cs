@@ -295,10 +295,12 @@ namespace PublishingAssistant.StudyBible
 			// Make sure that custom frame definitions are valid. If not, throw an exception to abort.
 			if (AlreadyValidated == false)
 			{
-				var (msg, details) = SBPageDefinition.ValidateFrameDefinitions(Preferences.PageWidth - Preferences.OutsideMargin - Preferences.InsideMargin,
+				// The page definition's validation gives its problems in the user's language only.
+				var details = SBPageDefinition.ValidateFrameDefinitions(Preferences.PageWidth - Preferences.OutsideMargin - Preferences.InsideMargin,
 					Preferences.BodyFrameBottom - Preferences.BodyFrameTop,
 					IDUnitsToMeasuringUnits(IDDoc.ViewPreferences.HorizontalMeasurementUnits),
 					IDUnitsToMeasuringUnits(IDDoc.ViewPreferences.VerticalMeasurementUnits));
+				var msg = details;
 				if (string.IsNullOrWhiteSpace(msg) == false)
 				{
 					var errorString = $@"There were errors in the custom page layout definition: {msg}";
@@ -725,7 +727,7 @@ namespace PublishingAssistant.StudyBible
 				sbMiisWithEfsMiis = sbMiisWithEfsMiis.Extend(sbsbsMiis);
 			}
 
-			SetConditionalTextVisibility(IDDoc, BreakingChanges);
+			IDDoc.SetConditionalTextVisibility(BreakingChanges);
 
 			return sbMiisWithEfsMiis;
 		}

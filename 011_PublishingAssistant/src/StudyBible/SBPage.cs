@@ -218,6 +218,15 @@ namespace PublishingAssistant.StudyBible
                 .SetName(info.FullLinkID);
         }
 
+        /// <summary>
+        /// Places the given illustrations whose fig fields are on this page and not placed yet (see
+        /// IllustrationUtilities.InsertIllustrationsOnPage); gives the page and whether to go on.
+        /// </summary>
+        public Tuple<Page, bool> PlaceSpecificIllustrations(Dictionary<string, IllustrationInfo> illustrations,
+            Func<IllustrationInfo, OperationOptions, bool> placeIllustration, OperationOptions options) =>
+            IllustrationUtilities.InsertIllustrationsOnPage(illustrations.ToDictionary(i => i.Key, i => (Illustration)i.Value), this,
+                (illustration, illustrationOptions) => placeIllustration((IllustrationInfo)illustration, illustrationOptions), options);
+
 		public IllustrationGroup CreateGroupFromManualInsertionItemThenPlace(ManualInsertionItem manualInsertionItem, string groupStyleName, OperationOptions options)
         {
 			IllustrationInfo illustrationInfoItem = manualInsertionItem.illustrationInfoItem;
@@ -261,7 +270,7 @@ namespace PublishingAssistant.StudyBible
             {
                 // Items that are not text frames come out invalid and are skipped. Labels match
                 // without regard to case.
-                var frame = new IDTextFrame(allFrames[index], withExceptionHandling:true);
+                var frame = new IDTextFrame(allFrames[index], safe: true);
                 if (!frame.IsValid) continue;
                 // sbar frames are collected only when the page definition uses manual sidebars;
                 // otherwise they are ignored here.
@@ -1821,7 +1830,7 @@ namespace PublishingAssistant.StudyBible
             }
             // Normal and hidden captions are moved so their top sits at the image container's
             // bottom edge.
-            if ((caption.State == CaptionState.Normal) || caption.State == CaptionState.Hidden)
+            if ((caption.State == CaptionState.Shown) || caption.State == CaptionState.Hidden)
             {
                 imageContainerBounds.SetOn(rectangle);
                 newCaptionB = caption.Bounds;

@@ -7,8 +7,8 @@ namespace PublishingAssistant.StudyBible
 	public partial class SBPageDefinition
 	{
 		/// <summary>The frames that hold the extended notes (\ef): their frame definitions list the ef marker.</summary>
-		public List<string> EFNoteFrameNames =>
-			FrameDefs.Values.Where(f => f.SbfSfms != null && f.SbfSfms.Any(sfm => sfm.SFMName == "ef")).Select(f => f.SbfName).ToList();
+		public string[] EFNoteFrameNames =>
+			FrameDefs.Values.Where(f => f.SbfSfms != null && f.SbfSfms.Any(sfm => sfm.SFMName == "ef")).Select(f => f.SbfName).ToArray();
 
 		/// <summary>
 		/// The order frames are placed in: the body, then each frame after the frame it is glued or

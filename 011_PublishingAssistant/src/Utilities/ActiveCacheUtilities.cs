@@ -84,7 +84,7 @@ namespace PublishingAssistant.Utilities
             return new PathPieces(zipPath).ProjectSubdirectory;
         }
 
-        public static void RecordActiveNames(string projectDirectory, string jobName, string documentName)
+        public static void RecordActiveNames(string projectDirectory, string jobName, string documentName = null)
         {
             string lastActiveBookPath;
             string lastActiveJobDirectory;

@@ -354,7 +354,7 @@ namespace PublishingAssistant.Utilities
 				separatorPossibility[4] = true;
 
 			}
-			var flowDirection = reOptionRtlHandling == RegexOptions.RightToLeft ? FlowDirection.RightToLeft : FlowDirection.LeftToRight;
+			var flowDirection = reOptionRtlHandling == RegexOptions.RightToLeft ? System.Windows.Forms.RightToLeft.Yes : System.Windows.Forms.RightToLeft.No;
 
 			// -1 makes sure the loop runs at least once. It ends when a pass leaves the range
 			// count unchanged or the frame gains a line.

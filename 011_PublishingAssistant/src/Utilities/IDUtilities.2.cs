@@ -1011,12 +1011,12 @@ namespace PublishingAssistant.Utilities
         }
 
         /// <summary>
-        /// Releases up to EarlyCS5 have no auto-sizing, so those frames never count as auto-sizing.
+        /// Releases before CS6 have no auto-sizing, so those frames never count as auto-sizing.
         /// </summary>
         public static bool IsAutoSizing(IDTextFrame tf)
         {
             var version = new IDApplicationVersion(PAGlobal.IDApp.ScriptPreferences.Version.ToString());
-            if (version.IDRelease <= IDReleases.EarlyCS5)
+            if (version.IDRelease <= IDReleases.CS55)
                 return false; // this is no such property
             return tf.TextFramePreferences.AutoSizingType != InDesign.idAutoSizingTypeEnum.idOff;
         }

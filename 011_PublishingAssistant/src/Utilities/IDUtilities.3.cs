@@ -388,7 +388,7 @@ namespace PublishingAssistant.Utilities
 						{
 							// The widths are compared with an epsilon, so a tiny rounding
 							// difference does not trigger the prompt.
-							if (!MathUtilities.DoubleEquals(docPrefs.DefaultColWidth, ostyleBodyFrame.TextFramePreferences.IDTextColumnFixedWidth(), epsilon: 0.0000005))
+							if (!MathUtilities.DoubleEquals(docPrefs.DefaultColWidth, ostyleBodyFrame.TextFramePreferences.IDTextColumnFixedWidth(), 0.0000005))
 							{
 								var cmdAnswer = WarningForm.ShowWarning(
 									String.Format("The BodyFrame object style in your ObjectStyleMaster has a column width of {0} instead of {1}. Would you like Publishing Assistant to fix this?",

@@ -63,6 +63,52 @@ namespace PublishingAssistant.Utilities
 		}
 
 		/// <summary>
+		/// The InDesign book of a job that holds the document: an open book that lists it, else the
+		/// book of the job folder the document lies in (opened); null when there is none (with
+		/// showError the user is told).
+		/// </summary>
+		public static Book GetInDesignBook(Document idDoc, bool showError)
+		{
+			var docPath = idDoc.FullName;
+			var openBook = PAGlobal.IDApp.Books.IDToList().FirstOrDefault(book =>
+				book.BookContents.IDToList().Any(content => string.Equals(content.FullName, docPath, StringComparison.OrdinalIgnoreCase)));
+			if (openBook != null)
+				return openBook;
+			var pieces = new PathPieces(docPath);
+			if (pieces.JobName != null && File.Exists(pieces.BookPath))
+				return PAGlobal.IDApp.IDOpenBook(pieces.BookPath);
+			if (showError)
+				UI.TestableMessageBox($"The document \"{docPath}\" is not in the book of a Publishing Assistant job.",
+					string.Format(Localizer.Str("The document \"{0}\" is not in the book of a Publishing Assistant job."), docPath),
+					Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
+			return null;
+		}
+
+		/// <summary>
+		/// As GetFirstOverflowTsr, with the insertion point before the range's first character that
+		/// is in overflow.
+		/// </summary>
+		public static TextStyleRange GetFirstOverflowTsr(IDTextFrame tf, Document idDoc, out double widthInPointsOfVisibleCharsInTsr,
+			out InsertionPoint firstOverflowInsertionPoint)
+		{
+			var result = GetFirstOverflowTsr(tf, idDoc, out widthInPointsOfVisibleCharsInTsr);
+			firstOverflowInsertionPoint = result.Characters.IDToList().First(c => MyParentTextFrame(c) == null).InsertionPoints.IDFirst();
+			return result;
+		}
+
+		/// <summary>
+		/// The object styles of an open document (only the image styles with imageStylesOnly), from
+		/// the preferences and job of the program's document for it.
+		/// </summary>
+		public static void SetupObjectStyles(Document idDoc, bool imageStylesOnly)
+		{
+			if (!ActiveCacheUtilities.GetActiveDocument(idDoc.FullName, out Documents.PADocument doc, out PABook book, out Job job))
+				throw new InvalidPADataException("The document is not an open Publishing Assistant document.",
+					Localizer.Str("The document is not an open Publishing Assistant document."));
+			SetupObjectStyles(false, idDoc, doc.Preferences, job, imageStylesOnly);
+		}
+
+		/// <summary>
 		/// The Middle East host's justification method for every paragraph style, from the job's
 		/// Paragraph Justification: "Naskh", "Arabic" (the older method) or "Standard" (no kashidas).
 		/// </summary>

@@ -268,7 +268,7 @@ namespace PublishingAssistant.Utilities
 				if (vals.GetValue(0) is string)
 				{
 					for (int i = 0; i < 4; ++i)
-						result[i] = PtxUtils.ParseUtilities.ParseDouble(vals.GetValue(i).ToString());
+						result[i] = ParseUtilities.ParseDouble(vals.GetValue(i).ToString());
 				}
 				else
 				{
@@ -282,7 +282,7 @@ namespace PublishingAssistant.Utilities
 
 			if (textWrapOffset is string)
 			{
-				return new [] { PtxUtils.ParseUtilities.ParseDouble(textWrapOffset.ToString()), 0, 0, 0 };
+				return new [] { ParseUtilities.ParseDouble(textWrapOffset.ToString()), 0, 0, 0 };
 			}
 			if (textWrapOffset is double)
 			{

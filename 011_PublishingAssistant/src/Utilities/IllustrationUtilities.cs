@@ -76,7 +76,7 @@ namespace PublishingAssistant.Utilities
         /// <summary>
         /// Gathers the fig fields in object.
         /// </summary>
-        public static Dictionary<string, Illustration> GatherFigFieldsInObject(
+        public static IllustrationCollection GatherFigFieldsInObject(
             object obj,
             Job job,
             BreakingChanges breakingChanges,
@@ -90,14 +90,18 @@ namespace PublishingAssistant.Utilities
 
             // This may be for the (empty or nonempty) pasteboard, a (nonempty) text frame, etc:
             if (obj == null || IDO.Contents(obj).Length == 0)
-                return figFields;
+                return ToCollection(figFields);
 
             List<TextMetadata> textMetadatas = TextMetadataUtilities.ExtractTextMetadata(obj, "HiddenIllustration", breakingChanges);
             Dictionary<string, Illustration> hiddenTextIllustrations = CreateIllustrationsFromHiddenTexts(textMetadatas, job);
             figFields.AddRange(hiddenTextIllustrations);
 
-            return figFields;
+            return ToCollection(figFields);
         }
+
+        // The fig fields are made as IllustrationInfo (CreateIllustrationsFromHiddenTexts).
+        private static IllustrationCollection ToCollection(Dictionary<string, Illustration> figFields) =>
+            new IllustrationCollection(figFields.ToDictionary(f => f.Key, f => (IllustrationInfo)f.Value));
         /// <summary>
         /// Places the image file in the given rectangle and returns the placed item.
         /// </summary>
@@ -541,6 +545,20 @@ namespace PublishingAssistant.Utilities
             return null;
         }
         /// <summary>
+        /// The library item of an illustration (as NoteUtilities.CreateSideBarLibraryItem makes a
+        /// sidebar's): its group is placed on the page, stored in the library and taken off again
+        /// (nothing when it could not be placed).
+        /// </summary>
+        public static void CreateIllustrationLibraryItem(ManualInsertionItem mii, InDesign.Library library, SBPage sbPage, OperationOptions options)
+        {
+            var group = sbPage.CreateGroupFromManualInsertionItemThenPlace(mii, IDUtilities.IMAGE_GROUP_STYLE_NAME, options);
+            if (group == null)
+                return;
+            AddIllustrationGroupToLibrary(library, mii, group.Group);
+            group.Group.Delete();
+        }
+
+        /// <summary>
         /// Stores the group that includes the illustration in the library and sets the asset's key, type, reference and identifying text
         /// </summary>
         /// <param name="l"> The library to store the group in </param>
@@ -554,7 +572,7 @@ namespace PublishingAssistant.Utilities
             libraryAsset.KeySet(illustrationGroup.Name);
             libraryAsset.TypeSet(AssetTypes.Fig);
             libraryAsset.ReferenceSet(mii.HiddenChapText);
-            libraryAsset.IdentifyingTextSet(mii.IllustrationItem.Caption); // caption text
+            libraryAsset.IdentifyingTextSet(mii.illustrationInfoItem.Caption); // caption text
             // The hidden chapter text is split on '|'; the first two fields give the chapter:verse
             // name. When there are fewer than two fields, the name the library gave the asset on
             // storing is kept.

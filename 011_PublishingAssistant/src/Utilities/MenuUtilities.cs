@@ -515,7 +515,7 @@ namespace PublishingAssistant.Utilities
 						// and the catch below records it against this repository only.
 						if (int.Parse("0" + versionMatches.Groups[1].Value) > 3)
 						{
-							var settings = JobSettings.Load(jobSettingsPath);
+							var settings = JobSettings.Load(jobSettingsPath, false);
 							jobGuid = settings.JobGuid;
 							// The project GUID from JobSpecs.ini is replaced only when the
 							// settings hold an OriginalProjectGuid whose text is longer than 15

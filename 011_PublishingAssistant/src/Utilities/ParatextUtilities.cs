@@ -45,7 +45,7 @@ namespace PublishingAssistant.Utilities
 		/// </summary>
 		private static readonly Dictionary<string, HashSet<Tuple<string, string>>> cachedCategories
 			= new Dictionary<string, HashSet<Tuple<string, string>>>();
-		public static HashSet<Tuple<string, string>> CurrentCategories(ScrText project, Job job)
+		public static HashSet<Tuple<string, string>> CurrentCategories(ScrText project, Job job = null)
 		{
 			// A null job adds nothing to the key, so a scan without a job is cached apart from any
 			// job of the same project.

@@ -80,7 +80,7 @@ namespace PublishingAssistant.Illustrations.Captions
 			nonInlineImageBounds.SetOn(rectangle);
 			newCaptionBounds.SetOn(CaptionFrame);
 
-			new IllustrationGroup(group);
+			IllustrationGroup.CreateFrom(group);
 
 			IDUtilities.ApplyObjectStyleToObject(document, CaptionFrame, "ImageCaption");
 			IDUtilities.ApplyObjectStyleToObject(document, rectangle, "ImageRectangle");

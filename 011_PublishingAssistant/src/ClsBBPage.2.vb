@@ -68,7 +68,7 @@ Namespace PublishingAssistant
         ''' <param name="skip1StIfSpans">Don't reset a paragraph that
         ''' has a multi-col or multi-page span.</param>
         Public Overloads Sub ResetPageParasToDefaults(skip1StIfSpans As Boolean)
-            Dim p As PageParas = New PageParas(m_Pg, m_AdjustmentProps, False)
+            Dim p As PageParas = New PageParas(m_Pg, m_AdjustmentProps, False, m_DocPrefs, New BreakingChanges(m_DocPrefs))
             p.ResetToDefaultValues(skip1StIfSpans)
             needToRecalculateGutterRule = True
         End Sub
@@ -319,10 +319,10 @@ Namespace PublishingAssistant
         Private Sub PageHeaderFooterStrings(ByRef headerString As String, ByRef footerString As String)
             headerString = m_CommonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(True,
                                                                       m_Pg, m_BodyFrames,
-                                                                      M_IntroFrame, m_DocPrefs)
+                                                                      M_IntroFrame, m_DocPrefs, New OperationOptions())
             footerString = m_CommonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(False,
                                                                       m_Pg, m_BodyFrames,
-                                                                      M_IntroFrame, m_DocPrefs)
+                                                                      M_IntroFrame, m_DocPrefs, New OperationOptions())
 
             Dim isAtTopOfStoryOnPage As Boolean
             ' The document's first page, or a page whose intro frame is at the top, starts a

@@ -66,21 +66,21 @@ Partial Public Class ClsBBPage
 		If Not (M_IntroFrame Is Nothing) Then If Not IntroFrameAtTop Then Return True
 
 		If col1 Is Nothing Then
-			col1 = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps)
+			col1 = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
 		End If
 		If col1Save Is Nothing Then
-			col1Save = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps)
-			If col1Save.FirstParagraphSpansColumns Then firstParaSpanned = New SpannedPara(col1Save.ParasInColumn.First(), m_IdDoc, False)
+			col1Save = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
+			If col1Save.FirstParagraphSpansColumns Then firstParaSpanned = New SpannedPara(col1Save.ParasInColumn.First(), m_IdDoc, New BreakingChanges(m_DocPrefs), m_DocPrefs)
 		End If
 
 		If col2Save Is Nothing Then
 			If m_BodyFrames.Count = 1 Then
 				' If the column 1 frame is the only body frame ... -->
-				col2 = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps)
-				col2Save = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps)
+				col2 = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
+				col2Save = New PAColumn(m_BodyFrames.First(), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
 			Else
-				col2 = New PAColumn(m_BodyFrames(1), m_AdjustmentProps)
-				col2Save = New PAColumn(m_BodyFrames(1), m_AdjustmentProps)
+				col2 = New PAColumn(m_BodyFrames(1), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
+				col2Save = New PAColumn(m_BodyFrames(1), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
 			End If
 		End If
 
@@ -357,13 +357,13 @@ Partial Public Class ClsBBPage
 			' expanded.
 			If (adjustCol1 AndAlso Not tryShrinkingLongestColFirst) OrElse (Not adjustCol1 AndAlso tryShrinkingLongestColFirst) Then
 				If byShrinking Then
-					If Not col1.Shrink(skipFirstParaIfItSpans, False, col1NextParaNum, False) Then
+					If Not col1.Shrink(skipFirstParaIfItSpans, False, False) Then
 						shrinkExpandAtMinMaxLimits = True
 					Else
 						colChanged = True
 					End If
 				ElseIf Not tryShrinkingLongestColFirst Then
-					If Not col1.Expand(skipFirstParaIfItSpans, True, False, col1NextParaNum, False) Then
+					If Not col1.Expand(skipFirstParaIfItSpans, True, False, False) Then
 						shrinkExpandAtMinMaxLimits = True
 					Else
 						colChanged = True
@@ -371,13 +371,13 @@ Partial Public Class ClsBBPage
 				End If
 			ElseIf (Not adjustCol1 AndAlso Not tryShrinkingLongestColFirst) OrElse (adjustCol1 AndAlso tryShrinkingLongestColFirst) Then
 				If byShrinking Then
-					If Not col2.Shrink(col2.ParagraphCount() > 1, False, col2NextParaNum, False) Then
+					If Not col2.Shrink(col2.ParagraphCount() > 1, False, False) Then
 						shrinkExpandAtMinMaxLimits = True
 					Else
 						colChanged = True
 					End If
 				ElseIf Not tryShrinkingLongestColFirst Then
-					If Not col2.Expand(False, True, skipLastParaIfItSpans, col2NextParaNum, False) Then
+					If Not col2.Expand(False, True, skipLastParaIfItSpans, False) Then
 						shrinkExpandAtMinMaxLimits = True
 					Else
 						colChanged = True
@@ -423,10 +423,10 @@ Partial Public Class ClsBBPage
 
 		Dim skipToNextLoop As Boolean
 		Dim bottomLimit As Object
-		Dim col As PAColumn = New PAColumn(idCol, m_AdjustmentProps)
+		Dim col As PAColumn = New PAColumn(idCol, m_AdjustmentProps, m_DocPrefs.IsCJKJob)
 		If colSave Is Nothing Then
-			colSave = New PAColumn(idCol, m_AdjustmentProps)
-			If colSave.FirstParagraphSpansColumns Then firstParaSpanned = New SpannedPara(colSave.ParasInColumn.First(), m_IdDoc, False)
+			colSave = New PAColumn(idCol, m_AdjustmentProps, m_DocPrefs.IsCJKJob)
+			If colSave.FirstParagraphSpansColumns Then firstParaSpanned = New SpannedPara(colSave.ParasInColumn.First(), m_IdDoc, New BreakingChanges(m_DocPrefs), m_DocPrefs)
 		End If
 		colsWereReset = False
 		skipFirstParaIfItSpans = False
@@ -466,11 +466,11 @@ Partial Public Class ClsBBPage
 				needToVerifyNotes = True
 				If DoubleEquals(GetBaseline(idCol.Lines.LastItem()), LastPossibleBaselineAboveLocation(CDbl(bottomLimit - wrapOffset), idCol), m_DocPrefs.BodyLineSize * 0.1) Then Return True
 				If byShrinking Then
-					If Not col.Shrink(skipFirstParaIfItSpans, False, colNextParaNum, False) Then
+					If Not col.Shrink(skipFirstParaIfItSpans, False, False) Then
 						Exit Do
 					End If
 				Else
-					If Not col.Expand(skipFirstParaIfItSpans, True, False, colNextParaNum, False) Then
+					If Not col.Expand(skipFirstParaIfItSpans, True, False, False) Then
 						Exit Do
 					End If
 				End If

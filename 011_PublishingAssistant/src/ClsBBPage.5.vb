@@ -61,7 +61,7 @@ Partial Public Class ClsBBPage
         rightColumn = col2
 
         If damagedRighty = True Then 'handle right-side column changes
-            col2 = New PAColumn(m_BodyFrames(1), m_AdjustmentProps)
+            col2 = New PAColumn(m_BodyFrames(1), m_AdjustmentProps, m_DocPrefs.IsCJKJob)
             For rowIndx = 0 To col2.ParagraphCount - 1
                 myPos = rightColumn.ParagraphExistsInColumn(col2.ParasInColumn()(rowIndx))
                 If myPos >= 0 Then
@@ -75,7 +75,7 @@ Partial Public Class ClsBBPage
         End If
 
         If damagedLefty = True Then 'handle left-side (or single-column) changes
-            col1 = New PAColumn(m_BodyFrames.First, m_AdjustmentProps)
+            col1 = New PAColumn(m_BodyFrames.First, m_AdjustmentProps, m_DocPrefs.IsCJKJob)
             For rowIndx = 0 To col1.ParagraphCount - 1
                 myPos = leftColumn.ParagraphExistsInColumn(col1.ParasInColumn()(rowIndx))
                 If myPos >= 0 Then

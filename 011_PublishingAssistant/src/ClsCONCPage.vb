@@ -525,8 +525,8 @@ Public Class ClsCONCPage : Inherits ClsPageBase
       hdr = .FooterInside : TranslateHeaderFooterCodes(hdr) : .FooterInside = hdr
     End With
 
-    headerString = commonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(True, m_Pg, m_BodyFrames, M_IntroFrame, m_DocPrefs)
-    footerString = commonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(False, m_Pg, m_BodyFrames, M_IntroFrame, m_DocPrefs)
+    headerString = commonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(True, m_Pg, m_BodyFrames, M_IntroFrame, m_DocPrefs, New OperationOptions())
+    footerString = commonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(False, m_Pg, m_BodyFrames, M_IntroFrame, m_DocPrefs, New OperationOptions())
     ' On the document's first page the header is always blank. The footer is either a centred page
     ' number or blank, depending on the preferences.
     Dim IsFirstPage As Boolean = (m_Pg.Name = m_IdDoc.Pages.IDFirst.Name)

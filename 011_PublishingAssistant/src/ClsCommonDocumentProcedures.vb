@@ -198,7 +198,7 @@ Public Class ClsCommonDocumentProcedures
                                              String.Format(Localizer.Str("{0} is missing from your computer."), fileName))
         End If
         Dim noteStrings() As String = Split(File.ReadAllText(fileName, System.Text.Encoding.Unicode), vbCrLf)
-        m_ExternalNotes = DictionaryUtilities.NoteArrayToDictionary(noteStrings, docName, If(appendToCollection, externalNotes, Nothing))
+        m_ExternalNotes = DictionaryUtilities.UnionDictionary(If(appendToCollection, externalNotes, Nothing), DictionaryUtilities.NoteArrayToDictionary(noteStrings, docName))
         Return m_ExternalNotes
     End Function
 

@@ -841,16 +841,16 @@ Friend Class ClsDGDocument
         If appendToCollection Then
             ' appending fills existing collection which is returned
             If activeCol = ClsDGPage.DGCols.DGPrimary Then
-                m_ExternalNotesDGPrimary = DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName, m_ExternalNotesDGPrimary)
+                m_ExternalNotesDGPrimary = DictionaryUtilities.UnionDictionary(m_ExternalNotesDGPrimary, DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName))
             Else
-                m_ExternalNotesDGSecondary = DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName, m_ExternalNotesDGSecondary)
+                m_ExternalNotesDGSecondary = DictionaryUtilities.UnionDictionary(m_ExternalNotesDGSecondary, DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName))
             End If
         Else
             ' directly into module dictionary
             If activeCol = ClsDGPage.DGCols.DGPrimary Then
-                m_ExternalNotesDGPrimary = DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName, Nothing)
+                m_ExternalNotesDGPrimary = DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName)
             Else
-                m_ExternalNotesDGSecondary = DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName, Nothing)
+                m_ExternalNotesDGSecondary = DictionaryUtilities.NoteArrayToDictionary(NoteStrings, docName)
             End If
         End If
 

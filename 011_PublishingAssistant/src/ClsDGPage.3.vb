@@ -215,11 +215,11 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
 
         headerString = m_CommonDoc.Gatherer1.CalculateHeaderFooterDataForDiglotFrames(True, m_Pg, bodyFrames1, _
                     m_DocPrefs_Primary, bodyFrames2, _
-                    m_DocPrefs_Secondary, headerRTL)
+                    m_DocPrefs_Secondary, headerRTL, New OperationOptions())
 
         footerString = m_CommonDoc.Gatherer1.CalculateHeaderFooterDataForDiglotFrames(False, m_Pg, bodyFrames1, _
                     m_DocPrefs_Primary, bodyFrames2, _
-                    m_DocPrefs_Secondary, footerRTL)
+                    m_DocPrefs_Secondary, footerRTL, New OperationOptions())
         'This would be so much simpler if I just did the entire page at once, like the intro page.
         Dim firstPg As Boolean = (m_Pg.Name = m_IdDoc.Pages.FirstItem.Name)
         ' On the first page the header is always blank. The footer is a centred page number,

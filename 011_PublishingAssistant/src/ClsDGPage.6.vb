@@ -73,7 +73,7 @@ LabelExit:
 	Private Sub ExpandParasUntilCallerPushedActiveCol(ByVal noteText As TextMetadata, _
 												ByRef pageNeverChanged As Boolean)
 
-		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps)
+		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps, m_DocPrefs_Active.IsCJKJob)
 		' Requires at least one inline note in the column. The first id is saved to detect whether
 		' expansion changed which note starts the column.
 		Dim SvActiveColsFirstNote As String = ActiveInlineNotes.First.NoteId
@@ -92,7 +92,7 @@ LabelExit:
 
 	Private Function ExpandParasUntilCallerPushedActiveColInner(ByVal noteText As TextMetadata, _
 												ByVal skip1stParaIfItSpans As Boolean) As Boolean
-		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps)
+		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps, m_DocPrefs_Active.IsCJKJob)
 		Dim pageNeverChanged As Boolean = True
 		Do
 			PAGlobal.CheckCancel()
@@ -156,7 +156,7 @@ LabelExit:
 		' the preference asks for the default.
 		If Not m_NoteFrame_Active.AppliedObjectStyle.EnableTextFrameGeneralOptions OrElse m_DocPrefs_Active.NoteFrameBottomInsetSpacingDefault Then
 			If m_NoteFrame_Active.ParentStory.Contents <> "" Then
-				If m_DocPrefs_Primary.VerticalJustify OrElse String.IsNullOrWhiteSpace(m_NoteFrame_Active.ParentStory.IDContents()) Then
+				If m_DocPrefs_Primary.VerticalJustify OrElse String.IsNullOrWhiteSpace(m_NoteFrame_Active.ParentStory.Contents.ToString()) Then
 					m_NoteFrame_Active.TextFramePreferences.InsetSpacing = {"0", "0", "0", "0"}
 				Else
 					'p1130
@@ -341,10 +341,10 @@ LabelExit:
 		' The first paragraph starts and ends in different frames, so it is tracked as a spanned
 		' paragraph.
 		If Not (PubAsstIDUtilities.MyParentTextFrame(m_BodyFrame_Active.Paragraphs.FirstItem.lines.FirstItem).Id = PubAsstIDUtilities.MyParentTextFrame(m_BodyFrame_Active.Paragraphs.FirstItem.lines.LastItem).Id) Then
-			splitPara = New SpannedPara(col.ParasInColumn.First, m_IdDoc, False)
+			splitPara = New SpannedPara(col.ParasInColumn.First, m_IdDoc, New BreakingChanges(m_DocPrefs_Active), m_DocPrefs_Active)
 		End If
 		Do
-			bodyColShrunk = col.Shrink(firstParaContaingNotesAdtjusted, False, resumeParaNum, False)
+			bodyColShrunk = col.Shrink(firstParaContaingNotesAdtjusted, False, False)
 			If Not bodyColShrunk Then
 				Dim newNotes As List(Of NoteInfo) = GatherNotesInActiveBodyFrame("")
 				'we have shrunk to a size where we have no more room to shrink
@@ -356,7 +356,7 @@ LabelExit:
 			' restarts on a fresh column.
 			If col.LastParagraphIsDifferent Then
 				col.ResetToSuccessfulValues(False, False)
-				col = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps)
+				col = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps, m_DocPrefs_Active.IsCJKJob)
 				resumeParaNum = -1
 			End If
 			If splitPara IsNot Nothing AndAlso Not firstParaContaingNotesAdtjusted Then
@@ -391,7 +391,7 @@ LabelExit:
 
 		'5204
 		Dim shrinkCount As Integer = 0
-		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps)
+		Dim bodyCol As PAColumn = New PAColumn(m_BodyFrame_Active, m_AdjustmentProps, m_DocPrefs_Active.IsCJKJob)
 		Dim doAgain As Boolean = True 'were we successful in shrinking this time round?
 		Dim resumeParaNum As Integer = -1
 		' Runs at most 7 times, because shrinkCount exceeds 6 after the seventh pass.

@@ -238,12 +238,12 @@ Partial Public Class ClsDGPage
 
         ' Columns with only whitespace are skipped.
         If Not String.IsNullOrWhiteSpace(m_BodyFrame_Primary.IDContents) Then
-            tmpPageCol = New PAColumn(m_BodyFrame_Primary, m_AdjustmentProps)
+            tmpPageCol = New PAColumn(m_BodyFrame_Primary, m_AdjustmentProps, m_DocPrefs_Primary.IsCJKJob)
             tmpPageCol.ResetToDefaultValues()
         End If
 
         If Not String.IsNullOrWhiteSpace(m_BodyFrame_Secondary.IDContents) Then
-            tmpPageCol = New PAColumn(m_BodyFrame_Secondary, m_AdjustmentProps)
+            tmpPageCol = New PAColumn(m_BodyFrame_Secondary, m_AdjustmentProps, m_DocPrefs_Secondary.IsCJKJob)
             tmpPageCol.ResetToDefaultValues()
         End If
     End Sub

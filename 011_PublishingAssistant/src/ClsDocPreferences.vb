@@ -17,13 +17,13 @@ Public Class ClsDocPreferences
     Implements Interfaces.IDocPreferences
     Implements Interfaces.IDocumentHeaderPreferences
     Implements IDocumentNotePreferences
-    Public Property DefaultFontName As String Implements Interfaces.IDocumentHeaderPreferences.DefaultFontName, Interfaces.IDocPreferences.DefaultFontName, IDocumentNotePreferences.DefaultFontName
-    Public Property NumberOfColumns As Integer Implements Interfaces.IDocPreferences.NumberOfColumns, IDocumentNotePreferences.NumberOfColumns
+    Public Property DefaultFontName As String
+    Public Property NumberOfColumns As Integer
     Public ColumnGutterRule As Boolean
     Public Property VerticalJustify As Boolean
-    Public Property HeaderIncludeVerseNumber As Boolean Implements Interfaces.IDocumentHeaderPreferences.HeaderIncludeVerseNumber, Interfaces.IDocPreferences.HeaderIncludeVerseNumber
-    Public Property HeaderPageNumberLocation As String Implements Interfaces.IDocumentHeaderPreferences.HeaderPageNumberLocation, Interfaces.IDocPreferences.HeaderPageNumberLocation
-    Public Property HeaderReferenceLocation As String Implements Interfaces.IDocumentHeaderPreferences.HeaderReferenceLocation, Interfaces.IDocPreferences.HeaderReferenceLocation
+    Public Property HeaderIncludeVerseNumber As Boolean
+    Public Property HeaderPageNumberLocation As String
+    Public Property HeaderReferenceLocation As String
     Public Property HeaderUserDefinedStyle As String
     Public ShowPageNumberFirstPage As Boolean
     Public Property FootnotesOnSeparateLines As Boolean Implements IDocumentNotePreferences.FootnotesOnSeparateLines
@@ -35,7 +35,7 @@ Public Class ClsDocPreferences
     Public EFnoteRenumberingOptions As NoteRenumberingOptions
     Public XrefRenumberingOptions As NoteRenumberingOptions
     Public Property MergeFnotesAndXrefs As Boolean Implements IDocumentNotePreferences.MergeFNotesAndXRefs
-    Public Property Diglot As Boolean Implements IDocumentNotePreferences.Diglot, Interfaces.IDocumentHeaderPreferences.Diglot, Interfaces.IDocPreferences.Diglot
+    Public Property Diglot As Boolean
     Private isSecondaryProjectPrefs As Boolean
     Private hasMetadata As Boolean = False
     Public DiglotSecondaryProjectName As String
@@ -67,12 +67,12 @@ Public Class ClsDocPreferences
     Public Property RequiresIDME As Boolean
     Public Property RTLPageBinding As Boolean
     Public ParagraphJustification As String
-    Public Property SpacingLetterBasic As Double Implements Interfaces.IDocPreferences.SpacingLetterBasic
+    Public Property SpacingLetterBasic As Double
     Public SpacingLetterSquash As Double
-    Public Property SpacingLetterStretch As Double Implements Interfaces.IDocPreferences.SpacingLetterStretch
-    Public Property SpacingWordBasic As Double Implements Interfaces.IDocPreferences.SpacingWordBasic
+    Public Property SpacingLetterStretch As Double
+    Public Property SpacingWordBasic As Double
     Public SpacingWordSquash As Double
-    Public Property SpacingWordStretch As Double Implements Interfaces.IDocPreferences.SpacingWordStretch
+    Public Property SpacingWordStretch As Double
     Private SpacingGlyphScaleBasic As Double
     Public SpacingGlyphScaleSquash As Double
     Public SpacingGlyphScaleStretch As Double
@@ -200,7 +200,7 @@ Public Class ClsDocPreferences
         GetDocumentPreferences(resetPreferences)
     End Sub
 
-    Private ReadOnly Property SecondaryDocPrefsInterface As Interfaces.IDocPreferences Implements Interfaces.IDocPreferences.SecondaryDocPrefs
+    Private ReadOnly Property SecondaryDocPrefsInterface As Interfaces.IDocPreferences
 
         Get
             Return Me.SecondaryDocPrefs
@@ -251,13 +251,13 @@ Public Class ClsDocPreferences
         End Get
     End Property
 
-    Public ReadOnly Property BookId As String Implements Interfaces.IDocPreferences.BookId
+    Public ReadOnly Property BookId As String
         Get
             Return IDUtilities.BookIdFromFileName(Me.M_DocName)
         End Get
     End Property
 
-    Public ReadOnly Property FooterContainsPageNumber As Boolean Implements Interfaces.IDocumentHeaderPreferences.FooterContainsPageNumber, Interfaces.IDocPreferences.FooterContainsPageNumber
+    Public ReadOnly Property FooterContainsPageNumber As Boolean
         Get
             Return FooterCenter.ContainsPageNumber() OrElse FooterInside.ContainsPageNumber() OrElse FooterOutside.ContainsPageNumber()
         End Get
@@ -290,7 +290,7 @@ Public Class ClsDocPreferences
     End Property
 
 
-    Public ReadOnly Property ShowingHeaderFooterVerses(ByVal isHeader As Boolean, ByVal pageSide As idPageSideOptions) As Boolean Implements Interfaces.IDocumentHeaderPreferences.ShowingHeaderFooterVerses, Interfaces.IDocPreferences.ShowingHeaderFooterVerses
+    Public ReadOnly Property ShowingHeaderFooterVerses(ByVal isHeader As Boolean, ByVal pageSide As idPageSideOptions) As Boolean
         Get
             If Not isHeader Then
                 Return FooterInside.ContainsVerseNumber() OrElse FooterCenter.ContainsVerseNumber() OrElse FooterOutside.ContainsVerseNumber()
@@ -437,31 +437,31 @@ Public Class ClsDocPreferences
         End Get
     End Property
 
-    Public ReadOnly Property DefaultFontSize As Double Implements Interfaces.IDocPreferences.DefaultFontSize
+    Public ReadOnly Property DefaultFontSize As Double
         Get
             Return UnitUtilities.ConvertUnits(m_DefaultFontSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
-    Public ReadOnly Property DefaultNoteFontSize As Double Implements IDocumentNotePreferences.DefaultNoteFontSize, Interfaces.IDocPreferences.DefaultNoteFontSize
+    Public ReadOnly Property DefaultNoteFontSize As Double
         Get
             Return UnitUtilities.ConvertUnits(m_DefaultNoteFontSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
-    Public ReadOnly Property NoteLineSize As Double Implements Interfaces.IDocPreferences.NoteLineSize
+    Public ReadOnly Property NoteLineSize As Double
         Get
             Return UnitUtilities.ConvertUnits(m_NoteLineSize, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
         End Get
     End Property
 
-    Public ReadOnly Property NoteFrameBottomInsetSpacingDefault As Boolean Implements Interfaces.IDocPreferences.NoteFrameBottomInsetSpacingDefault
+    Public ReadOnly Property NoteFrameBottomInsetSpacingDefault As Boolean
         Get
             Return m_NoteFrameBottomInsetSpacingDefault
         End Get
     End Property
 
-    Public ReadOnly Property NoteFrameBottomInsetSpacing As Double Implements Interfaces.IDocPreferences.NoteFrameBottomInsetSpacing
+    Public ReadOnly Property NoteFrameBottomInsetSpacing As Double
         Get
             ' Callers must check NoteFrameBottomInsetSpacingDefault first. While the default flag
             ' is set, no spacing value exists and this getter throws.
@@ -478,7 +478,7 @@ Public Class ClsDocPreferences
         End Get
     End Property
 
-    Public ReadOnly Property ColumnGutter As Double Implements Interfaces.IDocPreferences.ColumnGutter
+    Public ReadOnly Property ColumnGutter As Double
         Get
             Return UnitUtilities.ConvertUnits(m_ColumnGutter, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 1, m_IdDoc)
         End Get
@@ -594,7 +594,7 @@ Public Class ClsDocPreferences
         End Get
     End Property
 
-    Public ReadOnly Property Job As Job
+    Public ReadOnly Property Job As Job Implements Interfaces.IDocPreferences.Job
         Get
             Return m_Job
         End Get
@@ -610,7 +610,7 @@ Public Class ClsDocPreferences
 
 #Region "Spacing"
 
-    Public ReadOnly Property ImageToCaptionSpace As Double Implements IDocumentNotePreferences.ImageToCaptionSpace, Interfaces.IDocPreferences.ImageToCaptionSpace
+    Public ReadOnly Property ImageToCaptionSpace As Double Implements Interfaces.IDocPreferences.ImageToCaptionSpace
         Get
             ' A negative value marks a blank setting, and in that case the space is the default
             ' font's ascent height.
@@ -630,7 +630,7 @@ Public Class ClsDocPreferences
     ''' This is a convenience wrapper around Job.JobCreationPaVersion that also has a fallback mechanism.
     ''' Consider calling Job.JobCreationPaVersion directly.
     ''' </summary>
-    Public ReadOnly Property PACreationVersion As JobCreatedTypes Implements IDocumentNotePreferences.PACreationVersion, Interfaces.IDocPreferences.PACreationVersion
+    Public ReadOnly Property PACreationVersion As JobCreatedTypes
         Get
             Dim dataVersion As String = m_PADataVersion
             ' Zero means the creation version has not been worked out yet. Once it is set, later
@@ -1307,7 +1307,7 @@ Public Class ClsDocPreferences
         End Set
     End Property
     Private m_DefaultHeader As String
-    Public Property DefaultHeader() As String Implements IDocumentNotePreferences.DefaultHeader, Interfaces.IDocPreferences.DefaultHeader
+    Public Property DefaultHeader() As String
         Get
             Return m_DefaultHeader
         End Get
@@ -1317,10 +1317,10 @@ Public Class ClsDocPreferences
         End Set
     End Property
 
-    Public Function BookNameInfo(ByVal code As String) As DocBookNameInfo Implements Interfaces.IDocPreferences.BookNameInfo
+    Public Function BookNameInfo(ByVal code As String) As DocBookNameInfo
         ' Returns Nothing when no book names were unpacked from the metadata.
         If m_DocBookNameInfos.Count > 0 Then
-            Return m_DocBookNameInfos.BookNameInfo(code, Me.Job)
+            Return m_DocBookNameInfos.BookNameInfo(code)
         Else
             Return Nothing
         End If
@@ -1353,7 +1353,7 @@ Public Class ClsDocPreferences
         End Set
     End Property
 
-    Public Property RequiredIDVersion() As String Implements IDocumentNotePreferences.RequiredIDVersion, Interfaces.IDocPreferences.RequiredIDVersion
+    Public Property RequiredIDVersion() As String
         Get
             Return (m_IDVersion)
         End Get
@@ -1364,7 +1364,7 @@ Public Class ClsDocPreferences
     End Property
 
     Private m_HeaderConsecutiveSeparator As String
-    Public Property HeaderConsecutiveSeparator() As String Implements Interfaces.IDocumentHeaderPreferences.HeaderConsecutiveSeparator, Interfaces.IDocPreferences.HeaderConsecutiveSeparator
+    Public Property HeaderConsecutiveSeparator() As String Implements Interfaces.IDocumentHeaderPreferences.HeaderConsecutiveSeparator
         Get
             Return m_HeaderConsecutiveSeparator
         End Get
@@ -1374,7 +1374,7 @@ Public Class ClsDocPreferences
         End Set
     End Property
 
-    Public Property HeaderNonConsecutiveSeparator() As String Implements Interfaces.IDocumentHeaderPreferences.HeaderNonConsecutiveSeparator, Interfaces.IDocPreferences.HeaderNonConsecutiveSeparator
+    Public Property HeaderNonConsecutiveSeparator() As String Implements Interfaces.IDocumentHeaderPreferences.HeaderNonConsecutiveSeparator
     ''' <summary>
     ''' Blank falls back to HeaderNonConsecutiveSeparator when preferences are read.
     ''' </summary>
@@ -1392,7 +1392,7 @@ Public Class ClsDocPreferences
         End Set
     End Property
 
-    Public Property PageNumberScriptName() As String Implements IDocumentNotePreferences.PageNumberScriptName, Interfaces.IDocPreferences.PageNumberScriptName
+    Public Property PageNumberScriptName() As String
         Get
             Return m_PageNumberScriptName
         End Get
@@ -1402,7 +1402,7 @@ Public Class ClsDocPreferences
         End Set
     End Property
 
-    Public Property ChapterNumberScriptName() As String Implements IDocumentNotePreferences.ChapterNumberScriptName, Interfaces.IDocPreferences.ChapterNumberScriptName
+    Public Property ChapterNumberScriptName() As String
         Get
             Return m_ChapterNumberScriptName
         End Get
@@ -1431,7 +1431,7 @@ Public Class ClsDocPreferences
     Private m_FooterInside As Headers.HeaderContentsOptions
     Private m_FooterCenter As Headers.HeaderContentsOptions
     Private m_FooterOutside As Headers.HeaderContentsOptions
-    Public Property HeaderOutsideLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderOutsideLP
+    Public Property HeaderOutsideLP As Headers.HeaderContentsOptions
         Get
             Return m_HeaderOutsideLP
         End Get
@@ -1440,7 +1440,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtHeaderOutsideLP, Value.GetINICodes())
         End Set
     End Property
-    Public Property HeaderCenterLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderCenterLP
+    Public Property HeaderCenterLP As Headers.HeaderContentsOptions
         Get
             Return m_HeaderCenterLP
         End Get
@@ -1449,7 +1449,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtHeaderCenterLP, Value.GetINICodes())
         End Set
     End Property
-    Public Property HeaderInsideLP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderInsideLP
+    Public Property HeaderInsideLP As Headers.HeaderContentsOptions
         Get
             Return m_HeaderInsideLP
         End Get
@@ -1458,7 +1458,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtHeaderInsideLP, Value.GetINICodes())
         End Set
     End Property
-    Public Property HeaderOutsideRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderOutsideRP
+    Public Property HeaderOutsideRP As Headers.HeaderContentsOptions
         Get
             Return m_HeaderOutsideRP
         End Get
@@ -1467,7 +1467,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtHeaderOutsideRP, Value.GetINICodes())
         End Set
     End Property
-    Public Property HeaderCenterRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderCenterRP
+    Public Property HeaderCenterRP As Headers.HeaderContentsOptions
         Get
             Return m_HeaderCenterRP
         End Get
@@ -1476,7 +1476,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtHeaderCenterRP, Value.GetINICodes())
         End Set
     End Property
-    Public Property HeaderInsideRP As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.HeaderInsideRP
+    Public Property HeaderInsideRP As Headers.HeaderContentsOptions
         Get
             Return m_HeaderInsideRP
         End Get
@@ -1485,7 +1485,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtHeaderInsideRP, Value.GetINICodes())
         End Set
     End Property
-    Public Property FooterOutside As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterOutside
+    Public Property FooterOutside As Headers.HeaderContentsOptions
         Get
             Return m_FooterOutside
         End Get
@@ -1494,7 +1494,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtFooterOutside, Value.GetINICodes())
         End Set
     End Property
-    Public Property FooterCenter As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterCenter
+    Public Property FooterCenter As Headers.HeaderContentsOptions
         Get
             Return m_FooterCenter
         End Get
@@ -1503,7 +1503,7 @@ Public Class ClsDocPreferences
             SetString(MtData.mtFooterCenter, Value.GetINICodes())
         End Set
     End Property
-    Public Property FooterInside As Headers.HeaderContentsOptions Implements Interfaces.IDocumentHeaderPreferences.FooterInside
+    Public Property FooterInside As Headers.HeaderContentsOptions
         Get
             Return m_FooterInside
         End Get
@@ -1549,11 +1549,11 @@ Public Class ClsDocPreferences
     End Property
 
     Public Function BreakingChangeValue(ByVal breakingChange As BreakingChangesEnum) As Boolean Implements Interfaces.IDocPreferences.BreakingChangeValue
-        Return breakingChanges.GetValue(breakingChange)
+        Return breakingChanges(breakingChange)
     End Function
 
     Private m_MarginalAnchoredVerses As Boolean
-    Public Property MarginalAnchoredVerses As Boolean Implements IDocumentNotePreferences.MarginalAnchoredVerses
+    Public Property MarginalAnchoredVerses As Boolean
         Get
             Return m_MarginalAnchoredVerses
         End Get
@@ -1577,7 +1577,7 @@ Public Class ClsDocPreferences
     ''' When single-chapter numbers are not hidden, this is always True. Otherwise a chapter number
     ''' is shown only when the book has more than one chapter in the project's versification.
     ''' </summary>
-    Public Function ShowSingleChapterNumber(ByVal id As String) As Boolean Implements Interfaces.IDocumentHeaderPreferences.ShowSingleChapterNumber, Interfaces.IDocPreferences.ShowSingleChapterNumber, IDocumentNotePreferences.ShowSingleChapterNumber
+    Public Function ShowSingleChapterNumber(ByVal id As String) As Boolean Implements Interfaces.IDocumentHeaderPreferences.ShowSingleChapterNumber
         If Not m_SingleChapterBookHideChapterNumber Then
             Return True
         End If
@@ -1645,6 +1645,13 @@ Public Class ClsDocPreferences
     End Enum
 
     Private m_PADocPreferences As PADocPreferences
+
+    ''' <summary>A CJK grid job (the program's preferences decide it; they throw when InDesign is not the CJK one).</summary>
+    Public ReadOnly Property IsCJKJob As Boolean
+        Get
+            Return CType(Me, PADocPreferences).IsCJKJob
+        End Get
+    End Property
 
     ''' <summary>
     ''' The program's members that work on a document's preferences take them as PADocPreferences:

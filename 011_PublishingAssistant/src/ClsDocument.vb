@@ -42,6 +42,15 @@ Public Class ClsDocument
 
 	Public Property DocInterface As Interfaces.IDocInterface
 
+	Private m_PADoc As PublishingAssistant.Documents.PADocument
+	''' <summary>The program's document for the same InDesign document (where the program's members take a PADocument).</summary>
+	Public ReadOnly Property PADoc As PublishingAssistant.Documents.PADocument
+		Get
+			If m_PADoc Is Nothing OrElse m_PADoc.IDDoc IsNot IdDoc Then m_PADoc = PublishingAssistant.Documents.PADocument.CreatePADocument(mJob, Nothing, IdDoc)
+			Return m_PADoc
+		End Get
+	End Property
+
 	Private ReadOnly Property IDocPrefs As Interfaces.IDocPreferences Implements Interfaces.IDocument.DocPrefs
 		Get
 			Return DocPrefs
@@ -418,7 +427,7 @@ Public Class ClsDocument
 		CheckMeasurementUnits()
 		SetupDefaultFontStyle()
 
-		book.Add(Me)
+		book.Add(PADoc)
 		' For digt books and study bibles the page numbers don't seem to consistently update at the alt layer
         ' for pages 1, 2 and the final layout page.
         ' I suspect this is a time delay - ID needs to update the numbers and after 1.5 seconds it hadn't.

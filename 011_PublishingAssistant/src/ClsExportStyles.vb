@@ -121,12 +121,12 @@ Public Class ClsExportStyles
     ''' chapter 1 verse 1. Log messages from generation are gathered between Init and Result. On
     ''' failure a message is shown, but the stylesheet is still returned.
     ''' </summary>
-    Private Function GetJobStyles(docName As String) As InDStylesheet4
+    Private Function GetJobStyles(docName As String) As PrimaryInDesignStylesheet
         Dim curSpecs = m_Job.JobSpecs.GetSavedSpecs()
         curSpecs("ppIdNumericalVersion") = PAGlobal.IDVersion.FullReleaseNumber
         Dim scrText = m_Scr.GetText(New VerseRef(m_DocPrefs.GuessBookNum, 1, 1), False, True)
         PALog.Init()
-        Dim IDStyleSheet = InDStylesheet4.CreateInDesignStylesheet(curSpecs, scrText, PAUtilities.GetSectionPrefix(docName), False)
+        Dim IDStyleSheet = PrimaryInDesignStylesheet.CreateInDesignStylesheet(curSpecs, scrText, PAUtilities.GetSectionPrefix(docName), False, docName)
         Dim result As Tuple(Of Boolean, String, String) = PALog.Result()
         If Not result.Item1 Then UI.TestableMessageBox(result.Item2, result.Item3, Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
         Return IDStyleSheet
@@ -183,7 +183,7 @@ Public Class ClsExportStyles
         Return True
     End Function
 
-    Private Shared Function ParseStylesheet(styleSheet As InDStylesheet4) As List(Of ExportStyle)
+    Private Shared Function ParseStylesheet(styleSheet As PrimaryInDesignStylesheet) As List(Of ExportStyle)
         ' Character styles come first, then paragraph styles. Unlike the file parser, repeated
         ' keys are not filtered out.
         Dim col = New List(Of ExportStyle)

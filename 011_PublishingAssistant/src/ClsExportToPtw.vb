@@ -38,7 +38,7 @@ Public Class ClsExportToPtw
 		End If
 
 		'Tagged Text import
-		If Not Common.CheckAndGetActiveDocumentLocation(doc, book, job) OrElse Not job.CreateUSFMFromTaggedText(allPreferences) Then
+		If Not Common.CheckAndGetActiveDocumentLocation(doc, book, job) OrElse Not job.CreateUSFMFromTaggedText(allPreferences.ToDictionary(Function(p) p.Key, Function(p) p.Value.AllKeys.ToDictionary(Function(k) k, Function(k) p.Value(k))), job.ScrText) Then
 			MsgBox(Localizer.Str("Problem converting InDesign Tagged text to USFM", "", "", ""))
 			Exit Sub
 		End If
@@ -86,7 +86,7 @@ Public Class ClsExportToPtw
 				If IO.File.Exists(fname) OrElse ScrTextCollection.IsPresent(newName, False) Then Continue Do
 				Exit Do
 			Loop
-			Dim newNameForm As New ProjectNameForm(job.ScrText.Settings.FullName & "-" & code, newName, job.ScrText.Settings.GetSetting("Copyright", ""), False, True)
+			Dim newNameForm As New PublishingAssistant.PAForms.ProjectNameForm(job.ScrText.Settings.FullName & "-" & code, newName, job.ScrText.Settings.GetSetting("Copyright", ""), False, True)
 			If newNameForm.ShowDialog = DialogResult.OK Then
 				newName = newNameForm.ShortName
 				newFullName = newNameForm.FullName

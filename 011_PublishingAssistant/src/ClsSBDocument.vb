@@ -677,7 +677,7 @@ Public Class ClsSBDocument
             If IsNothing(docOs) Then
                 ' m_SBPageDefs is already loaded here, because SBPageDefs was read to produce
                 ' frameDefs.
-                CreateNewSBFrameObjectStyle(frDef.SbfName, m_CommonDoc.IdDoc, False, Nothing, m_SBPageDefs.FrameDefs, m_CommonDoc.DocPrefs)
+                CreateNewSBFrameObjectStyle(frDef.SbfName, m_CommonDoc.IdDoc, False, m_SBPageDefs.FrameDefs, m_CommonDoc.DocPrefs)
             Else
                 Dim tfpChanged As Boolean = False
 
@@ -798,14 +798,14 @@ Public Class ClsSBDocument
                             ' A graphic is matched to a figure when its label is "fig" plus the
                             ' figure's LinkID, the same form used for non-sb keys in
                             ' GatherFigsInFile.
-                            If ("fig" & .FigureItem.LinkID) = IDO.Label(gImg) Then
+                            If ("fig" & FigureOf(pair.Value).LinkID) = IDO.Label(gImg) Then
                                 Dim rec As InDesign.Rectangle = TryCast(IDO.Parent(gImg), InDesign.Rectangle)
 
                                 If Not IsNothing(rec) Then
                                     Dim imageGroup As InDesign.Group = TryCast(rec.Parent, InDesign.Group)
 
                                     If Not IsNothing(imageGroup) Then
-                                        Dim pbName As String = .FigureItem.ParatextFileName
+                                        Dim pbName As String = FigureOf(pair.Value).ParatextFileName
 
                                         ' Keeps only the text after the last backslash, so
                                         ' "dir\a.jpg" gives "a.jpg". Without a backslash, the name
@@ -972,12 +972,18 @@ Public Class ClsSBDocument
         newAsset.KeySet(figGroup.Name)
         newAsset.TypeSet(IDExtensionsForSBAssets.AssetTypes.Fig)
         newAsset.ReferenceSet(mii.HiddenChapText)
-        newAsset.IdentifyingTextSet(mii.FigureItem.Caption)
+        newAsset.IdentifyingTextSet(FigureOf(mii).Caption)
         Dim refList() As String = mii.HiddenChapText.Split("|"c)
 
         ' Same naming rule as for sidebars: "3|16|X" gives "fig [3:16]".
         If refList.GetLength(0) > 0 Then newAsset.Name = "fig [" & refList(0) & ":" & refList(1) & "]"
     End Sub
+
+    ''' <summary>The Figure of a figure item this document made (Nothing for other items).</summary>
+    Public Shared Function FigureOf(mii As ManualInsertionItem) As Figure
+        Dim item As SBManualInsertionItem = TryCast(mii, SBManualInsertionItem)
+        Return If(item Is Nothing, Nothing, item.FigureItem)
+    End Function
 
     Public Function CreateManualInsertionItemsCollection() As SortedDictionary(Of String, ManualInsertionItem)
         Dim result As New SortedDictionary(Of String, ManualInsertionItem)
@@ -1019,7 +1025,7 @@ Public Class ClsSBDocument
                 lastReference = "0|0|" + m_CommonDoc.DocPrefs.BookId
             End If
 
-            mii.ParseRef(lastReference, m_CommonDoc.ScrText.Settings.Versification, m_CommonDoc.DocName)
+            mii.ParseRef(lastReference, m_CommonDoc.ScrText.Settings.Versification)
             ' Keys are compared as strings. Reference order holds only while BBBCCCVVV values have
             ' the same number of digits. At the same reference, "Figure" keys sort before
             ' "Sidebar" keys whatever the insertion order.
@@ -1037,7 +1043,7 @@ Public Class ClsSBDocument
         For Each dic As Dictionary(Of String, Figure) In New List(Of Dictionary(Of String, Figure)) From {bodyFigures, efFigs, sbFigs}
 
             For Each pair As KeyValuePair(Of String, Figure) In dic
-                Dim mii As ManualInsertionItem = New ManualInsertionItem()
+                Dim mii As New SBManualInsertionItem()
 
                 mii.FigureItem = pair.Value
                 mii.ItemType = ManualInsertionItem.ManualInsertionItemType.Illustration
@@ -1055,7 +1061,7 @@ Public Class ClsSBDocument
                         ' catch.
                         Dim refVal As String = mii.FigureItem.Reference.Replace(m_CommonDoc.ScrText.Settings.ChapterVerseSeparator, "|") & "|" & Paratext.Data.CanonX.BookIdToName(m_CommonDoc.DocName.Substring(2, 3))
 
-                        mii.ParseRef(refVal, m_CommonDoc.ScrText.Settings.Versification, m_CommonDoc.DocName)
+                        mii.ParseRef(refVal, m_CommonDoc.ScrText.Settings.Versification)
                     Catch FE As FormatException
                         ErrorUtils.LogException(FE)
                         Dim eMsg As String = String.Format("Could not parse the figure reference: ""{0}"". Make sure that the marker and reference checks are clean.", mii.FigureItem.Reference)
@@ -1063,9 +1069,12 @@ Public Class ClsSBDocument
                         Throw New InvalidPADataException(eMsg, locMsg)
                     End Try
                 Else
-                    Dim lastRef As String = ReferenceUtilities.GetPreviousReference(mii.FigureItem.FigTextObject, hiddenChapMarkers)
+                    ' The hidden chapter marker before the figure's text (the first one when none is before it).
+                    Dim figIndex As Integer = mii.FigureItem.FigTextObject.Index
+                    Dim marker As TextMetadata = If(hiddenChapMarkers.LastOrDefault(Function(h) h.StartOffset.Index < figIndex), hiddenChapMarkers.FirstOrDefault())
+                    Dim lastRef As String = If(marker Is Nothing, "", marker.Data)
 
-                    mii.ParseRef(lastRef, m_CommonDoc.ScrText.Settings.Versification, m_CommonDoc.DocName)
+                    mii.ParseRef(lastRef, m_CommonDoc.ScrText.Settings.Versification)
                 End If
 
                 Dim sortKey As String = mii.BBBCCCVVV.ToString() & mii.ItemType.ToString()
@@ -1729,5 +1738,14 @@ Public Class ClsSBDocument
         Return retVal
     End Function
 
+End Class
+
+''' <summary>
+''' A manual insertion item of the VB study Bible document: the program's item with the VB
+''' document's Figure (its text object gives the frame the image is sized for).
+''' </summary>
+Public Class SBManualInsertionItem
+    Inherits ManualInsertionItem
+    Public FigureItem As Figure
 End Class
 End Namespace

@@ -625,7 +625,7 @@ Namespace PublishingAssistant
                                 ' or has them switched off. User changes to an existing style are
                                 ' kept.
                                 If imageObjStyle Is Nothing OrElse imageObjStyle.EnableAnchoredObjectOptions = False Then
-                                    If imageObjStyle Is Nothing Then imageObjStyle = SBUtilities.CreateNewSBFrameObjectStyle(imageObjStyleName, m_IdDoc, True, m_Tf, Nothing, m_DocPrefs)
+                                    If imageObjStyle Is Nothing Then imageObjStyle = SBUtilities.CreateNewSBFrameObjectStyle(imageObjStyleName, m_IdDoc, True, Nothing, m_DocPrefs)
                                     With imageObjStyle.AnchoredObjectSettings
                                         Select Case cat.CategoryImageType
                                             Case SBCategoryImageTypes.Inline
@@ -680,7 +680,7 @@ Namespace PublishingAssistant
                                 newOs.Name = frameStyleName
                                 toApply = newOs
                             Else
-                                toApply = SBUtilities.CreateNewSBFrameObjectStyle(frameStyleName, m_IdDoc, True, m_Tf, Nothing, m_DocPrefs)
+                                toApply = SBUtilities.CreateNewSBFrameObjectStyle(frameStyleName, m_IdDoc, True, Nothing, m_DocPrefs)
                             End If
                         End If
 
@@ -758,7 +758,7 @@ Namespace PublishingAssistant
             If Name <> "body" Then
                 If m_Tf.Overflows Then Return False
             End If
-            Return m_TextFrame.BalanceCols()
+            Return m_TextFrame.BalanceCols(New OperationOptions())
         End Function
 
         Private Function AdjustGlueToFrame(ByVal inlineNotes As List(Of NoteInfo),
@@ -1755,7 +1755,6 @@ Namespace PublishingAssistant
                 m_ObjectStyle = SBUtilities.CreateNewSBFrameObjectStyle(objStyleName, _
                                                                         m_IdDoc, _
                                                                         False, _
-                                                                        Nothing, _
                                                                         frameProperties, _
                                                                         m_DocPrefs)
 
@@ -2772,31 +2771,9 @@ Namespace PublishingAssistant
         End Function
 
         Private Function ProcessPythonNoteProcessingFile(ByVal noteText As String) As String
-            ' The Static value belongs to this frame object. The previous page's last note is
-            ' looked up only once, on the first call.
-            Static lastPageNote As String = Nothing
-            If lastPageNote Is Nothing AndAlso m_Pg.Name <> m_IdDoc.Pages.IDFirst().Name Then
-                Dim pg As Page = m_IdDoc.Pages.IDPrevious(m_Pg)
-                ' Earlier pages are searched back to the first page for the nearest non-empty
-                ' frame of the same name. If there is none, the result is "".
-                Do
-                    Dim lastPg As New ClsSBPage
-                    lastPg.InitSbClass(m_IdDoc, pg, m_DocPrefs, ParentSbPage.M_SBPageDefs, m_AdjProps, m_Scr, ParentSbPage.M_ParentSbDoc, ParentSbPage.M_CommonDoc, True, False)
-                    Dim sbf As ClsSBFrame = lastPg.GetSBFrame(Name)
-                    If Not sbf.IsEmpty() Then
-                        lastPageNote = sbf.GetLastNoteAsTaggedText()
-                        Exit Do
-                    End If
-                    If lastPg.Page.Name = m_IdDoc.Pages.IDFirst().Name Then
-                        lastPageNote = ""
-                        Exit Do
-                    End If
-
-                    pg = m_IdDoc.Pages.IDPrevious(pg)
-                Loop
-            End If
-
-            Return pythonNoteProcessor.Process(noteText, lastPageNote)
+            ' The program's processor keeps each page's bookkeeping itself and hands the previous
+            ' page's to the script (it took the place of the previous page's last note).
+            Return pythonNoteProcessor.Process(noteText, m_Pg, m_DocPrefs)
         End Function
 
         Public Overrides Function ToString() As String

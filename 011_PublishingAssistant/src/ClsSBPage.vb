@@ -159,7 +159,7 @@ Public Class ClsSBPage
 
     Public Function AddFigToPage(ByVal mii As ManualInsertionItem) As Group
         Dim img As Object = Nothing
-        Dim fig As Figure = mii.FigureItem
+        Dim fig As Figure = ClsSBDocument.FigureOf(mii)
         If IsNothing(fig.FilePath) Then
             MsgBox(String.Format(Localizer.Str("Missing image file {0}."), fig.ParatextFileName), MsgBoxStyle.Critical)
             Return Nothing
@@ -245,7 +245,7 @@ Public Class ClsSBPage
     ''' <summary>
     ''' This matches SbfName case-insensitively and returns Nothing when no definition matches.
     ''' </summary>
-    Default Public ReadOnly Property FrameDef(ByVal name As String) As SBFrameProperties Implements Interfaces.ISBPage.FrameDef
+    Default Public ReadOnly Property FrameDef(ByVal name As String) As SBFrameProperties Implements Interfaces.ISBPage.Item
         Get
             For Each de As SBFrameProperties In M_SBPageDefs.FrameDefs.Values
                 If de.SbfName.Equals(name, StringComparison.OrdinalIgnoreCase) Then Return de
@@ -798,7 +798,7 @@ Public Class ClsSBPage
         'See if any hidden chapters are on this page
         If M_ParentSbDoc(False) Is Nothing AndAlso M_ParentSbDoc.UsedItemsLibrary(False) Is Nothing Then Return False
         Dim HiddenChaptersInBody As New List(Of String)
-        M_CommonDoc.Gatherer1.GatherHiddenChaptersInFrame(HiddenChaptersInBody, BodyFrame, True)
+        M_CommonDoc.Gatherer1.GatherHiddenChaptersInFrame(HiddenChaptersInBody, BodyFrame, True, m_DocPrefs)
         If HiddenChaptersInBody.Count > 0 Then
             Dim bodyHiddenChapter As HiddenChapter = New HiddenChapter(HiddenChaptersInBody.Last.ToString, BodyFrame.ParentPage.Name)
 
@@ -807,7 +807,7 @@ Public Class ClsSBPage
                 Dim pa As Asset = DirectCast(rv, Asset)
                 Dim rf As VerseRef
                 Try
-                    rf = ReferenceUtilities.HiddenChapterToVerseRef(pa.ReferenceGet, M_CommonDoc.ScrText.Settings.Versification, M_CommonDoc.DocName)
+                    rf = ReferenceUtilities.HiddenChapterToVerseRef(pa.ReferenceGet, M_CommonDoc.ScrText.Settings.Versification)
                 Catch ex As InvalidPADataException
                     Dim name = pa.Name
                     Dim description = pa.Description
@@ -1100,8 +1100,8 @@ Public Class ClsSBPage
     Private Sub PageHeaderFooterStrings(ByRef headerString As String, ByRef footerString As String)
         Dim bodyFrameList As New List(Of IDTextFrame)
         bodyFrameList.Add(BodyFrame)
-        headerString = M_CommonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(True, m_Pg, bodyFrameList, Nothing, m_DocPrefs)
-        footerString = M_CommonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(False, m_Pg, bodyFrameList, Nothing, m_DocPrefs)
+        headerString = M_CommonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(True, m_Pg, bodyFrameList, Nothing, m_DocPrefs, New OperationOptions())
+        footerString = M_CommonDoc.Gatherer1.CalculateHeaderFooterDataForFrames(False, m_Pg, bodyFrameList, Nothing, m_DocPrefs, New OperationOptions())
         Dim firstPage As Boolean = m_Pg.Name = m_IdDoc.Pages.IDFirst.Name
 
         If firstPage Then

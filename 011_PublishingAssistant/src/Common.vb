@@ -1198,9 +1198,9 @@ Public Module Common
         Dim result As DialogResult
         ' job is Nothing when no document is open, and the form is opened without a job.
         Using JobSpecificationForm As New FrmJobSpecifications(job, loc)
-            UI.uiJobSpecifications = JobSpecificationForm
+            UI.JobSpecificationsHook = JobSpecificationForm
             result = JobSpecificationForm.ShowDialog()
-            UI.uiJobSpecifications = Nothing
+            UI.JobSpecificationsHook = Nothing
         End Using
 
         If IsNothing(job) = False Then
@@ -1898,9 +1898,9 @@ Public Module Common
         End If
 
         Dim backupForm As New FrmBackupJob(book, doc, job)
-        UI.uiBackupJob = backupForm
+        UI.BackupJobHook = backupForm
         backupForm.ShowDialog()
-        UI.uiBackupJob = Nothing
+        UI.BackupJobHook = Nothing
         backupForm.Close()
         Cursor.Current = Cursors.Default
     End Sub

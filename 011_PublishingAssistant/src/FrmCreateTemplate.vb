@@ -85,7 +85,7 @@ Namespace PublishingAssistant
 
             EnableDisableContinueButton()
             ' The form is registered while open and unregistered in FormClosing.
-            UI.uiCreateTemplate = Me
+            UI.CreateTemplateHook = Me
 
         End Sub
 
@@ -210,7 +210,7 @@ Namespace PublishingAssistant
         End Sub
 
         Private Sub FrmCreateTemplate_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-            UI.uiCreateTemplate = Nothing
+            UI.CreateTemplateHook = Nothing
         End Sub
     End Class
 End Namespace

@@ -346,11 +346,11 @@ Partial Public Class FrmPublishingAssistant
             ' A PAException reports itself to the user, while any other exception goes to the
             ' error reporter. Both then relaunch the main form.
             ex.ReportToUser()
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
 
         Catch ex As Exception
             ErrorReporter.Default.ReportException(ex)
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         End Try
     End Sub
 
@@ -449,10 +449,10 @@ Partial Public Class FrmPublishingAssistant
             Common.ShowHelpOnMeasurementUnits()
         Catch ex As PAException
             ex.ReportToUser()
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         Catch ex As Exception
             ErrorReporter.Default.ReportException(ex)
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         End Try
 
     End Sub
@@ -550,10 +550,10 @@ Partial Public Class FrmPublishingAssistant
             End If
         Catch ex As PAException
             ex.ReportToUser()
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         Catch ex As Exception
             ErrorReporter.Default.ReportException(ex)
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         End Try
     End Sub
 
@@ -652,11 +652,11 @@ Partial Public Class FrmPublishingAssistant
     Private Shared Sub DeleteJobsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteJobsToolStripMenuItem.Click
         PublishingAssistant.FontCatalog.JustIdling = False
         Dim frmDeleteJob As New FrmDeleteJob("", Nothing)
-        ' UI.uiDeleteJob points at the dialog only while it is open and is cleared before the form
+        ' UI.DeleteJobHook points at the dialog only while it is open and is cleared before the form
         ' is disposed.
-        UI.uiDeleteJob = frmDeleteJob
+        UI.DeleteJobHook = frmDeleteJob
         frmDeleteJob.ShowDialog()
-        UI.uiDeleteJob = Nothing
+        UI.DeleteJobHook = Nothing
         frmDeleteJob.Dispose()
         PublishingAssistant.FontCatalog.JustIdling = True
     End Sub

@@ -121,21 +121,21 @@ Partial Public Class FrmPublishingAssistant
             taskCompletedSuccessfully = True
         Catch ex As PAException
             ex.ReportToUser()
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         Catch ex As COMException
             ' COM error codes 11274 and 774 are both reported as a locked InDesign object. Every
             ' other COM error goes to the generic error reporter.
             If ex.ErrorCode = 11274 OrElse ex.ErrorCode = 774 Then ' Object is locked
                 Call (New InvalidPADataException("This operation failed because an InDesign object is locked. Unlock it and try the operation again.", Localizer.Str("This operation failed because an InDesign object is locked. Unlock it and try the operation again."))).ReportToUser()
-                CleanupAndRelaunchMainForm()
+                CleanupAndRelaunchMainForm(New OperationOptions())
             Else
                 ErrorReporter.Default.ReportException(ex)
-                CleanupAndRelaunchMainForm()
+                CleanupAndRelaunchMainForm(New OperationOptions())
             End If
         Catch ex As Exception
             ' Report exception but don't abort processing.
             ErrorReporter.Default.ReportException(ex)
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         Finally
             ' The user name is always restored here, whether the action succeeded or failed, so
             ' edits after the tool are attributed to the registered user again.
@@ -170,11 +170,11 @@ Partial Public Class FrmPublishingAssistant
             FinalizeTask()
         Catch ex As PAException
             ex.ReportToUser()
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         Catch ex As Exception
             ' Report exception but don't abort processing.
             ErrorReporter.Default.ReportException(ex)
-            CleanupAndRelaunchMainForm()
+            CleanupAndRelaunchMainForm(New OperationOptions())
         End Try
     End Sub
 

@@ -88,7 +88,7 @@ Public Class FrmFrameDefinitions
     Private Sub GetAndCacheParatextCategoryValues()
         availableOptionsCache.Clear()
         ' Read once from the constructor; switching frames reuses these caches.
-        Dim categories = ParatextUtilities.CurrentCategories()
+        Dim categories = ParatextUtilities.CurrentCategories(Paratext.Data.ScrTextCollection.Get(PAGlobal.CurrentProjectName), Nothing)
         availableOptionsCache.AddRange(TuplesToNoteConfiguration(categories))
         availableSfmCache = ParatextUtilities.GetSBNoteMarkersFromScanResults(categories)
     End Sub
@@ -186,7 +186,7 @@ Public Class FrmFrameDefinitions
         ComboBoxGluePosition.Items.Clear()
         ComboBoxGlueFrame.Items.Clear()
 
-        For Each frameItem As SBGrowToFrameItem In frameProperties.GrowToFrames()
+        For Each frameItem As SBGrowToFrameItem In frameProperties.GrowToFrames
             ListBoxGrowFrames.Items.Add(CreateStringFromGrowFrameItem(frameItem))
         Next
 

@@ -515,8 +515,8 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
             Return False
         End If
         GatherVersePointsOnPage()
-        Dim primVCs As List(Of VersePoint)
-        Dim secVCs As List(Of VersePoint)
+        Dim primVCs As List(Of DGVersePoint)
+        Dim secVCs As List(Of DGVersePoint)
         If (BothColsHaveCenteredChapters()) Then
             primVCs = FindChapterParaStyle(m_BodyFrame_Primary, m_VersePoints_Primary, "c")
             secVCs = FindChapterParaStyle(m_BodyFrame_Secondary, m_VersePoints_Secondary, "c_Diglot")
@@ -545,8 +545,8 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
             Return False
         End If
         GatherVersePointsOnPage()
-        Dim vpPrim As List(Of VersePoint) = FindVerseParas(m_VersePoints_Primary)
-        Dim vpSec As List(Of VersePoint) = FindVerseParas(m_VersePoints_Secondary)
+        Dim vpPrim As List(Of DGVersePoint) = FindVerseParas(m_VersePoints_Primary)
+        Dim vpSec As List(Of DGVersePoint) = FindVerseParas(m_VersePoints_Secondary)
         MatchCommonVerseParas(vpPrim, vpSec)
         ' The counts are compared after MatchCommonVerseParas has run on both lists.
         If vpPrim.Count = 0 OrElse vpSec.Count = 0 Then

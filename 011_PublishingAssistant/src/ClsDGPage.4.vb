@@ -23,8 +23,8 @@ Partial Public Class ClsDGPage
 
         GatherVersePointsOnPage()
 
-        Dim PrimaryChaptersOnPage As List(Of VersePoint)
-        Dim SecondaryChaptersOnPage As List(Of VersePoint)
+        Dim PrimaryChaptersOnPage As List(Of DGVersePoint)
+        Dim SecondaryChaptersOnPage As List(Of DGVersePoint)
         ' Centered chapter headings use style "c" in the primary column and "c_Diglot" in the
         ' secondary one. Otherwise chapter numbers are found by character style.
         If BothColsHaveCenteredChapters() Then
@@ -124,7 +124,7 @@ Partial Public Class ClsDGPage
     ''' <summary>
     ''' Shortens the frame holding the chapter start so the chapter flows to the next frame.
     ''' </summary>
-    Private Sub PushChapToNextPage(vpt As VersePoint)
+    Private Sub PushChapToNextPage(vpt As DGVersePoint)
         Dim tf As IDTextFrame = IDUtilities.MyParentTextFrame(vpt.HiddenText)
 
         If IsNothing(tf) Then Exit Sub
@@ -166,8 +166,8 @@ Partial Public Class ClsDGPage
 
         GatherVersePointsOnPage()
 
-        Dim primaries As List(Of VersePoint) = FindVerseParas(m_VersePoints_Primary)
-        Dim secondaries As List(Of VersePoint) = FindVerseParas(m_VersePoints_Secondary)
+        Dim primaries As List(Of DGVersePoint) = FindVerseParas(m_VersePoints_Primary)
+        Dim secondaries As List(Of DGVersePoint) = FindVerseParas(m_VersePoints_Secondary)
         MatchCommonVerseParas(primaries, secondaries)
 
 
@@ -250,7 +250,7 @@ Partial Public Class ClsDGPage
     ''' Trims both lists so that item r of each refers to the same chapter and verse, in the same
     ''' order and with equal length. Items are only removed, never reordered.
     ''' </summary>
-    Private Sub MatchCommonVerseParas(dgPrimaryParas As List(Of VersePoint), dgSecondaryParas As List(Of VersePoint))
+    Private Sub MatchCommonVerseParas(dgPrimaryParas As List(Of DGVersePoint), dgSecondaryParas As List(Of DGVersePoint))
         'remove extra paras from both primary and secondary lists until corresponding chapter:verse tsr pairs face each other
         'remove extra from end:
         Dim found As Boolean

@@ -17,13 +17,13 @@ Partial Public Class ClsDGPage
     ''' Finds the VersePoint in a text frame
     ''' <param name="tf">the text frame to search</param>
     ''' <param name="paraStyle">the paragraph style being searched for</param>
-    Private Function findChapterParaStyle(ByVal tf As IDTextFrame,ByVal versePoints As List(Of VersePoint), ByVal paraStyle As String) As List(Of VersePoint)
-        Dim vps As New List(Of VersePoint)
+    Private Function findChapterParaStyle(ByVal tf As IDTextFrame,ByVal versePoints As List(Of DGVersePoint), ByVal paraStyle As String) As List(Of DGVersePoint)
+        Dim vps As New List(Of DGVersePoint)
         ' One verse point is made per paragraph in the style, with its chapter taken from
         ' versePoints.
         Dim tsrs As List (Of Paragraph) = MyInDesignSearchForParagraphs (tf, paraStyle, m_IdDoc)
         For Each ch As Paragraph In tsrs
-            Dim vp As New VersePoint 
+            Dim vp As New DGVersePoint 
             vp.HiddenText = ch.Characters.IDFirst.TextStyleRanges.IDFirst
             vp.Chapter = GetChapNumber(ch,versePoints) 
             vps.Add (vp)
@@ -31,8 +31,8 @@ Partial Public Class ClsDGPage
         Return vps
     End Function
     
-    Private Shared Function GetChapNumber(ByVal item As Object, ByVal versePoints As List(Of VersePoint)) As String
-        For Each vp as VersePoint In versePoints
+    Private Shared Function GetChapNumber(ByVal item As Object, ByVal versePoints As List(Of DGVersePoint)) As String
+        For Each vp as DGVersePoint In versePoints
             ' This depends on versePoints being in page order. It returns the chapter of the first
             ' point whose baseline is at or below the item's, or Nothing when none is.
             If IDUtilities.GetBaseline(vp.HiddenText.Characters.FirstItem) >= IDUtilities.GetBaseline(item.Characters.FirstItem) Then
@@ -42,9 +42,9 @@ Partial Public Class ClsDGPage
         Return Nothing
     End Function
     
-    Private Shared Function findChapterCharStyle(ByVal versePoints As List(Of VersePoint)) As List(Of VersePoint)
-        Dim chapStarts As New List(of VersePoint)
-        For Each vp As VersePoint In versePoints
+    Private Shared Function findChapterCharStyle(ByVal versePoints As List(Of DGVersePoint)) As List(Of DGVersePoint)
+        Dim chapStarts As New List(of DGVersePoint)
+        For Each vp As DGVersePoint In versePoints
             ' A verse point whose first verse is 1 marks the start of a chapter.
             If vp.FirstVerse = 1 Then
                 chapStarts.Add (vp)
@@ -53,10 +53,10 @@ Partial Public Class ClsDGPage
         Return chapStarts
     End Function
     
-    Private Shared Function findVerseParas(ByVal versePoints As List(Of VersePoint)) As List(Of VersePoint)
-        Dim verseParas As New List(Of VersePoint)
+    Private Shared Function findVerseParas(ByVal versePoints As List(Of DGVersePoint)) As List(Of DGVersePoint)
+        Dim verseParas As New List(Of DGVersePoint)
         For vpCtr As Integer = 0 To versePoints.Count - 1
-            Dim vp As VersePoint = DirectCast(versePoints(vpCtr),VersePoint)
+            Dim vp As DGVersePoint = DirectCast(versePoints(vpCtr),DGVersePoint)
             If vp.FirstVerse = 1 Then
                 verseParas.Add (vp)
             Else
@@ -91,8 +91,8 @@ Partial Public Class ClsDGPage
         m_VersePoints_Secondary = GatherVersePointsInFrame (m_BodyFrame_Secondary, "hiddenChapter_Diglot", m_ScrSecondary.Settings.Versification, m_ScrPrimary.Settings.Versification)
     End Sub
     
-    Private Function GatherVersePointsInFrame(ByVal tf As IDTextFrame, ByVal charstyle As String, ByVal curVrs As ScrVers, ByVal othVrs As ScrVers) As List(Of VersePoint)
-        Dim verseInfo As New List(Of VersePoint)
+    Private Function GatherVersePointsInFrame(ByVal tf As IDTextFrame, ByVal charstyle As String, ByVal curVrs As ScrVers, ByVal othVrs As ScrVers) As List(Of DGVersePoint)
+        Dim verseInfo As New List(Of DGVersePoint)
         ' A missing or empty frame gives an empty list.
         If tf Is Nothing OrElse tf.Contents = "" Then
             Return verseInfo
@@ -104,9 +104,9 @@ Partial Public Class ClsDGPage
         Return verseInfo
     End Function
     
-    Private Sub AddTsrToVersePoints(ByVal versePoints As List(Of VersePoint), ByVal item As TextStyleRange, ByVal srch As List(Of TextStyleRange), ByVal curVrs As ScrVers, ByVal othVrs As ScrVers)
-        Dim vp As New VersePoint 
-        Dim hc As VersePoint = Nothing
+    Private Sub AddTsrToVersePoints(ByVal versePoints As List(Of DGVersePoint), ByVal item As TextStyleRange, ByVal srch As List(Of TextStyleRange), ByVal curVrs As ScrVers, ByVal othVrs As ScrVers)
+        Dim vp As New DGVersePoint 
+        Dim hc As DGVersePoint = Nothing
         Dim c As New HiddenChapter (item, m_Pg.Name) 
         vp.Chapter = c.Chapter 
         vp.FirstVerse = c.FirstVerse
@@ -123,7 +123,7 @@ Partial Public Class ClsDGPage
                     ' The 2nd verse point in a chapter is preceded on the page by a paragraph starting with
                     ' the verse number, in which case this paragraph will appear in the verse point list and have
                     ' atual first word of 2, and we'd prefer to record that as such
-                    versePoints.RemoveAll (Function(ByVal s As VersePoint) True) 'clear the list
+                    versePoints.RemoveAll (Function(ByVal s As DGVersePoint) True) 'clear the list
                 End If
             End If
         End If

@@ -22,7 +22,7 @@ Partial Public Class ClsDGPage
     ' In a dual language layout, it is possible for an extra portion of the verse at the bottom of the page in one language to be moved to
     ' the other language, so long as it is the bottom portion of the verse. So, that is what has to be the case.
 
-    Dim lastPrimVP As VersePoint = Nothing, lastSecVP As VersePoint = Nothing
+    Dim lastPrimVP As DGVersePoint = Nothing, lastSecVP As DGVersePoint = Nothing
     ' Both verse point lists must be filled before their last entries are read below.
     GatherVersePointsOnPage()
     If m_VersePoints_Primary.Any Then lastPrimVP = m_VersePoints_Primary.Last
@@ -68,7 +68,7 @@ Partial Public Class ClsDGPage
   ''' Walks back through threaded frames until one holds verse points. If it reaches the document's
   ''' first page first, vpt is left unchanged, and may still be Nothing.
   ''' </summary>
-  Private Sub FindLastVerseOnPreviousPages(tf As IDTextFrame, ByRef vpt As VersePoint, hiddenChapStyleName As String, curVrs As ScrVers, othVrs As ScrVers)
+  Private Sub FindLastVerseOnPreviousPages(tf As IDTextFrame, ByRef vpt As DGVersePoint, hiddenChapStyleName As String, curVrs As ScrVers, othVrs As ScrVers)
     Dim tfPrev As IDTextFrame = tf
     Do
       ' Pages are matched by name, not by object.
@@ -82,7 +82,7 @@ Partial Public Class ClsDGPage
         Throw New InvalidPADataException(message, localizedMessage)
       End If
       tfPrev = tfCurr
-      Dim vpcur As List(Of VersePoint) = GatherVersePointsInFrame(tfPrev, hiddenChapStyleName, curVrs, othVrs)
+      Dim vpcur As List(Of DGVersePoint) = GatherVersePointsInFrame(tfPrev, hiddenChapStyleName, curVrs, othVrs)
       If vpcur.Any Then
         vpt = vpcur.Last
         Exit Do

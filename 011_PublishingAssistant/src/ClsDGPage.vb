@@ -12,8 +12,8 @@ Partial Public Class ClsDGPage
     End Sub
 
 
-    Protected m_VersePoints_Primary As New List(Of VersePoint)
-    Protected m_VersePoints_Secondary As New List(Of VersePoint)
+    Protected m_VersePoints_Primary As New List(Of DGVersePoint)
+    Protected m_VersePoints_Secondary As New List(Of DGVersePoint)
     Protected m_InlineNotes_Primary As New List(Of NoteInfo)
     Protected m_InlineNotes_Secondary As New List(Of NoteInfo)
     Protected m_NotesInNoteFrame_Primary As New List(Of NoteInfo)
@@ -470,4 +470,12 @@ Partial Public Class ClsDGPage
 End Class
 
 
+''' <summary>
+''' A verse point of the VB diglot page: the program's VersePoint with the hidden chapter text
+''' range it was found at (the VB pages find their verse points by the hidden chapter style).
+''' </summary>
+Public Class DGVersePoint
+    Inherits VersePoint
+    Public HiddenText As InDesign.TextStyleRange
+End Class
 End Namespace

@@ -379,10 +379,10 @@ Partial Public Class ClsDGPage
 		End If
 
 		GatherVersePointsOnPage()
-		Dim NextVp As VersePoint = Nothing
-		Dim OtherColNextVp As VersePoint = Nothing
+		Dim NextVp As DGVersePoint = Nothing
+		Dim OtherColNextVp As DGVersePoint = Nothing
 		Dim tfbody, otherColTfBody As IDTextFrame
-		Dim VpsCurCol, vpsonOtherColPage As List(Of VersePoint)
+		Dim VpsCurCol, vpsonOtherColPage As List(Of DGVersePoint)
 		Dim chapterhiddencharstyle_ActiveCol, chapterhiddencharstyle_OtherCol As String
 		Dim CurCol_VersificationDefinition, OtherCol_VersificationDefinition As ScrVers
 
@@ -432,11 +432,11 @@ Partial Public Class ClsDGPage
 				Exit Sub
 			End If
 
-			Dim VpThisCol As VersePoint = VpsCurCol.Last
+			Dim VpThisCol As DGVersePoint = VpsCurCol.Last
 			LinesToNextVp(VpsCurCol, VpThisCol, NextVp, LinesThisCol, LinesNextCol, _
 				chapterhiddencharstyle_ActiveCol, NextVpNextCol, CurCol_VersificationDefinition, _
 				OtherCol_VersificationDefinition)
-			Dim VpOtherCol As VersePoint
+			Dim VpOtherCol As DGVersePoint
 			VpOtherCol = FindMatchingVersePoint(VpThisCol, vpsonOtherColPage, NextVp)
 			If VpOtherCol Is Nothing Then 'if OtherCol has no overlapping verses in current frame (for instance, a 2-col page with the current
 				' column having a chap or verse para for some omitted verses in Psalms 110 and the following verse V1 of Psalms 111 and
@@ -495,7 +495,7 @@ Partial Public Class ClsDGPage
 		End If
 	End Sub
 
-	Private Sub SetColHeight(tf As IDTextFrame, vp As VersePoint, addlLines As Integer)
+	Private Sub SetColHeight(tf As IDTextFrame, vp As DGVersePoint, addlLines As Integer)
 		If vp Is Nothing Then
 			Exit Sub
 		End If
@@ -547,14 +547,14 @@ Partial Public Class ClsDGPage
 	End Sub
 
 	'For whichever col is shortest, find the closest matching verse point (smaller and not larger) to determine how many lines that col needs to be to match.
-	Private Function FindMatchingVersePoint(vpToMatch As VersePoint, _
-			otherColVersePoints As List(Of VersePoint), nextVp As VersePoint) As VersePoint
+	Private Function FindMatchingVersePoint(vpToMatch As DGVersePoint, _
+			otherColVersePoints As List(Of DGVersePoint), nextVp As DGVersePoint) As DGVersePoint
 
-		Dim returnVp As VersePoint = Nothing
+		Dim returnVp As DGVersePoint = Nothing
 		Dim i As Integer
 		' Scanning from the end means the latest matching verse point in the other column wins.
 		For i = otherColVersePoints.Count - 1 To 0 Step -1
-			Dim vpOther As VersePoint = otherColVersePoints(i)
+			Dim vpOther As DGVersePoint = otherColVersePoints(i)
 			If m_DocPrefs_Primary.DiglotRespectVersification Then
 				' Here the other column's verse points are compared through their mapping to this
 				' column's versification.
@@ -607,7 +607,7 @@ Partial Public Class ClsDGPage
 	End Function
 
 	'Roughly calculate lines in CurrentCol after VP
-	Private Function LinesInColAfterVp(vp As VersePoint) As Integer
+	Private Function LinesInColAfterVp(vp As DGVersePoint) As Integer
 
 		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
 
@@ -628,7 +628,7 @@ Partial Public Class ClsDGPage
 	End Function
 
 	'Roughly calculate lines in other col before VP
-	Private Function LinesInColBeforeVp(vp As VersePoint) As Integer
+	Private Function LinesInColBeforeVp(vp As DGVersePoint) As Integer
 
 		Dim ln As Line = DirectCast(vp.HiddenText.Lines.FirstItem, Line)
 		If TypeOf (ln.Parent) Is Cell Then
@@ -664,8 +664,8 @@ Partial Public Class ClsDGPage
 
 	' Counts the lines from the given verse point to the next verse point, which may be
 	' in the next column.
-	Private Sub LinesToNextVp(versePoints As List(Of VersePoint), vp As VersePoint, _
-			ByRef nextVp As VersePoint, ByRef LinesThisCol As Integer, _
+	Private Sub LinesToNextVp(versePoints As List(Of DGVersePoint), vp As DGVersePoint, _
+			ByRef nextVp As DGVersePoint, ByRef LinesThisCol As Integer, _
 			ByRef LinesNextCol As Integer, ByVal hiddenCharstyle As String, _
 			ByRef NextVpNextCol As Boolean, curVrs As ScrVers, othVrs As ScrVers)
 
@@ -696,7 +696,7 @@ Partial Public Class ClsDGPage
 			Loop
 		Else
 			LinesThisCol = LinesInColAfterVp(vp)
-			Dim versePointsNextColPage As List(Of VersePoint)
+			Dim versePointsNextColPage As List(Of DGVersePoint)
 			Dim TfNext As IDTextFrame
 			' On the last page no next frame is looked at.
 			If PageValue(m_Pg) < PageValue(m_IdDoc.Pages.IDLast) Then

@@ -132,9 +132,9 @@ Namespace PublishingAssistant
         Public Shared Function ExceptionBackup(ByRef backupFilename As String, ByRef backupFileSize As String) As List(Of String)
             Dim doc As ClsDocument = Nothing, book As PABook = Nothing
             Dim backupResult As String = "Problem in ExceptionBackup.", filesInZip = New List(Of String)
-            Dim jobPath As String = ActiveCacheUtilities.LastActiveJobPath, docFullName As String = ActiveCacheUtilities.LastActiveDocFullName,
-                    bookFullName As String = ActiveCacheUtilities.LastActiveBookFullName,
-                    zipPath As String = ActiveCacheUtilities.ZipPath, scrTextName As String = ActiveCacheUtilities.ScrTextName
+            Dim jobPath As String = ActiveCacheUtilities.LastActiveJobDirectory, docFullName As String = ActiveCacheUtilities.LastActiveDocumentPath,
+                    bookFullName As String = ActiveCacheUtilities.LastActiveBookPath,
+                    zipPath As String = ActiveCacheUtilities.ZipPath, scrTextName As String = ActiveCacheUtilities.ProjectSubdirectory
             Dim skipIdBackup As Boolean = False
 
             Try
@@ -153,7 +153,7 @@ Namespace PublishingAssistant
                             ' if the previous values didn't make it to the INI file we can pick them up here.
                             If IsNothing(zipPath) Then
                                 zipPath = activeDoc.FullName
-                                scrTextName = ActiveCacheUtilities.ParseScrTextName(zipPath)
+                                scrTextName = ActiveCacheUtilities.ParseProjectSubdirectory(zipPath)
                             End If
 
                             ' see if we can also log the active page

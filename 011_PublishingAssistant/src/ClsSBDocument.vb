@@ -765,8 +765,8 @@ Public Class ClsSBDocument
             Dim saveIniNeeded As Boolean
             ' Prefixing "0" makes a missing or empty setting parse as 0, and "2" parses as "02",
             ' which is 2. Non-numeric text throws FormatException.
-            Dim upgradeSettings As JobSpecs.PA40UpgradeToLibrariesTypes = CType(Convert.ToInt32("0" & m_CommonDoc.Job.JobSpecs.GetValue("Pa40UpgradeToLibraries")), JobSpecs.PA40UpgradeToLibrariesTypes)
-            If upgradeSettings = JobSpecs.PA40UpgradeToLibrariesTypes.AskUser Then
+            Dim upgradeSettings As PA40UpgradeToLibrariesTypes = CType(Convert.ToInt32("0" & m_CommonDoc.Job.JobSpecs.GetValue("Pa40UpgradeToLibraries")), PA40UpgradeToLibrariesTypes)
+            If upgradeSettings = PA40UpgradeToLibrariesTypes.DoNotKnow Then
                 Using warnForm As New PublishingAssistant.PAForms.WarningForm()
                     Try
                         warnForm.SetStrings(Localizer.Str("Beginning with PA5.0, custom layout jobs use libraries to organize illustrations. Would you like this document upgraded to support libraries?"),
@@ -784,12 +784,12 @@ Public Class ClsSBDocument
                     End Try
                 End Using
                 If saveIniNeeded Then
-                    m_CommonDoc.Job.JobSpecs.SetValue("Pa40UpgradeToLibraries", Convert.ToInt32(If(doUpgrade, JobSpecs.PA40UpgradeToLibrariesTypes.Yes, JobSpecs.PA40UpgradeToLibrariesTypes.No)).ToString())
+                    m_CommonDoc.Job.JobSpecs.SetValue("Pa40UpgradeToLibraries", Convert.ToInt32(If(doUpgrade, PA40UpgradeToLibrariesTypes.AlwaysUpgrade, PA40UpgradeToLibrariesTypes.DoNotUpgrade)).ToString())
                     m_CommonDoc.Job.JobSpecs.SaveIni()
                 End If
             End If
             ' Stops when the user declined now, or when the stored setting is No.
-            If Not doUpgrade OrElse upgradeSettings = JobSpecs.PA40UpgradeToLibrariesTypes.No Then Exit Sub
+            If Not doUpgrade OrElse upgradeSettings = PA40UpgradeToLibrariesTypes.DoNotUpgrade Then Exit Sub
 
             For Each gImg As Object In m_CommonDoc.IdDoc.AllGraphics.IDToList
                 For Each pair As KeyValuePair(Of String, ManualInsertionItem) In manualInsertionItems

@@ -946,20 +946,9 @@ Public Module Common
         m_ActiveClsBook = book
         m_ActiveJob = job
 
-        ' The trace fires only when a name changes, so repeated commands on the same document add
-        ' no log lines.
-        If LastActiveDocFullName <> doc.Fullname Then
-            LastActiveDocFullName = doc.Fullname
-            Trace.TraceInformation("Active Doc: {0}", LastActiveDocFullName)
-        End If
-        If LastActiveBookFullName <> book.IdBook.FullName Then
-            LastActiveBookFullName = book.IdBook.FullName
-            Trace.TraceInformation("Active Book: {0}", LastActiveBookFullName)
-        End If
-        If LastActiveJobPath <> job.JobPath Then
-            LastActiveJobPath = job.JobPath
-            Trace.TraceInformation("Active Job: {0}", LastActiveJobPath)
-        End If
+        ' The program records the document's, its book's and its job's paths (from the document's
+        ' path) and traces them only when a name changes.
+        ActiveCacheUtilities.RecordActiveNames(doc.Fullname)
     End Sub
 
     ''' <summary>
@@ -1161,7 +1150,7 @@ Public Module Common
         End If
 
         ' If we're in test mode then no warning will appear, so just go ahead
-        If UI.TestMode OrElse adjustmentProps.DontAskDifferentIdVersion Then
+        If UI.TestMode OrElse adjustmentProps.DoNotAskDifferentIdVersion Then
             Return True
         End If
 
@@ -1172,7 +1161,7 @@ Public Module Common
             frmWarning.ShowDialog()
             result = frmWarning.UserResponse = DialogResult.Yes
             ' "Do not ask again" is stored only when the user also answers Yes.
-            If result AndAlso frmWarning.DoNotTellAgain Then adjustmentProps.DontAskDifferentIdVersion = True
+            If result AndAlso frmWarning.DoNotTellAgain Then adjustmentProps.DoNotAskDifferentIdVersion = True
             frmWarning.Close()
         End Using
         Return result
@@ -1764,7 +1753,7 @@ Public Module Common
                 ' An amount of 0 means "use the job's PictureAdjustAmount". An explicit non-zero
                 ' amount overrides the job setting.
                 If amount = 0 Then
-                    amount = job.AdjustmentProps.PictureAdjustAmount
+                    amount = job.AdjustmentProps.IllustrationAdjustAmount
                 End If
                 If makeSmaller Then
                     ' Turns a grow percentage into the shrink percentage that exactly undoes it.
@@ -2474,8 +2463,8 @@ Public Module Common
         Dim extraData As String
         extraData = PAGlobal.IDVersion.ReleaseName & PAGlobal.IDVersion.RegionKey & ";"
         extraData = extraData & overridenJobType & ";"
-        extraData = extraData & PAProjectSettings.GetProjectGuid(project1) & ";"
-        If Not IsNothing(project2) Then extraData = extraData & PAProjectSettings.GetProjectGuid(project2)
+        extraData = extraData & PAProjectSettings.GetOriginalProjectGuid(project1).ToString() & ";"
+        If Not IsNothing(project2) Then extraData = extraData & PAProjectSettings.GetOriginalProjectGuid(project2).ToString()
         extraData = extraData & ";"
         extraData = extraData & If(canonical, "True", "False")
         Paratext.Base.UsageTracker.TrackUsage("V0+", extraData, action, Nothing)

@@ -129,7 +129,7 @@ Friend Class FrmJobSettings
         ' of Init.
         If newBook Then FixValues()
         chkExcludeCaptions.Checked = m_AdjustmentProps.HideCaptions
-        TextBoxOptionalFigFolder.Text = m_AdjustmentProps.OptionalFiguresFolder
+        TextBoxOptionalFigFolder.Text = m_AdjustmentProps.OptionalIllustrationsFolder
 
         ' Adds the percent unit to each value. The Leave handlers below do the same after each
         ' edit.
@@ -160,7 +160,7 @@ Friend Class FrmJobSettings
         m_AdjustmentProps.TextAdjustAmount = TextTrackBarSlider.Value
         m_AdjustmentProps.ImportIllustrations = chkAutoImportFigs.Checked
         m_AdjustmentProps.HideCaptions = chkExcludeCaptions.Checked
-        m_AdjustmentProps.OptionalFiguresFolder = TextBoxOptionalFigFolder.Text
+        m_AdjustmentProps.OptionalIllustrationsFolder = TextBoxOptionalFigFolder.Text
     End Sub
 
     Private Sub cmdOK_Click(eventSender As Object, eventArgs As EventArgs) Handles cmdOK.Click

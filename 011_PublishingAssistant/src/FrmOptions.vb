@@ -25,8 +25,8 @@ Friend Class FrmOptions
         AppSettings.AutoColumnBalance = chkAutoColBalance.Checked
         AppSettings.PreferShrinkFirst = chkPreferShrinkFirst.Checked
         AppSettings.AutoAdjustImages = chkAutoAdjustImages.Checked
-        AppSettings.UseOptionalFiguresFolder = CheckBoxOptionFiguresFolder.Checked
-        AppSettings.OptionalFiguresFolder = TextBoxOptionalFigFolder.Text
+        AppSettings.UseOptionalIllustrationsFolder = CheckBoxOptionFiguresFolder.Checked
+        AppSettings.OptionalIllustrationsFolder = TextBoxOptionalFigFolder.Text
         AppSettings.UpdateHeaderOnValidate = Me.chkUpdateHeaderWhenValidating.Checked
         AppSettings.UpdateGutterRuleOnValidate = Me.chkUpdateGutterRuleWhenValidating.Checked
         AppSettings.AttemptOpenCorrectIDVersion = Me.chkAttemptOpenCorrectIDVersion.Checked
@@ -54,11 +54,11 @@ Friend Class FrmOptions
         chkAutoColBalance.Checked = AppSettings.AutoColumnBalance
         chkPreferShrinkFirst.Checked = AppSettings.PreferShrinkFirst
         chkAutoAdjustImages.Checked = AppSettings.AutoAdjustImages
-        CheckBoxOptionFiguresFolder.Checked = AppSettings.UseOptionalFiguresFolder
+        CheckBoxOptionFiguresFolder.Checked = AppSettings.UseOptionalIllustrationsFolder
         chkUpdateHeaderWhenValidating.Checked = AppSettings.UpdateHeaderOnValidate
         chkUpdateGutterRuleWhenValidating.Checked = AppSettings.UpdateGutterRuleOnValidate
         chkAttemptOpenCorrectIDVersion.Checked = AppSettings.AttemptOpenCorrectIDVersion
-        TextBoxOptionalFigFolder.Text = AppSettings.OptionalFiguresFolder
+        TextBoxOptionalFigFolder.Text = AppSettings.OptionalIllustrationsFolder
         ' Setting Checked raises CheckedChanged only when the value changes, so the group must be
         ' synced here for an unchecked setting.
         EnableDisableFiguresGroup()

@@ -623,7 +623,7 @@ Partial Public Class FrmPublishingAssistant
     End Sub
 
     Private Shared Sub RestoreJobSafeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RestoreJobSafeToolStripMenuItem.Click
-        PageToolsExecuteWithoutInDesign(AddressOf BackupRestorer.ClickRestoreJobBackup)
+        PageToolsExecuteWithoutInDesign(AddressOf BackupRestorer.ClickRestoreJob)
     End Sub
 
     Private Shared Sub TimerUploadUsageData_Tick(sender As Object, e As EventArgs) Handles TimerUploadUsageData.Tick

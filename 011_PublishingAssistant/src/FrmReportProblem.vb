@@ -182,10 +182,10 @@ Public Class FrmReportProblem
 
             If m_Doc Is Nothing Then 'no document selected - no active ID   
 
-                Dim lastJobFolder = Utilities.ActiveCacheUtilities.LastActiveJobPath
-                Dim lastBookName = Utilities.ActiveCacheUtilities.LastActiveBookFullName
-                Dim lastDocName = Utilities.ActiveCacheUtilities.LastActiveDocFullName
-                Dim scrTextName = Utilities.ActiveCacheUtilities.ScrTextName
+                Dim lastJobFolder = Utilities.ActiveCacheUtilities.LastActiveJobDirectory
+                Dim lastBookName = Utilities.ActiveCacheUtilities.LastActiveBookPath
+                Dim lastDocName = Utilities.ActiveCacheUtilities.LastActiveDocumentPath
+                Dim scrTextName = Utilities.ActiveCacheUtilities.ProjectSubdirectory
 
                 'this is the alternative way to run debug backup
                 ClsDebugBackup.PerformDebugBackupWithoutID(lastBookName, lastDocName, lastJobFolder, scrTextName, publishingZip, m_DocsToBackup, m_FilesToBackup, errorStrings, False)

@@ -21,7 +21,7 @@ namespace Paratext.InternalShared.ScriptureEditor
 		public string Name { get; }
 
 		/// <summary>The localization key of the view's name.</summary>
-		public string NameLocKey => "ScriptureView_" + Name;
+		public NetLoc.LocKey NameLocKey => new NetLoc.LocKey("ScriptureView/" + Name, Name);
 
 		/// <summary>The transform from the text to what is shown.</summary>
 		public string XsltForward { get; }

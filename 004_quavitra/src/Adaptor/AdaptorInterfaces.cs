@@ -31,6 +31,8 @@ namespace Adaptor
 
 		string GetDocumentSource();
 
+		ISelectionDetails GetSelectionDetails();
+
 		string ExecuteJavascript(string javascript);
 
 		Dictionary<string, object> ExecuteJavascriptThatReturnsJSObject(string js, params Tuple<string, Type>[] methods);

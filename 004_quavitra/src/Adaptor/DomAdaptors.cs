@@ -84,7 +84,7 @@ namespace Adaptor
 		public int offsetHeight => 0;
 		public int offsetLeft => 0;
 		public int offsetTop => 0;
-		public string GetAttribute(string name) => null;
+		public object GetAttribute(string name) => null;
 		public object GetAttribute(string name, int flags) => DBNull.Value;
 		public void SetAttribute(string name, string value) { }
 		public bool HasAttribute(string name) => false;
@@ -150,7 +150,7 @@ namespace Adaptor
 
 		public int offsetTop => m_wrappedElement.OffsetTop;
 
-		public string GetAttribute(string name) => m_wrappedElement.GetAttribute(name);
+		public object GetAttribute(string name) => m_wrappedElement.GetAttribute(name);
 
 		public object GetAttribute(string name, int flags) => (object)m_wrappedElement.GetAttribute(name) ?? DBNull.Value;
 

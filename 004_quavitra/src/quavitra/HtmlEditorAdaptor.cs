@@ -96,7 +96,7 @@ namespace quavitra
 		public bool SetSelectionBold() => editor.SetSelectionBold();
 		public bool SetSelectionItalic() => editor.SetSelectionItalic();
 		public void ScrollIntoViewWithContext(IHTMLTxtRange range, int contextLines) => editor.ScrollIntoViewWithContext(range, contextLines);
-		public void Print(bool preview, Action finishedPrinting = null) => editor.Print(preview, finishedPrinting);
+		public void Print(bool preview = false, Action finishedPrinting = null) => editor.Print(preview, finishedPrinting);
 		public void Perform(Action action) => editor.Perform(action);
 
 		/// <summary>Where the selection is on the screen (the document is not laid out: the editor's top left).</summary>

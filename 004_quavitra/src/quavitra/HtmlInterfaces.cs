@@ -64,7 +64,8 @@ namespace quavitra
 
 		int offsetTop { get; }
 
-		string GetAttribute(string name);
+		/// <summary>The attribute's value (a string), or null when the element has no such attribute.</summary>
+		object GetAttribute(string name);
 
 		/// <summary>The attribute's value, or DBNull.Value when the element has no such attribute.</summary>
 		object GetAttribute(string name, int flags);

@@ -19,7 +19,7 @@ namespace Paratext.Base.ScriptureEditor
         /// <summary>
         /// This overload has no length limit and ignores whether the result is exact.
         /// </summary>
-        public static string GetUsfmAfter(IMarkupPointer startAt, IMarkupPointer stopAt, Func<string, bool?> userClassNameFilter = null)
+        public static string GetUsfmAfter(IMarkupPointer startAt, IMarkupPointer stopAt = null, Func<string, bool?> userClassNameFilter = null)
         {
             bool dummy;
             return GetUsfmAfter(startAt, stopAt, -1, out dummy, userClassNameFilter);

@@ -1,12 +1,9 @@
 using NetLoc;
 using Paratext.Data;
-using Paratext.InternalShared.Plugins;
 using Paratext.InternalShared.ScriptureEditor;
-using Paratext.Localization;
 using Paratext.SubsystemInterfaces;
 using SIL.Windows.Forms.Scripture;
 using Paratext.FormattedEditor;
-using Paratext.InternalShared.Support;
 using PtxUtils.Progress;
 using SIL.Scripture;
 using System;

@@ -8,7 +8,6 @@ using Paratext.InternalShared;
 using NetLoc;
 using Paratext.Data.ProjectFileAccess;
 using Paratext.Data.ProjectSettingsAccess;
-using Paratext.Data.Repository;
 using Paratext.Data.StudyBible;
 using Control = System.Windows.Forms.Control;
 

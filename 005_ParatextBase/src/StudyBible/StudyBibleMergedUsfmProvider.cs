@@ -41,7 +41,7 @@ namespace Paratext.Base.StudyBible
         }
 
         public static string GetMergedText(ScrText scrText, string usfm, IEnumerable<UsfmModify> additions, int bookNum,
-                                           bool singleChapter, bool ignoreErrors = false)
+                                           bool singleChapter = true, bool ignoreErrors = false)
         {
             UsfmModifier usfmModifier = new UsfmModifier(scrText, additions)
             {

@@ -2,10 +2,7 @@ using Paratext.Data;
 using Paratext.InternalShared.ScriptureEditor;
 using PtxUtils.Extensions;
 using SIL.Scripture;
-using Paratext.Data.Repository;
-using Paratext.Data.UsfmParsing;
 using Annotation = Paratext.InternalShared.ScriptureEditor.Annotation;
-using Formatting=Paratext.InternalShared.ScriptureEditor.Formatting;
 
 
 namespace Paratext.Base.ScriptureEditor.EditHandlers

@@ -824,8 +824,8 @@ namespace PublishingAssistant.PAForms
 			// Holding Control breaks the frame flow instead of merging the parent with its
 			// children.
 			ThreadingActionType threadingAction = controlKey == true
-				? ThreadingActionType.BreakFlow
-				: ThreadingActionType.MergeParentWithChildren;
+				? ThreadingActionType.Unthread
+				: ThreadingActionType.Thread;
 
 			return ThreadNoteFrames(threadingAction);
 		}

@@ -33,3 +33,14 @@ namespace Paratext.Data
 			bookId != null && byId.TryGetValue(bookId, out string name) ? name : bookId;
 	}
 }
+
+namespace Paratext.Data
+{
+	public static class VerseRefX
+	{
+		/// <summary>The reference as the user reads it: the book's name, chapter and verse ("Ruth 1:2").</summary>
+		public static string ToLocalizedString(VerseRef verseRef) =>
+			NetLoc.Localizer.Str(CanonX.BookIdToName(verseRef.Book)) + " " + verseRef.Chapter +
+			(verseRef.VerseNum > 0 ? ":" + verseRef.Verse : "");
+	}
+}

@@ -92,7 +92,8 @@ namespace Paratext.Data.Languages
 		public string HtmlLang => LanguageId.Code;
 		public bool RightToLeft => Setting("RightToLeft", "F") == "T";
 		public string FontName => scrText.Settings.DefaultFont;
-		public float FontSize => scrText.Settings.DefaultFontSize;
+		public int FontSize => scrText.Settings.DefaultFontSize;
+		float ILanguage.FontSize => FontSize;
 		public string FontFeatures => scrText.Settings.DefaultFontFeatures;
 		/// <summary>The language's characters (setting "ValidCharacters", space separated).</summary>
 		public LanguageCharacters Characters => new LanguageCharacters(Setting("ValidCharacters", ""));

@@ -39,6 +39,8 @@ namespace Paratext.Data.Users
 	{
 		Merged,
 		Owned,
+		/// <summary>What the user may do in the view being shown.</summary>
+		View,
 	}
 
 	/// <summary>A project's licence (from the registry server).</summary>
@@ -146,6 +148,8 @@ namespace Paratext.Data.Users
 
 		/// <summary>Editing is by whole books here.</summary>
 		public bool MustEditByChapter(int bookNum, int chapterNum = 0, ScrVers versification = null) => false;
+
+		public bool MustEditByChapter(int bookNum, ScrVers versification) => MustEditByChapter(bookNum, 0, versification);
 
 		/// <summary>True for an administrator; for anybody else, writes why the action is refused.</summary>
 		public bool WarnIfNotAdministrator()

@@ -79,14 +79,17 @@ namespace Paratext.Data
 		public bool ReturnWhileRunning { get; set; }
 		public int ExitCode => process != null && process.HasExited ? process.ExitCode : 0;
 
-		public void Run(string arguments)
+		public void Run(string arguments) => Run(WorkingDirectory, arguments, 0);
+
+		/// <summary>Starts the program in the folder; unless it may keep running, waits for its end (at most timeout ms when that is above 0).</summary>
+		public void Run(string workingDirectory, string arguments, int timeout)
 		{
 			var info = new ProcessStartInfo(ExecutableFullPath, arguments ?? "") { UseShellExecute = false };
-			if (!string.IsNullOrEmpty(WorkingDirectory))
-				info.WorkingDirectory = WorkingDirectory;
+			if (!string.IsNullOrEmpty(workingDirectory))
+				info.WorkingDirectory = workingDirectory;
 			process = Process.Start(info);
 			if (!ReturnWhileRunning)
-				process?.WaitForExit();
+				process?.WaitForExit(timeout > 0 ? timeout : -1);
 		}
 
 		public void Dispose() => process?.Dispose();

@@ -260,6 +260,10 @@ namespace Paratext.Data.ProjectSettingsAccess
 		}
 		public bool SafeSave => GetBool("SafeSave", true);
 		public bool Vertical => GetBool("Vertical", false);
+
+		/// <summary>What the origin reference of a note over several verses gives (setting "OriginRangeSetting").</summary>
+		public OriginRangeOption OriginRangeSetting =>
+			Enum.TryParse(GetSetting("OriginRangeSetting", ""), out OriginRangeOption option) ? option : OriginRangeOption.NumberedVerse;
 		public bool PreserveWhitespace => GetBool("PreserveWhitespace", false);
 		public bool AllowsUsfmInsert => Editable;
 		public bool AllowsInsertVerseNumbers => Editable;

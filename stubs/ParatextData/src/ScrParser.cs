@@ -41,8 +41,16 @@ namespace Paratext.Data
 		/// </summary>
 		public IEnumerable<VerseText> VerseText(int bookNum, int chapterNum, bool skipNotes)
 		{
+			return VerseText(scrText.GetText(bookNum, chapterNum > 0 ? chapterNum : -1), bookNum, chapterNum, skipNotes);
+		}
+
+		/// <summary>The text of each verse of the USFM given (of the book), without notes.</summary>
+		public IEnumerable<VerseText> VerseText(string usfm, int bookNum) => VerseText(usfm, bookNum, 1, true);
+
+		private IEnumerable<VerseText> VerseText(string usfm, int bookNum, int chapterNum, bool skipNotes)
+		{
 			var vref = new VerseRef(bookNum, chapterNum > 0 ? chapterNum : 1, 0, scrText.Settings.Versification);
-			var tokens = UsfmToken.Tokenize(scrText, bookNum, scrText.GetText(bookNum, chapterNum > 0 ? chapterNum : -1));
+			var tokens = UsfmToken.Tokenize(scrText, bookNum, usfm);
 			var text = new StringBuilder();
 			string noteEnd = null;
 			var result = new List<VerseText>();

@@ -89,6 +89,12 @@ namespace Paratext.Data
 
 		public string Marker { get; set; }
 		public string Endmarker { get; set; }
+
+		/// <summary>The style's name in the interface language.</summary>
+		public string LocalizedName => NetLoc.Localizer.Str(string.IsNullOrEmpty(Name) ? Marker : Name);
+
+		/// <summary>One of the styles most texts use (level_1 in the stylesheet's text properties).</summary>
+		public bool IsBasic => HasTextProperty(TextProperties.scLevel_1);
 		public string Name { get; set; }
 		public string Description { get; set; }
 		/// <summary>The markers this style may follow (\OccursUnder, space separated).</summary>
@@ -178,6 +184,15 @@ namespace Paratext.Data
 
 		/// <summary>The marker whose end marker this is (e.g. "f" for "f*"); null when none has it.</summary>
 		public string RangeMarker(string endMarker) => tags.FirstOrDefault(t => t.Endmarker == endMarker)?.Marker;
+
+		/// <summary>The marker of a table cell spanning <paramref name="colspan"/> columns from the marker's column (\tc2 over 2: "tc2-3").</summary>
+		public static string RangeMarker(string marker, string colspan)
+		{
+			var match = System.Text.RegularExpressions.Regex.Match(marker, @"^(\D+)(\d+)$");
+			if (!match.Success || !int.TryParse(colspan, out int span) || span <= 1)
+				return marker;
+			return marker + "-" + (int.Parse(match.Groups[2].Value) + span - 1);
+		}
 
 		private ScrTag AddTag(ScrTag tag)
 		{

@@ -14,7 +14,7 @@ using SIL.Scripture;
 namespace Paratext.Data
 {
 	/// <summary>One translation project: a folder holding Settings.xml and one USFM file a book.</summary>
-	public class ScrText
+	public class ScrText : IGetText, IPutText
 	{
 		private readonly Dictionary<string, ScrStylesheet> stylesheets = new Dictionary<string, ScrStylesheet>();
 		private CharacterCategorizer characterCategorizer;
@@ -246,9 +246,28 @@ namespace Paratext.Data
 			bool newBook = !File.Exists(path);
 			File.WriteAllText(path, book, Settings.Encoding);
 			WriteLockManager.Default.OnChanged(writeLock, WriteScope.ProjectText(this, bookNum, chapterNum));
+			TextChanged?.Invoke(this, new TextChangedEventArgs());
 			if (newBook)
 				ScrTextCollection.OnBooksPresentChanged(this);
 		}
+
+		/// <summary>Raised after text of the project was written.</summary>
+		public event EventHandler<TextChangedEventArgs> TextChanged;
+
+		private StudyBible.StudyBibleOperations studyBibleOperations;
+
+		/// <summary>The additions of a study-Bible additions project.</summary>
+		public StudyBible.StudyBibleOperations StudyBibleOperations =>
+			studyBibleOperations ?? (studyBibleOperations = new StudyBible.StudyBibleOperations());
+
+		/// <summary>Whether the book's text of a study-Bible additions project is its own (not the base text it adds to), so it is edited directly.</summary>
+		public bool IsEditableStudyBiblePart(int bookNum) => !Settings.IsStudyBibleAdditions || BookPresent(bookNum);
+
+		/// <summary>Whether the project glosses its text with ruby (\rb) and keeps the glosses.</summary>
+		public bool SupportsRubyGlossing => Settings.GetSetting("RubyGlossing", "F") == "T";
+
+		/// <summary>The counts of the project's ruby glosses.</summary>
+		public Ruby.RubyGlossing RubyGlossing => new Ruby.RubyGlossing(this);
 
 		/// <summary>A lock for writing a book or chapter (0 = whole book).</summary>
 		public WriteLock ObtainLock(int bookNum, int chapterNum = 0, object owner = null, bool exclusive = false)

@@ -1,5 +1,6 @@
 // Replacement of outside code: a study-Bible addition (a change laid over a project's text), written from
 // the callers in this repo (UsfmModify.Attachment/Type/UsfmContent/Guid/DeepClone/SetUsfmContent).
+using System;
 using SIL.Scripture;
 
 namespace Paratext.Data.StudyBible
@@ -48,13 +49,16 @@ namespace Paratext.Data.StudyBible
 
 		public VerseRef GetVerseRef(ScrVers versification) => new VerseRef(VerseRefStr, versification);
 
+		/// <summary>The verse in the project's versification.</summary>
+		public VerseRef GetVerseRef(ScrText scrText) => GetVerseRef(scrText.Settings.Versification);
+
 		public UsfmAttachment Clone() => (UsfmAttachment)MemberwiseClone();
 	}
 
 	/// <summary>One addition: its kind, its attachment point and its USFM.</summary>
 	public class UsfmModify
 	{
-		public UsfmModify(string guid, ModificationType type, UsfmAttachment attachment, string usfmContent)
+		public UsfmModify(Guid guid, ModificationType type, UsfmAttachment attachment, string usfmContent)
 		{
 			Guid = guid;
 			Type = type;
@@ -62,7 +66,7 @@ namespace Paratext.Data.StudyBible
 			UsfmContent = usfmContent ?? "";
 		}
 
-		public string Guid { get; }
+		public Guid Guid { get; }
 		public ModificationType Type { get; set; }
 		public UsfmAttachment Attachment { get; set; }
 		public string UsfmContent { get; private set; }
@@ -70,6 +74,15 @@ namespace Paratext.Data.StudyBible
 
 		public void SetUsfmContent(string usfm) => UsfmContent = usfm ?? "";
 
-		public UsfmModify DeepClone() => new UsfmModify(Guid, Type, Attachment?.Clone(), UsfmContent) { Deleted = Deleted };
+		/// <summary>Sets the content in standard USFM form (by the stylesheet of the project's book).</summary>
+		public void SetUsfmContent(string usfm, ScrText scrText, int bookNum) =>
+			UsfmContent = string.IsNullOrEmpty(usfm) ? "" : UsfmToken.NormalizeUsfm(scrText, bookNum, usfm).Trim();
+
+		/// <summary>A sidebar (\esb ... \esbe) addition.</summary>
+		public bool IsSidebar() => Type == ModificationType.AddSidebar;
+
+		/// <param name="newGuid">the copy is another addition (a new id)</param>
+		public UsfmModify DeepClone(bool newGuid = false) =>
+			new UsfmModify(newGuid ? Guid.NewGuid() : Guid, Type, Attachment?.Clone(), UsfmContent) { Deleted = Deleted };
 	}
 }

@@ -185,9 +185,12 @@ namespace Paratext.Data
 		public string ContextBefore { get; }
 		public string ContextAfter { get; }
 
-		public void ChangeVersification(ScrVers versification)
+		/// <summary>The same selection with its reference in the given versification.</summary>
+		public ScriptureSelection ChangeVersification(ScrVers versification)
 		{
-			VerseRef.ChangeVersification(versification);
+			VerseRef verseRef = VerseRef.Clone();
+			verseRef.ChangeVersification(versification);
+			return new ScriptureSelection(verseRef, SelectedText, StartPosition, ContextBefore, ContextAfter);
 		}
 
 		/// <summary>

@@ -15,10 +15,10 @@ namespace PtxUtils
 
 		public static bool StartsWith(string text, char c) => !string.IsNullOrEmpty(text) && text[0] == c;
 
-		public static bool EndsWith(string text, char c) => !string.IsNullOrEmpty(text) && text[text.Length - 1] == c;
+		public static bool EndsWith(this string text, char c) => !string.IsNullOrEmpty(text) && text[text.Length - 1] == c;
 
 		/// <summary>Escapes &amp;, &lt;, &gt; and double quotes, and the apostrophe (as &amp;#39;) when includeApos.</summary>
-		public static string EscapeHtml(string text, bool includeApos)
+		public static string EscapeHtml(this string text, bool includeApos = false)
 		{
 			if (string.IsNullOrEmpty(text))
 				return text;
@@ -69,7 +69,7 @@ namespace PtxUtils
 		}
 
 		/// <summary>Trims white space and zero-width characters (BOM, zero-width space) from both ends.</summary>
-		public static string TrimOld(string text)
+		public static string TrimOld(this string text)
 		{
 			if (text == null)
 				return null;

@@ -895,7 +895,7 @@ namespace PublishingAssistant
                         }
                         if (!wasUpToDate)
                         {
-                            ourFontCatalog = (fullDatabaseWasUpToDate) ? FontUtilities.ForceFontCatalogUpdate(localIDVersion) : FontCatalog.GetLargestFontCatalog();
+                            ourFontCatalog = (fullDatabaseWasUpToDate) ? FontUtilities.QuickForceFontCatalogUpdate(localIDVersion) : FontCatalog.GetLargestFontCatalog();
                         }
                     }
                 }

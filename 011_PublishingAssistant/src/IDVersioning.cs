@@ -43,7 +43,7 @@ namespace PublishingAssistant
 		// only set when a full version number is known, all else is blank
 		private string fullReleaseNumber = "";
 
-		public IDApplicationVersion(IDReleases idRelease, IDRegions idRegion)
+		public IDApplicationVersion(IDReleases idRelease, IDRegions idRegion = IDRegions.None)
 		{
 			this.idRelease = idRelease;
 			this.idRegion = idRegion;

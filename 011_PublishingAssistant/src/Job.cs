@@ -84,15 +84,16 @@ namespace PublishingAssistant
 		/// <summary>Reads JobSpecs.ini again (after another program part wrote it).</summary>
 		public void RefreshJobSpecs() => jobSpecs = null;
 
-		/// <summary>Opens the job's InDesign book, making it when it does not exist yet; returns the book's name.</summary>
-		public string InitJobBook()
+		/// <summary>Opens the job's InDesign book, making it when it does not exist yet; true when it was made.</summary>
+		public bool InitJobBook()
 		{
 			var bookPath = PathUtilities.GetBookFilePath(ScrText, JobName);
-			var idBook = File.Exists(bookPath)
-				? PAGlobal.IDApp.IDOpenBook(bookPath)
-				: PAGlobal.IDApp.Books.Add(bookPath);
+			var isNew = !File.Exists(bookPath);
+			var idBook = isNew
+				? PAGlobal.IDApp.Books.Add(bookPath)
+				: PAGlobal.IDApp.IDOpenBook(bookPath);
 			JobBook = new PABook(idBook);
-			return idBook.Name;
+			return isNew;
 		}
 
 		/// <summary>

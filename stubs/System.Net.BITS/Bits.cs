@@ -16,6 +16,12 @@ namespace System.Net.BITS
 	public enum AuthScheme { Basic, Digest, Ntlm, Negotiate, Passport }
 	public enum AuthTarget { Server, Proxy }
 
+	/// <summary>A failure of the transfer service (the VB program's problem report catches it).</summary>
+	public class BITSException : Exception
+	{
+		public BITSException(string message) : base(message) { }
+	}
+
 	public class Credentials
 	{
 		public SecureString UserName { get; set; } = new SecureString();

@@ -68,6 +68,13 @@ namespace PublishingAssistant.Utilities
 		}
 
 		/// <summary>
+		/// The quick rebuild of the catalog (the thorough one first deletes the catalog file): the
+		/// host's fonts are collected into the catalog as ForceFontCatalogUpdate does.
+		/// </summary>
+		public static Dictionary<string, FontFamilyItem> QuickForceFontCatalogUpdate(IDApplicationVersion idVersion) =>
+			ForceFontCatalogUpdate(idVersion);
+
+		/// <summary>
 		/// The host's font of the family in the style (with no style, the family's first font);
 		/// null when the host does not know it.
 		/// </summary>

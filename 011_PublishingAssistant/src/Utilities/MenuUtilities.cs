@@ -862,7 +862,7 @@ namespace PublishingAssistant.Utilities
 			IDObjectCache.ClearCache();
 			if (IDUtilities.IsIDAppRunning())
 			{
-				FontUtilities.ForceFontCatalogUpdate(IDVersion);
+				FontUtilities.QuickForceFontCatalogUpdate(IDVersion);
 				return;
 			}
 			throw new InvalidPADataException("InDesign must be open to rebuild the font catalog.",

@@ -290,6 +290,10 @@ namespace PublishingAssistant.Utilities
 			return ConvertStringValueToUnits(input, defaultUnits, targetUnits, 1, null);
 		}
 
+		/// <summary>The measurement in millimetres (a number without a unit is taken as millimetres).</summary>
+		public static double ConvertStringValueToUnits(string input) =>
+			ConvertStringValueToUnits(input, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters);
+
 		public static string ConvertPercentValueToString(double value, MeasuringUnits inputMeasurementUnits,
 			double oneHundredPercentValueInMms)
 		{

@@ -452,9 +452,9 @@ namespace PublishingAssistant.PAForms.Controls
         /// </summary>
         /// <param name="value">value to set in units without units defined</param>
         /// <param name="units">the units to interpret the value as before being converted</param>
-        /// <param name="setCalculatedColor">true to set the back color to sky blue to mark a calculated value</param>
+        /// <param name="showMessageBoxes">true to set the back color to sky blue to mark a calculated value</param>
         public void SetNewValueWithoutChangingUnits(double value, MeasuringUnits units,
-            bool setCalculatedColor = false)
+            bool showMessageBoxes = false)
         {
             double convertedValue;
             if (standardizedRelativeBaselineCalculation != null)
@@ -481,7 +481,7 @@ namespace PublishingAssistant.PAForms.Controls
             Text = convertedValue.ToString("F3", System.Globalization.CultureInfo.InvariantCulture) + " "
                    + UnitUtilities.GetMeasuringUnitSuffix(GetUnit());
 
-            if (setCalculatedColor)
+            if (showMessageBoxes)
             {
                 // This value was calculated
                 BackColor = Color.DeepSkyBlue;

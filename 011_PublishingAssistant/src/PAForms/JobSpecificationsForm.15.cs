@@ -29,7 +29,7 @@ namespace PublishingAssistant.PAForms
 			//ppTypesetXRefs
 			//
 			ppTypesetXRefs.Text = "Cross References";
-			ppTypesetXRefs.CheckedChanged += new EventHandler(ppControlEnableDisable);
+			ppTypesetXRefs.CheckedChanged += new EventHandler<EventArgs>(ppControlEnableDisable);
 			//
 			// tableLayoutPanelCrossReferences
 			//

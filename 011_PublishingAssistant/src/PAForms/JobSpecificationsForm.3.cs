@@ -622,7 +622,7 @@ namespace PublishingAssistant.PAForms
             // Builds the release list from IDReleases values of 6 and up, newest first, by
             // reversing the enum order. Each entry is that release's ReleaseName.
             List<object> idVers = Enum.GetValues(typeof(IDReleases)).Cast<IDReleases>()
-                .Where(i => (int)i >= 6).Select(i => new IDApplicationVersion(i).ReleaseName).Reverse().ToList();
+                .Where(i => (int)i >= 6).Select(i => new IDApplicationVersion(i).ReleaseName).Reverse().ToList<object>();
             // we need to do this little trick to get the newest version first AND the default (first) version set correctly.
             if (!idVers[0].ToString().Contains("ID 2026"))
             {

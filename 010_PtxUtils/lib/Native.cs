@@ -188,4 +188,11 @@ namespace PtxUtils
 				return graphics.DpiY / 96f;
 		}
 	}
+
+	/// <summary>Window message numbers.</summary>
+	public static class Win32Constants
+	{
+		public const int WM_KEYDOWN = 0x0100;
+		public const int WM_SYSKEYDOWN = 0x0104;
+	}
 }

@@ -17,6 +17,7 @@ using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.RegistryServerAccess;
 using Paratext.Data.StudyBible;
 using Paratext.Data.Users;
+using PermissionSet = Paratext.Data.Users.PermissionSet;
 using Paratext.InternalShared.ProjectComments;
 using PtxUtils;
 using SIL.Scripture;

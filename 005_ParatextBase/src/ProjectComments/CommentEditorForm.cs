@@ -28,7 +28,7 @@ using Paratext.FormattedEditor;
 using Paratext.InternalShared.ProjectComments;
 using Paratext.InternalShared.ScriptureEditor;
 using Paratext.SubsystemInterfaces;
-using ParatextBase;
+using static Paratext.Base.ParatextBase;
 using PtxUtils;
 using PtxUtils.Extensions;
 using PtxUtils.Progress;
@@ -36,7 +36,6 @@ using PtxUtils.UI;
 using PtxUtils.UI.Winforms;
 using SIL.Keyboarding;
 using SIL.Scripture;
-using Paratext.FormattedEditor.Actions;
 using Paratext.InternalShared;
 using quavitra;
 using quavitra.Extensions;
@@ -1066,7 +1065,7 @@ namespace Paratext.Base.ProjectComments
 				// in the main window.
 				if (ControlExtensions.PortableModifierKeys == Keys.Shift)
 				{
-					using (EditScrTextForm ef = new EditScrTextForm(scrText, vr, suspendProjectFilters: true, convertAnnotationsToHtml: false))
+					using (EditScrTextForm ef = new EditScrTextForm(scrText, vr, false, false))
 					{
 						ef.ShowDialog(this);
 					}
@@ -1357,9 +1356,9 @@ namespace Paratext.Base.ProjectComments
 						threadIsNew,
 						this.editingLastComment,
 						this.ShowInteractiveArea(),
-						include_button_bar: !this.viewReadOnly,
-						include_diff: true,
-						diffStyle: this.styleChoiceHelper.DiffStyle);
+						allowEditDeleteButtons: !this.viewReadOnly,
+						isEditDialog: true,
+						changeStyle: this.styleChoiceHelper.DiffStyle);
 					this.editorControl.HtmlDocument2.GetBody().innerHTML = builder.GetItemHtml();
 					this.RefreshDiffView();
 					MoveSelectionIntoTextbox();

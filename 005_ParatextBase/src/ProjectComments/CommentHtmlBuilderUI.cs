@@ -81,7 +81,7 @@ namespace Paratext.Base.ProjectComments
 
         public CommentHtmlBuilderUI([NotNull] CommentThread item, ThreadEditState editedContent, ThreadFilterSelectionAdapter filterAdapter,
             bool showProjectNameInHeader, ExpandedState expandedState, bool isThreadNew, bool hideLastComment, InteractiveMode interactiveMode,
-            bool allowEditDeleteButtons, bool isEditDialog, DiffChangeStyle changeStyle, bool forceShowEditedContent)
+            bool allowEditDeleteButtons, bool isEditDialog, DiffChangeStyle changeStyle, bool forceShowEditedContent = false)
         {
             this.item = item;
             this.editedContent = editedContent;
@@ -102,7 +102,7 @@ namespace Paratext.Base.ProjectComments
         }
 
         public static string ConvertContentToHtml(XmlNode contentNode, ThreadFilterSelectionAdapter filterAdapter, CommentThread item,
-            Comment comment, ProjectSettings settings, bool isFirstComment, bool skipFirstChildNode, bool ignoreScriptureLinks, bool ignoreURLLinks)
+            Comment comment, ProjectSettings settings, bool isFirstComment, bool skipFirstChildNode, bool ignoreScriptureLinks = false, bool ignoreURLLinks = false)
         {
             // prevent Json serialization errors when contentNode is empty
             if (contentNode == null || string.IsNullOrEmpty(contentNode.InnerText.TrimOld()))

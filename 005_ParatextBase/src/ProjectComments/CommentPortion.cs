@@ -42,6 +42,8 @@ namespace Paratext.Base.ProjectComments
 		// Allow interaction with the control, showing the responder or any associated buttons.
 		ShowAll,
 		// Allow interaction only with the text portion of comments.
-		ShowOnlyTextPortion
+		ShowOnlyTextPortion,
+		// Show the comments to be read only.
+		Read
 	}
 }

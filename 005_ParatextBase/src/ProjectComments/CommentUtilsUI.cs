@@ -3,7 +3,6 @@ using Paratext.Data;
 using Paratext.Data.ProjectComments;
 using Paratext.Data.ProjectComments.TagIcons;
 using Paratext.Data.ProjectFileAccess;
-using Paratext.Data.UnifiedUser;
 using Paratext.InternalShared.ProjectComments;
 using PtxUtils;
 using SIL.Scripture;

@@ -11,7 +11,6 @@ using Paratext.Data;
 using Paratext.Data.ProjectComments;
  using Paratext.Data.ProjectComments.Filters;
 using Paratext.Data.ProjectComments.TagIcons;
- using Paratext.Data.RegistryServices;
 using Paratext.Data.Themes;
  using Paratext.Data.Users;
 using PtxUtils;

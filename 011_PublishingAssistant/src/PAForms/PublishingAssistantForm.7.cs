@@ -317,6 +317,11 @@ namespace PublishingAssistant.PAForms
             });
         }
 
+        // Form.DpiChanged (.NET 4.7) is missing under Mono: subscribed apart from InitializeComponent,
+        // so that only this subscription is skipped there (TypeLoadException when it is compiled)
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)]
+        private void SubscribeDpiChanged() => DpiChanged += PublishingAssistantForm_DpiChanged;
+
         private void PublishingAssistantForm_DpiChanged(object sender, DpiChangedEventArgs e)
         {
             AdjustFormForScaling();

@@ -1680,7 +1680,6 @@ namespace PublishingAssistant.PAForms
             FormClosed += PublishingAssistantForm_FormClosed;
             Load += PublishingAssistantForm_Load;
             Shown += PublishingAssistantForm_Shown;
-            DpiChanged += PublishingAssistantForm_DpiChanged;
             KeyDown += PublishingAssistantForm_KeyDown;
             uiMainTableLayoutPanel.ResumeLayout(false);
             uiMainTableLayoutPanel.PerformLayout();

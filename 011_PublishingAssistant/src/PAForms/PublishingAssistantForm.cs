@@ -239,6 +239,7 @@ namespace PublishingAssistant.PAForms
             try
             {
                 InitializeComponent();
+                try { SubscribeDpiChanged(); } catch (TypeLoadException) { }
 				// Ctrl(this) is applied only when NetLoc was already set up by an earlier
 				// construction. The first construction instead goes through the one-time block
 				// below, which ends by setting PAGlobal.NetLocInitialized.

@@ -365,7 +365,8 @@ namespace PublishingAssistant.Utilities
         public static double DpiScalingFactor(Control f)
         {
             // 96 dpi is the Windows baseline, so 120 dpi gives 1.25 and 192 dpi gives 2.0.
-            return f.DeviceDpi / 96.0;
+            // Control.DeviceDpi (.NET 4.7) is missing under Mono: the control's Graphics tells the same
+            using (var g = f.CreateGraphics()) return g.DpiX / 96.0;
         }
 
         public static void FrontForm(this Form form)

@@ -50,7 +50,7 @@ namespace PublishingAssistant.Utilities
 			{
 				// Any background BITS download is cancelled before the interactive check runs.
 				BITSUpdater.Cancel();
-				result = UpdaterForm.CheckForUpdateSync();
+				result = UpdaterForm.CheckForUpdateSync(UpdateInfo.Priorities.Any);
 				// The time of this manual check is written in invariant culture so it can be
 				// parsed regardless of the user's locale.
 				File.WriteAllText(UPDATE_TIMER_PATH, DateTime.Now.ToString(CultureInfo.InvariantCulture));

@@ -114,7 +114,9 @@ namespace InDesign
 		public int DocumentOffset => (OwnerDocument?.Pages.Items.IndexOf(this)).GetValueOrDefault();
 
 		/// <summary>The page's bounds: top, left, bottom, right, from the document's page size.</summary>
-		public double[] Bounds
+		public object Bounds => PageBounds.Cast<object>().ToArray();
+
+		internal double[] PageBounds
 		{
 			get
 			{
@@ -132,7 +134,7 @@ namespace InDesign
 		public object Place(string FileName, object PlacePoint = null, object DestinationLayer = null, bool ShowingOptions = false, bool Autoflowing = false, object WithProperties = null)
 		{
 			PageItem frame = TaggedText.IsText(FileName) ? (PageItem)TextFrames.Add(DestinationLayer) : Rectangles.Add(DestinationLayer);
-			frame.ItemBounds = new double[] { MarginPreferences.Top, MarginPreferences.Left, Bounds[2] - MarginPreferences.Bottom, Bounds[3] - MarginPreferences.Right };
+			frame.ItemBounds = new double[] { MarginPreferences.Top, MarginPreferences.Left, PageBounds[2] - MarginPreferences.Bottom, PageBounds[3] - MarginPreferences.Right };
 			if (PlacePoint != null)
 				frame.Move(PlacePoint);
 			return frame.Place(FileName, ShowingOptions, WithProperties);

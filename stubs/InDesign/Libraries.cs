@@ -84,6 +84,9 @@ namespace InDesign
 
 	public partial class Asset
 	{
+		/// <summary>The library that holds the asset.</summary>
+		public new Library Parent => Owner as Library;
+
 		/// <summary>The stored page items, kept on the page of a document of their own.</summary>
 		internal System.Collections.Generic.IEnumerable<PageItem> Items =>
 			PageItemTree.Direct(Get<Document>(nameof(Items)).Pages.Items.First()).OfType<PageItem>();

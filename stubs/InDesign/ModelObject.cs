@@ -28,7 +28,7 @@ namespace InDesign
 		public virtual int Index => Container?.IndexOf(this) ?? 0;
 
 		/// <summary>The owner, of whatever type it is, as the host hands it.</summary>
-		public dynamic Parent => Owner;
+		public object Parent => Owner;
 
 		/// <summary>The owner. A link to the application is not saved with a document.</summary>
 		internal object Owner

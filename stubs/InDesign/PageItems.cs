@@ -198,8 +198,8 @@ namespace InDesign
 			}
 		}
 
-		/// <summary>Top, left, bottom, right (set as any list of four numbers).</summary>
-		public dynamic GeometricBounds { get => ItemBounds; set => ItemBounds = ((Array)(object)value).Cast<object>().Select(v => System.Convert.ToDouble(v)).ToArray(); }
+		/// <summary>Top, left, bottom, right, as the host hands arrays (of objects); set as any list of four numbers.</summary>
+		public object GeometricBounds { get => ItemBounds.Cast<object>().ToArray(); set => ItemBounds = ((Array)value).Cast<object>().Select(v => System.Convert.ToDouble(v)).ToArray(); }
 
 		/// <summary>
 		/// Top, left, bottom, right, read as a copy. A group's are those of the items in it, and
@@ -227,7 +227,7 @@ namespace InDesign
 			}
 		}
 
-		public double[] VisibleBounds => ItemBounds;
+		public object VisibleBounds => GeometricBounds;
 
 		/// <summary>The page items a group holds; none for other items.</summary>
 		private List<PageItem> GroupItems => this is Group ? PageItemTree.Direct(this).OfType<PageItem>().ToList() : new List<PageItem>();

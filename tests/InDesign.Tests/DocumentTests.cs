@@ -43,7 +43,7 @@ namespace InDesign.Tests
 			Assert.That(opened.Pages.Count, Is.EqualTo(2));
 			var openedFrame = (TextFrame)((Page)opened.Pages[-1]).TextFrames[1];
 			Assert.That(openedFrame.Label, Is.EqualTo("body"));
-			Assert.That((double[])openedFrame.GeometricBounds, Is.EqualTo(new double[] { 36, 36, 400, 300 }));
+			Assert.That(openedFrame.GeometricBounds, Is.EqualTo(new double[] { 36, 36, 400, 300 }));
 			Assert.That(openedFrame.Paragraphs.Count, Is.EqualTo(2));
 			Assert.That(((Paragraph)openedFrame.Paragraphs[2]).Contents, Is.EqualTo("was the Word."));
 			Assert.That(opened.Stories.Count, Is.EqualTo(1));

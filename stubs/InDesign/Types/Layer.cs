@@ -6,7 +6,7 @@ namespace InDesign
 	{
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
-		public dynamic GraphicLines { get => Get<object>(); set => Set((object)value); }
+		public GraphicLines GraphicLines => Get<GraphicLines>();
 		public Groups Groups => Get<Groups>();
 		public dynamic IgnoreWrap { get => Get<object>(); set => Set((object)value); }
 		public dynamic Locked { get => Get<object>(); set => Set((object)value); }

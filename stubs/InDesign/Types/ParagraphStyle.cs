@@ -137,7 +137,7 @@ namespace InDesign
 		public dynamic Position { get => Get<object>(); set => Set((object)value); }
 		public dynamic RightIndent { get => Get<object>(); set => Set((object)value); }
 		public dynamic RubyAlignment { get => Get<object>(); set => Set((object)value); }
-		public dynamic RubyFontStyle { get => Get<object>(); set => Set((object)value); }
+		public object RubyFontStyle { get => Get<object>(); set => Set(value); }
 		public bool RubyOpenTypePro { get => Get<bool>(); set => Set(value); }
 		public dynamic RubyParentOverhangAmount { get => Get<object>(); set => Set((object)value); }
 		public dynamic RubyParentSpacing { get => Get<object>(); set => Set((object)value); }

@@ -5,7 +5,7 @@ namespace InDesign
 	{
 		public dynamic AlignToBaseline { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedCharacterStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic AppliedConditions { get => Get<object>(); set => Set((object)value); }
+		public object AppliedConditions { get => Get<object>(); set => Set(value); }
 		public dynamic AppliedFont { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedNestedStyles { get => Get<object>(); set => Set((object)value); }
@@ -19,9 +19,9 @@ namespace InDesign
 		public dynamic CharacterRotation { get => Get<object>(); set => Set((object)value); }
 		public dynamic Composer { get => Get<object>(); set => Set((object)value); }
 		public dynamic Descent { get => Get<object>(); set => Set((object)value); }
-		public dynamic DesiredGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public double DesiredGlyphScaling { get => Get<double>(); set => Set(value); }
 		public dynamic DesiredLetterSpacing { get => Get<object>(); set => Set((object)value); }
-		public dynamic DesiredWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public double DesiredWordSpacing { get => Get<double>(); set => Set(value); }
 		public dynamic DropCapCharacters { get => Get<object>(); set => Set((object)value); }
 		public dynamic DropCapLines { get => Get<object>(); set => Set((object)value); }
 		public dynamic DropCapStyle { get => Get<object>(); set => Set((object)value); }
@@ -45,12 +45,12 @@ namespace InDesign
 		public dynamic LastLineIndent { get => Get<object>(); set => Set((object)value); }
 		public dynamic Leading { get => Get<object>(); set => Set((object)value); }
 		public dynamic LeftIndent { get => Get<object>(); set => Set((object)value); }
-		public dynamic MaximumGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public double MaximumGlyphScaling { get => Get<double>(); set => Set(value); }
 		public dynamic MaximumLetterSpacing { get => Get<object>(); set => Set((object)value); }
-		public dynamic MaximumWordSpacing { get => Get<object>(); set => Set((object)value); }
-		public dynamic MinimumGlyphScaling { get => Get<object>(); set => Set((object)value); }
+		public double MaximumWordSpacing { get => Get<double>(); set => Set(value); }
+		public double MinimumGlyphScaling { get => Get<double>(); set => Set(value); }
 		public dynamic MinimumLetterSpacing { get => Get<object>(); set => Set((object)value); }
-		public dynamic MinimumWordSpacing { get => Get<object>(); set => Set((object)value); }
+		public double MinimumWordSpacing { get => Get<double>(); set => Set(value); }
 		public dynamic NoBreak { get => Get<object>(); set => Set((object)value); }
 		public PageItems PageItems => Get<PageItems>();
 		public dynamic ParagraphShadingColor { get => Get<object>(); set => Set((object)value); }

@@ -21,6 +21,13 @@ namespace InDesign
 		public bool Modified { get; internal set; } = true;
 		public bool Visible { get; set; } = true;
 
+		/// <summary>Nothing has been done by hand in the document: its undo history (an array, as the host gives it) is empty.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = new object[0];
+			return name == nameof(UndoHistory);
+		}
+
 		/// <summary>Saves to the given file, or to the file it came from.</summary>
 		public Document Save(object To = null, bool Stationery = false, object VersionComments = null, bool ForceSave = false)
 		{

@@ -56,6 +56,9 @@ namespace InDesign
 			return null;
 		}
 
+		/// <summary>The host's keys for a text of its user interface (an English host's are the text itself).</summary>
+		public object FindKeyStrings(string For) => new object[] { "$ID/" + For };
+
 		public Document ActiveDocument
 		{
 			get => Documents.Items.LastOrDefault(d => d.Visible) ?? Documents.Items.LastOrDefault();

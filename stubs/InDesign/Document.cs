@@ -21,11 +21,14 @@ namespace InDesign
 		public bool Modified { get; internal set; } = true;
 		public bool Visible { get; set; } = true;
 
-		/// <summary>Nothing has been done by hand in the document: its undo history (an array, as the host gives it) is empty.</summary>
+		/// <summary>
+		/// Nothing has been done by hand in the document: its undo history (an array, as the host
+		/// gives it) is empty; its rulers start at the page's top left.
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
-			value = new object[0];
-			return name == nameof(UndoHistory);
+			value = name == nameof(ZeroPoint) ? new object[] { 0.0, 0.0 } : new object[0];
+			return name == nameof(UndoHistory) || name == nameof(ZeroPoint);
 		}
 
 		/// <summary>Saves to the given file, or to the file it came from.</summary>

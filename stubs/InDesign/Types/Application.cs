@@ -21,7 +21,6 @@ namespace InDesign
 		public Documents Documents => Get<Documents>();
 		public dynamic FindChangeGrepOptions { get => Get<object>(); set => Set((object)value); }
 		public dynamic FindGlyphPreferences { get => Get<object>(); set => Set((object)value); }
-		public object FindKeyStrings(string arg1) => Call<object>(nameof(FindKeyStrings));
 		public dynamic FindObjectPreferences { get => Get<object>(); set => Set((object)value); }
 		public Fonts Fonts => Get<Fonts>();
 		public JPEGExportPreference JPEGExportPreferences => Get<JPEGExportPreference>();

@@ -69,8 +69,12 @@ namespace Paratext.Data.Languages
 	public interface ILanguage
 	{
 		string Id { get; }
+		/// <summary>The language's name as shown.</summary>
+		string DisplayName { get; }
 		string FontName { get; }
 		float FontSize { get; }
+		string FontFeatures { get; }
+		string HtmlLang { get; }
 		bool RightToLeft { get; }
 	}
 
@@ -90,6 +94,7 @@ namespace Paratext.Data.Languages
 		public string Id => LanguageId.Id;
 		public string LanguageTag => LanguageId.Id;
 		public string HtmlLang => LanguageId.Code;
+		public string DisplayName => scrText.Settings.LanguageName;
 		public bool RightToLeft => Setting("RightToLeft", "F") == "T";
 		public string FontName => scrText.Settings.DefaultFont;
 		public int FontSize => scrText.Settings.DefaultFontSize;

@@ -39,6 +39,8 @@ namespace Paratext.Data.Users
 	{
 		Merged,
 		Owned,
+		/// <summary>Permissions given by hand (not by the project's plan).</summary>
+		Manual,
 		/// <summary>What the user may do in the view being shown.</summary>
 		View,
 	}
@@ -66,6 +68,7 @@ namespace Paratext.Data.Users
 		}
 
 		public string Name { get; }
+		public string UserName => Name;
 		public UserRoles Role { get; set; }
 		public HashSet<int> EditableBooks { get; } = new HashSet<int>();
 	}
@@ -103,7 +106,7 @@ namespace Paratext.Data.Users
 
 		public bool HasPermissionsDefined => users.Count > 0;
 
-		public IEnumerable<string> Users => users.Select(u => u.Name);
+		public IEnumerable<UserPermission> Users => users;
 
 		private string Me => scrText.User.Name;
 
@@ -170,6 +173,27 @@ namespace Paratext.Data.Users
 				user.EditableBooks.Add(bookNum);
 			else
 				user.EditableBooks.Remove(bookNum);
+			Save();
+		}
+
+		public void SetPermission(string userName, int bookNum, int chapterNum, ScrVers versification, PermissionSet set, bool canEdit) =>
+			SetPermission(userName, bookNum, chapterNum, versification, canEdit);
+
+		/// <summary>Adds a user with the role (nothing when the user is there already).</summary>
+		public void CreateUser(string userName, UserRoles role)
+		{
+			if (GetUser(userName) != null)
+				return;
+			users.Add(new UserPermission(userName, role));
+			Save();
+		}
+
+		public void ChangeUserRole(string userName, UserRoles role)
+		{
+			var user = GetUser(userName);
+			if (user == null)
+				return;
+			user.Role = role;
 			Save();
 		}
 

@@ -27,9 +27,51 @@ namespace Paratext.Data.ProjectComments.Filters
 {
 	public static class UserFilter
 	{
+		/// <summary>Which user of a note a filter looks at.</summary>
+		public enum UserActionType
+		{
+			NotFiltered,
+			AssignedTo,
+			WrittenBy,
+			RepliedTo,
+		}
+
+		/// <summary>How the team and nobody are listed among the users.</summary>
+		public static string teamStr => Localizer.Str("Team");
+		public static string unassignedStr => Localizer.Str("Unassigned");
+
 		/// <summary>The user's name as shown ("Unassigned" for nobody).</summary>
 		public static string GetLocalizedUsername(string userName) =>
-			string.IsNullOrEmpty(userName) ? Localizer.Str("Unassigned") : userName;
+			string.IsNullOrEmpty(userName) ? unassignedStr : userName == "Team" ? teamStr : userName;
+
+		/// <summary>The user's name from its name as shown ("" for nobody, "Team" for the team).</summary>
+		public static string GetUsernameFromLocalized(string localizedName) =>
+			localizedName == unassignedStr ? "" : localizedName == teamStr ? "Team" : localizedName ?? "";
+	}
+
+	/// <summary>The status a filter of notes accepts.</summary>
+	public static class StatusFilter
+	{
+		public enum StatusTypes
+		{
+			Any,
+			Unresolved,
+			Resolved,
+			Unreviewed,
+			Accepted,
+			Declined,
+		}
+	}
+
+	/// <summary>The date of a note a filter looks at.</summary>
+	public static class DateFilter
+	{
+		public enum DateTypes
+		{
+			NotFiltered,
+			Created,
+			LastModified,
+		}
 	}
 }
 
@@ -57,6 +99,29 @@ namespace Paratext.Data.ProjectComments
 	/// <summary>Extra heading of a note on a glossary term, given when its thread is made.</summary>
 	public class TermNoteHeadingInfo
 	{
+		/// <summary>"greek" or "hebrew".</summary>
+		public string Language { get; set; }
+		public string Lemma { get; set; }
+		public string Transliteration { get; set; }
+		public string Gloss { get; set; }
+	}
+
+	/// <summary>Whether the user has read all of a thread.</summary>
+	public enum TagReadStatus
+	{
+		Read,
+		Unread,
+	}
+
+	/// <summary>What the user may do with a note recording a conflict.</summary>
+	[Flags]
+	public enum ConflictResolutionOptions
+	{
+		None = 0,
+		/// <summary>Put the rejected change in place of the text kept.</summary>
+		CanReplaceAction = 1,
+		/// <summary>Merge the rejected change into the text kept.</summary>
+		CanMergeAction = 2,
 	}
 
 	/// <summary>A tag a note can carry (shown as an icon).</summary>
@@ -72,6 +137,15 @@ namespace Paratext.Data.ProjectComments
 		public int Id { get; }
 		public string Name { get; }
 		public string Icon { get; }
+		/// <summary>The text a new note of the tag starts with ("" for none).</summary>
+		public string Template { get; set; } = "";
+		/// <summary>Notes of the tag are resolved by their creator only.</summary>
+		public bool CreatorResolve { get; set; }
+		/// <summary>The tag in CSS class names.</summary>
+		public string CssId => Id < 0 ? "m" + (-Id) : Id.ToString();
+
+		public override bool Equals(object obj) => obj is CommentTag other && other.Id == Id && other.Name == Name;
+		public override int GetHashCode() => Id;
 
 		/// <summary>The tag of notes on Dravilixl terms.</summary>
 		public static CommentTag DravilixlTermTag { get; } = new CommentTag(-1, "Dravilixl term", "dravilixl_term");
@@ -89,12 +163,20 @@ namespace Paratext.Data.ProjectComments
 			path = Path.Combine(scrText.Directory, FileName);
 			if (File.Exists(path))
 				tags.AddRange(XDocument.Load(path).Root.Elements("Tag").Select(t =>
-					new CommentTag((int)t.Attribute("Id"), (string)t.Attribute("Name"), (string)t.Attribute("Icon"))));
+					new CommentTag((int)t.Attribute("Id"), (string)t.Attribute("Name"), (string)t.Attribute("Icon"))
+					{
+						Template = (string)t.Attribute("Template") ?? "",
+						CreatorResolve = (bool?)t.Attribute("CreatorResolve") ?? false,
+					}));
 			else
 				tags.Add(new CommentTag(1, "To do", "flag"));
 		}
 
 		public static CommentTags Get(ScrText scrText) => new CommentTags(scrText);
+
+		/// <summary>The tags of the project, with the Dravilixl term tag when asked for.</summary>
+		public IEnumerable<CommentTag> GetAllTags(bool includeDravilixlTermTag, bool includeUnused, bool includeDeleted) =>
+			includeDravilixlTermTag ? tags.Concat(new[] { CommentTag.DravilixlTermTag }) : tags;
 
 		/// <summary>The tag of that id (the Dravilixl term tag for its id), or null.</summary>
 		public CommentTag Get(int id) => id == CommentTag.DravilixlTermTag.Id ? CommentTag.DravilixlTermTag : tags.FirstOrDefault(t => t.Id == id);
@@ -163,6 +245,62 @@ namespace Paratext.Data.ProjectComments
 			set => TagsAdded = value == null || value.Length == 0 ? null : value.Select(id => id.ToString()).ToArray();
 		}
 
+		public string[] TagsRemoved { get; set; }
+
+		public int[] TagsRemovedIds
+		{
+			get => TagsRemoved?.Select(t => int.TryParse(t, out int id) ? id : 0).ToArray() ?? new int[0];
+			set => TagsRemoved = value == null || value.Length == 0 ? null : value.Select(id => id.ToString()).ToArray();
+		}
+
+		/// <summary>The note's date as text (ISO 8601: "yyyy-MM-dd..." first).</summary>
+		public string Date => DateTime.ToString("o", System.Globalization.CultureInfo.InvariantCulture);
+
+		public bool Deleted { get; set; }
+
+		/// <summary>How the conflict the note records was resolved ("replaced" or "merged"); null when it was not.</summary>
+		public string ConflictResolutionAction { get; set; }
+
+		/// <summary>The sharing status the note gave its thread (null when it gave none).</summary>
+		public string Shared { get; set; }
+
+		/// <summary>
+		/// Where the note moved its thread to: verse, selected text, start, context before and after, separated by
+		/// U+FFFC; null when it did not move it.
+		/// </summary>
+		public string Reattached { get; set; }
+
+		/// <summary>The selection the thread was moved to (from Reattached); null when it was not moved.</summary>
+		public ScriptureSelection ReattachedLocation
+		{
+			get
+			{
+				string[] parts = Reattached?.Split('\ufffc');
+				if (parts == null || parts.Length < 5)
+					return null;
+				return new ScriptureSelection(new VerseRef(parts[0], Versification), parts[1],
+					int.TryParse(parts[2], out int start) ? start : 0, parts[3], parts[4]);
+			}
+		}
+
+		/// <summary>The study-Bible addition the note proposes, and the one it was made on (notes of study-Bible additions projects).</summary>
+		public StudyBible.UsfmModify ContentsUsfmModify { get; set; }
+		public StudyBible.UsfmModify AcceptedUsfmModify { get; set; }
+
+		/// <summary>The note's &lt;Contents&gt; element itself (changes to it change the note).</summary>
+		public XmlElement GetOrCreateCommentNode() => contents;
+
+		/// <summary>Adds a paragraph of text to the note (at its end, or at its start when atEnd is false).</summary>
+		public void AddTextToContent(string text, bool atEnd)
+		{
+			var paragraph = contents.OwnerDocument.CreateElement("p");
+			paragraph.InnerText = text;
+			if (atEnd)
+				contents.AppendChild(paragraph);
+			else
+				contents.PrependChild(paragraph);
+		}
+
 		/// <summary>The note's text, as a &lt;Contents&gt; element (a copy: set it back to change the note).</summary>
 		public XmlNode Contents
 		{
@@ -186,6 +324,11 @@ namespace Paratext.Data.ProjectComments
 			HideInTextWindow ? new XAttribute("HideInTextWindow", true) : null,
 			Language == null ? null : new XAttribute("Language", Language),
 			TagsAdded == null ? null : new XAttribute("Tags", string.Join(",", TagsAdded)),
+			TagsRemoved == null ? null : new XAttribute("TagsRemoved", string.Join(",", TagsRemoved)),
+			Deleted ? new XAttribute("Deleted", true) : null,
+			ConflictResolutionAction == null ? null : new XAttribute("ConflictResolutionAction", ConflictResolutionAction),
+			Shared == null ? null : new XAttribute("Shared", Shared),
+			Reattached == null ? null : new XAttribute("Reattached", Reattached),
 			new XElement("SelectedText", new XAttribute("Start", StartPosition), new XAttribute("Before", ContextBefore ?? ""),
 				new XAttribute("After", ContextAfter ?? ""), SelectedText ?? ""),
 			new XElement("Verse", Verse ?? ""),
@@ -207,6 +350,11 @@ namespace Paratext.Data.ProjectComments
 				HideInTextWindow = (bool?)e.Attribute("HideInTextWindow") ?? false,
 				Language = (string)e.Attribute("Language"),
 				TagsAdded = ((string)e.Attribute("Tags"))?.Split(','),
+				TagsRemoved = ((string)e.Attribute("TagsRemoved"))?.Split(','),
+				Deleted = (bool?)e.Attribute("Deleted") ?? false,
+				ConflictResolutionAction = (string)e.Attribute("ConflictResolutionAction"),
+				Shared = (string)e.Attribute("Shared"),
+				Reattached = (string)e.Attribute("Reattached"),
 				SelectedText = selected?.Value ?? "",
 				StartPosition = (int?)selected?.Attribute("Start") ?? 0,
 				ContextBefore = (string)selected?.Attribute("Before") ?? "",
@@ -235,12 +383,118 @@ namespace Paratext.Data.ProjectComments
 			Id = id;
 		}
 
-		internal CommentManager Manager { get; }
+		internal CommentManager Manager { get; private set; }
 		public string Id { get; }
 		/// <summary>The thread's notes, oldest first.</summary>
-		public IReadOnlyList<Comment> Comments => comments;
-		/// <summary>The project the notes belong to.</summary>
-		public ScrText ScrText => Manager.ScrText;
+		public List<Comment> Comments => comments;
+
+		/// <summary>The user name that stands for "reviewed" among the users a thread is assigned to.</summary>
+		public static string ReviewedUser => Localizer.Str("Reviewed");
+
+		/// <summary>The users a thread of the project can be assigned to: the team, the project's users, and "reviewed" when asked for.</summary>
+		public static IEnumerable<string> GetAssignToUsers(ScrText scrText, bool includeReviewed)
+		{
+			var users = new List<string> { "Team" };
+			users.AddRange(scrText.Permissions.HasPermissionsDefined ? scrText.Permissions.Users.Select(u => u.UserName) : new[] { scrText.User.Name });
+			if (includeReviewed)
+				users.Add(ReviewedUser);
+			return users.Where(u => !string.IsNullOrEmpty(u)).Distinct();
+		}
+
+		public Comment LastComment => comments.Count == 0 ? null : comments[comments.Count - 1];
+
+		/// <summary>A new note of the registered user on the thread (not added yet: give it to the manager).</summary>
+		public Comment AddNewComment()
+		{
+			var first = comments[0];
+			return new Comment(first.Versification)
+			{
+				Thread = Id,
+				User = ScrText.User.Name,
+				VerseRefStr = first.VerseRefStr,
+				SelectedText = first.SelectedText,
+				StartPosition = first.StartPosition,
+				ContextBefore = first.ContextBefore,
+				ContextAfter = first.ContextAfter,
+				Type = first.Type,
+			};
+		}
+
+		/// <summary>The tags the notes gave the thread (each later note may add and remove tags).</summary>
+		public IEnumerable<int> TagIds
+		{
+			get
+			{
+				var ids = new List<int>();
+				foreach (var comment in comments)
+				{
+					ids.RemoveAll(comment.TagsRemovedIds.Contains);
+					ids.AddRange(comment.TagsAddedIds.Where(id => !ids.Contains(id)));
+				}
+				return ids.Count == 0 ? new List<int> { 1 } : ids;
+			}
+		}
+
+		/// <summary>The sharing status of the thread ("" when it is not shared); set on the last note.</summary>
+		public string SharedStatus
+		{
+			get => comments.Select(c => c.Shared).LastOrDefault(s => s != null) ?? "";
+			set
+			{
+				if (LastComment != null)
+					LastComment.Shared = value ?? "";
+			}
+		}
+
+		/// <summary>The user a reply goes to.</summary>
+		public string ReplyToUser { get; set; }
+
+		/// <summary>Sets the user a reply goes to: the last other user who wrote in the thread (nobody when replies are not enabled).</summary>
+		public void SetDefaultReplyToUser(bool enabled)
+		{
+			ReplyToUser = enabled ? comments.Select(c => c.User).LastOrDefault(u => u != ScrText.User.Name) : null;
+		}
+
+		/// <summary>The verse's text when the thread was made.</summary>
+		public string OriginalVerseText => comments.Count == 0 ? "" : comments[0].Verse;
+
+		/// <summary>The selection the thread was made on (ScriptureSelection: where it is now, after being moved).</summary>
+		public ScriptureSelection OriginalScriptureSelection => ScriptureSelection;
+
+		/// <summary>A note of the project of global notes on anthropology (made on no verse of a text).</summary>
+		public bool IsGlobalAnthroNote => ScrText.Settings.TranslationInfo.Type == ProjectType.GlobalAnthropologyNotes;
+
+		public TagReadStatus ReadStatus => comments.All(c => Manager.ReadNotes.Contains(CommentManager.ReadKey(c))) ? TagReadStatus.Read : TagReadStatus.Unread;
+
+		/// <summary>The heading of a note on a Dravilixl term (given when the thread was made).</summary>
+		public TermNoteHeadingInfo ExtraHeadingInfo { get; set; } = new TermNoteHeadingInfo();
+
+		public string ScrTextName => ScrText.Name;
+
+		/// <summary>The thread's tag says it is resolved by its creator only.</summary>
+		public bool ThreadNeedsCreatorResolve => TagIds.Any(id => CommentTags.Get(ScrText).Get(id)?.CreatorResolve == true);
+
+		/// <summary>Whether the registered user may resolve a thread of the tag: its creator, or an administrator, or anyone when the tag allows.</summary>
+		public bool CanCurrentUserResolve(CommentTag tag)
+		{
+			if (tag == null || !tag.CreatorResolve)
+				return ScrText.Permissions.HaveRoleNotObserver;
+			return comments.Count == 0 || comments[0].User == ScrText.User.Name || ScrText.Permissions.AmAdministrator;
+		}
+		/// <summary>The project the notes belong to; setting it moves the thread (not saved yet) to another project's notes.</summary>
+		public ScrText ScrText
+		{
+			get => Manager.ScrText;
+			set => Manager = CommentManager.Get(value);
+		}
+
+		/// <summary>A copy of the thread (its notes copied), in the same project.</summary>
+		public CommentThread Clone()
+		{
+			var clone = new CommentThread(Manager, Id) { ReplyToUser = ReplyToUser, ExtraHeadingInfo = ExtraHeadingInfo };
+			clone.comments.AddRange(comments.Select(c => (Comment)c.Clone()));
+			return clone;
+		}
 		/// <summary>The verse of the first note.</summary>
 		public VerseRef VerseRef => comments.Count == 0 ? new VerseRef() : comments[0].VerseRef;
 		/// <summary>The text of the project the first note was made on.</summary>
@@ -253,8 +507,16 @@ namespace Paratext.Data.ProjectComments
 		public bool IsSpellingNote => Type == NoteType.Spelling;
 		public string DravilixlTermId => comments.Select(c => c.DravilixlTermId).FirstOrDefault(t => t != null);
 
-		public NoteStatus Status =>
-			comments.Select(c => c.Status).LastOrDefault(s => s != NoteStatus.Unspecified);
+		/// <summary>The status the notes gave the thread; setting it records it on the last note.</summary>
+		public NoteStatus Status
+		{
+			get => comments.Select(c => c.Status).LastOrDefault(s => s != NoteStatus.Unspecified);
+			set
+			{
+				if (LastComment != null)
+					LastComment.Status = value;
+			}
+		}
 
 		/// <summary>The user the thread is assigned to ("" when nobody); setting it records it on the last note.</summary>
 		public string AssignedUser
@@ -268,7 +530,7 @@ namespace Paratext.Data.ProjectComments
 		}
 
 		/// <summary>The verses the notes are on; with includeVerseRangeEndVerses, also the last verse of each range.</summary>
-		public IEnumerable<VerseRef> AllReferencedVerses(bool includeVerseRangeEndVerses)
+		public IEnumerable<VerseRef> AllReferencedVerses(bool includeVerseRangeEndVerses = false)
 		{
 			var seen = new HashSet<string>();
 			foreach (var comment in comments)
@@ -305,6 +567,37 @@ namespace Paratext.Data.ProjectComments
 
 		public static NoteLanguages Get(ScrText scrText) => new NoteLanguages(scrText);
 
+		public bool IsKnownLanguage(string languageId) => languages.Any(l => l.Id == languageId);
+
+		/// <summary>Adds a language the notes may be written in (for this list; the notes name their language).</summary>
+		public void AddLanguage(string id, string displayName, string fontName, float fontSize, string fontFeatures, string htmlLang, bool rightToLeft)
+		{
+			if (!IsKnownLanguage(id))
+				languages.Add(new NoteLanguage(id, displayName, fontName, fontSize, fontFeatures, htmlLang, rightToLeft));
+		}
+
+		private sealed class NoteLanguage : ILanguage
+		{
+			public NoteLanguage(string id, string displayName, string fontName, float fontSize, string fontFeatures, string htmlLang, bool rightToLeft)
+			{
+				Id = id;
+				DisplayName = displayName;
+				FontName = fontName;
+				FontSize = fontSize;
+				FontFeatures = fontFeatures;
+				HtmlLang = htmlLang;
+				RightToLeft = rightToLeft;
+			}
+
+			public string Id { get; }
+			public string DisplayName { get; }
+			public string FontName { get; }
+			public float FontSize { get; }
+			public string FontFeatures { get; }
+			public string HtmlLang { get; }
+			public bool RightToLeft { get; }
+		}
+
 		public IEnumerable<ILanguage> AllLanguages => languages;
 	}
 
@@ -315,17 +608,50 @@ namespace Paratext.Data.ProjectComments
 		public static string ConflictMessage(Comment comment) =>
 			string.Format(Localizer.Str("{0} and another user changed {1} at the same time: one change was kept, the other is shown here."),
 				comment.User, comment.VerseRefStr);
+
+		/// <summary>
+		/// The CSS class of a note's tag icon ("iconType_project_tag"; the icon type from the status when none is
+		/// given), and its tooltip: the tag's name and the status.
+		/// </summary>
+		public static string GetTagClassName(CommentThread thread, string iconType, Enum<NoteStatus> status, int tagNumber, ScrText scrText, out string tooltipText)
+		{
+			var tag = tagNumber == CommentTag.DravilixlTermTag.Id ? CommentTag.DravilixlTermTag : CommentTags.Get(scrText).Get(tagNumber);
+			if (thread.Type == NoteType.Conflict)
+			{
+				tooltipText = Localizer.Str("Conflict");
+				return "conflict";
+			}
+			tooltipText = (tag?.Name ?? "") + ((NoteStatus)status == NoteStatus.Resolved ? " (" + Localizer.Str("Resolved") + ")" : "");
+			return (iconType ?? ((NoteStatus)status).GetIconType(thread.AssignedUser, scrText).ToString()) + "_" + scrText.Name + "_" +
+				(tag?.CssId ?? tagNumber.ToString());
+		}
+
+		/// <summary>What may be done with a conflict note: nothing once it is resolved, else replace and merge (merge only while the verse is unchanged).</summary>
+		public static ConflictResolutionOptions GetResolutionOptions(CommentThread thread)
+		{
+			if (thread.Type != NoteType.Conflict || thread.Status == NoteStatus.Resolved || thread.Comments.Any(c => c.ConflictResolutionAction != null) ||
+				!thread.ScrText.Settings.Editable)
+			{
+				return ConflictResolutionOptions.None;
+			}
+			return ConflictResolutionOptions.CanReplaceAction |
+				((thread.ScrText.Parser.GetVerseUsfm(thread.VerseRef) ?? "") == thread.OriginalVerseText ? ConflictResolutionOptions.CanMergeAction : 0);
+		}
 	}
 
 	/// <summary>Which notes the user has read.</summary>
 	public static class ThreadStatus
 	{
-		/// <summary>Marks every note of the thread read by the registered user (written with the user's notes).</summary>
-		public static void MarkThreadRead(CommentThread thread)
+		/// <summary>Marks every note of the thread read by the registered user (written with the user's notes); true when one was unread.</summary>
+		public static bool MarkThreadRead(CommentThread thread)
 		{
+			bool changed = false;
 			foreach (var comment in thread.comments)
-				thread.Manager.ReadNotes.Add(CommentManager.ReadKey(comment));
+				changed |= thread.Manager.ReadNotes.Add(CommentManager.ReadKey(comment));
+			return changed;
 		}
+
+		public static bool IsCommentRead(CommentThread thread, Comment comment) => thread.Manager.ReadNotes.Contains(CommentManager.ReadKey(comment));
 	}
 
 	/// <summary>The notes of one project.</summary>
@@ -357,6 +683,10 @@ namespace Paratext.Data.ProjectComments
 
 		/// <summary>Raised when a thread changed (null: any thread may have changed).</summary>
 		public event Action<CommentThread> ThreadUpdated;
+
+		/// <summary>The users who wrote notes in the project.</summary>
+		public static IEnumerable<string> UsersWithComments(ScrText scrText) =>
+			Get(scrText).FindThreads(false, true).SelectMany(t => t.Comments).Select(c => c.User).Where(u => !string.IsNullOrEmpty(u)).Distinct();
 
 		public int CommentCount
 		{

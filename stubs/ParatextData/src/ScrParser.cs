@@ -25,6 +25,19 @@ namespace Paratext.Data
 		public override string ToString() => VerseRef + " " + Text;
 	}
 
+	/// <summary>The USFM of a verse.</summary>
+	public class VerseUsfm
+	{
+		public VerseUsfm(VerseRef verseRef, string usfm)
+		{
+			VerseRef = verseRef;
+			Usfm = usfm;
+		}
+
+		public VerseRef VerseRef { get; }
+		public string Usfm { get; }
+	}
+
 	/// <summary>Splits a project's books into verses.</summary>
 	public class ScrParser
 	{
@@ -98,6 +111,17 @@ namespace Paratext.Data
 
 		/// <summary>The USFM of the reference's chapter.</summary>
 		public string GetUsfm(VerseRef verseRef) => scrText.GetText(verseRef, true);
+
+		/// <summary>The USFM of one verse (normalized to standard form when asked); null when the verse is not there.</summary>
+		public VerseUsfm GetVerseUsfm(VerseRef verseRef, bool normalize, bool includeVerseMarker)
+		{
+			string usfm = GetVerseUsfm(verseRef);
+			if (usfm == null)
+				return null;
+			if (!includeVerseMarker)
+				usfm = System.Text.RegularExpressions.Regex.Replace(usfm, @"^\\v\s+\S+\s?", "");
+			return new VerseUsfm(verseRef, normalize ? UsfmToken.NormalizeUsfm(scrText, verseRef.BookNum, usfm) : usfm);
+		}
 
 		/// <summary>The USFM of one verse, from its \v marker up to the next verse or chapter (null when the verse is not there).</summary>
 		public string GetVerseUsfm(VerseRef verseRef)

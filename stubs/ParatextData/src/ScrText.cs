@@ -278,6 +278,15 @@ namespace Paratext.Data
 		/// <summary>Nothing is held in memory: every change is written when it is made.</summary>
 		public bool PersistChanges(bool showErrors = true) => true;
 
+		/// <summary>Puts the selection's reference in the project's versification.</summary>
+		public void Normalize(ScriptureSelection selection) => selection?.SetVersification(Settings.Versification);
+
+		/// <summary>The project whose settings and notes a study-Bible additions project uses (the one it adds to); else itself.</summary>
+		public ScrText SettingsScrText => Settings.IsStudyBibleAdditions ? Settings.TranslationInfo.BaseScrText ?? this : this;
+
+		/// <summary>Whether a note may refer to several verses (notes of consultant and global notes projects).</summary>
+		public bool MultiReferenceCommentSupported => Settings.TranslationInfo.Type.IsNoteType();
+
 		/// <summary>Unicode normalization (NFC, or NFD when the settings say "NFD").</summary>
 		public string Normalize(string text)
 		{

@@ -178,7 +178,14 @@ namespace Paratext.Data
 			ContextAfter = contextAfter ?? "";
 		}
 
-		public VerseRef VerseRef { get; }
+		public VerseRef VerseRef { get; private set; }
+
+		internal void SetVersification(ScrVers versification)
+		{
+			VerseRef verseRef = VerseRef.Clone();
+			verseRef.ChangeVersification(versification);
+			VerseRef = verseRef;
+		}
 		public VerseRef EndVerseRef => VerseRef;
 		public string SelectedText { get; }
 		public int StartPosition { get; }

@@ -87,6 +87,13 @@ namespace PtxUtils
 		}
 	}
 
+	public static class DateTimeUtils
+	{
+		/// <summary>The time of day and the offset from UTC, e.g. "14:05 +02:00".</summary>
+		public static string GetHourMinAndOffset(DateTimeOffset dateTime) =>
+			dateTime.ToString("HH:mm zzz", System.Globalization.CultureInfo.InvariantCulture);
+	}
+
 	public static class EnumUtils
 	{
 		public static IEnumerable<T> GetValues<T>() where T : struct => Enum.GetValues(typeof(T)).Cast<T>();

@@ -39,24 +39,30 @@ namespace PtxUtils
 		}
 
 		/// <summary>The object kept under the key type by Set, or null when there is none.</summary>
-		public static T Get<T>(Type key) where T : class
+		public static T Get<T>(Type key) where T : class => Get<T>(key.FullName);
+
+		/// <summary>The object kept under the key name, or null when there is none.</summary>
+		internal static T Get<T>(string keyName) where T : class
 		{
 			var data = DataSettings<IPtxUtilsSettings>.Default.MementoData;
-			if (data == null || !data.TryGetValue(key.FullName, out string xml))
+			if (data == null || !data.TryGetValue(keyName, out string xml))
 				return null;
 			return FromXmlString<T>(xml);
 		}
 
 		/// <summary>Keeps the object under the key type in the settings and saves them.</summary>
-		public static void Set(Type key, object value)
+		public static void Set(Type key, object value) => Set(key.FullName, value);
+
+		/// <summary>Keeps the object under the key name in the settings and saves them.</summary>
+		internal static void Set(string keyName, object value)
 		{
 			var settings = DataSettings<IPtxUtilsSettings>.Default;
 			if (settings.MementoData == null)
 				settings.MementoData = new SerializableStringDictionary();
 			if (value == null)
-				settings.MementoData.Remove(key.FullName);
+				settings.MementoData.Remove(keyName);
 			else
-				settings.MementoData[key.FullName] = ToXmlString(value);
+				settings.MementoData[keyName] = ToXmlString(value);
 			settings.SafeSave();
 		}
 

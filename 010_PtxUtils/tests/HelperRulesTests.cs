@@ -9,7 +9,7 @@ namespace PtxUtils
 	/// <summary>
 	/// Verse numbers on one line become a range string; a text's script gives its language; a
 	/// combo box's items are found by the value they stand for; settings kept as XML text; CSS of
-	/// a language; the hint of an empty text box.
+	/// a language; the hint of an empty text box; the place of each open copy of a form.
 	/// </summary>
 	[TestFixture]
 	public class HelperRulesTests
@@ -78,6 +78,41 @@ namespace PtxUtils
 				box.Text = "";
 				Assert.IsTrue(hint.Visible);
 			}
+		}
+	
+
+		[Test]
+		public void DialogRestorer_KeepsAPlaceForEachInstanceNumber()
+		{
+			DataSettings<IPtxUtilsSettings>.Initialize(new DummyPtxUtilsSettings());
+			var places = new[] { new Rectangle(10, 20, 300, 200), new Rectangle(60, 70, 320, 210) };
+			for (int pass = 0; pass < 2; pass++)
+			{
+				for (int i = 0; i < 2; i++)
+				{
+					using (var form = new NoteForm(i))
+					{
+						DialogRestorer.Register(form);
+						form.Show();
+						if (pass == 0)
+							form.Bounds = places[i];
+						else
+							Assert.AreEqual(places[i], form.Bounds);
+						form.Close();
+					}
+				}
+			}
+		}
+
+		private class NoteForm : Form, DialogRestorerInstance
+		{
+			public NoteForm(int instanceNbr)
+			{
+				InstanceNbr = instanceNbr;
+				StartPosition = FormStartPosition.Manual;
+			}
+
+			public int InstanceNbr { get; }
 		}
 	}
 }

@@ -41,13 +41,26 @@ namespace PtxUtils.UI
 	/// Remembers where the user left a form (in the settings' Memento data, by form class) and
 	/// puts it there again the next time it is shown.
 	/// </summary>
+	/// <summary>
+	/// A form of which several can be open at once: DialogRestorer keeps a place for each
+	/// instance number (0 for the first).
+	/// </summary>
+	public interface DialogRestorerInstance
+	{
+		int InstanceNbr { get; }
+	}
+
+	/// <summary>Keeps a form's place and size between sessions (per instance number for a DialogRestorerInstance).</summary>
 	public static class DialogRestorer
 	{
 		public static void Register(Form form)
 		{
+			string key = form.GetType().FullName;
+			if (form is DialogRestorerInstance instance && instance.InstanceNbr > 0)
+				key += "#" + instance.InstanceNbr;
 			form.Load += (sender, e) =>
 			{
-				var place = Memento.Get<SavedFormPlace>(form.GetType());
+				var place = Memento.Get<SavedFormPlace>(key);
 				if (place == null)
 					return;
 				var bounds = new Rectangle(place.X, place.Y, place.Width, place.Height);
@@ -58,7 +71,7 @@ namespace PtxUtils.UI
 			form.FormClosing += (sender, e) =>
 			{
 				var bounds = form.WindowState == FormWindowState.Normal ? form.Bounds : form.RestoreBounds;
-				Memento.Set(form.GetType(), new SavedFormPlace
+				Memento.Set(key, new SavedFormPlace
 				{
 					X = bounds.X, Y = bounds.Y, Width = bounds.Width, Height = bounds.Height,
 					Maximized = form.WindowState == FormWindowState.Maximized

@@ -75,3 +75,27 @@ namespace InDesign
 		protected internal override bool TryInherited(string name, out object value) => HostDefaults.TryGet(name, out value);
 	}
 }
+
+namespace InDesign
+{
+	public partial class TextFramePreference
+	{
+		/// <summary>A frame has one column (12 pt gutters) and no inset until set.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = name == nameof(TextColumnCount) ? 1 : name == nameof(TextColumnGutter) ? 12.0 : name == nameof(InsetSpacing) ? (object)0.0 : null;
+			return value != null;
+		}
+	}
+
+	public partial class MarginPreference
+	{
+		/// <summary>Margins are half an inch, with one column (12 pt gutters), until set.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = name == nameof(ColumnCount) ? 1 : name == nameof(ColumnGutter) ? 12.0
+				: name == nameof(Top) || name == nameof(Bottom) || name == nameof(Left) || name == nameof(Right) ? (object)36.0 : null;
+			return value != null;
+		}
+	}
+}

@@ -156,7 +156,11 @@ namespace InDesign
 			ReferenceEquals(a, b) || a.Count == b.Count && a.All(kv => b.TryGetValue(kv.Key, out var v) && Equals(v, kv.Value));
 	}
 
-	/// <summary>Where a story's lines stand: the stretch of text each frame shows, and each line's depth in its frame.</summary>
+	/// <summary>
+	/// Where a story's lines stand: the stretch of text each frame shows, and each line's depth in
+	/// its frame. A frame's columns (inside its insets) each take the lines that fit one under the
+	/// other; a line too deep for any column is overset.
+	/// </summary>
 	internal class Composition
 	{
 		internal readonly int Change = ModelObject.ModelChanges;
@@ -173,13 +177,26 @@ namespace InDesign
 			foreach (var frame in frames)
 			{
 				var b = frame.Bounds;
+				var preferences = frame.TextFramePreferences;
+				var inset = Insets(preferences.Get<object>(nameof(TextFramePreference.InsetSpacing)));
 				bool vertical = Equals(frame.ParentStory.StoryPreferences.Get<object>(nameof(StoryPreference.StoryOrientation)), idHorizontalOrVertical.idVertical);
-				double room = vertical ? b[3] - b[1] : b[2] - b[0], used = 0;
+				double column = vertical ? b[3] - b[1] - inset[1] - inset[3] : b[2] - b[0] - inset[0] - inset[2];
+				int columns = Math.Max(1, preferences.TextColumnCount), current = 0;
+				double used = 0;
 				int start = next < lines.Count ? lines[next].TextStart : story.TextLength;
-				while (next < lines.Count && used + lines[next].LineDepth() <= room + 1e-6)
+				while (next < lines.Count)
 				{
-					used += lines[next].LineDepth();
-					lineBottoms.Add(Tuple.Create(lines[next].TextStart, frame, used));
+					double depth = lines[next].LineDepth();
+					if (used + depth > column + 1e-6)
+					{
+						if (++current >= columns)
+							break;
+						used = 0;
+						if (depth > column + 1e-6)
+							continue;
+					}
+					used += depth;
+					lineBottoms.Add(Tuple.Create(lines[next].TextStart, frame, inset[0] + used));
 					next++;
 				}
 				int end = next < lines.Count ? lines[next].TextStart : story.TextLength;
@@ -187,6 +204,11 @@ namespace InDesign
 			}
 			Overset = next < lines.Count;
 		}
+
+		/// <summary>A frame's insets (top, left, bottom, right): one number for all four sides, or four.</summary>
+		private static double[] Insets(object inset) =>
+			inset is Array sides && sides.Length == 4 ? sides.Cast<object>().Select(System.Convert.ToDouble).ToArray()
+			: Enumerable.Repeat(inset is IConvertible ? System.Convert.ToDouble(inset) : 0, 4).ToArray();
 
 		/// <summary>The stretch (start, length) of the story that a frame shows.</summary>
 		internal Tuple<int, int> Shown(TextFrame frame) => shown.TryGetValue(frame, out var span) ? span : Tuple.Create(0, 0);

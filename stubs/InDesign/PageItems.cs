@@ -298,10 +298,8 @@ namespace InDesign
 				var story = frame.ParentStory;
 				var shown = frame.Shown;
 				var text = frame.Overflows ? TextRange.Make<Text>(story, shown.TextStart, story.TextLength - shown.TextStart) : shown;
-				var inset = frame.TextFramePreferences.Get<object>(nameof(TextFramePreference.InsetSpacing));
-				double insets = inset is Array sides && sides.Length == 4 ? System.Convert.ToDouble(sides.GetValue(0)) + System.Convert.ToDouble(sides.GetValue(2))
-					: inset is IConvertible ? 2 * System.Convert.ToDouble(inset) : 0;
-				ItemBounds = new[] { b[0], b[1], b[0] + insets + text.Depth(), b[3] };
+				var inset = Composition.Insets(frame.TextFramePreferences.Get<object>(nameof(TextFramePreference.InsetSpacing)));
+				ItemBounds = new[] { b[0], b[1], b[0] + inset[0] + text.Depth() + inset[2], b[3] };
 			}
 		}
 

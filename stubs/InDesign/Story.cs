@@ -206,7 +206,7 @@ namespace InDesign
 		}
 
 		/// <summary>A frame's insets (top, left, bottom, right): one number for all four sides, or four.</summary>
-		private static double[] Insets(object inset) =>
+		internal static double[] Insets(object inset) =>
 			inset is Array sides && sides.Length == 4 ? sides.Cast<object>().Select(System.Convert.ToDouble).ToArray()
 			: Enumerable.Repeat(inset is IConvertible ? System.Convert.ToDouble(inset) : 0, 4).ToArray();
 

@@ -16,6 +16,9 @@ namespace InDesign
 	[Serializable]
 	public abstract class ObjectCollection : ModelObject, IEnumerable
 	{
+		/// <summary>The host's error code for an item that is not in the collection.</summary>
+		internal const int NotFound = 30475;
+
 		/// <summary>The items in order.</summary>
 		internal abstract IList List { get; }
 
@@ -36,13 +39,13 @@ namespace InDesign
 				{
 					var found = list.Cast<object>().FirstOrDefault(x => NameOf(x) == name);
 					if (found == null)
-						throw new COMException("Object not found: " + name, 33794);
+						throw new COMException("Object not found: " + name, NotFound);
 					return found;
 				}
 				int i = System.Convert.ToInt32(index);
 				int at = i < 0 ? list.Count + i : i - 1;
 				if (at < 0 || at >= list.Count)
-					throw new COMException("Index out of range: " + i, 33794);
+					throw new COMException("Index out of range: " + i, NotFound);
 				return list[at];
 			}
 		}
@@ -72,7 +75,7 @@ namespace InDesign
 		{
 			int at = List.IndexOf(obj);
 			if (at < 0)
-				throw new COMException("Object is not in the collection", 33794);
+				throw new COMException("Object is not in the collection", NotFound);
 			return at;
 		}
 	}

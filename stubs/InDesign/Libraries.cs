@@ -1,5 +1,6 @@
 // Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
 using System.Collections;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Runtime.CompilerServices;
@@ -7,6 +8,13 @@ using System.Runtime.Serialization.Formatters.Binary;
 
 namespace InDesign
 {
+	/// <summary>The application's panels: those of its open libraries among them.</summary>
+	public partial class Panels
+	{
+		internal override IList<Panel> Items =>
+			Owner is Application application ? base.Items.Concat(application.Libraries.Items.Select(l => l.AssociatedPanel)).ToList() : base.Items;
+	}
+
 	public partial class Libraries
 	{
 		/// <summary>Opens the library file, or makes it when there is none (or gives the library already open).</summary>
@@ -44,7 +52,7 @@ namespace InDesign
 			{
 				if (!TryGetValue(nameof(AssociatedPanel), out var panel))
 				{
-					panel = new LibraryPanel { Owner = this };
+					panel = new LibraryPanel { Owner = this, Name = Path.GetFileNameWithoutExtension(Name) };
 					((LibraryPanel)panel).AssociatedLibrary = this;
 					Set(panel);
 				}

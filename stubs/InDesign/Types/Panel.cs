@@ -7,7 +7,6 @@ namespace InDesign
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public string Name { get => Get<string>(); set => Set(value); }
-		public dynamic Selection { get => Get<object>(); set => Set((object)value); }
 		public dynamic Visible { get => Get<object>(); set => Set((object)value); }
 	}
 }

@@ -40,6 +40,8 @@ namespace quavitra
 		#region Settings passed to the editor
 		public bool IsDesignMode { get => editor.IsDesignMode; set => editor.IsDesignMode = value; }
 		public bool IsContextMenuEnabled { get => editor.IsContextMenuEnabled; set => editor.IsContextMenuEnabled = value; }
+		/// <summary>Gives the document the focus (false when the editor cannot take it).</summary>
+		public bool ActivateDocument() => editor.ActivateDocument();
 		public bool IsActivationEnabled { get => editor.IsActivationEnabled; set => editor.IsActivationEnabled = value; }
 		public bool IsActiveContentEnabled { get => editor.IsActiveContentEnabled; set => editor.IsActiveContentEnabled = value; }
 		public bool IsAutoCompleteEnabled { get => editor.IsAutoCompleteEnabled; set => editor.IsAutoCompleteEnabled = value; }

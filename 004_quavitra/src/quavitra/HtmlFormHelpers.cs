@@ -66,3 +66,19 @@ namespace quavitra
 		}
 	}
 }
+
+namespace quavitra
+{
+	/// <summary>Gives the focus to an HTML editor when the control that hosts it gets it (the browser does not take it by itself).</summary>
+	public static class HtmlEditorFocusFixer
+	{
+		public static void Fix(HtmlEditorAdaptor editor, System.Windows.Forms.Control host)
+		{
+			host.GotFocus += (s, e) =>
+			{
+				if (editor.CanFocus)
+					editor.Focus();
+			};
+		}
+	}
+}

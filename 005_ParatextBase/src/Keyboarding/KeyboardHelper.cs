@@ -154,7 +154,7 @@ namespace Paratext.Base.Keyboarding
 			return GetKeyboardInternal(useNotesKeyboard ? scrText.Guid + ":Notes" : scrText.Guid.ToString());
 		}
 
-		public static void ActivateDefaultKeyboard(ScrText scrText)
+		public static void ActivateDefaultKeyboard(ScrText scrText = null)
 		{
 			if (Platform.IsLinux)
 				return; // keyboarding isn't yet implemented on mono/linux

@@ -8,6 +8,7 @@ using System.Threading;
 using Adaptor;
 using NetLoc;
 using quavitra;
+using quavitra.Tools;
 using Paratext.Base.ParatextWindows;
 using Paratext.FormattedEditor;
 using Paratext.Base.SafeMode;

@@ -1,9 +1,6 @@
 using Paratext.Data;
 using Paratext.Data.Languages;
-using Paratext.Data.Repository;
-using Paratext.InternalShared.Comments;
 using Paratext.SubsystemInterfaces;
-using ParatextInternalShared.Editing.ChangeHistory;
 using SIL.Scripture;
 using SIL.Windows.Forms.Scripture;
 using System.Collections.Generic;
@@ -13,14 +10,13 @@ using System.Windows.Forms;
 using Paratext.Base.ParatextWindows;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Base.Plugins;
-using Paratext.Data.ProjectSettingsAccess.TranslationInfo;
 
 namespace Paratext.Base.ParatextWindows
 {
 	/// <summary>
 	/// An interface defining the required behaviors of the application's main window.
 	/// </summary>
-	public interface ParatextMainWindow
+	public interface ParatextMainWindow : IWin32Window
 	{
 		/// <summary>
 		/// Send search results to the list window.

@@ -668,7 +668,7 @@ namespace Paratext.Base.ParatextWindows
             // The dropdown is clamped to the screen's right edge. For example, with the left edge
             // at 1700 and the screen edge at 1920, the width is 220 minus the right margin instead
             // of 400.
-            var maxRightEdge = Screen.FromControl(activeWindowProvider).Bounds.Right;
+            var maxRightEdge = Screen.FromControl((Control)activeWindowProvider).Bounds.Right;
             const int minWidth = 400;
 
             if (leftEdge + minWidth > maxRightEdge)

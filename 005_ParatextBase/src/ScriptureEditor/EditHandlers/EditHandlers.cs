@@ -4,10 +4,13 @@ using System.Linq;
 using System.Windows.Forms;
 using Adaptor;
 using Paratext.Data;
+using Paratext.FormattedEditor;
 using Paratext.InternalShared.ScriptureEditor;
 using quavitra;
 
-namespace Paratext.Base.ScriptureEditor.EditHandlers
+// The edit handlers' base, their manager and the context-menu handler are the formatted editor's (their callers
+// import Paratext.FormattedEditor).
+namespace Paratext.FormattedEditor
 {
 	/// <summary>
 	/// Something an editor does with the keys and mouse clicks of its page: it sees each event first
@@ -70,6 +73,37 @@ namespace Paratext.Base.ScriptureEditor.EditHandlers
 		}
 	}
 
+	/// <summary>Shows a context menu that its listeners fill when the page is right-clicked.</summary>
+	public class ContextMenuEditHandler : BasicEditHandler
+	{
+		public ContextMenuEditHandler(IHtmlEditorAdaptor editor, bool editable) : base(editor as Control, editor)
+		{
+			Editable = editable;
+		}
+
+		/// <summary>Whether the text of the editor may be changed (the listeners offer cut and paste then).</summary>
+		public bool Editable { get; }
+
+		public event EventHandler<CreateContextMenuEventArgs> CreateContextMenu;
+
+		public override int PreHandleEvent(int inEvtDispId, IHTMLEventObj e)
+		{
+			if (e.EventType != "contextmenu")
+				return (int)HTMLEventObjConst.S_FALSE;
+			var menu = new ContextMenuStrip();
+			CreateContextMenu?.Invoke(this, new CreateContextMenuEventArgs(menu, e));
+			if (menu.Items.Count > 0)
+			{
+				menu.Closed += (s, a) => editorControl.BeginInvoke((Action)menu.Dispose);
+				menu.Show(Cursor.Position);
+			}
+			return (int)HTMLEventObjConst.S_OK;
+		}
+	}
+}
+
+namespace Paratext.Base.ScriptureEditor.EditHandlers
+{
 	/// <summary>Tab moves the focus to the next control instead of into the text.</summary>
 	public class TabToNextControlEditHandler : BasicEditHandler
 	{
@@ -168,34 +202,6 @@ namespace Paratext.Base.ScriptureEditor.EditHandlers
 			if (!string.IsNullOrEmpty(rest.text) && rest.parentElement() == parent)
 				return (int)HTMLEventObjConst.S_FALSE;
 			range.pasteHTML("&nbsp;");
-			return (int)HTMLEventObjConst.S_OK;
-		}
-	}
-
-	/// <summary>Shows a context menu that its listeners fill when the page is right-clicked.</summary>
-	public class ContextMenuEditHandler : BasicEditHandler
-	{
-		public ContextMenuEditHandler(Control editorControl, bool editable) : base(editorControl, (IHtmlEditorAdaptor)editorControl)
-		{
-			Editable = editable;
-		}
-
-		/// <summary>Whether the text of the editor may be changed (the listeners offer cut and paste then).</summary>
-		public bool Editable { get; }
-
-		public event EventHandler<CreateContextMenuEventArgs> CreateContextMenu;
-
-		public override int PreHandleEvent(int inEvtDispId, IHTMLEventObj e)
-		{
-			if (e.EventType != "contextmenu")
-				return (int)HTMLEventObjConst.S_FALSE;
-			var menu = new ContextMenuStrip();
-			CreateContextMenu?.Invoke(this, new CreateContextMenuEventArgs(menu, e));
-			if (menu.Items.Count > 0)
-			{
-				menu.Closed += (s, a) => editorControl.BeginInvoke((Action)menu.Dispose);
-				menu.Show(Cursor.Position);
-			}
 			return (int)HTMLEventObjConst.S_OK;
 		}
 	}

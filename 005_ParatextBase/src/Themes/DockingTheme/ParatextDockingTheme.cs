@@ -693,7 +693,6 @@ public class ParatextDockingTheme : ThemeBase
             public ParatextDockIndicator(DockPanel.DockDragHandler dragHandler)
                 : base(dragHandler)
             {
-                TopMargin = 20;
             }
 
             // DockPanelSuite 3.1.1 keeps these two private, so they are not overrides there.
@@ -883,7 +882,7 @@ public class ParatextDockingTheme : ThemeBase
                     return DockStyle.Fill;
 
                 Point point = PointToClient(pt);
-                int contentHeight = dockPane.ContentRectangle.Height;
+                int contentHeight = dockPane.ActiveContent.DockHandler.Form.Height;
                 int captionHeight = dockPane.Height - contentHeight;
                 // Coordinates are made relative to the content area below the caption. The middle
                 // half in each direction is Fill. For example, in a 400-wide pane, x from 100 to
@@ -895,7 +894,7 @@ public class ParatextDockingTheme : ThemeBase
 
                 // Outside the centre, the content area is split into four triangles meeting at its
                 // centre. Each triangle selects the edge it touches.
-                Point center = new Point(Width / 2, dockPane.ContentRectangle.Height / 2 + captionHeight);
+                Point center = new Point(Width / 2, dockPane.ActiveContent.DockHandler.Form.Height / 2 + captionHeight);
                 Triangle triangle = new Triangle(new Point(0, captionHeight), center, new Point(Width, captionHeight));
                 if (triangle.PointInside(point))
                     return DockStyle.Top;

@@ -14,7 +14,7 @@ namespace PublishingAssistant
 
 	public class EventFilter: IMessageFilter
 	{
-		private readonly uint eventMessage = RegisterWindowMessage("DrateVexPA");
+		private readonly uint eventMessage = RegisterEventMessage();
 
 		private Dictionary<string, EventCallback> idEventListeners;
 		private List<int> lastWParams = new List<int>();
@@ -81,6 +81,14 @@ namespace PublishingAssistant
 
 		[DllImport("user32.dll", CharSet = CharSet.Auto, SetLastError = true)]
 		private static extern uint RegisterWindowMessage(string lpString);
+
+		// user32 is Windows' own: where it is missing (Mono) no window message relays the host's events,
+		// and a number no message has is kept
+		private static uint RegisterEventMessage()
+		{
+			try { return RegisterWindowMessage("DrateVexPA"); }
+			catch (Exception e) when (e is EntryPointNotFoundException || e is DllNotFoundException) { return uint.MaxValue; }
+		}
 
 		/// <summary>
 		/// 'idEvent' is incorrectly detected as being a form (and passed to the RelayEvent)

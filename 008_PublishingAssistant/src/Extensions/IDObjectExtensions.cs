@@ -479,7 +479,7 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
-		public static List<Condition> IDAppliedConditions(this Text o) => o.AppliedConditions.IDToList().OfType<Condition>().ToList();
+		public static List<Condition> IDAppliedConditions(this Text o) => ((System.Collections.IEnumerable)o.AppliedConditions).OfType<Condition>().ToList();
 
 		public static Condition IDFirstAppliedCondition(this Text o) => (Condition)o.AppliedConditions.FirstItem();
 

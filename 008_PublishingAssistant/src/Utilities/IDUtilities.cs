@@ -486,7 +486,7 @@ namespace PublishingAssistant.Utilities
             {
                 foreach (IDRegions idRegion in Enum.GetValues(typeof(IDRegions)).Cast<IDRegions>())
                 {
-                    if (idRelease == IDReleases.None || idRegion == IDRegions.None) continue;
+                    if (idRelease <= IDReleases.Common || idRegion == IDRegions.None) continue; // None, Default and Common name no installed release (no COM name)
                     var idVersion = new IDApplicationVersion(idRelease, idRegion);
                     if (TypeFromProgId(idVersion.COMName) != null)
                         installedVersions.Add(idVersion);

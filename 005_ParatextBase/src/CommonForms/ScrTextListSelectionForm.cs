@@ -11,27 +11,89 @@ namespace Paratext.Base.CommonForms
 	public class ScrTextListSelectionForm : ParatextForm
 	{
 		private readonly CheckedListBox list = new CheckedListBox { Dock = DockStyle.Fill, CheckOnClick = true };
+		private readonly List<ScrText> scrTexts;
+		private readonly HashSet<ScrText> chosen = new HashSet<ScrText>();
+		private readonly TextBox filter = new TextBox { Dock = DockStyle.Top, Visible = false };
 
-		public ScrTextListSelectionForm(string title, IEnumerable<ScrText> scrTexts, List<ScrText> defaultSelection = null)
+		/// <param name="requiredSelection">A project that stays chosen (null for none).</param>
+		/// <param name="singleSelection">Whether only one project may be chosen.</param>
+		public ScrTextListSelectionForm(string title, IEnumerable<ScrText> scrTexts, List<ScrText> defaultSelection = null,
+			ScrText requiredSelection = null, bool singleSelection = false)
 		{
+			this.scrTexts = scrTexts.ToList();
+			AllowMultipleSelections = !singleSelection;
+			list.ItemCheck += (s, e) =>
+			{
+				var scrText = (ScrText)list.Items[e.Index];
+				if (e.NewValue == CheckState.Unchecked && scrText == requiredSelection)
+					e.NewValue = CheckState.Checked;
+				if (e.NewValue == CheckState.Checked)
+				{
+					if (!AllowMultipleSelections)
+					{
+						chosen.Clear();
+						foreach (int i in list.CheckedIndices.Cast<int>().Where(i => i != e.Index).ToList())
+							list.SetItemChecked(i, false);
+					}
+					chosen.Add(scrText);
+				}
+				else
+					chosen.Remove(scrText);
+			};
+			filter.TextChanged += (s, e) => FillList();
+			if (requiredSelection != null && defaultSelection?.Contains(requiredSelection) != true)
+				defaultSelection = new List<ScrText>(defaultSelection ?? new List<ScrText>()) { requiredSelection };
 			Text = string.IsNullOrEmpty(title) ? Localizer.Str("Select Projects") : title;
 			ClientSize = new Size(320, 360);
 			StartPosition = FormStartPosition.CenterParent;
 			ShowInTaskbar = false;
-			foreach (var scrText in scrTexts)
-				list.Items.Add(scrText, defaultSelection?.Contains(scrText) == true);
+			if (defaultSelection != null)
+				chosen.UnionWith(defaultSelection);
+			FillList();
 			var ok = new Button { Text = Localizer.Str("OK"), DialogResult = DialogResult.OK };
 			var cancel = new Button { Text = Localizer.Str("Cancel"), DialogResult = DialogResult.Cancel };
 			var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
 			buttons.Controls.Add(cancel);
 			buttons.Controls.Add(ok);
 			Controls.Add(list);
+			Controls.Add(filter);
 			Controls.Add(buttons);
 			AcceptButton = ok;
 			CancelButton = cancel;
 		}
 
 		/// <summary>The projects checked.</summary>
-		public List<ScrText> Selections => list.CheckedItems.Cast<ScrText>().ToList();
+		public List<ScrText> Selections => scrTexts.Where(chosen.Contains).ToList();
+
+		/// <summary>Whether several projects may be chosen.</summary>
+		public bool AllowMultipleSelections { get; set; }
+
+		/// <summary>Whether a box above the list narrows it to the projects whose names contain its text.</summary>
+		public bool DisplayProjectFilters
+		{
+			get => filter.Visible;
+			set => filter.Visible = value;
+		}
+
+		private void FillList()
+		{
+			var shown = scrTexts.Where(t => t.Name.IndexOf(filter.Text, System.StringComparison.OrdinalIgnoreCase) >= 0).ToList();
+			var wasChosen = new HashSet<ScrText>(chosen);
+			list.Items.Clear();
+			foreach (var scrText in shown)
+				list.Items.Add(scrText, wasChosen.Contains(scrText));
+			chosen.UnionWith(wasChosen);
+		}
+	}
+
+	/// <summary>Lets the user choose projects (one, unless several are allowed).</summary>
+	public class SelectScrTextsForm : ScrTextListSelectionForm
+	{
+		public SelectScrTextsForm(string title, IEnumerable<ScrText> scrTexts, List<ScrText> defaultSelection,
+			bool allowMultipleSelections, bool displayProjectFilters) : base(title, scrTexts, defaultSelection)
+		{
+			AllowMultipleSelections = allowMultipleSelections;
+			DisplayProjectFilters = displayProjectFilters;
+		}
 	}
 }

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
+using Paratext.Base.Plugins;
 using Paratext.Data;
 using Paratext.SubsystemInterfaces;
 using PtxUtils;
@@ -22,6 +23,24 @@ namespace Paratext.Base.ParatextWindows
 		private Enum<ScrollGroup> scrollingGroup = ScrollGroup.A;
 		private VerseRef reference;
 		private bool loaded;
+
+		public ParatextWindow()
+		{
+		}
+
+		/// <summary>A window that shows the program's icon (the main window's) or none of its own.</summary>
+		protected ParatextWindow(bool useDefaultIcon)
+		{
+			if (useDefaultIcon && ParatextBase.MainWindow is Form mainForm)
+				Icon = mainForm.Icon;
+		}
+
+		/// <summary>The window's top menus (those of its main menu strip).</summary>
+		protected IEnumerable<ToolStripMenuItem> Menus =>
+			MainMenuStrip?.Items.OfType<ToolStripMenuItem>() ?? Enumerable.Empty<ToolStripMenuItem>();
+
+		/// <summary>Which plugin menu items the window's menus take.</summary>
+		public virtual MenuType MenuType => MenuType.ScrText;
 
 		/// <summary>The main window of the program.</summary>
 		protected ParatextMainWindow MainWindow => ParatextBase.MainWindow;

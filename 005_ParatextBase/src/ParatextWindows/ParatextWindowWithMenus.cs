@@ -13,7 +13,6 @@ using Paratext.Data.ProjectComments;
 using Paratext.Data.ProjectFileAccess;
 using Paratext.Data.ProjectSettingsAccess;
 using Paratext.Data.ProjectProgress;
-using Paratext.Data.RegularExpressions;
 using Paratext.Data.Terms;
 using Paratext.Data.Users;
 using Paratext.Base.CommonForms;

@@ -128,15 +128,6 @@ namespace Paratext.Base.ParatextWindows
 		public abstract void UndoLayoutChange();
 	}
 
-	/// <summary>How search results go into the list window.</summary>
-	public enum ListWindowLoadType
-	{
-		/// <summary>They replace what the list shows.</summary>
-		NewSet,
-		/// <summary>They are added to it.</summary>
-		AddToSet,
-	}
-
 	/// <summary>A window that may be docked where it is dragged (it decides where).</summary>
 	public interface IDragDockValid
 	{

@@ -20,7 +20,7 @@ namespace Paratext.Base
 		}
 
 		/// <summary>
-		/// Fills a combo box with projects and selects the given one.
+		/// Fills a combo box with projects (the ScrText objects are the items) and selects the given one.
 		/// </summary>
 		/// <param name="combo">the combo box, emptied first</param>
 		/// <param name="textToSelect">the project to select; null selects none</param>
@@ -35,13 +35,27 @@ namespace Paratext.Base
 				.Where(s => included.Contains(s) || (filter != null && filter(s)))
 				.OrderBy(s => s.Name, StringComparer.OrdinalIgnoreCase);
 			combo.Items.Clear();
+			combo.Format -= ShowFullName;
+			if (showFullNames)
+			{
+				combo.FormattingEnabled = true;
+				combo.Format += ShowFullName;
+			}
 			foreach (var scrText in projects)
 			{
-				var item = new ProjectComboItem(scrText, showFullNames);
-				combo.Items.Add(item);
+				combo.Items.Add(scrText);
 				if (scrText == textToSelect)
-					combo.SelectedItem = item;
+					combo.SelectedItem = scrText;
 			}
+		}
+
+		private const string FullNameStart = " (";
+
+		/// <summary>Shows a project item as its name followed by its full name in brackets.</summary>
+		private static void ShowFullName(object sender, ListControlConvertEventArgs e)
+		{
+			if (e.ListItem is ScrText scrText)
+				e.Value = scrText.Name + FullNameStart + scrText.FullName + ")";
 		}
 
 		/// <summary>
@@ -51,7 +65,7 @@ namespace Paratext.Base
 		{
 			if (comboText == null)
 				return null;
-			int end = comboText.IndexOf(ProjectComboItem.FullNameStart, StringComparison.Ordinal);
+			int end = comboText.IndexOf(FullNameStart, StringComparison.Ordinal);
 			return end < 0 ? comboText.Trim() : comboText.Substring(0, end).Trim();
 		}
 
@@ -61,8 +75,8 @@ namespace Paratext.Base
 		/// </summary>
 		public static ScrText GetProjectFromProjectCombo(this ComboBox combo)
 		{
-			if (combo.SelectedItem is ProjectComboItem item)
-				return item.ScrText;
+			if (combo.SelectedItem is ScrText scrText)
+				return scrText;
 			string name = GetNameFromProjectCombo(combo.Text);
 			return string.IsNullOrEmpty(name) ? null : ScrTextCollection.Find(name);
 		}
@@ -73,24 +87,6 @@ namespace Paratext.Base
 		public static bool IsPublishable(ScrText scrText)
 		{
 			return !scrText.IsResourceProject;
-		}
-
-		private class ProjectComboItem
-		{
-			public const string FullNameStart = " (";
-
-			private readonly bool showFullName;
-
-			public ProjectComboItem(ScrText scrText, bool showFullName)
-			{
-				ScrText = scrText;
-				this.showFullName = showFullName;
-			}
-
-			public ScrText ScrText { get; }
-
-			public override string ToString() =>
-				showFullName ? ScrText.Name + FullNameStart + ScrText.FullName + ")" : ScrText.Name;
 		}
 	}
 }

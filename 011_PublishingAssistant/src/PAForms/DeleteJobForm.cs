@@ -195,7 +195,7 @@ namespace PublishingAssistant.PAForms
 
 		private void DeleteJobForm_Load(object sender, EventArgs e)
 		{
-			if (DebugUtilities.CatchEventExceptions(delegate {
+			if (!DebugUtilities.CatchEventExceptions(delegate {
 				PAGlobal.AppSettings.SetFormPosition(this, true);
 
 				FormUtilities.FillPAProjectCombo(uiProjectComboBox, null);

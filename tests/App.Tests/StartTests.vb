@@ -30,8 +30,9 @@ Public Class StartTests
 
             Assert.That(form.IsDisposed, [Is].False, "the form closed at start")
             Assert.That(form.Controls.OfType(Of ToolStrip)().Count(Function(t) t.Items.Count > 0), [Is].GreaterThan(1), "toolbars")
-            Assert.That(form.MainMenuStrip, [Is].Not.Null, "menus")
-            Assert.That(form.MainMenuStrip.Items.Count, [Is].GreaterThan(0), "menus")
+            ' The menus hang from the "Menu" item of the form's top strip (MenuStrip1, a tool strip).
+            Dim menuStrip As ToolStrip = form.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single()
+            Assert.That(menuStrip.Items.OfType(Of ToolStripMenuItem)().Sum(Function(m) m.DropDownItems.Count), [Is].GreaterThan(5), "menus")
             Assert.That(YYYUtilities.CreateSBPage, [Is].Not.Null)
             Assert.That(YYYUtilities.CreateClsDocument, [Is].Not.Null)
 

@@ -417,7 +417,7 @@ Namespace PublishingAssistant
                 End If
             End If
             AddFiles(Path.Combine(PathUtilities.WritableDataPath, "PublishingAssistant.ini"))
-            AddFiles(Path.Combine(PathUtilities.WritableDataPath, "FontCatalog.xml"))
+            AddFiles(Path.Combine(PathUtilities.WritableDataPath, "FontCatalog7.xml"))
 
             Application.DoEvents()
             ' Open libraries are closed when InDesign is available. A failure here does not stop
@@ -733,7 +733,7 @@ Namespace PublishingAssistant
                     AddFiles(Path.Combine(job.JobPath, "PyCreateDocResults.log"))
 
                     AddFiles(Path.Combine(PathUtilities.WritableDataPath, "PublishingAssistant.ini"))
-                    AddFiles(Path.Combine(PathUtilities.WritableDataPath, "FontCatalog.xml"))
+                    AddFiles(Path.Combine(PathUtilities.WritableDataPath, "FontCatalog7.xml"))
 
                     Dim NumberScript As String
                     NumberScript = job.JobSpecs.GetValue("ppChapterNumberScriptName")

@@ -94,6 +94,13 @@ namespace PtxUtils
 			dateTime.ToString("HH:mm zzz", System.Globalization.CultureInfo.InvariantCulture);
 	}
 
+	public static class WeakReferenceExtensions
+	{
+		/// <summary>The object referred to, or null when it is gone (or there is no reference).</summary>
+		public static T Target<T>(this WeakReference<T> reference) where T : class =>
+			reference != null && reference.TryGetTarget(out T target) ? target : null;
+	}
+
 	public static class EnumUtils
 	{
 		public static IEnumerable<T> GetValues<T>() where T : struct => Enum.GetValues(typeof(T)).Cast<T>();

@@ -9,7 +9,8 @@ namespace PtxUtils
 	/// <summary>
 	/// Verse numbers on one line become a range string; a text's script gives its language; a
 	/// combo box's items are found by the value they stand for; settings kept as XML text; CSS of
-	/// a language; the hint of an empty text box; the place of each open copy of a form.
+	/// a language; the hint of an empty text box; the place of each open copy of a form; a menu
+	/// image as a PNG data text.
 	/// </summary>
 	[TestFixture]
 	public class HelperRulesTests
@@ -113,6 +114,21 @@ namespace PtxUtils
 			}
 
 			public int InstanceNbr { get; }
+		}
+	
+
+		[Test]
+		public void ConvertImageToPngBase64StringCached_EncodesAPngOncePerImage()
+		{
+			using (var image = new Bitmap(2, 2))
+			{
+				string text = ImageUtils.ConvertImageToPngBase64StringCached(image);
+				using (var read = Image.FromStream(new System.IO.MemoryStream(System.Convert.FromBase64String(text))))
+					Assert.AreEqual(System.Drawing.Imaging.ImageFormat.Png, read.RawFormat);
+				Assert.AreSame(text, ImageUtils.ConvertImageToPngBase64StringCached(image));
+				using (var other = new Bitmap(2, 2))
+					Assert.AreNotSame(text, ImageUtils.ConvertImageToPngBase64StringCached(other));
+			}
 		}
 	}
 }

@@ -1,4 +1,5 @@
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace PtxUtils.UI.CustomAlert
@@ -12,54 +13,59 @@ namespace PtxUtils.UI.CustomAlert
 		public AlertResult ShowAlert(IWin32Window owner, string text, string caption, AlertButtons buttons, AlertLevel level,
 			AlertDefaultButton defaultButton)
 		{
-			using (var form = new AlertForm(text, caption, buttons, level, defaultButton))
+			string[] names = buttons == AlertButtons.OKCancel ? new[] { "OK", "Cancel" } :
+				buttons == AlertButtons.YesNo ? new[] { "Yes", "No" } :
+				buttons == AlertButtons.YesNoCancel ? new[] { "Yes", "No", "Cancel" } : new[] { "OK" };
+			using (var form = new AlertForm(text, caption, names.Select(n => NetLoc.Localizer.Str(n)).ToArray(), level, (int)defaultButton))
 				return (AlertResult)(int)(owner == null ? form.ShowDialog() : form.ShowDialog(owner));
 		}
+	}
 
-		private class AlertForm : Form
+	/// <summary>
+	/// The program's own message window: the level's icon, the text (copyable) and a row of
+	/// buttons of the given texts; the n-th button (from 1) closes it with DialogResult n, the
+	/// last one also with Escape. Right to left when the user interface language is.
+	/// </summary>
+	internal class AlertForm : Form
+	{
+		public AlertForm(string text, string caption, string[] buttonTexts, AlertLevel level, int defaultButton)
 		{
-			public AlertForm(string text, string caption, AlertButtons buttons, AlertLevel level, AlertDefaultButton defaultButton)
+			Text = caption;
+			FormBorderStyle = FormBorderStyle.FixedDialog;
+			MinimizeBox = MaximizeBox = false;
+			ShowInTaskbar = false;
+			StartPosition = FormStartPosition.CenterParent;
+			AutoSize = true;
+			AutoSizeMode = AutoSizeMode.GrowAndShrink;
+			Padding = new Padding(12);
+			if (NetLoc.Localizer.RightToLeft)
 			{
-				Text = caption;
-				FormBorderStyle = FormBorderStyle.FixedDialog;
-				MinimizeBox = MaximizeBox = false;
-				ShowInTaskbar = false;
-				StartPosition = FormStartPosition.CenterParent;
-				AutoSize = true;
-				AutoSizeMode = AutoSizeMode.GrowAndShrink;
-				Padding = new Padding(12);
-				if (NetLoc.Localizer.RightToLeft)
-				{
-					RightToLeft = RightToLeft.Yes;
-					RightToLeftLayout = true;
-				}
-				var icon = level == AlertLevel.Warning ? SystemIcons.Warning :
-					level == AlertLevel.Error || level == AlertLevel.Critical ? SystemIcons.Error : SystemIcons.Information;
-				var layout = new TableLayoutPanel { ColumnCount = 2, AutoSize = true, Dock = DockStyle.Fill };
-				layout.Controls.Add(new PictureBox { Image = icon.ToBitmap(), Size = new Size(40, 40), SizeMode = PictureBoxSizeMode.CenterImage }, 0, 0);
-				layout.Controls.Add(new TextBox
-				{
-					Text = text, ReadOnly = true, Multiline = true, BorderStyle = BorderStyle.None, BackColor = BackColor,
-					Width = 380, Height = 20 * System.Math.Max(2, System.Math.Min(20, (text ?? "").Length / 50 + (text ?? "").Split('\n').Length)),
-					TabStop = false
-				}, 1, 0);
-				var buttonPanel = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, AutoSize = true, Dock = DockStyle.Fill };
-				layout.Controls.Add(buttonPanel, 0, 1);
-				layout.SetColumnSpan(buttonPanel, 2);
-				Controls.Add(layout);
+				RightToLeft = RightToLeft.Yes;
+				RightToLeftLayout = true;
+			}
+			var icon = level == AlertLevel.Warning ? SystemIcons.Warning :
+				level == AlertLevel.Error || level == AlertLevel.Critical ? SystemIcons.Error : SystemIcons.Information;
+			var layout = new TableLayoutPanel { ColumnCount = 2, AutoSize = true, Dock = DockStyle.Fill };
+			layout.Controls.Add(new PictureBox { Image = icon.ToBitmap(), Size = new Size(40, 40), SizeMode = PictureBoxSizeMode.CenterImage }, 0, 0);
+			layout.Controls.Add(new TextBox
+			{
+				Text = text, ReadOnly = true, Multiline = true, BorderStyle = BorderStyle.None, BackColor = BackColor,
+				Width = 380, Height = 20 * System.Math.Max(2, System.Math.Min(20, (text ?? "").Length / 50 + (text ?? "").Split('\n').Length)),
+				TabStop = false
+			}, 1, 0);
+			var buttonPanel = new FlowLayoutPanel { FlowDirection = FlowDirection.RightToLeft, AutoSize = true, Dock = DockStyle.Fill };
+			layout.Controls.Add(buttonPanel, 0, 1);
+			layout.SetColumnSpan(buttonPanel, 2);
+			Controls.Add(layout);
 
-				string[] names = buttons == AlertButtons.OKCancel ? new[] { "OK", "Cancel" } :
-					buttons == AlertButtons.YesNo ? new[] { "Yes", "No" } :
-					buttons == AlertButtons.YesNoCancel ? new[] { "Yes", "No", "Cancel" } : new[] { "OK" };
-				for (int i = names.Length - 1; i >= 0; i--)
-				{
-					var button = new Button { Text = NetLoc.Localizer.Str(names[i]), DialogResult = (DialogResult)(i + 1), AutoSize = true };
-					buttonPanel.Controls.Add(button);
-					if (i == (int)defaultButton)
-						AcceptButton = button;
-					if (i == names.Length - 1)
-						CancelButton = button;
-				}
+			for (int i = buttonTexts.Length - 1; i >= 0; i--)
+			{
+				var button = new Button { Text = buttonTexts[i], DialogResult = (DialogResult)(i + 1), AutoSize = true };
+				buttonPanel.Controls.Add(button);
+				if (i == defaultButton)
+					AcceptButton = button;
+				if (i == buttonTexts.Length - 1)
+					CancelButton = button;
 			}
 		}
 	}

@@ -39,7 +39,7 @@ namespace Paratext.Data
 	public static class VerseRefX
 	{
 		/// <summary>The reference as the user reads it: the book's name, chapter and verse ("Ruth 1:2").</summary>
-		public static string ToLocalizedString(VerseRef verseRef) =>
+		public static string ToLocalizedString(this VerseRef verseRef) =>
 			NetLoc.Localizer.Str(CanonX.BookIdToName(verseRef.Book)) + " " + verseRef.Chapter +
 			(verseRef.VerseNum > 0 ? ":" + verseRef.Verse : "");
 	}

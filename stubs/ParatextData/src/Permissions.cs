@@ -123,9 +123,13 @@ namespace Paratext.Data.Users
 			}
 		}
 
-		public bool AmAdministrator => MyRole == UserRoles.Administrator;
+		public bool AmAdministrator => MyRole == UserRoles.Administrator || AmTemporaryAdmin;
 		public bool AmConsultant => MyRole == UserRoles.Consultant;
-		public bool AmTemporaryAdmin => false;
+		/// <summary>Whether a consultant has been given administrator rights for this session.</summary>
+		public bool AmTemporaryAdmin { get; private set; }
+
+		/// <summary>Gives a consultant administrator rights for this session, or takes them back.</summary>
+		public void ToggleTemporaryAdmin() => AmTemporaryAdmin = !AmTemporaryAdmin && AmConsultant;
 		public bool AmAdministratorOrTeamMember => MyRole == UserRoles.Administrator || MyRole == UserRoles.TranslatorTeamMember;
 		public bool HaveAnyRole => MyRole != UserRoles.None;
 		public bool HaveRoleNotObserver => HaveAnyRole && MyRole != UserRoles.Observer;
@@ -147,6 +151,16 @@ namespace Paratext.Data.Users
 				return false;
 			var me = GetUser(Me);
 			return me == null || me.Role == UserRoles.Administrator || me.EditableBooks.Count == 0 || me.EditableBooks.Contains(bookNum);
+		}
+
+		/// <summary>Whether the user may create or import the book (any book for 0): an administrator; otherwise writes why not when asked.</summary>
+		public bool CanCreateOrImportBooks(int bookNum, bool showMessage)
+		{
+			if (AmAdministrator || (bookNum != 0 && CanEdit(bookNum)))
+				return true;
+			if (showMessage)
+				System.Diagnostics.Trace.TraceWarning("You may not create or import books in project " + scrText.Name + ".");
+			return false;
 		}
 
 		/// <summary>Editing is by whole books here.</summary>

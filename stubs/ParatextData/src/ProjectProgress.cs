@@ -106,3 +106,18 @@ namespace Paratext.Data.ProjectProgress
 		public static explicit operator BookSet(SelectedPassages passages) => passages?.books;
 	}
 }
+
+namespace Paratext.Data.ProjectProgress
+{
+	/// <summary>A project's plan: the stages of work in its ProjectProgress.xml (&lt;Stage&gt; elements; none without the file).</summary>
+	public class ProjectPlan
+	{
+		public ProjectPlan(ScrText scrText)
+		{
+			string file = Path.Combine(scrText.Directory, "ProjectProgress.xml");
+			StageCount = File.Exists(file) ? XDocument.Load(file).Descendants("Stage").Count() : 0;
+		}
+
+		public int StageCount { get; }
+	}
+}

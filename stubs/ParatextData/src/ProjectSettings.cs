@@ -294,7 +294,8 @@ namespace Paratext.Data.ProjectSettingsAccess
 			get => GetSetting("HtmlLanguage", LanguageID.Code);
 			set => SetSetting("HtmlLanguage", value);
 		}
-		public string DelegatedText => GetSetting("DelegatedText");
+		/// <summary>Whether the text is read from the base project (and cannot be changed here).</summary>
+		public bool DelegatedText => GetBool("DelegatedText", false);
 
 		public string ChapterVerseSeparator => GetSetting("ChapterVerseSeparator", ":");
 		public string VerseRangeSeparator => FirstOf(VerseRangeSeparatorList);

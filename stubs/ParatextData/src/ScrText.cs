@@ -116,6 +116,15 @@ namespace Paratext.Data
 
 		public bool IsSecondaryText => false;
 
+		/// <summary>Whether the user may write the book now: permission to edit it, and the text not read from elsewhere.</summary>
+		public bool Writable(int bookNum) => Permissions.CanEdit(bookNum) && !Settings.DelegatedText;
+
+		/// <summary>Whether the project is registered with a licence of its own.</summary>
+		public bool HasOwnLicense => Permissions.License != null && Settings.TranslationInfo.Type.NeedOwnProjectLicense();
+
+		/// <summary>The project plan (its stages of work).</summary>
+		public ProjectProgress.ProjectPlan Progress => new ProjectProgress.ProjectPlan(this);
+
 		public bool IsSourceLanguageText => Settings.GetSetting("SourceLanguage", "F") == "T";
 
 		public bool IsProjectShared => System.IO.Directory.Exists(Path.Combine(Directory, ".hg"));

@@ -69,6 +69,11 @@ namespace Paratext.Data
 		public static bool IsGlobalNoteType(this ProjectType type) =>
 			type == ProjectType.GlobalConsultantNotes || type == ProjectType.GlobalAnthropologyNotes;
 
+		/// <summary>Kinds of project a Paratext Live session may work on: Scripture that is not a study Bible's additions.</summary>
+		public static bool IsEligibleForParatextLive(this ProjectType type) => type.IsScripture() && type != ProjectType.StudyBibleAdditions;
+
+		public static bool IsEligibleForParatextLive(this Enum<ProjectType> type) => type.Value.IsEligibleForParatextLive();
+
 		/// <summary>Projects that hold Scripture text (every kind but the note kinds).</summary>
 		public static bool IsScripture(this ProjectType type) => type != ProjectType.NotSelected && !type.IsNoteType();
 

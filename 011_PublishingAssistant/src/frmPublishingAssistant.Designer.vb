@@ -156,7 +156,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripNextBook
         '
-        Me.ToolStripNextBook.ClickThrough = True
         Me.ToolStripNextBook.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripNextBook.GripMargin = New System.Windows.Forms.Padding(0, 3, 0, 3)
         Me.ToolStripNextBook.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
@@ -187,7 +186,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripAddPage
         '
-        Me.ToolStripAddPage.ClickThrough = True
         Me.ToolStripAddPage.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripAddPage.GripMargin = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ToolStripAddPage.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonAddPage, Me.ToolStripButtonAddAllPages})
@@ -232,7 +230,6 @@ Partial Class FrmPublishingAssistant
         '
         Me.ToolStripExSeparator.AutoSize = False
         Me.ToolStripExSeparator.BackColor = System.Drawing.Color.Gray
-        Me.ToolStripExSeparator.ClickThrough = True
         Me.ToolStripExSeparator.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripExSeparator.GripMargin = New System.Windows.Forms.Padding(0, 3, 0, 3)
         Me.ToolStripExSeparator.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
@@ -247,7 +244,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripValidate
         '
-        Me.ToolStripValidate.ClickThrough = True
         Me.ToolStripValidate.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripValidate.GripMargin = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ToolStripValidate.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonValidatePage, Me.ToolStripButtonValidateAll})
@@ -291,7 +287,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripPlaceNotes
         '
-        Me.ToolStripPlaceNotes.ClickThrough = True
         Me.ToolStripPlaceNotes.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripPlaceNotes.GripMargin = New System.Windows.Forms.Padding(0)
         Me.ToolStripPlaceNotes.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
@@ -323,7 +318,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripMoveNote
         '
-        Me.ToolStripMoveNote.ClickThrough = True
         Me.ToolStripMoveNote.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripMoveNote.GripMargin = New System.Windows.Forms.Padding(0)
         Me.ToolStripMoveNote.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
@@ -338,7 +332,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripStudyBible
         '
-        Me.ToolStripStudyBible.ClickThrough = True
         Me.ToolStripStudyBible.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripStudyBible.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonSBSplitNotesFrame, Me.ToolStripButtonSBMoveNote})
         Me.ToolStripStudyBible.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
@@ -380,7 +373,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripImportPic
         '
-        Me.ToolStripImportPic.ClickThrough = True
         Me.ToolStripImportPic.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripImportPic.GripMargin = New System.Windows.Forms.Padding(0)
         Me.ToolStripImportPic.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonImportPic})
@@ -409,7 +401,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripRule
         '
-        Me.ToolStripRule.ClickThrough = True
         Me.ToolStripRule.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripRule.GripMargin = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ToolStripRule.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonRebuildRulePg, Me.ToolStripButtonRebuildRuleAll})
@@ -452,7 +443,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripExMarginalVerses
         '
-        Me.ToolStripExMarginalVerses.ClickThrough = True
         Me.ToolStripExMarginalVerses.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripExMarginalVerses.GripMargin = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ToolStripExMarginalVerses.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonExMarginalVerses, Me.ToolStripButtonExMarginalVersesAll})
@@ -495,7 +485,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripUpdateHeader
         '
-        Me.ToolStripUpdateHeader.ClickThrough = True
         Me.ToolStripUpdateHeader.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripUpdateHeader.GripMargin = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ToolStripUpdateHeader.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonUpdateHeaderPage, Me.ToolStripButtonUpdateHeaderAll})
@@ -538,7 +527,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripAdjust
         '
-        Me.ToolStripAdjust.ClickThrough = True
         Me.ToolStripAdjust.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripAdjust.GripMargin = New System.Windows.Forms.Padding(0, 1, 0, 1)
         Me.ToolStripAdjust.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonAdjustPage, Me.ToolStripButtonAdjustAll})
@@ -583,7 +571,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripPages
         '
-        Me.ToolStripPages.ClickThrough = True
         Me.ToolStripPages.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripPages.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonPageShrink, Me.ToolStripButtonPageExpand, Me.ToolStripButtonPageReset})
         Me.ToolStripPages.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
@@ -628,7 +615,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripCols
         '
-        Me.ToolStripCols.ClickThrough = True
         Me.ToolStripCols.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripCols.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonColShrink, Me.ToolStripButtonColExpand, Me.ToolStripButtonColReset})
         Me.ToolStripCols.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
@@ -674,7 +660,6 @@ Partial Class FrmPublishingAssistant
         '
         'ToolStripParas
         '
-        Me.ToolStripParas.ClickThrough = True
         Me.ToolStripParas.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.ToolStripParas.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripButtonParaShrink, Me.ToolStripButtonParaExpand, Me.ToolStripButtonParaReset})
         Me.ToolStripParas.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.Flow
@@ -720,7 +705,6 @@ Partial Class FrmPublishingAssistant
         'MenuStrip1
         '
         Me.MenuStrip1.CanOverflow = False
-        Me.MenuStrip1.ClickThrough = True
         Me.MenuStrip1.Font = New System.Drawing.Font("Microsoft Sans Serif", 7.0!)
         Me.MenuStrip1.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
         Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuToolStripMenuItem, Me.ToolStripMenuItemMinimize})

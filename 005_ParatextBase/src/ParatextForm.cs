@@ -7,6 +7,21 @@ namespace Paratext.Base
 	/// </summary>
 	public class ParatextForm : Form
 	{
+		/// <summary>
+		/// Adds OK and Cancel buttons in a row at the bottom right, as the form's accept and cancel buttons
+		/// (called after the other controls are added, so that the row keeps the whole width).
+		/// </summary>
+		protected void AddOkCancelButtons()
+		{
+			var ok = new Button { Text = NetLoc.Localizer.Str("OK"), DialogResult = DialogResult.OK };
+			var cancel = new Button { Text = NetLoc.Localizer.Str("Cancel"), DialogResult = DialogResult.Cancel };
+			var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
+			buttons.Controls.Add(cancel);
+			buttons.Controls.Add(ok);
+			Controls.Add(buttons);
+			AcceptButton = ok;
+			CancelButton = cancel;
+		}
 	}
 
 	/// <summary>

@@ -1,3 +1,4 @@
+// Stand-in for the host program's view engine: built-in views, no view files read.
 using System.Collections.Generic;
 using System.Linq;
 

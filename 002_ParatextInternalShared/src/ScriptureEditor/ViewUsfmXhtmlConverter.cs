@@ -1,3 +1,4 @@
+// Stand-in for the host program's view transforms: USFM to USX to plain XHTML and back, no rendering.
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -50,16 +50,9 @@ namespace Paratext.Base.CommonForms
 			if (defaultSelection != null)
 				chosen.UnionWith(defaultSelection);
 			FillList();
-			var ok = new Button { Text = Localizer.Str("OK"), DialogResult = DialogResult.OK };
-			var cancel = new Button { Text = Localizer.Str("Cancel"), DialogResult = DialogResult.Cancel };
-			var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
-			buttons.Controls.Add(cancel);
-			buttons.Controls.Add(ok);
 			Controls.Add(list);
 			Controls.Add(filter);
-			Controls.Add(buttons);
-			AcceptButton = ok;
-			CancelButton = cancel;
+			AddOkCancelButtons();
 		}
 
 		/// <summary>The projects checked.</summary>

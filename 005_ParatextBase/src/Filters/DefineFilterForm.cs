@@ -46,17 +46,10 @@ namespace Paratext.Base.Filters
 			left.Controls.Add(new Label { Text = Localizer.Str("Filter name:"), Dock = DockStyle.Top, AutoSize = true });
 			left.Controls.Add(deleteButton);
 			left.Controls.Add(saveButton);
-			var okButton = new Button { Text = Localizer.Str("OK"), DialogResult = DialogResult.OK };
-			var cancelButton = new Button { Text = Localizer.Str("Cancel"), DialogResult = DialogResult.Cancel };
-			var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
-			buttons.Controls.Add(cancelButton);
-			buttons.Controls.Add(okButton);
 			Controls.Add(pnlFilterSpec);
 			Controls.Add(left);
 			Controls.Add(lblMatch);
-			Controls.Add(buttons);
-			AcceptButton = okButton;
-			CancelButton = cancelButton;
+			AddOkCancelButtons();
 
 			lstSavedFilters.Items.AddRange(savedFilters.Select(f => (object)f.Description).ToArray());
 			lstSavedFilters.SelectedIndexChanged += (s, e) =>

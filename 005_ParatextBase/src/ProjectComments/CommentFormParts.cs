@@ -80,16 +80,9 @@ namespace Paratext.Base.ProjectComments
 			verseText.Text = scrText.Parser.GetVerseUsfmText(verseRef, true, false) ?? "";
 			verseText.Font = new Font(scrText.Language.FontName ?? Font.Name, Math.Max(8, (float)scrText.Language.FontSize));
 			verseText.RightToLeft = scrText.RightToLeft ? RightToLeft.Yes : RightToLeft.No;
-			var ok = new Button { Text = Localizer.Str("OK"), DialogResult = DialogResult.OK };
-			var cancel = new Button { Text = Localizer.Str("Cancel"), DialogResult = DialogResult.Cancel };
-			var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, AutoSize = true };
-			buttons.Controls.Add(cancel);
-			buttons.Controls.Add(ok);
 			Controls.Add(verseText);
 			Controls.Add(new Label { Dock = DockStyle.Top, AutoSize = true, Text = Localizer.Str("Select the text the note is to be attached to:") });
-			Controls.Add(buttons);
-			AcceptButton = ok;
-			CancelButton = cancel;
+			AddOkCancelButtons();
 		}
 
 		/// <summary>The text selected in the verse, with its context.</summary>

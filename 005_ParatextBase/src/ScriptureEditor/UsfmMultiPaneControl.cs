@@ -1,3 +1,4 @@
+// Stand-in for the host program's multi-pane Scripture editor: one pane, no secondary panes.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

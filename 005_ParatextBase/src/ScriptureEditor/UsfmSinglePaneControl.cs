@@ -1,3 +1,5 @@
+// Stand-in for the host program's formatted Scripture editor (a whole editing engine, not rebuilt): a pane shows
+// its USFM as simple XHTML paragraphs in the HTML editor, through the view converters; nothing is laid out or drawn.
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,3 +1,4 @@
+// Stand-in for the host program's text comparison view: two editor panes side by side, differences not marked.
 using System;
 using System.ComponentModel;
 using System.Linq;

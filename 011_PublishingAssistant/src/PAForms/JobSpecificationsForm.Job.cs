@@ -72,7 +72,6 @@ namespace PublishingAssistant.PAForms
 				designerDefaults[control.Name] = ControlValue(control);
 			// New jobs get every breaking change; a job's own values replace these when it loads.
 			breakingChanges.SetValues();
-			tabControlJobSpecifications.TabPages.Remove(tabPageCustomLayout);
 		}
 
 		/// ------------------------------------------------------------------------------------
@@ -109,8 +108,12 @@ namespace PublishingAssistant.PAForms
 				foreach (var textBox in ppControls.Values.OfType<FontAwareTextBox>())
 					textBox.SetFontDropDown(FontFamilyComboBoxFor(textBox.Name));
 				SetSpecificationDefaults();
+				SetTags();
 				ConfigureToolTips();
 				SetTabOrder();
+				// The extended layout's tab shows only for its job type (ChangeJobType), once the
+				// controls on it have been set up.
+				tabControlJobSpecifications.TabPages.Remove(tabPageCustomLayout);
 
 				var lastProjectGuid = HexId.FromStr(PAGlobal.AppSettings.GetSetting("Current", "LastParatextProjectGuid", ""));
 				var project = startingJob?.ScrText ?? (lastProjectGuid == null ? null : ScrTextCollection.FindById(lastProjectGuid));
@@ -397,6 +400,7 @@ namespace PublishingAssistant.PAForms
 				// The old job was saved above, so it is not saved again as the new one loads.
 				Job = null;
 				InnerChangeJob("", jobName, false);
+				SetTags();
 				// The job's InDesign book.
 				if (EnsureIDIsRunning())
 				{

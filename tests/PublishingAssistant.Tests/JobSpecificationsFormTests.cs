@@ -130,12 +130,39 @@ namespace PublishingAssistant.Tests
 					Field<ComboBox>(copy, "JobComboBox").SelectedItem = "NT";
 					Field<TextBox>(copy, "NewJobTextBox").Text = "NT2";
 					Field<Button>(copy, "CopyButton").PerformClick();
-					copy.Close();
 				});
 				Click(form, "copyJobToolStripMenuItem");
 				Assert.That(Field<ComboBox>(form, "ppJobName").Items, Does.Contain("NT2"));
 			});
 			Assert.That(File.Exists(PathUtilities.GetJobSpecsPath(PathUtilities.GetJobDirectory(Project, "NT2"))));
+		}
+
+		[Test]
+		public void MigrateJobBringsAnOlderVersionsJobIntoThisVersion()
+		{
+			WithJobSpecificationsForm(form => CreateJob(form, "NT"));
+			// A job as the previous version kept it: in the project's InDesign folder, its data version 6.
+			string oldJob = Path.Combine(Project.Directory, "InDesign", "Old");
+			CopyFolder(PathUtilities.GetJobDirectory(Project, "NT"), oldJob);
+			File.Move(Path.Combine(oldJob, "NT.indb"), Path.Combine(oldJob, "Old.indb"));
+			var specs = new JobSpecs("Old", Project, false, PathUtilities.GetJobSpecsPath(oldJob));
+			specs.SetValue("ppPADataVersion", "6.0");
+			specs.SaveIni();
+
+			WithJobSpecificationsForm(form =>
+			{
+				Expect("oo", "close InDesign", "Migration Successful");
+				WhenShown<MigrateJobForm>(migrate =>
+				{
+					Field<ComboBox>(migrate, "ProjectComboBox").SelectedItem = Project.Settings.AnnotatedName;
+					var oldJobs = Field<ComboBox>(migrate, "OldJobComboBox");
+					oldJobs.SelectedItem = oldJobs.Items.Cast<object>().First(j => j.ToString() == "Old");
+					Field<Button>(migrate, "MigrateButton").PerformClick();
+				});
+				Click(form, "migrateJobToolStripMenuItem");
+			});
+			Assert.That(new JobSpecs("Old_PA7", Project).GetValue("ppPADataVersion"), Does.StartWith("7"));
+			WithJobSpecificationsForm(form => Assert.That(Field<ComboBox>(form, "ppJobName").Items, Does.Contain("Old_PA7")));
 		}
 
 		[Test]
@@ -293,6 +320,12 @@ namespace PublishingAssistant.Tests
 				catch (Exception ex)
 				{
 					failures.Add(ex);
+				}
+				finally
+				{
+					// A dialog the steps did not close would keep the test waiting.
+					if (!form.IsDisposed)
+						form.Close();
 				}
 			};
 			timer.Start();

@@ -73,6 +73,8 @@ namespace PublishingAssistant
 			// value leaves it off.
 			doNotAskDifferentIdVersion = propertiesFile.Read("JobPrefs", "DoNotAskDifferentIdVersion", "0") == "1";
 			dontAskWRComposerBug = propertiesFile.Read("JobPrefs", "DontAskWRComposerBug", "0") == "1";
+			hideCaptions = propertiesFile.Read("JobPrefs", "HideCaptions", "0") != "0";
+			DiglotRules = propertiesFile.Read("JobPrefs", "DiglotRules", "0") == "1";
 		}
 
 		public bool AllowWordSpacing
@@ -228,6 +230,20 @@ namespace PublishingAssistant
 				propertiesFile.Save();
 			}
 		}
+
+		// As 008's AdjustmentProperties (the VB job settings form reads and sets it; the VB diglot pages read DiglotRules).
+		private bool hideCaptions;
+		public bool HideCaptions
+		{
+			get { return hideCaptions; }
+			set
+			{
+				hideCaptions = value;
+				WritePropertiesFile("JobPrefs", "HideCaptions", hideCaptions);
+			}
+		}
+
+		public bool DiglotRules;
 
 		// As 008's AdjustmentProperties (the VB job specifications form reads and sets it).
 		private bool dontAskWRComposerBug;

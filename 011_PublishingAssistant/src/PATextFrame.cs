@@ -23,17 +23,20 @@ namespace PublishingAssistant
 		private readonly PADocPreferences docPreferences;
 		private SBPage previousSBPage;
 		private readonly SBPage parentSBPage;
+		// The VB program's study Bible pages (its ClsSBPage), which reach the frame through their interface
+		private readonly Interfaces.ISBPage parentVbPage;
+		private Interfaces.ISBPage previousVbPage;
 		private readonly bool createAsPreviousPage;
 		private List<PAParagraph> paragraphs;
 		private bool frameTypeIsRefreshable;
-		private List<SBFrame> framesGluedToMeAsExistingFrame;
+		private IReadOnlyCollection<Interfaces.ISBFrame> framesGluedToMeAsExistingFrame;
 		private BreakingChanges breakingChanges;
 
 		public Document IdDoc { get; }
 
 		public IDTextFrame IdTextFrame { get; }
 
-		public SBFrame ParentSbFrame { get; }
+		public Interfaces.ISBFrame ParentSbFrame { get; }
 
 		public string Label { get { return IdTextFrame.Label; } }
 
@@ -45,7 +48,7 @@ namespace PublishingAssistant
 		private Line LastIdLine { get { return IdTextFrame.Lines.IDLast(); } }
 
 		public PATextFrame(IDTextFrame tf, AdjustmentProperties adjProps, Document idDoc, PADocPreferences docPrefs, SBPage parentSbPage,
-			bool createAsPrevPage, SBFrame parentSbFrame, BreakingChanges breakingChanges)
+			bool createAsPrevPage, Interfaces.ISBFrame parentSbFrame, BreakingChanges breakingChanges)
 		{
 			parentSBPage = parentSbPage;
 			ParentSbFrame = parentSbFrame;
@@ -58,7 +61,22 @@ namespace PublishingAssistant
 			Init();
 		}
 
-		public void SetFramesGluedToMeAsExisting(List<SBFrame> framesGluedToMeAsExistingFrame)
+		/// <summary>A frame of the VB program's study Bible pages (ClsSBPage, ClsSBFrame); the document's breaking changes unless given.</summary>
+		public PATextFrame(IDTextFrame tf, AdjustmentProperties adjProps, Document idDoc, PADocPreferences docPrefs, Interfaces.ISBPage parentSbPage,
+			bool createAsPrevPage, Interfaces.ISBFrame parentSbFrame, BreakingChanges breakingChanges = null)
+		{
+			parentVbPage = parentSbPage;
+			ParentSbFrame = parentSbFrame;
+			IdTextFrame = tf;
+			adjustmentProperties = adjProps;
+			IdDoc = idDoc;
+			docPreferences = docPrefs;
+			createAsPreviousPage = createAsPrevPage;
+			this.breakingChanges = breakingChanges ?? new BreakingChanges(docPrefs);
+			Init();
+		}
+
+		public void SetFramesGluedToMeAsExisting(IReadOnlyCollection<Interfaces.ISBFrame> framesGluedToMeAsExistingFrame)
 		{
 			this.framesGluedToMeAsExistingFrame = framesGluedToMeAsExistingFrame;
 		}
@@ -123,6 +141,13 @@ namespace PublishingAssistant
 				// null there.
 				if (parentSBPage != null && parentSBPage.Page.Id != IdDoc.Pages.IDFirst().Id)
 					previousSBPage = SBPage.Create(parentSBPage.SBDocument, IdDoc.Pages.IDPrevious(parentSBPage.Page), true, false, new OperationOptions());
+				else if (parentVbPage != null && parentVbPage.Page.Id != IdDoc.Pages.IDFirst().Id)
+				{
+					// The VB program's previous page is made by its own factory, as a previous page
+					previousVbPage = Utilities.YYYUtilities.CreateSBPage();
+					previousVbPage.InitSbClass(IdDoc, IdDoc.Pages.IDPrevious(parentVbPage.Page), parentVbPage.CommonDoc.DocPrefs, parentVbPage.SBPageDefs,
+						adjustmentProperties, parentVbPage.Scr, parentVbPage.ParentSbDoc, parentVbPage.CommonDoc, true);
+				}
 			}
 
 			textColumnsCount = IdTextFrame.TextColumns.Count;
@@ -525,6 +550,15 @@ namespace PublishingAssistant
 			return true;
 		}
 
+		/// <summary>Validates the previous page's frames (the program's page, or the VB program's).</summary>
+		private bool PreviousPageIsValid(OperationOptions options)
+		{
+			if (previousVbPage == null)
+				return previousSBPage.ValidateAllFrames(null, false, false, options);
+			string errors = "";
+			return previousVbPage.ValidateAllFrames(ref errors, false, false);
+		}
+
 		public bool BalanceCols(OperationOptions options)
 		{
 			bool frameColIsBalanced = true;
@@ -576,18 +610,18 @@ namespace PublishingAssistant
 						colsAreAlreadyBal = textColumnSet.BalanceCols(true);		// BT-1981 Synchronize shouldn't be needed.
 					}
 					else if (firstParagraphContainsNotes && 
-							!previousSBPage.ValidateAllFrames(null, false, false, options))		// BT-2918 previously applied for only first pass.
+							!PreviousPageIsValid(options))		// BT-2918 previously applied for only first pass.
 					{
 						firstSpannedParagraph.ResetToInitialValues();				// ******* THIS IS CORRECT HERE! Needed and works.
 						RefreshTextColumns();
-						previousSBPage.ValidateAllFrames(null, false, false, options);
+						PreviousPageIsValid(options);
 						// redo it because the text columns are changed
 						colsAreAlreadyBal = textColumnSet.BalanceCols(true);		// BT-1981 Synchronize shouldn't be needed.
 					}
 					else
 					{
 						// Save the overflow row and line positions on the prev page
-						previousSBPage.UpdateSBHeader(options);
+						if (previousVbPage == null) previousSBPage.UpdateSBHeader(options); else previousVbPage.UpdateSBHeader();
 					}
 				}
 

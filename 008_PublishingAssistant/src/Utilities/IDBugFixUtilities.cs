@@ -12,8 +12,9 @@ using System.Windows.Forms;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class IDBugFixUtilities
+	public static partial class IDBugFixUtilities
 	{
+#if false // repeat: 011's IDBugFixUtilities holds the newer copy of these members
 		// see IDFM-483
 		public static void FixOverrideMasterPageItemBug(object masterPgItem, object targetItem, Page pg)
 		{
@@ -82,6 +83,7 @@ namespace PublishingAssistant.Utilities
 				}
 			}
 		}
+#endif
 
 		/// <summary>
 		/// Converts the tmp.sty error back to the original stylesheet, or exits with a message.
@@ -171,6 +173,7 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
+#if false // repeat: 011's IDBugFixUtilities holds the newer copy of these members
 		/// <summary>
 		/// Workaround for the problem where applying AppliedObjectStyle does not copy all of the
 		/// text frame attributes in an ObjectStyle.  This is a bug, because baselineFirstOffset, TextColumnGuttergap
@@ -232,6 +235,7 @@ namespace PublishingAssistant.Utilities
 				}
 			}
 		}
+#endif
 
 		public static bool TryBreakingLineAtXtSpaces(IDTextFrame tf)
 		{

@@ -2163,6 +2163,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
+#if false // repeat: 011's IDUtilities holds these members (InsetSpacingTop/Bottom)
         public static double InSetSpacingTop(IDTextFrame tf)
         {
             return tf.TextFramePreferences.IDInsetSpacing()[0];
@@ -2172,6 +2173,7 @@ namespace PublishingAssistant.Utilities
         {
             return tf.TextFramePreferences.IDInsetSpacing()[2];
         }
+#endif
 
 #if false // repeat: 011's IDUtilities holds the newer copy of this member
         [DebuggerNonUserCode]
@@ -3293,7 +3295,7 @@ namespace PublishingAssistant.Utilities
 
             double lastTextBaseline = 0;
             Line lastNonemptyLine = null;
-            var firstBaseline = tf.IDGeometricBounds()[0] + InSetSpacingTop(tf);
+            var firstBaseline = tf.IDGeometricBounds()[0] + InsetSpacingTop(tf);
             if (tf.Lines.Count > 0 && LineIsVisible(tf.Lines.IDFirst()))
             {
                 lastNonemptyLine = tf.Lines.IDLast();
@@ -4139,7 +4141,7 @@ namespace PublishingAssistant.Utilities
             return (tf.Lines.Count > 2 && !String.IsNullOrWhiteSpace(tf.IDContents()) &&
                     tf.TextFramePreferences.VerticalJustification == idVerticalJustification.idTopAlign &&
                     MathUtilities.DoubleEquals(GetBaseline(tf.Lines.IDLast()),
-                        tf.IDGeometricBounds()[2] - InSetSpacingBottom(tf),
+                        tf.IDGeometricBounds()[2] - InsetSpacingBottom(tf),
                         defaultLeadingInRulerUnits)
                     );
         }

@@ -8,6 +8,9 @@ namespace PublishingAssistant.Interfaces
 		void Init(InDesign.Page pg, InDesign.Document idDoc, IDocPreferences docPreferences, Paratext.Data.ScrText scrText,
 			AdjustmentProperties adjustmentProperties, IDocument parentDoc, Job job, ICommonDocumentProcedures commonDocValue,
 			IDocPreferences docPreferencesSecondary = null);
+		void InitSbClass(InDesign.Document idDoc, InDesign.Page pageValue, object docPreferences, StudyBible.SBPageDefinition sbPageDefinitions,
+			AdjustmentProperties adjProperties, Paratext.Data.ScrText scrText, ISBDocument parentDoc, ICommonDocumentProcedures commonDocValue,
+			bool createAsPrevPage = false, bool createAsEmptyPage = false);
 		StudyBible.SBPageDefinition SBPageDefs { get; set; }
 		ICommonDocumentProcedures CommonDoc { get; set; }
 		Paratext.Data.ScrText Scr { get; set; }

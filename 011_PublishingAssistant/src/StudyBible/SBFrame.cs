@@ -18,7 +18,7 @@ using InDesign;
 
 namespace PublishingAssistant.StudyBible
 {
-	public class SBFrame
+	public class SBFrame : Interfaces.ISBFrame
 	{
 		public string SbfName { get; }
 

@@ -5,7 +5,7 @@ using PublishingAssistant.Extensions;
 
 namespace PublishingAssistant.Utilities
 {
-	public static class IDBugFixUtilities
+	public static partial class IDBugFixUtilities
 	{
 		public static void FixOverrideMasterPageItemBug(object masterPgItem, object targetItem, InDesign.Page pg)
 		{

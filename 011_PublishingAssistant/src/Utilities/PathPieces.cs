@@ -13,6 +13,8 @@ namespace PublishingAssistant.Utilities
 	public class PathPieces
 	{
 		public const string PROJECTS_BY_ID = "_projectsById";
+		// The system's folder separator (\ on Windows, / under Mono on Linux), which the paths taken apart here hold
+		private static readonly string Separator = Path.DirectorySeparatorChar.ToString();
 
 		protected static string paratextSettingsDirectory;
 		private static string ParatextSettingsDirectoryWithoutSlash
@@ -20,7 +22,7 @@ namespace PublishingAssistant.Utilities
 			get
 			{
 				// A value set in paratextSettingsDirectory replaces the Paratext settings folder.
-				return (paratextSettingsDirectory != null) ? paratextSettingsDirectory.EnsureNotEndsWith(@"\") : ScrTextCollection.SettingsDirectory.EnsureNotEndsWith(@"\");
+				return (paratextSettingsDirectory != null) ? paratextSettingsDirectory.EnsureNotEndsWith(Separator) : ScrTextCollection.SettingsDirectory.EnsureNotEndsWith(Separator);
 			}
 		}
 		public string Settings;
@@ -47,9 +49,9 @@ namespace PublishingAssistant.Utilities
 				return;
 
 			int start;
-			var p7SettingsFolder = PAGlobal.P7SettingsFolder.EnsureNotEndsWith(@"\");
+			var p7SettingsFolder = PAGlobal.P7SettingsFolder.EnsureNotEndsWith(Separator);
 			// The Paratext 7 settings folder is only taken into account when old jobs are allowed.
-			if (allowOldJobs && path.StartsWith(p7SettingsFolder + @"\", StringComparison.OrdinalIgnoreCase))
+			if (allowOldJobs && path.StartsWith(p7SettingsFolder + Separator, StringComparison.OrdinalIgnoreCase))
 			{
 				Paratext7 = true;
 				start = p7SettingsFolder.Length + 1;
@@ -62,7 +64,7 @@ namespace PublishingAssistant.Utilities
 				Settings = p7SettingsFolder;
 				return;
 			}
-			else if (path.StartsWith(ParatextSettingsDirectoryWithoutSlash + @"\", StringComparison.OrdinalIgnoreCase))
+			else if (path.StartsWith(ParatextSettingsDirectoryWithoutSlash + Separator, StringComparison.OrdinalIgnoreCase))
 			{
 				start = ParatextSettingsDirectoryWithoutSlash.Length + 1;
 				Settings = ParatextSettingsDirectoryWithoutSlash;
@@ -100,13 +102,13 @@ namespace PublishingAssistant.Utilities
 			string projectsByIdPrefix = "";
 			// Projects under the "_projectsById" folder keep that prefix in ProjectSubdirectory so
 			// the project directory can still be rebuilt from the pieces.
-			if (i.StartsWith(PROJECTS_BY_ID + @"\", StringComparison.Ordinal))
+			if (i.StartsWith(PROJECTS_BY_ID + Separator, StringComparison.Ordinal))
 			{
 				projectsByIdPrefix = i.Substring(0, PROJECTS_BY_ID.Length + 1);
 				i = i.Substring(PROJECTS_BY_ID.Length + 1);
 			}
 
-			if (!i.Contains(@"\"))
+			if (!i.Contains(Separator))
 			{
 				if (i.Length > 0)
 				{
@@ -121,7 +123,7 @@ namespace PublishingAssistant.Utilities
 				return;
 			}
 
-			start = i.IndexOf(@"\", StringComparison.Ordinal);
+			start = i.IndexOf(Separator, StringComparison.Ordinal);
 			ProjectSubdirectory = projectsByIdPrefix + i.Substring(0, start);
 
 			i = i.Substring(start + 1);
@@ -164,26 +166,26 @@ namespace PublishingAssistant.Utilities
 				}
 			}
 
-			if (!i.Contains(@"\"))
+			if (!i.Contains(Separator))
 			{
 				if (i.Length > 0)
 					JobName = i;
 				return;
 			}
 
-			start = i.IndexOf(@"\", StringComparison.Ordinal);
+			start = i.IndexOf(Separator, StringComparison.Ordinal);
 			JobName = i.Substring(0, start);
 
 			i = i.Substring(start + 1);
 			if (i == string.Empty)
 				return;
 
-			if (i.Contains(@"\"))
+			if (i.Contains(Separator))
 			{
 				// Everything between the job folder and the last separator becomes
 				// SubdirectoryWithinJob; for example "Job\a\b\x.indd" gives "a\b" and Name
 				// "x.indd".
-				start = i.LastIndexOf(@"\", StringComparison.Ordinal);
+				start = i.LastIndexOf(Separator, StringComparison.Ordinal);
 				SubdirectoryWithinJob = i.Substring(0, start);
 				i = i.Substring(start + 1);
 			}

@@ -112,6 +112,13 @@ namespace PublishingAssistant
 			{
 				CancelUtilities.CheckCancel();
 				vrs["Books"] = Canon.BookNumberToId(bookNum);
+				// The book's text: a study Bible's split into body and notes (SBUtilities.SplitBook), else the
+				// book's USFM with the job's changes applied (as SplitBook reads it)
+				if (JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended)
+					(vrs["ppScrBaseText"], vrs["ppSBNotes"]) = SBUtilities.SplitBook(bookNum, ScrText, this, vrs["ppTypesetFNotes"] != "No", vrs["ppTypesetXRefs"] != "No");
+				else
+					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
+						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");
 				var taggedText = new CreateInDesignTaggedText(ScrText, ScrText.ScrStylesheet(bookNum), vrs);
 				var (createdBooks, textVariables) = taggedText.GenerateDocumentImportFiles();
 				if (justCreateTaggedText || PAGlobal.JustCreateTaggedTextFiles || string.IsNullOrEmpty(createdBooks))

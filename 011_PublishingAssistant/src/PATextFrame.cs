@@ -49,8 +49,24 @@ namespace PublishingAssistant
 
 		public PATextFrame(IDTextFrame tf, AdjustmentProperties adjProps, Document idDoc, PADocPreferences docPrefs, SBPage parentSbPage,
 			bool createAsPrevPage, Interfaces.ISBFrame parentSbFrame, BreakingChanges breakingChanges)
+			: this(tf, adjProps, idDoc, docPrefs, createAsPrevPage, parentSbFrame, breakingChanges)
 		{
 			parentSBPage = parentSbPage;
+			Init();
+		}
+
+		/// <summary>A frame of the VB program's study Bible pages (ClsSBPage, ClsSBFrame); the document's breaking changes unless given.</summary>
+		public PATextFrame(IDTextFrame tf, AdjustmentProperties adjProps, Document idDoc, PADocPreferences docPrefs, Interfaces.ISBPage parentSbPage,
+			bool createAsPrevPage, Interfaces.ISBFrame parentSbFrame, BreakingChanges breakingChanges = null)
+			: this(tf, adjProps, idDoc, docPrefs, createAsPrevPage, parentSbFrame, breakingChanges ?? new BreakingChanges(docPrefs))
+		{
+			parentVbPage = parentSbPage;
+			Init();
+		}
+
+		private PATextFrame(IDTextFrame tf, AdjustmentProperties adjProps, Document idDoc, PADocPreferences docPrefs,
+			bool createAsPrevPage, Interfaces.ISBFrame parentSbFrame, BreakingChanges breakingChanges)
+		{
 			ParentSbFrame = parentSbFrame;
 			IdTextFrame = tf;
 			adjustmentProperties = adjProps;
@@ -58,22 +74,6 @@ namespace PublishingAssistant
 			docPreferences = docPrefs;
 			createAsPreviousPage = createAsPrevPage;
 			this.breakingChanges = breakingChanges;
-			Init();
-		}
-
-		/// <summary>A frame of the VB program's study Bible pages (ClsSBPage, ClsSBFrame); the document's breaking changes unless given.</summary>
-		public PATextFrame(IDTextFrame tf, AdjustmentProperties adjProps, Document idDoc, PADocPreferences docPrefs, Interfaces.ISBPage parentSbPage,
-			bool createAsPrevPage, Interfaces.ISBFrame parentSbFrame, BreakingChanges breakingChanges = null)
-		{
-			parentVbPage = parentSbPage;
-			ParentSbFrame = parentSbFrame;
-			IdTextFrame = tf;
-			adjustmentProperties = adjProps;
-			IdDoc = idDoc;
-			docPreferences = docPrefs;
-			createAsPreviousPage = createAsPrevPage;
-			this.breakingChanges = breakingChanges ?? new BreakingChanges(docPrefs);
-			Init();
 		}
 
 		public void SetFramesGluedToMeAsExisting(IReadOnlyCollection<Interfaces.ISBFrame> framesGluedToMeAsExistingFrame)

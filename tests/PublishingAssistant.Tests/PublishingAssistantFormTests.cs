@@ -24,6 +24,10 @@ namespace PublishingAssistant.Tests
 	[TestFixture, Apartment(ApartmentState.STA)]
 	public class PublishingAssistantFormTests
 	{
+		/// <summary>The program opens its log once a run (Main makes one form): a test's form closes the log of the forms before.</summary>
+		[SetUp]
+		public void SetUp() => PAGlobal.Logger?.Close();
+
 		[TearDown]
 		public void TearDown()
 		{

@@ -88,14 +88,18 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test]
-		public void NewJobGetsItsFolderBookAndSpecifications()
+		public void NewJobGetsItsFolderAndSpecifications()
 		{
-			WithJobSpecificationsForm(form => CreateJob(form, "NT"));
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT");
+				Assert.That(Field<ComboBox>(form, "ppJobName").Items, Does.Contain("NT"));
+			});
 
 			string jobDirectory = PathUtilities.GetJobDirectory(Project, "NT");
-			Assert.That(File.Exists(PathUtilities.GetJobSpecsPath(jobDirectory)), "specifications");
-			Assert.That(File.Exists(PathUtilities.GetBookFilePath(Project, "NT")), "InDesign book");
+			Assert.That(Directory.Exists(PathUtilities.GetImportDirectory(jobDirectory)), "import folder");
 			Assert.That(new JobSpecs("NT", Project).GetValue("ppJobName"), Is.EqualTo("NT"));
+			Assert.That(new JobSpecs("NT", Project).GetValue("ppIDVersion"), Is.EqualTo(new IDApplicationVersion(IDReleases.ID2024).ReleaseName));
 		}
 
 		[Test]
@@ -144,7 +148,6 @@ namespace PublishingAssistant.Tests
 			// A job as the previous version kept it: in the project's InDesign folder, its data version 6.
 			string oldJob = Path.Combine(Project.Directory, "InDesign", "Old");
 			CopyFolder(PathUtilities.GetJobDirectory(Project, "NT"), oldJob);
-			File.Move(Path.Combine(oldJob, "NT.indb"), Path.Combine(oldJob, "Old.indb"));
 			var specs = new JobSpecs("Old", Project, false, PathUtilities.GetJobSpecsPath(oldJob));
 			specs.SetValue("ppPADataVersion", "6.0");
 			specs.SaveIni();
@@ -186,15 +189,17 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test]
-		public void JobSettingsAreSavedInTheJob()
+		public void JobSettingsOfANewJobCoverItsSpecificationsAndAreSaved()
 		{
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT");
-				WhenShown<JobSettingsForm>(settings => Field<Button>(settings, "cmdOK").PerformClick());
+				WhenShown<JobSettingsForm>(settings => settings.cmdOK.PerformClick());
 				Click(form, "jobSettingsAndAdjustOverridesToolStripMenuItem");
 			});
-			Assert.That(File.Exists(PathUtilities.GetAdjustmentPropertiesPath(Project, "NT")));
+			// The job's new book widens the adjustment limits to the specifications' word spacing (90-125 %).
+			var settingsSaved = new AdjustmentProperties(PathUtilities.GetAdjustmentPropertiesPath(Project, "NT"));
+			Assert.That(settingsSaved.MaxWordSpacing, Is.EqualTo(125));
 		}
 
 		[Test]
@@ -205,10 +210,15 @@ namespace PublishingAssistant.Tests
 				CreateJob(form, "SB");
 				var jobTypes = Field<ComboBox>(form, "ppJobType");
 				jobTypes.SelectedItem = jobTypes.Items.Cast<ListItem>().First(t => (JobTypes)t.Key == JobTypes.CustomLayoutStandard);
-				WhenShown<CustomPageLayoutForm>(layout => Field<Button>(layout, "ButtonOK").PerformClick());
+				WhenShown<CustomPageLayoutForm>(layout =>
+				{
+					Field<CheckBox>(layout, "CheckBoxMirrorPages").Checked = true;
+					Field<Button>(layout, "cmdOK").PerformClick();
+				});
 				Field<Button>(form, "buttonEditPageLayout").PerformClick();
 			});
-			Assert.That(File.Exists(PathUtilities.GetStudyBibleLayoutFilePath(Project, "SB")));
+			var layoutSaved = StudyBible.SBPageDefinition.InitializeFromFile(PathUtilities.GetJobDirectory(Project, "SB"));
+			Assert.That(layoutSaved?.MirroredPages, Is.True);
 		}
 
 		[Test]

@@ -68,7 +68,9 @@ namespace PublishingAssistant.Tests
 
 				// The job list: the Open Job dialog lists the sample project and the jobs in its folder.
 				ScrTextCollection.Initialize(SampleProjectsFolder(), false);
-				var jobFolder = Path.Combine(PathUtilities.GetJobsDirectory(ScrTextCollection.Find("SMP")), "TestJob");
+				var jobsFolder = PathUtilities.GetJobsDirectory(ScrTextCollection.Find("SMP"));
+				var madeJobsFolder = !Directory.Exists(jobsFolder);
+				var jobFolder = Path.Combine(jobsFolder, "TestJob");
 				Directory.CreateDirectory(jobFolder);
 				try
 				{
@@ -87,7 +89,7 @@ namespace PublishingAssistant.Tests
 				}
 				finally
 				{
-					Directory.Delete(jobFolder);
+					Directory.Delete(madeJobsFolder ? jobsFolder : jobFolder, true);
 				}
 
 				// The host: Open InDesign starts the stand-in of the chosen release through IDUtilities.

@@ -3,17 +3,25 @@
 using System;
 using System.Globalization;
 using System.Linq;
+using System.Xml;
+using System.Xml.Schema;
+using System.Xml.Serialization;
 
 namespace Paratext.Data
 {
 	/// <summary>
 	/// An identifier written as hexadecimal digits (a project's guid in its settings file).
-	/// Ids compare without regard to case.
+	/// Ids compare without regard to case. In XML (a job's settings file) an id is written as its digits.
 	/// </summary>
 	[Serializable]
-	public sealed class HexId : IEquatable<HexId>, IComparable<HexId>
+	public sealed class HexId : IEquatable<HexId>, IComparable<HexId>, IXmlSerializable
 	{
-		private readonly string id;
+		private string id;
+
+		/// <summary>For XmlSerializer only: the digits are read by ReadXml.</summary>
+		public HexId()
+		{
+		}
 
 		private HexId(string id)
 		{
@@ -64,6 +72,18 @@ namespace Paratext.Data
 		public override int GetHashCode() => id.GetHashCode();
 
 		public int CompareTo(HexId other) => string.CompareOrdinal(id, other?.id);
+
+		XmlSchema IXmlSerializable.GetSchema() => null;
+
+		void IXmlSerializable.ReadXml(XmlReader reader)
+		{
+			id = reader.ReadElementContentAsString().Trim().ToLowerInvariant();
+		}
+
+		void IXmlSerializable.WriteXml(XmlWriter writer)
+		{
+			writer.WriteString(id);
+		}
 
 		public static bool operator ==(HexId a, HexId b) => a is null ? b is null : a.Equals(b);
 

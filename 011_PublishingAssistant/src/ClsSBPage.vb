@@ -200,7 +200,7 @@ Public Class ClsSBPage
     Public Sub InitSbClass(ByVal idDoc As Document, ByVal pageValue As InDesign.Page, ByVal docPreferences As Object,
                            ByVal sbPageDefinitions As SBPageDefinition, ByVal adjProperties As AdjustmentProperties,
                            ByVal scrText As ScrText, ByVal parentDoc As Interfaces.ISBDocument, ByVal commonDocValue As Interfaces.ICommonDocumentProcedures,
-                           Optional ByVal createAsPrevPage As Boolean = False, Optional ByVal createAsEmptyPage As Boolean = False)
+                           Optional ByVal createAsPrevPage As Boolean = False, Optional ByVal createAsEmptyPage As Boolean = False) Implements Interfaces.ISBPage.InitSbClass
 
         M_ParentSbDoc = DirectCast(parentDoc, ClsSBDocument)
         M_Scr = scrText

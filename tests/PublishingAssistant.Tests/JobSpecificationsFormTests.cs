@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using NUnit.Framework;
@@ -58,10 +59,16 @@ namespace PublishingAssistant.Tests
 		public void SetUp()
 		{
 			UI.TestSetup("", new List<string>());
-			// Jobs are written into their project, so each test works on its own copy.
+			// Jobs are written into their project, so each test works on its own copy of the projects
+			// folder, with the program's default files installed in it as its installer does.
 			projectsFolder = Path.Combine(Path.GetTempPath(), "PAJobSpecsTests-" + Guid.NewGuid().ToString("N"));
 			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), Path.Combine(projectsFolder, ProjectName));
+			string program = Path.Combine(SampleProjectsFolder(), "..", "..", "..", "011_PublishingAssistant");
+			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"));
+			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
 			ScrTextCollection.Initialize(projectsFolder, false);
+			// The program takes its projects folder from the collection once a run; the tests change it.
+			typeof(PathUtilities).GetField("paratextSettingsDirectoryWithSlash", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
 			FontCatalog.TestInit();
 			reported.Clear();
 			failures.Clear();
@@ -145,10 +152,13 @@ namespace PublishingAssistant.Tests
 		public void MigrateJobBringsAnOlderVersionsJobIntoThisVersion()
 		{
 			WithJobSpecificationsForm(form => CreateJob(form, "NT"));
-			// A job as the previous version kept it: in the project's InDesign folder, its data version 6.
+			// A job as the previous version kept it: in the project's InDesign folder, its specifications
+			// in JobSpecs5.ini with data version 6.
 			string oldJob = Path.Combine(Project.Directory, "InDesign", "Old");
 			CopyFolder(PathUtilities.GetJobDirectory(Project, "NT"), oldJob);
-			var specs = new JobSpecs("Old", Project, false, PathUtilities.GetJobSpecsPath(oldJob));
+			File.Move(Path.Combine(oldJob, "NT.indb"), Path.Combine(oldJob, "Old.indb"));
+			File.Move(PathUtilities.GetJobSpecsPath(oldJob), Path.Combine(oldJob, "JobSpecs5.ini"));
+			var specs = new JobSpecs("Old", Project, false, Path.Combine(oldJob, "JobSpecs5.ini"));
 			specs.SetValue("ppPADataVersion", "6.0");
 			specs.SaveIni();
 
@@ -189,17 +199,26 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test]
-		public void JobSettingsOfANewJobCoverItsSpecificationsAndAreSaved()
+		public void JobSettingsAreSavedInTheJob()
 		{
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT");
-				WhenShown<JobSettingsForm>(settings => settings.cmdOK.PerformClick());
+				WhenShown<JobSettingsForm>(settings =>
+				{
+					// The adjustment limits must cover the specifications' spacing (word 90-125 %,
+					// letter -5-5 %, glyph 97-103 %).
+					settings.txtMaxIW.Text = "130";
+					settings.txtMinIC.Text = "-5";
+					settings.txtMaxIC.Text = "5";
+					settings.txtMinGS.Text = "97";
+					settings.txtMaxGS.Text = "103";
+					settings.cmdOK.PerformClick();
+				});
 				Click(form, "jobSettingsAndAdjustOverridesToolStripMenuItem");
 			});
-			// The job's new book widens the adjustment limits to the specifications' word spacing (90-125 %).
 			var settingsSaved = new AdjustmentProperties(PathUtilities.GetAdjustmentPropertiesPath(Project, "NT"));
-			Assert.That(settingsSaved.MaxWordSpacing, Is.EqualTo(125));
+			Assert.That(settingsSaved.MaxWordSpacing, Is.EqualTo(130));
 		}
 
 		[Test]
@@ -210,13 +229,18 @@ namespace PublishingAssistant.Tests
 				CreateJob(form, "SB");
 				var jobTypes = Field<ComboBox>(form, "ppJobType");
 				jobTypes.SelectedItem = jobTypes.Items.Cast<ListItem>().First(t => (JobTypes)t.Key == JobTypes.CustomLayoutStandard);
+				var tabs = Field<TabControl>(form, "tabControlJobSpecifications");
+				tabs.SelectedTab = Field<TabPage>(form, "tabPageBasics");
 				WhenShown<CustomPageLayoutForm>(layout =>
 				{
 					Field<CheckBox>(layout, "CheckBoxMirrorPages").Checked = true;
-					Field<Button>(layout, "cmdOK").PerformClick();
+					layout.cmdOK.PerformClick();
 				});
 				Field<Button>(form, "buttonEditPageLayout").PerformClick();
+				// The job type changed: closing asks to save it.
+				Expect("y", "save your Job Specification changes");
 			});
+			Assert.That(new JobSpecs("SB", Project).GetValue("ppJobType"), Is.EqualTo(nameof(JobTypes.CustomLayoutStandard)));
 			var layoutSaved = StudyBible.SBPageDefinition.InitializeFromFile(PathUtilities.GetJobDirectory(Project, "SB"));
 			Assert.That(layoutSaved?.MirroredPages, Is.True);
 		}

@@ -322,8 +322,8 @@ namespace PublishingAssistant.PAForms
 		}
 
 		/// <summary>
-		/// Asks for the name of a new job of the selected project and makes it: its folder and its
-		/// specifications (the current job's or the defaults).
+		/// Asks for the name of a new job of the selected project and makes it: its folder, its
+		/// InDesign book and its specifications (the current job's or the defaults).
 		/// </summary>
 		private void CreateNewJob()
 		{
@@ -401,8 +401,12 @@ namespace PublishingAssistant.PAForms
 				Job = null;
 				InnerChangeJob("", jobName, false);
 				SetTags();
-				// The job's InDesign book is made when it is first needed (Job.InitJobBook: job
-				// settings, documents), which then counts it as new.
+				// The job's InDesign book (copying and migrating a job take it along).
+				if (EnsureIDIsRunning())
+				{
+					Job.InitJobBook();
+					Job.JobBook?.Save();
+				}
 				creatingNewJob = false;
 				SaveChanges(null, null, true);
 				readOnlyJob = "";

@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Paratext.Data;
+using NetLoc;
 using PtxUtils;
 using PublishingAssistant.Documents;
 using PublishingAssistant.StudyBible;
@@ -108,6 +109,8 @@ namespace PublishingAssistant
 			vrs["ppJobFolder"] = JobDirectory;
 			vrs["ppJobName"] = JobName;
 			var options = new OperationOptions();
+			// The stylesheets' problems (styles without defaults) are collected for all books and shown at the end
+			PALog.Init();
 			foreach (var bookNum in books.SelectedBookNumbers)
 			{
 				CancelUtilities.CheckCancel();
@@ -139,6 +142,9 @@ namespace PublishingAssistant
 				}
 			}
 			JobBook?.Save();
+			var problems = PALog.Result();
+			if (!problems.Item1)
+				UI.TestableMessageBox(problems.Item2, problems.Item3, Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Warning);
 		}
 
 		/// <summary>

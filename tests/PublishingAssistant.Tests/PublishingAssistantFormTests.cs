@@ -66,11 +66,8 @@ namespace PublishingAssistant.Tests
 				Assert.That(toolbar.Where(b => b.Image == null).Select(b => b.Name), Is.Empty);
 				Assert.That(Field<ContextMenuStrip>(form, "uiMenuStrip").Items.Count, Is.GreaterThan(5));
 
-				// The job list: the Open Job dialog lists the sample project and the jobs in its folder.
-				ScrTextCollection.Initialize(SampleProjectsFolder(), false);
-				var jobsFolder = PathUtilities.GetJobsDirectory(ScrTextCollection.Find("SMP"));
-				var madeJobsFolder = !Directory.Exists(jobsFolder);
-				var jobFolder = Path.Combine(jobsFolder, "TestJob");
+				// The job list: the Open Job dialog lists the sample project and the jobs in its folder (the installed projects folder the program read).
+				var jobFolder = Path.Combine(PathUtilities.GetJobsDirectory(ScrTextCollection.Find("SMP")), "TestJob");
 				Directory.CreateDirectory(jobFolder);
 				try
 				{
@@ -89,7 +86,7 @@ namespace PublishingAssistant.Tests
 				}
 				finally
 				{
-					Directory.Delete(madeJobsFolder ? jobsFolder : jobFolder, true);
+					Directory.Delete(jobFolder, true);
 				}
 
 				// The host: Open InDesign starts the stand-in of the chosen release through IDUtilities.
@@ -106,7 +103,5 @@ namespace PublishingAssistant.Tests
 				Assert.That(reported, Is.Empty);
 			}
 		}
-
-		internal static string SampleProjectsFolder() => TestHelpers.SampleProjectsFolder();
 	}
 }

@@ -95,10 +95,9 @@ namespace PublishingAssistant.Utilities
 		public static void DebugSave(Document idDoc)
 		{
 			string idFilename = idDoc.FullName;
-			int index = idFilename.LastIndexOf(@"\", StringComparison.OrdinalIgnoreCase);
-			// Inserts a "Debug" prefix before the file name and appends ".Bad"; for example
-			// C:\Docs\Gen.indd gives C:\Docs\DebugGen.indd.Bad. With no backslash, index is -1 and
-			// the whole name gets the prefix.
+			int index = idFilename.LastIndexOf(Path.DirectorySeparatorChar);
+			// Inserts a "Debug" folder before the file name and appends ".Bad"; for example
+			// C:\Docs\Gen.indd gives C:\Docs\Debug\Gen.indd.Bad (at the system's folder separator).
 			idFilename = idFilename.Substring(0, index + 1) + "Debug" + idFilename.Substring(index) + ".Bad";
 			// sometimes the drive is locked and we get error (-2147417851) CO_E_CALL_REJECTED
 			// This may have to do with generating an exception. In that case, we want to proceed.
@@ -136,7 +135,7 @@ namespace PublishingAssistant.Utilities
 
 		public static void DebugSave(string filePath)
 		{
-			int index = filePath.LastIndexOf(@"\", StringComparison.OrdinalIgnoreCase);
+			int index = filePath.LastIndexOf(Path.DirectorySeparatorChar);
 			string debugFilePath = filePath.Substring(0, index + 1) + "Debug" + filePath.Substring(index) + ".Bad";
 			FileUtils.CopyFile(filePath, debugFilePath, true);
 			FileUtilities.Touch(debugFilePath);

@@ -79,6 +79,8 @@ namespace PublishingAssistant.Tests
 		[TearDown]
 		public void TearDown()
 		{
+			// The next test starts InDesign afresh, without this test's documents open.
+			PAGlobal.IDApp = null;
 			Directory.Delete(projectsFolder, true);
 		}
 

@@ -88,6 +88,16 @@ namespace InDesign
 		}
 	}
 
+	public partial class ViewPreference
+	{
+		/// <summary>Every ruler, type and stroke unit is points until set.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = name.EndsWith("MeasurementUnits", System.StringComparison.Ordinal) ? (object)idMeasurementUnits.idPoints : null;
+			return value != null;
+		}
+	}
+
 	public partial class MarginPreference
 	{
 		/// <summary>Margins are half an inch, with one column (12 pt gutters), until set.</summary>

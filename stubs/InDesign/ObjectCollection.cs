@@ -30,6 +30,12 @@ namespace InDesign
 
 		public int Count => List.Count;
 
+		/// <summary>The locale-independent key names ("$ID/...") of the host's built-in items, by the names they show.</summary>
+		private static readonly System.Collections.Generic.Dictionary<string, string> KeyNames = new System.Collections.Generic.Dictionary<string, string>
+		{
+			["$ID/NormalParagraphStyle"] = "[Basic Paragraph]", ["$ID/Solid"] = "Solid",
+		};
+
 		public object this[object index]
 		{
 			get
@@ -37,7 +43,8 @@ namespace InDesign
 				var list = List;
 				if (index is string name)
 				{
-					var found = list.Cast<object>().FirstOrDefault(x => NameOf(x) == name);
+					var shown = KeyNames.TryGetValue(name, out var key) ? key : name;
+					var found = list.Cast<object>().FirstOrDefault(x => NameOf(x) == shown);
 					if (found == null)
 						throw new COMException("Object not found: " + name, NotFound);
 					return found;

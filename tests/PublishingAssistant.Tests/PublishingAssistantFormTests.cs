@@ -1,10 +1,14 @@
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using NUnit.Framework;
+using NUnit.Framework.Constraints;
+using NetLoc;
 using Paratext.Data;
 using Paratext.Data.ProblemReporter;
 using Paratext.Data.Users;
@@ -51,12 +55,8 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void ARegisteredUserGetsTheToolbarTheJobListAndTheHost()
 		{
-			UI.TestSetup("", new List<string>());
-			RegistrationInfo.SetRegistration(new ParatextUser("Test User", "TEST-CODE", licenses: UserLicenseFlags.PublishingAssistant));
-			using (var form = new PublishingAssistantForm())
+			using (var form = ARegisteredUsersMainForm())
 			{
-				form.Show();
-				Application.DoEvents();
 				Assert.That(form.Visible, UI.DisplayedMessage);
 				var reported = new List<Exception>();
 				ErrorReporter.Default = new RecordingReporter(reported);
@@ -102,6 +102,88 @@ namespace PublishingAssistant.Tests
 				Assert.That(PAGlobal.IDVersion.IDRelease, Is.EqualTo(IDReleases.ID2024));
 				Assert.That(reported, Is.Empty);
 			}
+		}
+
+		[Test]
+		public void EachMenuItemAndToolbarButtonReachesItsHandlerAndEachDialogOpens()
+		{
+			using (var form = ARegisteredUsersMainForm())
+			{
+				// The program makes one main form a run, which sets up the localizer: a later form of the test run takes that one.
+				typeof(PublishingAssistantForm).GetProperty("m_Localizer", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, ParatextLocalizer.DefaultInternal);
+				var reported = new List<Exception>();
+				ErrorReporter.Default = new RecordingReporter(reported);
+				IEnumerable<ToolStripMenuItem> Leaves(ToolStripItemCollection items) => items.OfType<ToolStripMenuItem>()
+					.SelectMany(i => i.DropDownItems.Count > 0 ? Leaves(i.DropDownItems) : new[] { i });
+				var clickables = Leaves(Field<ContextMenuStrip>(form, "uiMenuStrip").Items).Cast<Component>()
+					.Concat(Field<TableLayoutPanel>(form, "uiMainTableLayoutPanel").Controls.OfType<NoFocusCuesButton>()).ToList();
+				Assert.That(clickables, Has.Count.GreaterThan(26 + 80));
+				Assert.That(clickables.Where(c => !HasClickHandler(c)).Select(c => (c as Control)?.Name ?? ((ToolStripItem)c).Name), Is.Empty);
+
+				// The items that open a dialog without a job open, and the form each opens (null: the system's file dialog).
+				// Left out: Open Job and Open InDesign (the test above); Create Documents (JobSpecificationsForm, its own tests);
+				// the page tools (the 26 buttons), Job Settings, Create Template, Library Manager, table of contents, metadata, white space
+				// report, POD bundle, Go To, exports: they need a job's document open in InDesign, else they say so;
+				// Send/Receive, permissions, overwrite from cloud, the supporters' server tools, updates: they reach the network;
+				// What's New, User Manual, the logs, the changes/settings files and folders: they start outside programs;
+				// Throw Exception fails on purpose; Exit closes the form; Measurement Units, release stage: a message only;
+				// Restore Backup: in test mode it restores the file the test names; the view toggles and font catalogs open no dialog.
+				var dialogs = new Dictionary<string, Type>
+				{
+					["MigrateJobToolStripMenuItem"] = typeof(MigrateJobForm), ["CopyJobToolStripMenuItem"] = typeof(CopyJobForm),
+					["DeleteJobsToolStripMenuItem"] = typeof(DeleteJobForm), ["RestoreJobToolStripMenuItem"] = null,
+					["ChangeUserInterfaceToolStripMenuItem"] = typeof(ChangeUserInterfaceLanguageForm),
+					["AdjustIllustrationsToolStripMenuItem"] = typeof(IllustrationAdjustmentsForm), ["OptionsToolStripMenuItem"] = typeof(OptionsForm),
+					["DetermineInDesignFileVersionToolStripMenuItem"] = null, ["ScriptsToolStripMenuItem"] = null,
+					["InteractiveToolStripMenuItem"] = typeof(ConsoleWindow), ["ReportAProblemToolStripMenuItem"] = typeof(ReportProblemForm),
+					["BackupJobToolStripMenuItem"] = typeof(BackupJobForm), ["updateEmailAddressToolStripMenuItem"] = typeof(UpdateEmailForm),
+					["AboutToolStripMenuItem"] = typeof(PASplashScreen),
+				};
+				var shown = new List<Form>();
+				void CloseDialogs()
+				{
+					foreach (var dialog in Application.OpenForms.Cast<Form>().Where(f => f != form && f.Visible).ToList())
+					{
+						shown.Add(dialog);
+						dialog.Close();
+					}
+				}
+				using (var timer = new System.Windows.Forms.Timer { Interval = 50 })
+				{
+					timer.Tick += (sender, e) => CloseDialogs();
+					timer.Start();
+					foreach (var item in dialogs)
+					{
+						shown.Clear();
+						Field<ToolStripMenuItem>(form, item.Key).PerformClick();
+						Application.DoEvents();
+						CloseDialogs();		// a form that is not modal (Adjust Illustrations)
+						Assert.That(shown.Select(f => f.GetType()), item.Value == null ? Is.Not.Empty : (IResolveConstraint)Does.Contain(item.Value), item.Key);
+					}
+				}
+				Assert.That(reported, Is.Empty);
+				Assert.That(UI.DisplayedMessage, Is.Empty);
+			}
+		}
+
+		/// <summary>The main form opened behind the registration check, the registration set by the test (the program's test mode).</summary>
+		private static PublishingAssistantForm ARegisteredUsersMainForm()
+		{
+			UI.TestSetup("", new List<string>());
+			RegistrationInfo.SetRegistration(new ParatextUser("Test User", "TEST-CODE", licenses: UserLicenseFlags.PublishingAssistant));
+			var form = new PublishingAssistantForm();
+			form.Show();
+			Application.DoEvents();
+			return form;
+		}
+
+		/// <summary>Whether the menu item's or button's Click has a subscriber (the key under which Mono or .NET keeps it).</summary>
+		private static bool HasClickHandler(Component component)
+		{
+			var key = new[] { "ClickEvent", "EventClick" }.SelectMany(name => new[] { typeof(ToolStripItem), typeof(Control) }
+				.Select(type => type.GetField(name, BindingFlags.NonPublic | BindingFlags.Static))).First(field => field != null && field.DeclaringType.IsInstanceOfType(component));
+			var events = (EventHandlerList)typeof(Component).GetProperty("Events", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(component);
+			return events[key.GetValue(null)] != null;
 		}
 	}
 }

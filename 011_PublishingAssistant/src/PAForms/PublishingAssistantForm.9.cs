@@ -1583,6 +1583,7 @@ namespace PublishingAssistant.PAForms
             uiMenuStrip.Name = "uiMenuStrip";
             uiMenuStrip.Size = new Size(181, 186);
             uiMenuStrip.Closed += contextMenuStrip1_Closed;
+            uiMenuStrip.Opened += MenuToolStripMenuItem_DropDownOpened;
             // 
             // uiRebuildFontCatalogToolStripMenuItem
             // 

@@ -80,10 +80,25 @@ namespace InDesign
 {
 	public partial class TextFramePreference
 	{
-		/// <summary>A frame has one column (12 pt gutters) and no inset until set.</summary>
+		/// <summary>A frame has one column (12 pt gutters), no inset and no auto-sizing until set.</summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
-			value = name == nameof(TextColumnCount) ? 1 : name == nameof(TextColumnGutter) ? 12.0 : name == nameof(InsetSpacing) ? (object)0.0 : null;
+			value = name == nameof(TextColumnCount) ? 1 : name == nameof(TextColumnGutter) ? 12.0 : name == nameof(InsetSpacing) ? 0.0
+				: name == nameof(AutoSizingType) ? (object)idAutoSizingTypeEnum.idOff : null;
+			return value != null;
+		}
+
+		/// <summary>The four insets are kept as numbers, whether they were given as numbers or as text.</summary>
+		protected internal override void Set(object value, [System.Runtime.CompilerServices.CallerMemberName] string name = null) =>
+			base.Set(name == nameof(InsetSpacing) && value is System.Array ? Composition.Insets(value).Cast<object>().ToArray() : value, name);
+	}
+
+	public partial class StoryPreference
+	{
+		/// <summary>Optical margin alignment is off, sized 12 pt, until set.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = name == nameof(OpticalMarginSize) ? (object)12.0 : null;
 			return value != null;
 		}
 	}

@@ -313,9 +313,25 @@ namespace InDesign
 			Set(flip, nameof(AbsoluteFlip));
 		}
 
-		/// <summary>An item is not flipped until it is.</summary>
+		/// <summary>
+		/// An item is not flipped until it is; a frame has the document's basic style for its kind, other items [None];
+		/// its stroke is its object style's, else 1 pt of the None swatch.
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
+			if (name == nameof(AppliedObjectStyle))
+			{
+				var basic = this is TextFrame ? "[Basic Text Frame]" : this is Rectangle || this is Polygon ? "[Basic Graphics Frame]" : "[None]";
+				value = OwnerDocument?.ObjectStyles.Items.FirstOrDefault(s => s.Name == basic);
+				return value != null;
+			}
+			if (name == nameof(StrokeWeight) || name == nameof(StrokeColor))
+			{
+				var style = AppliedObjectStyle;
+				if (style == null || !style.TryGetValue(name, out value))
+					value = name == nameof(StrokeWeight) ? 1.0 : (object)OwnerDocument?.Swatches.Items.FirstOrDefault(s => s.Name == "None");
+				return value != null;
+			}
 			value = idFlip.idNone;
 			return name == nameof(Flip) || name == nameof(AbsoluteFlip);
 		}
@@ -328,7 +344,7 @@ namespace InDesign
 
 		/// <summary>
 		/// Places a file in the frame: a graphic (an image, a PDF or an EPS, by the file's kind)
-		/// that fills the frame, linked to the file. It answers the placed graphic.
+		/// that fills the frame, linked to the file. It answers the placed graphic, in a list as the host answers what it placed.
 		/// </summary>
 		public virtual object Place(string FileName, bool ShowingOptions = false, object WithProperties = null)
 		{
@@ -337,7 +353,7 @@ namespace InDesign
 			var graphic = Graphic.For(FileName);
 			graphic.Set(ItemBounds, nameof(GeometricBounds));
 			Graphics.Adopt(graphic);
-			return new object[] { graphic };
+			return Objects.Of(graphic);
 		}
 	}
 }

@@ -11,11 +11,13 @@ namespace InDesign
 	/// <summary>
 	/// Reads a tagged-text file (or a plain text file) for Place: its text, the paragraph and
 	/// character styles that its ParaStyle and CharStyle tags name, and the conditions that its
-	/// cConditionalText tags name. Other tags are passed over.
+	/// cConditionalText tags name, and the styles that its DefineParaStyle and DefineCharStyle
+	/// tags define (with the style each is based on). Other tags are passed over.
 	/// </summary>
 	internal class TaggedText
 	{
 		private readonly List<Tuple<string, string, string, string>> runs = new List<Tuple<string, string, string, string>>();
+		private readonly List<Tuple<bool, string, string>> definitions = new List<Tuple<bool, string, string>>();
 
 		/// <summary>A text file (tagged or plain) is placed as text; any other file is a graphic.</summary>
 		internal static bool IsText(string fileName) =>
@@ -70,6 +72,8 @@ namespace InDesign
 						Flush(text, paraStyle, charStyle, condition);
 						condition = tag.Substring(17) == "" ? null : tag.Substring(17);
 					}
+					else if (Regex.Match(tag, @"^Define(Para|Char)Style:([^=]*)=(?:.*?<BasedOn:([^>]*)>)?") is var define && define.Success)
+						definitions.Add(Tuple.Create(define.Groups[1].Value == "Para", define.Groups[2].Value, define.Groups[3].Success ? define.Groups[3].Value : null));
 					else if (Regex.IsMatch(tag, @"^0x[0-9A-Fa-f]+$"))
 						text.Append(char.ConvertFromUtf32(Convert.ToInt32(tag.Substring(2), 16)));
 				}
@@ -148,6 +152,12 @@ namespace InDesign
 		{
 			story.Replace(at, count, Text);
 			var document = story.OwnerDocument;
+			foreach (var definition in definitions.Where(d => document != null))
+			{
+				var style = definition.Item1 ? (ModelObject)document.ParagraphStyleNamed(definition.Item2) : document.CharacterStyleNamed(definition.Item2);
+				if (definition.Item3 != null)
+					style.Set(definition.Item1 ? (object)document.ParagraphStyleNamed(definition.Item3) : document.CharacterStyleNamed(definition.Item3), nameof(ParagraphStyle.BasedOn));
+			}
 			int position = at;
 			foreach (var run in runs)
 			{

@@ -173,7 +173,7 @@ namespace InDesign
 			if (TaggedText.IsText(FileName))
 			{
 				TaggedText.Read(FileName).InsertInto(OwnerStory, TextStart, TextLength);
-				return new object[] { OwnerStory };
+				return Objects.Of(OwnerStory);
 			}
 			var story = OwnerStory;
 			int at = TextStart;

@@ -2349,8 +2349,8 @@ namespace PublishingAssistant
 			PALog.Progress(MethodInfo.GetCurrentMethod().Name, "intro 13", intro);
 			body = TaggedTextUtilities.AddAnchorDefinitionsToTaggedText(body);
 			PALog.Progress(MethodInfo.GetCurrentMethod().Name, "body 28", body);
-			int j = outfile.LastIndexOf('\\');
-			string fileout = outfile.Substring(0, j) + "\\Import" + outfile.Substring(j);
+			int j = outfile.LastIndexOf(Path.DirectorySeparatorChar);
+			string fileout = outfile.Substring(0, j) + Path.DirectorySeparatorChar + "Import" + outfile.Substring(j);
 			if (NotesText.Length > 0)
 			{
 				if (!File.Exists(Path.Combine(vrs["ppJobFolder"], "PythonNoteProcessing_note.py")) && !IsStudyBible)
@@ -2502,7 +2502,7 @@ namespace PublishingAssistant
 				if (m.Value.Contains(@"//")) // inside condition
 				{
 					var pre = s.Substring(0, m.Index);
-					var mid = s.Substring(m.Index, m.Length).Replace(@"//", "");
+					var mid = s.Substring(m.Index, m.Length).Replace(@"//", "\uFFFE\uFFFE"); // hidden from the split below (same length: the later matches keep their places), put back at its end
 					var post = s.Substring(m.Index + m.Length);
 					s = pre + mid + post;
 				}
@@ -2546,7 +2546,7 @@ namespace PublishingAssistant
 				if (isEmptyPart[j - 1])
 					parts[j - 1] = "";
 			}
-			return string.Join("\n", parts).Replace("", "//");
+			return string.Join("\n", parts).Replace("\uFFFE\uFFFE", "//");
 		}
 
 		private void WriteIniFile(string outfile)

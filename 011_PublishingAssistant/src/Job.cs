@@ -106,6 +106,10 @@ namespace PublishingAssistant
 			bool justCreateTaggedText = false)
 		{
 			var vrs = JobSpecs.GetSavedSpecs();
+			// A spec left at its default is saved with an empty pp value and its value in effect as ss (JobSpecificationsForm);
+			// the documents' preferences read it under the pp name (PADocPreferences, from the tagged text's ini file)
+			foreach (var key in vrs.Keys.Where(k => k.StartsWith("pp", StringComparison.Ordinal) && vrs[k] == "" && vrs.ContainsKey("ss" + k.Substring(2))).ToList())
+				vrs[key] = vrs["ss" + key.Substring(2)];
 			vrs["ppJobFolder"] = JobDirectory;
 			vrs["ppJobName"] = JobName;
 			var options = new OperationOptions();
@@ -137,7 +141,7 @@ namespace PublishingAssistant
 						ActiveCacheUtilities.ActiveDocument.Append(docName, options);
 						continue;
 					}
-					var doc = PADocument.CreatePADocument(this, null);
+					var doc = PADocument.CreatePADocument(this, new BreakingChanges(vrs));
 					doc.DoCreate(docName, JobBook, textVariables, options);
 				}
 			}

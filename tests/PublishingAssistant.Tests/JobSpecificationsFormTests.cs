@@ -255,8 +255,9 @@ namespace PublishingAssistant.Tests
 				CreateJob(form, "NT");
 				UI.InputBoxResponse = "RUT";
 				Field<Button>(form, "buttonBooks").PerformClick();
-				// The test font is not one of InDesign's.
-				Expect("y", "font does not seem to be available");
+				// The test font is not one of InDesign's: the documents take InDesign's first font. At the
+				// end the styles that the stylesheet gives no defaults are named.
+				Expect("yoo", "font does not seem to be available", "problem with the font", "has no defaults");
 				Field<Button>(form, "buttonCreateIDDocs").PerformClick();
 			});
 			Assert.That(Directory.GetFiles(PathUtilities.GetJobDirectory(Project, "NT"), "*RUT*.indd"), Is.Not.Empty);

@@ -201,6 +201,8 @@ namespace PublishingAssistant.Documents
 			if (existing != null)
 				return existing;
 			var styleName = pg.Side == idPageSideOptions.idLeftHand ? "foot LeftPg" : "foot RightPg";
+			// The footer's style is based on the header's unless the stylesheet defines it (as BBVDocument's footer).
+			IDUtilities.EnsureParagraphStyleExists("foot", idDoc, "head");
 			IDUtilities.EnsureParagraphStyleExists(styleName, idDoc, "foot");
 			var height = UnitUtilities.ConvertUnits(idDoc.ParagraphStyles.IDItem("foot").IDPointSize(), MeasuringUnits.MuPoints, MeasuringUnits.MuRulerUnits, 2, idDoc);
 			var margins = pg.GetMarginBounds();

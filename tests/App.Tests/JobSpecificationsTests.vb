@@ -1,7 +1,6 @@
 Imports System.Collections.Generic
 Imports System.IO
 Imports System.Reflection
-Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports Paratext.Data
 Imports Paratext.Data.Users
@@ -14,6 +13,26 @@ Imports PublishingAssistant
 <TestFixture, Apartment(ApartmentState.STA)>
 Public Class JobSpecificationsTests
     Private projectsFolder As String
+    Private main As FrmPublishingAssistant
+
+    <OneTimeSetUp>
+    Public Sub StartProgram()
+        UI.TestSetup()
+        ' In test mode the program leaves the font catalog to the test (no InDesign fonts here).
+        FontCatalog.TestInit()
+        RegistrationInfo.SetRegistration(New ParatextUser("Test User", "TEST-CODE", licenses:=UserLicenseFlags.PublishingAssistant))
+        ' The program opens its log once a run (closed when the application exits).
+        PAGlobal.Logger?.Close()
+        main = New FrmPublishingAssistant()
+        main.Show()
+        Application.DoEvents()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub EndProgram()
+        main.Dispose()
+        RegistrationInfo.SetRegistration(ParatextUser.Unregistered)
+    End Sub
 
     <SetUp>
     Public Sub SetUp()
@@ -24,13 +43,12 @@ Public Class JobSpecificationsTests
         For Each file As String In Directory.GetFiles(sample)
             IO.File.Copy(file, Path.Combine(projectsFolder, "SMP", Path.GetFileName(file)))
         Next
+        ScrTextCollection.Initialize(projectsFolder, False)
         UI.TestSetup()
-        RegistrationInfo.SetRegistration(New ParatextUser("Test User", "TEST-CODE", licenses:=UserLicenseFlags.PublishingAssistant))
     End Sub
 
     <TearDown>
     Public Sub TearDown()
-        RegistrationInfo.SetRegistration(ParatextUser.Unregistered)
         PAGlobal.IDApp = Nothing
         Directory.Delete(projectsFolder, True)
     End Sub
@@ -101,34 +119,42 @@ Public Class JobSpecificationsTests
     End Sub
 
     ''' <summary>
-    ''' Starts the main form, opens the job specifications from its menu and runs the steps on the
-    ''' form while it is shown (the dialog is modal), then closes it.
+    ''' Opens the job specifications from the main form's menu and runs the steps on the form while
+    ''' it is shown (the dialog is modal), then closes it.
     ''' </summary>
     Private Sub WithJobSpecifications(steps As Action(Of FrmJobSpecifications))
-        Using main As New FrmPublishingAssistant()
-            main.Show()
-            Application.DoEvents()
-            ScrTextCollection.Initialize(projectsFolder, False)
-            Dim failure As Exception = Nothing
-            Using timer As New System.Windows.Forms.Timer With {.Interval = 100}
-                AddHandler timer.Tick,
-                    Sub()
-                        Dim form = TryCast(UI.JobSpecificationsHook, FrmJobSpecifications)
-                        If form Is Nothing OrElse Not form.Visible Then Return
-                        timer.Stop()
-                        Try
-                            steps(form)
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
-                        form.Close()
+        Dim failure As Exception = Nothing
+        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim form = TryCast(UI.JobSpecificationsHook, FrmJobSpecifications)
+                    ' The form is ready once its Load is through (Load lets other events run).
+                    If form Is Nothing OrElse Not CBool(GetType(FrmJobSpecifications).GetField("IsReady", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)) Then Return
+                    timer.Stop()
+                    Try
+                        steps(form)
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                    form.DialogResult = DialogResult.Cancel
                     End Sub
                 timer.Start()
-                main.MainMenuStrip.Items.Find("CreateInDesignDocumentsToolStripMenuItem", True).Single().PerformClick()
+                ' The menus hang from the "Menu" item of the main form's top strip.
+                Dim menus As ToolStrip = main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single()
+                MenuItem(menus.Items, "CreateInDesignDocumentsToolStripMenuItem").PerformClick()
             End Using
-            If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
-        End Using
+            If failure IsNot Nothing Then Assert.Fail(failure.ToString())
     End Sub
+
+    Private Shared Function MenuItem(items As ToolStripItemCollection, name As String) As ToolStripItem
+        For Each item As ToolStripItem In items
+            If item.Name = name Then Return item
+            Dim menu = TryCast(item, ToolStripMenuItem)
+            Dim found As ToolStripItem = If(menu Is Nothing, Nothing, MenuItem(menu.DropDownItems, name))
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
 
     Private Shared Sub SelectProject(form As Form)
         Dim projects = Find(Of ComboBox)(form, "ppPtwProject")

@@ -13,6 +13,9 @@ Public Class StartTests
     <SetUp>
     Public Sub SetUp()
         UI.TestSetup()
+        ' The program opens its log once a run (closed when the application exits): a form made
+        ' before in this run still holds it.
+        PAGlobal.Logger?.Close()
     End Sub
 
     <TearDown>

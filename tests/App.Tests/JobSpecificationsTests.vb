@@ -79,28 +79,19 @@ Public Class JobSpecificationsTests
     End Sub
 
     <Test>
-    Public Sub BadMeasurementIsRefusedWhereItWasTyped()
+    Public Sub BadMeasurementIsRefusedAndAGoodOneGetsTheDefaultUnitOfItsField()
         WithJobSpecifications(
             Sub(form)
                 Dim marginTop = Find(Of TextBox)(form, "ppMarginTop")
                 marginTop.Text = "12 furlongs"
                 Raise(marginTop, "OnLeave")
-
                 Assert.That(ErrorShown(form, marginTop), Does.Contain("Invalid Measurement"))
                 Assert.That(marginTop.Text, [Is].EqualTo("12 furlongs"))
-            End Sub)
-    End Sub
 
-    <Test>
-    Public Sub GoodMeasurementGetsTheDefaultUnitOfItsField()
-        WithJobSpecifications(
-            Sub(form)
-                Dim marginTop = Find(Of TextBox)(form, "ppMarginTop")
                 Dim fontSize = Find(Of TextBox)(form, "ppFontSize")
                 marginTop.Text = "15"
                 fontSize.Text = "10.5"
                 Raise(marginTop, "OnLeave")
-
                 Assert.That(ErrorShown(form, marginTop), [Is].Empty)
                 Assert.That(marginTop.Text, [Is].EqualTo("15 mm"))
                 Assert.That(fontSize.Text, [Is].EqualTo("10.5 pt"))
@@ -124,7 +115,7 @@ Public Class JobSpecificationsTests
     ''' </summary>
     Private Sub WithJobSpecifications(steps As Action(Of FrmJobSpecifications))
         Dim failure As Exception = Nothing
-        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}
+        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}, watchdog As New System.Windows.Forms.Timer With {.Interval = 60000}
             AddHandler timer.Tick,
                 Sub()
                     Dim form = TryCast(UI.JobSpecificationsHook, FrmJobSpecifications)
@@ -137,15 +128,25 @@ Public Class JobSpecificationsTests
                         failure = ex
                     End Try
                     form.DialogResult = DialogResult.Cancel
-                    End Sub
-                timer.Start()
-                ' The menus hang from the "Menu" item of the main form's top strip.
-                Dim menus As ToolStrip = main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single()
-                MenuItem(menus.Items, "CreateInDesignDocumentsToolStripMenuItem").PerformClick()
-            End Using
-            If failure IsNot Nothing Then Assert.Fail(failure.ToString())
+                End Sub
+            ' A dialog or message box that nobody answers fails the test instead of hanging the run.
+            AddHandler watchdog.Tick,
+                Sub()
+                    failure = If(failure, New TimeoutException("A window was left open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Text))))
+                    For Each open In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot main).ToList()
+                        open.Close()
+                    Next
+                End Sub
+            timer.Start()
+            watchdog.Start()
+            ' The menus hang from the "Menu" item of the main form's top strip.
+            Dim menus As ToolStrip = main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single()
+            MenuItem(menus.Items, "CreateInDesignDocumentsToolStripMenuItem").PerformClick()
+        End Using
+        If failure IsNot Nothing Then Assert.Fail(failure.ToString())
     End Sub
 
+    ''' <summary>The item of that name among the items and their drop-downs (Mono's Find looks at one level).</summary>
     Private Shared Function MenuItem(items As ToolStripItemCollection, name As String) As ToolStripItem
         For Each item As ToolStripItem In items
             If item.Name = name Then Return item

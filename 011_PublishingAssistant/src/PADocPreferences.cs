@@ -81,9 +81,9 @@ namespace PublishingAssistant
 			hasMetadata = !isSecondaryProjectPrefsValue;
 			this.Job = jobValue;
 
-			// BookId and GuessBookNum both parse this name, so the ".indd" extension is removed
-			// first.
-			M_DocName = idDoc.Name.EnsureNotEndsWith(".indd", StringComparison.Ordinal);
+			// BookId and GuessBookNum both parse this name, which IDUtilities.BookIdFromFileName
+			// takes with its ".indd" extension.
+			M_DocName = idDoc.Name;
 
 			var iniFilePath = isSecondaryProjectPrefsValue ? jobValue.ImportDiglotDirectory : jobValue.ImportDirectory;
 			var iniFile = Path.Combine(iniFilePath, System.IO.Path.GetFileNameWithoutExtension(idDoc.Name) + ".ini");

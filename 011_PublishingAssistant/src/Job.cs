@@ -108,8 +108,8 @@ namespace PublishingAssistant
 			var vrs = JobSpecs.GetSavedSpecs();
 			// A spec left at its default is saved with an empty pp value and its value in effect as ss (JobSpecificationsForm);
 			// the documents' preferences read it under the pp name (PADocPreferences, from the tagged text's ini file)
-			foreach (var key in vrs.Keys.Where(k => k.StartsWith("pp", StringComparison.Ordinal) && vrs[k] == "" && vrs.ContainsKey("ss" + k.Substring(2))).ToList())
-				vrs[key] = vrs["ss" + key.Substring(2)];
+			foreach (var key in vrs.Keys.Where(k => k.StartsWith("pp", StringComparison.Ordinal) && vrs[k] == "").ToList())
+				vrs[key] = JobSpecs.GetValue(key);
 			vrs["ppJobFolder"] = JobDirectory;
 			vrs["ppJobName"] = JobName;
 			var options = new OperationOptions();

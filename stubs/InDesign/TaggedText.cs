@@ -152,12 +152,13 @@ namespace InDesign
 		{
 			story.Replace(at, count, Text);
 			var document = story.OwnerDocument;
-			foreach (var definition in definitions.Where(d => document != null))
-			{
-				var style = definition.Item1 ? (ModelObject)document.ParagraphStyleNamed(definition.Item2) : document.CharacterStyleNamed(definition.Item2);
-				if (definition.Item3 != null)
-					style.Set(definition.Item1 ? (object)document.ParagraphStyleNamed(definition.Item3) : document.CharacterStyleNamed(definition.Item3), nameof(ParagraphStyle.BasedOn));
-			}
+			if (document != null)
+				foreach (var definition in definitions)
+				{
+					var style = definition.Item1 ? (ModelObject)document.ParagraphStyleNamed(definition.Item2) : document.CharacterStyleNamed(definition.Item2);
+					if (definition.Item3 != null)
+						style.Set(definition.Item1 ? (object)document.ParagraphStyleNamed(definition.Item3) : document.CharacterStyleNamed(definition.Item3), nameof(ParagraphStyle.BasedOn));
+				}
 			int position = at;
 			foreach (var run in runs)
 			{

@@ -36,9 +36,8 @@ namespace PublishingAssistant
 			JobName = jobName;
 			ScrText = scrText;
 			JobBook = jobBook;
-			var adjustmentPropsPath = PathUtilities.GetAdjustmentPropertiesPath(JobDirectory);
-			if (File.Exists(adjustmentPropsPath))
-				AdjustmentProps = new AdjustmentProperties(adjustmentPropsPath);
+			// The adjustment properties take their defaults until the job's file is written.
+			AdjustmentProps = new AdjustmentProperties(PathUtilities.GetAdjustmentPropertiesPath(JobDirectory));
 		}
 
 		public string JobName { get; }

@@ -65,12 +65,19 @@ namespace InDesign
 			set => Documents.MoveToEnd(value);
 		}
 
+		/// <summary>The book opened or added last is the active one, as in the host.</summary>
+		public Book ActiveBook
+		{
+			get => Books.Items.LastOrDefault();
+			set => Books.MoveToEnd(value);
+		}
+
 		/// <summary>Opens a saved document or book (or returns it if it is open already).</summary>
 		public object Open(object From, bool ShowingWindow = true, idOpenOptions OpenOption = default)
 		{
 			var path = Path.GetFullPath((string)From);
 			if (Path.GetExtension(path).Equals(".indb", StringComparison.OrdinalIgnoreCase))
-				return Books.Items.FirstOrDefault(b => b.FullName == path) ?? Books.AddNew(Book.Load(path));
+				return ActiveBook = Books.Items.FirstOrDefault(b => b.FullName == path) ?? Books.AddNew(Book.Load(path));
 			var open = Documents.Items.FirstOrDefault(d => d.FullName == path);
 			if (open != null && OpenOption != idOpenOptions.idOpenCopy)
 				return open;

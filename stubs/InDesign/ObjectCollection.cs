@@ -44,7 +44,8 @@ namespace InDesign
 				if (index is string name)
 				{
 					var shown = KeyNames.TryGetValue(name, out var key) ? key : name;
-					var found = list.Cast<object>().FirstOrDefault(x => NameOf(x) == shown);
+					// A book's documents are also found by their full path, as the program asks for them.
+					var found = list.Cast<object>().FirstOrDefault(x => NameOf(x) == shown || (x as BookContent)?.FullName == shown);
 					if (found == null)
 						throw new COMException("Object not found: " + name, NotFound);
 					return found;

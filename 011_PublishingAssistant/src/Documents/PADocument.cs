@@ -1690,7 +1690,7 @@ namespace PublishingAssistant.Documents
 
             IDDoc.Close(idSaveOptions.idNo);
             IDSleep(375);
-            IDDoc = IDUtilities.OpenDocumentAndWindow(DocDirectory + "\\" + docNameValue + ".indd");
+            IDDoc = IDUtilities.OpenDocumentAndWindow(Path.Combine(DocDirectory, docNameValue + ".indd"));
 
             // Preferences can only be built now, because they are read from the reopened document.
             Preferences = new PADocPreferences(ScrText, IDDoc, true, false, this.Job);

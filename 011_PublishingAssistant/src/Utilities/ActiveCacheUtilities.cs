@@ -56,7 +56,7 @@ namespace PublishingAssistant.Utilities
             {
                 // Precedence is document, then book, then job directory. Only paths under the
                 // settings directory count, compared case-insensitively. The job directory gets a
-                // trailing backslash so that it parses as a folder. The result is null when none
+                // trailing separator so that it parses as a folder. The result is null when none
                 // of them match.
                 if (LastActiveDocumentPath != null && LastActiveDocumentPath.StartsWith(PAGlobal.SettingsDirectory, StringComparison.OrdinalIgnoreCase))
                 {
@@ -70,7 +70,7 @@ namespace PublishingAssistant.Utilities
 
                 if (LastActiveJobDirectory != null && LastActiveJobDirectory.StartsWith(PAGlobal.SettingsDirectory, StringComparison.OrdinalIgnoreCase))
                 {
-                    return LastActiveJobDirectory + "\\";
+                    return LastActiveJobDirectory + Path.DirectorySeparatorChar;
                 }
 
                 return null;

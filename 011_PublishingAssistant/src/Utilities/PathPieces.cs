@@ -50,8 +50,9 @@ namespace PublishingAssistant.Utilities
 
 			int start;
 			var p7SettingsFolder = PAGlobal.P7SettingsFolder.EnsureNotEndsWith(Separator);
-			// The Paratext 7 settings folder is only taken into account when old jobs are allowed.
-			if (allowOldJobs && path.StartsWith(p7SettingsFolder + Separator, StringComparison.OrdinalIgnoreCase))
+			// The Paratext 7 settings folder is only taken into account when old jobs are allowed (and it
+			// is set: an empty one with the separator would be the root of every path under Mono).
+			if (allowOldJobs && p7SettingsFolder.Length > 0 && path.StartsWith(p7SettingsFolder + Separator, StringComparison.OrdinalIgnoreCase))
 			{
 				Paratext7 = true;
 				start = p7SettingsFolder.Length + 1;
@@ -129,7 +130,7 @@ namespace PublishingAssistant.Utilities
 			i = i.Substring(start + 1);
 			// "InDesign" is the job folder of the old PA6 layout; it is only recognised when old
 			// jobs are allowed, and it sets PA6 so validation can report it.
-			if (allowOldJobs && i.StartsWith(@"InDesign\", StringComparison.OrdinalIgnoreCase))
+			if (allowOldJobs && i.StartsWith("InDesign" + Separator, StringComparison.OrdinalIgnoreCase))
 			{
 				PA6 = true;
 				start = "InDesign".Length + 1;
@@ -146,7 +147,7 @@ namespace PublishingAssistant.Utilities
 					return;
 				}
 
-				if (i.StartsWith(@"PA7\", System.StringComparison.OrdinalIgnoreCase))
+				if (i.StartsWith("PA7" + Separator, System.StringComparison.OrdinalIgnoreCase))
 				{
 					start = "PA7".Length + 1;
 					Jobs = i.Substring(0, start - 1);

@@ -4,7 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Application : ModelObject
 	{
-		public Book ActiveBook { get => Get<Book>(); set => Set(value); }
 		public dynamic AllCharacterStyles => CharacterStyles;
 		public dynamic AllObjectStyles => ObjectStyles;
 		public dynamic AllParagraphStyles => ParagraphStyles;

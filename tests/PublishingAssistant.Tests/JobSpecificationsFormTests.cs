@@ -13,6 +13,8 @@ using PublishingAssistant.PAForms;
 using PublishingAssistant.PAForms.Controls;
 using PublishingAssistant.Utilities;
 
+using static PublishingAssistant.Tests.TestHelpers;
+
 namespace PublishingAssistant.Tests
 {
 	/// <summary>
@@ -20,69 +22,14 @@ namespace PublishingAssistant.Tests
 	/// form, for a registered user, in the program's own test mode), and the jobs run from it, on a
 	/// copy of the sample projects.
 	/// </summary>
-	[TestFixture, Apartment(ApartmentState.STA)]
-	public class JobSpecificationsFormTests
+	[TestFixture]
+	public class JobSpecificationsFormTests : ProgramFixture
 	{
-		private const string ProjectName = "SMP";
-		private string projectsFolder;
-		private PublishingAssistantForm mainForm;
-		private readonly List<Exception> reported = new List<Exception>();
-
-		/// <summary>Keeps what the program reports as failed instead of only tracing it.</summary>
-		private class RecordingReporter : ErrorReporter
-		{
-			private readonly List<Exception> reported;
-			public RecordingReporter(List<Exception> reported) => this.reported = reported;
-			public override void ReportException(Exception exception) => reported.Add(exception);
-		}
-
-		/// <summary>The program's main form, started once as the program starts it.</summary>
-		[OneTimeSetUp]
-		public void StartProgram()
-		{
-			UI.TestSetup("", new List<string>());
-			RegistrationInfo.SetRegistration(new ParatextUser("Test User", "TEST-CODE", licenses: UserLicenseFlags.PublishingAssistant));
-			mainForm = new PublishingAssistantForm();
-			mainForm.Show();
-			Application.DoEvents();
-		}
-
-		[OneTimeTearDown]
-		public void StopProgram()
-		{
-			mainForm?.Dispose();
-			RegistrationInfo.SetRegistration(ParatextUser.Unregistered);
-			PAGlobal.IDApp = null;
-		}
-
 		[SetUp]
-		public void SetUp()
-		{
-			UI.TestSetup("", new List<string>());
-			// Jobs are written into their project, so each test works on its own copy of the projects
-			// folder, with the program's default files installed in it as its installer does.
-			projectsFolder = Path.Combine(Path.GetTempPath(), "PAJobSpecsTests-" + Guid.NewGuid().ToString("N"));
-			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), Path.Combine(projectsFolder, ProjectName));
-			string program = Path.Combine(SampleProjectsFolder(), "..", "..", "..", "011_PublishingAssistant");
-			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"));
-			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
-			ScrTextCollection.Initialize(projectsFolder, false);
-			// The program takes its projects folder from the collection once a run; the tests change it.
-			typeof(PathUtilities).GetField("paratextSettingsDirectoryWithSlash", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
-			FontCatalog.TestInit();
-			reported.Clear();
-			failures.Clear();
-			waiting = 0;
-			ErrorReporter.Default = new RecordingReporter(reported);
-		}
+		public void SetUp() => UseNewProjectsFolder();
 
 		[TearDown]
-		public void TearDown()
-		{
-			// The next test starts InDesign afresh, without this test's documents open.
-			PAGlobal.IDApp = null;
-			Directory.Delete(projectsFolder, true);
-		}
+		public void TearDown() => RemoveProjectsFolder();
 
 		#region Jobs of the form
 		[Test]
@@ -253,12 +200,7 @@ namespace PublishingAssistant.Tests
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT");
-				UI.InputBoxResponse = "RUT";
-				Field<Button>(form, "buttonBooks").PerformClick();
-				// The test font is not one of InDesign's: the documents take InDesign's first font. At the
-				// end the styles that the stylesheet gives no defaults are named.
-				Expect("yoo", "font does not seem to be available", "problem with the font", "has no defaults");
-				Field<Button>(form, "buttonCreateIDDocs").PerformClick();
+				CreateDocuments(form, "RUT");
 			});
 			Assert.That(Directory.GetFiles(PathUtilities.GetJobDirectory(Project, "NT"), "*RUT*.indd"), Is.Not.Empty);
 		}
@@ -282,119 +224,6 @@ namespace PublishingAssistant.Tests
 				Expect("n", "save your Job Specification changes");
 			});
 			Assert.That(new JobSpecs("NT", Project).GetValue("ppPageWidth"), Is.Not.EqualTo("wide"));
-		}
-		#endregion
-
-		#region Helpers
-		private static ScrText Project => ScrTextCollection.Find(ProjectName);
-
-		private static T Field<T>(object form, string name) => TestingUtilities.ReflectedPrivateField<T>(form, name);
-
-		private static void Click(Form form, string menuItemName) => Field<ToolStripMenuItem>(form, menuItemName).PerformClick();
-
-		/// <summary>The answers (y, n, c, o) to the messages the program will show, by part of their text.</summary>
-		private static void Expect(string answers, params string[] messages)
-		{
-			UI.MoreDialogResults(answers, messages.ToList());
-		}
-
-		/// <summary>Selects the sample project and InDesign 2024 and makes a new job through the form's New Job button.</summary>
-		private static void CreateJob(JobSpecificationsForm form, string jobName)
-		{
-			Field<ComboBox>(form, "ppIDVersion").SelectedItem = new IDApplicationVersion(IDReleases.ID2024).ReleaseName;
-			Field<ComboBox>(form, "ppIDVersionRegion").SelectedItem = "Roman";
-			var projects = Field<ComboBox>(form, "ppPtwProject");
-			projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName, StringComparison.Ordinal));
-			UI.InputBoxResponse = jobName;
-			Field<Button>(form, "buttonCreateNewJob").PerformClick();
-			Assert.That(form.Job?.JobName, Is.EqualTo(jobName), UI.DisplayedMessage);
-		}
-
-		/// <summary>
-		/// Opens the job specifications form from the main form's File menu, runs the steps on it
-		/// and closes it.
-		/// </summary>
-		private void WithJobSpecificationsForm(Action<JobSpecificationsForm> steps)
-		{
-			WhenShown<JobSpecificationsForm>(form =>
-			{
-				try
-				{
-					steps(form);
-				}
-				finally
-				{
-					form.Close();
-				}
-			});
-			Field<ToolStripMenuItem>(mainForm, "CreateInDesignDocumentsToolStripMenuItem").PerformClick();
-			ThrowIfFailed();
-		}
-
-		private readonly List<Exception> failures = new List<Exception>();
-		private int waiting;
-
-		/// <summary>
-		/// Runs the steps on the next form of type T once it is shown (a modal form keeps its
-		/// opener waiting, so the steps run from a timer).
-		/// </summary>
-		private void WhenShown<T>(Action<T> steps) where T : Form
-		{
-			waiting++;
-			var timer = new System.Windows.Forms.Timer { Interval = 50 };
-			timer.Tick += (sender, e) =>
-			{
-				var form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
-				if (form == null)
-					return;
-				timer.Stop();
-				timer.Dispose();
-				waiting--;
-				try
-				{
-					steps(form);
-				}
-				catch (Exception ex)
-				{
-					failures.Add(ex);
-				}
-				finally
-				{
-					// A dialog the steps did not close would keep the test waiting.
-					if (!form.IsDisposed)
-						form.Close();
-				}
-			};
-			timer.Start();
-		}
-
-		private void ThrowIfFailed()
-		{
-			string details = string.Join("\n", reported) + "\nShown: " + UI.DisplayedMessage;
-			if (failures.Count > 0)
-				throw new AggregateException(details, failures);
-			Assert.That(waiting, Is.Zero, "a form did not open\n" + details);
-			Assert.That(reported, Is.Empty, details);
-		}
-
-		private static string SampleProjectsFolder()
-		{
-			for (var folder = new DirectoryInfo(TestContext.CurrentContext.TestDirectory); folder != null; folder = folder.Parent)
-			{
-				var samples = Path.Combine(folder.FullName, "stubs", "ParatextData", "SampleProjects");
-				if (Directory.Exists(samples))
-					return samples;
-			}
-			throw new DirectoryNotFoundException("stubs/ParatextData/SampleProjects");
-		}
-
-		private static void CopyFolder(string from, string to)
-		{
-			Directory.CreateDirectory(to);
-			foreach (var file in Directory.GetFiles(from))
-				File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-			foreach (var folder in Directory.GetDirectories(from))
-				CopyFolder(folder, Path.Combine(to, Path.GetFileName(folder)));
 		}
 		#endregion
 	}

@@ -1,0 +1,63 @@
+using System.Linq;
+using System.Windows.Forms;
+using NUnit.Framework;
+using PublishingAssistant.PAForms;
+using PublishingAssistant.Utilities;
+
+using static PublishingAssistant.Tests.TestHelpers;
+
+namespace PublishingAssistant.Tests
+{
+	/// <summary>
+	/// The jobs that start from an open job document: job NT of the sample project, its books Ruth and
+	/// Jonah made into documents by the program's Create Documents, open in the InDesign stand-in.
+	/// </summary>
+	[TestFixture]
+	public class JobDocumentTests : ProgramFixture
+	{
+		[OneTimeSetUp]
+		public void CreateJobDocuments()
+		{
+			UseNewProjectsFolder();
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT");
+				CreateDocuments(form, "RUT JON");
+			});
+		}
+
+		[OneTimeTearDown]
+		public void RemoveJob() => RemoveProjectsFolder();
+
+		[TearDown]
+		public void TearDown() => ThrowIfFailed();
+
+		[Test]
+		public void TheOpenDocumentsJobIsFound()
+		{
+			// Open / Edit Job and Job Settings open on the job of the open document.
+			WithJobSpecificationsForm(form => Assert.That(form.Job?.JobName, Is.EqualTo("NT")));
+			WhenShown<JobSettingsForm>(settings => settings.Close());
+			Click(mainForm, "JobSettingsandAdjustmentOverridesToolStripMenuItem");
+			ThrowIfFailed();
+
+			// Open Job, the book closed in InDesign: it opens (the active book) and the form shows the buttons of its job.
+			PAGlobal.IDApp.ActiveBook.Close();
+			WhenShown<OpenJobForm>(dialog =>
+			{
+				var projects = Field<ComboBox>(dialog, "ProjectComboBox");
+				projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName));
+				Field<ComboBox>(dialog, "JobComboBox").Text = "NT";
+				Field<Button>(dialog, "OpenButton").PerformClick();
+			});
+			Click(mainForm, "OpenJobToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(PAGlobal.IDApp.ActiveBook.Name, Is.EqualTo("NT.indb"));
+
+			// A toolbar button reaches its work: the page tool tells of the active document's page.
+			Expect("o", "page \"1\"");
+			Field<Button>(mainForm, "uiValidatePageButton").PerformClick();
+			Assert.That(ActiveCacheUtilities.ActiveJob?.JobName, Is.EqualTo("NT"));
+		}
+	}
+}

@@ -16,15 +16,7 @@ namespace PublishingAssistant.Tests
 	public class JobDocumentTests : ProgramFixture
 	{
 		[OneTimeSetUp]
-		public void CreateJobDocuments()
-		{
-			UseNewProjectsFolder();
-			WithJobSpecificationsForm(form =>
-			{
-				CreateJob(form, "NT");
-				CreateDocuments(form, "RUT JON");
-			});
-		}
+		public void CreateJobDocuments() => CreateJobWithDocuments();
 
 		[OneTimeTearDown]
 		public void RemoveJob() => RemoveProjectsFolder();

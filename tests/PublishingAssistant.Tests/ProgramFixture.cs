@@ -110,6 +110,17 @@ namespace PublishingAssistant.Tests
 			Field<Button>(form, "buttonCreateIDDocs").PerformClick();
 		}
 
+		/// <summary>On a new copy of the projects folder, job NT with the books' documents made by Create Documents, left open in InDesign.</summary>
+		protected void CreateJobWithDocuments(string books = "RUT JON")
+		{
+			UseNewProjectsFolder();
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT");
+				CreateDocuments(form, books);
+			});
+		}
+
 		/// <summary>
 		/// Opens the job specifications form from the main form's File menu, runs the steps on it
 		/// and closes it.

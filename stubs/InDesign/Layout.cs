@@ -128,13 +128,17 @@ namespace InDesign
 		}
 
 		/// <summary>
-		/// Places a file on the page with its top left at a point: a text file in a new text frame,
-		/// anything else as a graphic in a new rectangle. It answers what was placed.
+		/// Places a file on the page with its top left at a point: a text file in a new text frame
+		/// one column wide, anything else as a graphic in a new rectangle. It answers what was placed.
 		/// </summary>
 		public object Place(string FileName, object PlacePoint = null, object DestinationLayer = null, bool ShowingOptions = false, bool Autoflowing = false, object WithProperties = null)
 		{
-			PageItem frame = TaggedText.IsText(FileName) ? (PageItem)TextFrames.Add(DestinationLayer) : Rectangles.Add(DestinationLayer);
-			frame.ItemBounds = new double[] { MarginPreferences.Top, MarginPreferences.Left, PageBounds[2] - MarginPreferences.Bottom, PageBounds[3] - MarginPreferences.Right };
+			var margins = MarginPreferences;
+			bool text = TaggedText.IsText(FileName);
+			PageItem frame = text ? (PageItem)TextFrames.Add(DestinationLayer) : Rectangles.Add(DestinationLayer);
+			int columns = text ? Math.Max(1, margins.ColumnCount) : 1;
+			double width = (PageBounds[3] - margins.Left - margins.Right - (columns - 1) * margins.ColumnGutter) / columns;
+			frame.ItemBounds = new double[] { margins.Top, margins.Left, PageBounds[2] - margins.Bottom, margins.Left + width };
 			if (PlacePoint != null)
 				frame.Move(PlacePoint);
 			return frame.Place(FileName, ShowingOptions, WithProperties);

@@ -28,6 +28,9 @@ namespace InDesign
 				? PageItemTree.Direct((ModelObject)Owner).OfType<T>().ToList()
 				: base.Items;
 
+		/// <summary>A new item goes in front: the host keeps page items front to back, newest first.</summary>
+		internal override void Adopt(object item) => Insert(0, (T)item);
+
 		/// <summary>
 		/// Adds a new item on its layer (the document's first when none is given). An item added
 		/// to a document or a layer goes on the document's first page; one added to a piece of
@@ -52,7 +55,7 @@ namespace InDesign
 		}
 	}
 
-	/// <summary>The page items of all kinds, in the order they were made.</summary>
+	/// <summary>The page items of all kinds, front to back (newest first).</summary>
 	public partial class PageItems
 	{
 		internal override IList<object> Items => PageItemTree.Direct((ModelObject)Owner).Cast<object>().ToList();
@@ -79,7 +82,7 @@ namespace InDesign
 		private static IEnumerable<ModelObject> OwnItems(ModelObject holder) =>
 			Stores(holder).Cast<IItemStore>().SelectMany(s => s.Own);
 
-		/// <summary>The items directly in a holder (not those within them), oldest first.</summary>
+		/// <summary>The items directly in a holder (not those within them), newest first.</summary>
 		internal static IEnumerable<ModelObject> Direct(ModelObject holder)
 		{
 			IEnumerable<ModelObject> items;
@@ -113,7 +116,7 @@ namespace InDesign
 					items = OwnItems(holder);
 					break;
 			}
-			return items.Where(i => !i.Deleted).OrderBy(i => i.Id);
+			return items.Where(i => !i.Deleted).OrderByDescending(i => i.Id);
 		}
 
 		/// <summary>Every item within a holder, at any depth: groups' items and frames' graphics too.</summary>

@@ -1,6 +1,7 @@
 // Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
@@ -12,12 +13,13 @@ namespace InDesign
 	/// Reads a tagged-text file (or a plain text file) for Place: its text, the paragraph and
 	/// character styles that its ParaStyle and CharStyle tags name, and the conditions that its
 	/// cConditionalText tags name, and the styles that its DefineParaStyle and DefineCharStyle
-	/// tags define (with the style each is based on). Other tags are passed over.
+	/// tags define (with the style each is based on, its size and leading). Other tags are passed
+	/// over. A line that yields no text and names no paragraph style (a header line) is no paragraph.
 	/// </summary>
 	internal class TaggedText
 	{
 		private readonly List<Tuple<string, string, string, string>> runs = new List<Tuple<string, string, string, string>>();
-		private readonly List<Tuple<bool, string, string>> definitions = new List<Tuple<bool, string, string>>();
+		private readonly List<Tuple<bool, string, string, string>> definitions = new List<Tuple<bool, string, string, string>>();
 
 		/// <summary>A text file (tagged or plain) is placed as text; any other file is a graphic.</summary>
 		internal static bool IsText(string fileName) =>
@@ -48,6 +50,7 @@ namespace InDesign
 		{
 			string paraStyle = null, charStyle = null, condition = null;
 			var text = new StringBuilder();
+			int runsBefore = runs.Count;
 			for (int i = 0; i < line.Length; i++)
 			{
 				char c = line[i];
@@ -73,7 +76,7 @@ namespace InDesign
 						condition = tag.Substring(17) == "" ? null : tag.Substring(17);
 					}
 					else if (Regex.Match(tag, @"^Define(Para|Char)Style:([^=]*)=(?:.*?<BasedOn:([^>]*)>)?") is var define && define.Success)
-						definitions.Add(Tuple.Create(define.Groups[1].Value == "Para", define.Groups[2].Value, define.Groups[3].Success ? define.Groups[3].Value : null));
+						definitions.Add(Tuple.Create(define.Groups[1].Value == "Para", define.Groups[2].Value, define.Groups[3].Success ? define.Groups[3].Value : null, tag));
 					else if (Regex.IsMatch(tag, @"^0x[0-9A-Fa-f]+$"))
 						text.Append(char.ConvertFromUtf32(Convert.ToInt32(tag.Substring(2), 16)));
 				}
@@ -82,7 +85,8 @@ namespace InDesign
 					text.Append(c);
 				}
 			}
-			text.Append(end);
+			if (text.Length > 0 || runs.Count > runsBefore || paraStyle != null)
+				text.Append(end);
 			Flush(text, paraStyle, charStyle, condition);
 		}
 
@@ -158,6 +162,8 @@ namespace InDesign
 					var style = definition.Item1 ? (ModelObject)document.ParagraphStyleNamed(definition.Item2) : document.CharacterStyleNamed(definition.Item2);
 					if (definition.Item3 != null)
 						style.Set(definition.Item1 ? (object)document.ParagraphStyleNamed(definition.Item3) : document.CharacterStyleNamed(definition.Item3), nameof(ParagraphStyle.BasedOn));
+					foreach (Match value in Regex.Matches(definition.Item4, @"<c(Size|Leading):(\d+(?:\.\d+)?)"))
+						style.Set(double.Parse(value.Groups[2].Value, CultureInfo.InvariantCulture), value.Groups[1].Value == "Size" ? nameof(ParagraphStyle.PointSize) : nameof(ParagraphStyle.Leading));
 				}
 			int position = at;
 			foreach (var run in runs)

@@ -250,17 +250,31 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void CreateDocumentsMakesTheBooksDocumentsInInDesign()
 		{
+			// Ruth gets a poem long enough to run past its intro page.
+			File.AppendAllText(Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM"),
+				string.Concat(Enumerable.Range(4, 200).Select(v => "\n\\q1 \\v " + v + " A line of the poem.")));
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT");
-				UI.InputBoxResponse = "RUT";
+				Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
+				UI.InputBoxResponse = "RUT JON";
 				Field<Button>(form, "buttonBooks").PerformClick();
 				// The test font is not one of InDesign's: the documents take InDesign's first font. At the
 				// end the styles that the stylesheet gives no defaults are named.
-				Expect("yoo", "font does not seem to be available", "problem with the font", "has no defaults");
+				Expect("yooo", "font does not seem to be available", "problem with the font", "problem with the font", "has no defaults");
 				Field<Button>(form, "buttonCreateIDDocs").PerformClick();
 			});
-			Assert.That(Directory.GetFiles(PathUtilities.GetJobDirectory(Project, "NT"), "*RUT*.indd"), Is.Not.Empty);
+			// Each book's text runs from its first paragraph, in its style's size and leading, through
+			// the threaded columns of as many pages as it needs.
+			foreach (var book in new[] { "08RUT", "32JON" })
+			{
+				var document = ((InDesign.Application)PAGlobal.IDApp).Documents.Cast<InDesign.Document>().Single(d => d.Name == book + ".indd");
+				var story = document.Stories.Cast<InDesign.Story>().Single(s => s.Label == book + "_body");
+				var first = (InDesign.Paragraph)story.Paragraphs.FirstItem();
+				Assert.That(((InDesign.ParagraphStyle)first.AppliedParagraphStyle).Name, Is.EqualTo("s1"));
+				Assert.That(new double[] { first.PointSize, first.Leading }, Is.EqualTo(new[] { 10.0, 12.0 }));
+				Assert.That(story.Overflows, Is.False);
+			}
 		}
 		#endregion
 

@@ -2662,12 +2662,16 @@ namespace PublishingAssistant.Documents
                 PAGlobal.IDApp.Open(newDocName, true, idOpenOptions.idDefaultValue);
                 return false;
             }
+            // Pages are added after the thread's last body frame (the intro's page may have added
+            // one already) until the text fits.
+            firstMainTextFrameOfNewDoc = firstMainTextFrameOfNewDoc.IDEndTextFrame();
             while (firstMainTextFrameOfNewDoc.Overflows)
             {
                 currPageCount++;
                 ProgressFormSetValue(currPageCount, false);
                 CancelUtilities.CheckCancel();
                 startingPage = AddPage(options, firstMainTextFrameOfNewDoc);
+                firstMainTextFrameOfNewDoc = firstMainTextFrameOfNewDoc.IDEndTextFrame();
                 CancelUtilities.CheckCancel();
             }
 

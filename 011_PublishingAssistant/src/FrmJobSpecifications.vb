@@ -283,7 +283,7 @@ Partial Public Class FrmJobSpecifications
         ppPsalmsChapterNumber.Items.AddRange({"Centered", "Drop Cap", "Inline"})
         ppPageBinding.Items.AddRange({"Right to Left", "Left to Right"})
         ppCJKNoteStyle.Items.AddRange({"Inline", "Bottom"})
-        ppChineseJapaneseLayout.Items.AddRange({"Horizontal", "Vertical"})
+        ppChineseJapaneseLayout.Items.AddRange({"None", "Horizontal"})
         ppKern.Items.AddRange({"Optical", "Metrics", "None"})
         ppHindiDigits.Items.AddRange({"Default", "Arabic", "Hindi", "Farsi"})
         ppCharacterDirection.Items.AddRange({"Default", "Left To Right", "Right To Left"})

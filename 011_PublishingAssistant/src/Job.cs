@@ -87,7 +87,7 @@ namespace PublishingAssistant
 		/// <summary>Opens the job's InDesign book, making it when it does not exist yet; true when it was made.</summary>
 		public bool InitJobBook()
 		{
-			var bookPath = PathUtilities.GetBookFilePath(ScrText, JobName);
+			var bookPath = Path.Combine(JobDirectory, JobName + ".indb");
 			var isNew = !File.Exists(bookPath);
 			var idBook = isNew
 				? PAGlobal.IDApp.Books.Add(bookPath)
@@ -104,6 +104,9 @@ namespace PublishingAssistant
 		public void AddDocsToJob(BookSet books, Form owner, bool createFromCurrentBook, bool appendToOpenDoc,
 			bool justCreateTaggedText = false)
 		{
+			// An older version's job (the VB program's: its folder given) is read through the migration's conversion
+			if (jobDirectory != null)
+				JobSpecs = MigrationUtilities.ConvertedJobSpecs(this);
 			var vrs = JobSpecs.GetSavedSpecs();
 			// A spec left at its default is saved with an empty pp value and its value in effect as ss (JobSpecificationsForm);
 			// the documents' preferences read it under the pp name (PADocPreferences, from the tagged text's ini file)

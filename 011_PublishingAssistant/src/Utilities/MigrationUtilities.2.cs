@@ -17,16 +17,32 @@ namespace PublishingAssistant.Utilities
 		#region Job migration
 
 		/// <summary>
+		/// The specifications of an older version's job (the VB program's) as this version reads them: a copy of its
+		/// JobSpecs.ini converted as a migration converts it; the job's own file stays as it is.
+		/// </summary>
+		public static JobSpecs ConvertedJobSpecs(Job job)
+		{
+			var copy = Path.GetTempFileName();
+			File.Copy(job.JobSpecsPath, copy, true);
+			AddPA70JobSpecsINIValues(new IniFile(copy), job.ScrText, job.JobName);
+			var specs = new JobSpecs(job.JobName, job.ScrText, false, copy);
+			File.Delete(copy);
+			return specs;
+		}
+
+		/// <summary>
 		/// Adds all the new parameters for PA 7.0, filling them with values from the 6.2 properties. Also handles renaming re-named fields.
 		/// </summary>
 		static void AddPA70JobSpecsINIValues(IniFile newIniFile, ScrText newProject, string newJobName)
 		{
 			newIniFile.Load();
 
+			// The old key goes before the new one is written: keys ignore case, and most renames change only case
 			void RenameField(string oldName, string newName, string defaultValue)
 			{
-				newIniFile.Write("TypesettingSpecs", newName, GetValue(oldName, defaultValue));
+				var value = GetValue(oldName, defaultValue);
 				newIniFile.Remove("TypesettingSpecs", oldName);
+				newIniFile.Write("TypesettingSpecs", newName, value);
 			}
 
 			string GetValue(string parameterName, string defaultValue)

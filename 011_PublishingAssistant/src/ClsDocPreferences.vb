@@ -167,12 +167,12 @@ Public Class ClsDocPreferences
             End If
         End If
 
-        ' The settings file is looked up first by document name, then by book number and id.
-        ' Example: project "ABC" and document "41MAT.indd" give "ABC_41MAT.ini". The fallback is
-        ' built from GuessBookNum and BookId in the same way.
-        Dim iniFileName As String = importPath & "\" & m_Scr.Name & "_" & System.IO.Path.GetFileNameWithoutExtension(docName) & ".ini"
+        ' The settings file is looked up first by document name, then by book number and id, under the
+        ' names the job's document creation (Job.AddDocsToJob) gives them. Example: document "41MAT.indd"
+        ' gives "41MAT.ini". The fallback is built from GuessBookNum and BookId in the same way.
+        Dim iniFileName As String = System.IO.Path.Combine(importPath, System.IO.Path.GetFileNameWithoutExtension(docName) & ".ini")
         If Not System.IO.File.Exists(iniFileName) Then
-            Dim iniFileName2 As String = importPath & "\" & m_Scr.Name & "_" & GuessBookNum.ToString & BookId & ".ini"
+            Dim iniFileName2 As String = System.IO.Path.Combine(importPath, GuessBookNum.ToString & BookId & ".ini")
             If System.IO.File.Exists(iniFileName2) Then
                 iniFileName = iniFileName2
             Else
@@ -714,8 +714,8 @@ Public Class ClsDocPreferences
         m_FooterInside = New Headers.HeaderContentsOptions(GetString(MtData.mtFooterInside, resetPreferences))
         m_FooterCenter = New Headers.HeaderContentsOptions(GetString(MtData.mtFooterCenter, resetPreferences))
         m_FooterOutside = New Headers.HeaderContentsOptions(GetString(MtData.mtFooterOutside, resetPreferences))
-        ' The leading "0" turns a blank value into 0, while "3" becomes "03", which is still 3.
-        m_HeaderReferenceHandling = Convert.ToInt32("0" & GetString(MtData.mtHeaderReferenceHandling, resetPreferences))
+        ' The value is the enum's name (as the job's document creation writes it) or its number; a blank value gives 0.
+        [Enum].TryParse(GetString(MtData.mtHeaderReferenceHandling, resetPreferences), m_HeaderReferenceHandling)
         m_PADataVersion = GetString(MtData.mtPADataVersion, resetPreferences)
         m_PageNumberScriptName = GetString(MtData.mtPageNumberScriptName, resetPreferences)
         m_ChapterNumberScriptName = GetString(MtData.mtChapterNumberScriptName, resetPreferences)
@@ -815,13 +815,15 @@ Public Class ClsDocPreferences
         Me.HeaderUserDefinedStyle = GetString(MtData.mtHeaderUserDefinedStyle, resetPreferences)
 
         Dim tempStr As String = GetString(MtData.mtCJKLayout, resetPreferences)
+        ' No layout (0) is a document that is not Chinese or Japanese. The job's document creation
+        ' (Job.AddDocsToJob) writes every job's documents horizontal: that is a CJK layout in a CJK grid job only.
         Select Case LCase(tempStr)
             Case "horizontal"
-                CJKLayout = CJKLayoutEnum.Horizontal
+                CJKLayout = If(GetString(MtData.mtJobType, resetPreferences) = "CJKGrid", CJKLayoutEnum.Horizontal, Nothing)
             Case "vertical"
                 CJKLayout = CJKLayoutEnum.Vertical
             Case Else
-                CJKLayout = CJKLayoutEnum.Horizontal
+                CJKLayout = Nothing
         End Select
         tempStr = GetString(MtData.mtCJKNoteStyle, resetPreferences)
         ' Notes are inline only for "inline" in any case; everything else means they are not.

@@ -898,30 +898,30 @@ Public Module Common
             Throw New InvalidPADataException($"The open InDesign document (""{docPath}"") is not in your Paratext Projects folder (""{Paratext.Data.ScrTextCollection.SettingsDirectory}"").",
                 String.Format(loc.Str("The open InDesign document (""{0}"") is not in your Paratext Projects folder (""{1}"")."), docPath, Paratext.Data.ScrTextCollection.SettingsDirectory))
         End If
-        ' The remainder after the settings directory must start with the project folder name,
-        ' because the pattern begins with [^\\]+. This only matches when SettingsDirectory ends
-        ' with a backslash.
-        Dim docChars As String = docPath.Substring(Paratext.Data.ScrTextCollection.SettingsDirectory.Length)
-        If Not Regex.IsMatch(docChars, "^(?i)[^\\]+\\InDesign\\[^\\]+\\[^\\]+.indd") Then
+        ' The remainder after the settings directory (and its separator) must start with the project
+        ' folder name, because the pattern begins with [^\\]+. The patterns' separators are the system's.
+        Dim sep As String = Regex.Escape(Path.DirectorySeparatorChar.ToString())
+        Dim docChars As String = docPath.Substring(Paratext.Data.ScrTextCollection.SettingsDirectory.Length).TrimStart(Path.DirectorySeparatorChar)
+        If Not Regex.IsMatch(docChars, "^(?i)[^\\]+\\InDesign\\[^\\]+\\[^\\]+.indd".Replace("\\", sep)) Then
             Throw New InvalidPADataException($"The open InDesign document (""{docPath}"") is not in the correct folder. It should be in ""{Paratext.Data.ScrTextCollection.SettingsDirectory}<Project>\InDesign\<Job>"".",
                 String.Format(loc.Str("The open InDesign document (""{0}"") is not in the correct folder. It should be in ""{1}<Project>\InDesign\<Job>""."), docPath, Paratext.Data.ScrTextCollection.SettingsDirectory))
         End If
         ' Example: a remainder of "ABC\InDesign\Job1\GEN.indd" gives docFolder
         ' "ABC\InDesign\Job1". The book path is reduced the same way, and the two folders are
         ' compared ignoring case.
-        Dim docFolder As String = Regex.Match(docChars, "^(?i)([^\\]+\\InDesign\\[^\\]+)\\[^\\]+.indd").Groups(1).Value
+        Dim docFolder As String = Regex.Match(docChars, "^(?i)([^\\]+\\InDesign\\[^\\]+)\\[^\\]+.indd".Replace("\\", sep)).Groups(1).Value
 
         Dim bookPath As String = book.IdBook.FullName
         If Not bookPath.StartsWith(Paratext.Data.ScrTextCollection.SettingsDirectory) Then
             Throw New InvalidPADataException($"The open InDesign book (""{bookPath}"") is not in your Paratext Projects folder (""{Paratext.Data.ScrTextCollection.SettingsDirectory}"").",
                 String.Format(loc.Str("The open InDesign book (""{0}"") is not in your Paratext Projects folder (""{1}"")."), bookPath, Paratext.Data.ScrTextCollection.SettingsDirectory))
         End If
-        Dim bookChars As String = bookPath.Substring(Paratext.Data.ScrTextCollection.SettingsDirectory.Length)
-        If Not Regex.IsMatch(bookChars, "^(?i)[^\\]+\\InDesign\\[^\\]+\\[^\\]+.indb") Then
+        Dim bookChars As String = bookPath.Substring(Paratext.Data.ScrTextCollection.SettingsDirectory.Length).TrimStart(Path.DirectorySeparatorChar)
+        If Not Regex.IsMatch(bookChars, "^(?i)[^\\]+\\InDesign\\[^\\]+\\[^\\]+.indb".Replace("\\", sep)) Then
             Throw New InvalidPADataException($"The open InDesign book (""{bookPath}"") is not in the correct folder. It should be in ""{Paratext.Data.ScrTextCollection.SettingsDirectory}<Project>\InDesign\<Job>"".",
                 String.Format(loc.Str("The open InDesign book (""{0}"") is not in the correct folder. It should be in ""{1}<Project>\InDesign\<Job>""."), bookPath, Paratext.Data.ScrTextCollection.SettingsDirectory))
         End If
-        Dim bookFolder As String = Regex.Match(bookChars, "^(?i)([^\\]+\\InDesign\\[^\\]+)\\[^\\]+.indb").Groups(1).Value
+        Dim bookFolder As String = Regex.Match(bookChars, "^(?i)([^\\]+\\InDesign\\[^\\]+)\\[^\\]+.indb".Replace("\\", sep)).Groups(1).Value
         If Not bookFolder.Equals(docFolder, StringComparison.InvariantCultureIgnoreCase) Then
             Throw New InvalidPADataException($"The open InDesign document (""{docPath}"") is not in the same folder as the open InDesign book (""{bookPath}""). You should only use Publishing Assistant to copy Publishing Assistant jobs.",
                 String.Format(loc.Str("The open InDesign document (""{0}"") is not in the same folder as the open InDesign book (""{1}""). You should only use Publishing Assistant to copy Publishing Assistant jobs."), docPath, bookPath))
@@ -1195,7 +1195,7 @@ Public Module Common
         If IsNothing(job) = False Then
             ' Job specifications are reloaded from the project after the form closes, whatever the
             ' dialog result.
-            job.JobSpecs = New JobSpecs(job.JobName, job.ScrText, False, "")
+            job.JobSpecs = New JobSpecs(job.JobName, job.ScrText, False, job.JobSpecsPath)
         End If
         Cursor.Current = Cursors.Default
 

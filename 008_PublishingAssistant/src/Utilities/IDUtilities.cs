@@ -3932,7 +3932,7 @@ namespace PublishingAssistant.Utilities
             var projName = "";
             var jobName = "";
             var bookDir = "";
-            const string inDesignFolder = @"\InDesign";
+            var inDesignFolder = Path.DirectorySeparatorChar + "InDesign";
 
             if (idDoc != null)
             {
@@ -3953,7 +3953,7 @@ namespace PublishingAssistant.Utilities
 
                 if (!docPath.ToLowerInvariant().Contains(inDesignFolder.ToLowerInvariant()))
                 {
-                    if (docPath.ToUpperInvariant().Contains(@"\PA7\"))
+                    if (docPath.ToUpperInvariant().Contains(Path.DirectorySeparatorChar + "PA7" + Path.DirectorySeparatorChar))
                     {
                         var kmessage = $"The open document ({docPath}) is a Publishing Assistant 7.x document.";
                         var localizedMessage = string.Format(Localizer.Str("The open document ({0}) is a Publishing Assistant 7.x document."), docPath);
@@ -3991,7 +3991,7 @@ namespace PublishingAssistant.Utilities
                 }
 
                 // see if this document is in a subfolder of the job folder
-                if (docPath.Substring(bookDir.Length + 1).Contains(@"\"))
+                if (docPath.Substring(bookDir.Length + 1).Contains(Path.DirectorySeparatorChar.ToString()))
                 {
                     var kmessage = $"The open document ({docPath}) is located in a sub-folder of a Publishing Assistant job folder.";
                     var localizedMessage =  string.Format(Localizer.Str("The open document ({0}) is located in a sub-folder of a Publishing Assistant job folder."), docPath);
@@ -4018,7 +4018,7 @@ namespace PublishingAssistant.Utilities
                     throw new InvalidPADataException(kmessage, localizedMessage);
                 }
 
-                var errorMsgInDesignBookFilespec = StringUtilities.Left(inDesignBookFilespec, inDesignBookFilespec.IndexOf(inDesignFolder, StringComparison.CurrentCultureIgnoreCase)) + inDesignFolder + @"\" + PathUtilities.JobNameFromPath(inDesignBookFilespec) + IDUtilities.ID_BOOK_FILE_EXTENSION;
+                var errorMsgInDesignBookFilespec = StringUtilities.Left(inDesignBookFilespec, inDesignBookFilespec.IndexOf(inDesignFolder, StringComparison.CurrentCultureIgnoreCase)) + inDesignFolder + Path.DirectorySeparatorChar + PathUtilities.JobNameFromPath(inDesignBookFilespec) + IDUtilities.ID_BOOK_FILE_EXTENSION;
                 if (!File.Exists(errorMsgInDesignBookFilespec))
                 {
                     string kmessage = string.Format("The InDesign book \"{0}\" does not exist. Check to make sure that the book and the document \"{1}\" are in the correct locations.", inDesignBookFilespec, idDoc.FullName);

@@ -339,8 +339,8 @@ namespace PublishingAssistant.Utilities
 			// Everything after the first "\InDesign" (any case) is cut off, and the last folder
 			// left is returned. For "\\m\S\_MyBT-Test-04\InDesign\X" the result is
 			// "_MyBT-Test-04". The Substring call throws if "\InDesign" is not present.
-			string pathAfterScrTextName = path.Substring(0, path.IndexOf("\\" + PA_JOBS_DIRECTORY, StringComparison.CurrentCultureIgnoreCase));
-			return pathAfterScrTextName.Substring(pathAfterScrTextName.LastIndexOf("\\", StringComparison.CurrentCulture) + 1);
+			string pathAfterScrTextName = path.Substring(0, path.IndexOf(Path.DirectorySeparatorChar + PA_JOBS_DIRECTORY, StringComparison.CurrentCultureIgnoreCase));
+			return pathAfterScrTextName.Substring(pathAfterScrTextName.LastIndexOf(Path.DirectorySeparatorChar) + 1);
 		}
 
 		public static string GetJobSpecsFile(string jobPath, bool backwardsCompatible = false)
@@ -429,10 +429,11 @@ namespace PublishingAssistant.Utilities
 			{
 				return "";
 			}
-			var projectAndMore = path.Substring(offset);
-			if (projectAndMore.Contains("\\"))
+			// The settings folder is given with or without its closing separator
+			var projectAndMore = path.Substring(offset).TrimStart(Path.DirectorySeparatorChar);
+			if (projectAndMore.Contains(Path.DirectorySeparatorChar.ToString()))
 			{
-				return projectAndMore.Substring(0, projectAndMore.IndexOf("\\", StringComparison.CurrentCulture));
+				return projectAndMore.Substring(0, projectAndMore.IndexOf(Path.DirectorySeparatorChar));
 			}
 			return projectAndMore;
 		}

@@ -804,9 +804,9 @@ namespace PublishingAssistant.Utilities
 
         public static string JobNameFromPath(string path)
         {
-            // The job name is taken from PathPieces parsing of the path, with false as its second
-            // argument.
-            return new PathPieces(path, false).JobName;
+            // The job name is taken from PathPieces parsing of the path; its callers (the VB program's) name
+            // jobs of the InDesign folder, so old jobs are allowed.
+            return new PathPieces(path, true).JobName;
         }
 
         public static string GetPAProjectSettingsPath(ScrText project)

@@ -113,7 +113,7 @@ Public Class FrmOpenJob
           progressForm.ProgressSetValue(0, True)
 
           ' If this throws, Using still disposes the progress form, but this form stays hidden.
-          Utilities.IDUtilities.OpenJobInId(selPtProject, selJob, idAppVer)
+          Utilities.IDUtilities.OpenJobInId(selPtProject, selJob, idAppVer, selJobPath)
 
           progressForm.Close()
         End Using

@@ -966,9 +966,9 @@ namespace PublishingAssistant.Utilities
             }
         }
 
-        /// <summary> Attempt to open InDesign with the given job.
+        /// <summary> Attempt to open InDesign with the given job (jobDirectory: the folder of an older version's job, the VB program's).
         /// </summary>
-        public static void OpenJobInId(ScrText project, string jobName, IDApplicationVersion idVersion)
+        public static void OpenJobInId(ScrText project, string jobName, IDApplicationVersion idVersion, string jobDirectory = null)
         {
 
             if (project == null)
@@ -1005,7 +1005,7 @@ namespace PublishingAssistant.Utilities
                 }
             }
 
-            var bookFilePath = PathUtilities.GetBookFilePath(project, jobName);
+            var bookFilePath = jobDirectory == null ? PathUtilities.GetBookFilePath(project, jobName) : Path.Combine(jobDirectory, jobName + ".indb");
 
             try
             {

@@ -498,6 +498,8 @@ Partial Public Class FrmJobSpecifications
 		vrs.Set("ppJobName", m_Job.JobName)
 		vrs.Set("ppJobFolder", m_Job.JobPath)
 		vrs.Set("ppIDME", If(ppIDVersionRegion.Text = "Middle East", "Yes", "No"))
+		' The job counts as made by this version (Job.JobCreationPaVersion)
+		vrs.Set("ppPADataVersion", PAGlobal.AppDataVersion)
 		vrs.Set("CustomPODWidth", m_CustomPODWidth)
 		vrs.Set("CustomPODHeight", m_CustomPODHeight)
 		Return vrs

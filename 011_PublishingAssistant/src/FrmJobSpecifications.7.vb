@@ -90,6 +90,8 @@ Partial Public Class FrmJobSpecifications
         Dim appendedPaBook As PABook = Nothing
         If Common.CheckAndGetActiveDocumentLocation(appendedDoc, appendedPaBook) Then
             m_Job.JobBook = appendedPaBook
+            ' The job's document creation appends to the open document as the program's document
+            ActiveCacheUtilities.ActiveDocument = Documents.PADocument.CreatePADocument(m_Job, New BreakingChanges(appendedDoc.DocPrefs), appendedDoc.IdDoc)
         Else
             Return False
         End If

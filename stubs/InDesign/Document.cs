@@ -44,7 +44,12 @@ namespace InDesign
 			return this;
 		}
 
-		public void SaveACopy(object To, bool Stationery = false) => Write(System.IO.Path.GetFullPath((string)To));
+		/// <summary>The rulers' origin; the host keeps it as doubles, whatever numbers it is given.</summary>
+		public object[] ZeroPoint { get => Get<object[]>(); set => Set(value.Select(v => (object)System.Convert.ToDouble(v)).ToArray()); }
+
+		/// <summary>Writes a copy; a file name without the document extension gets it, as the host gives it.</summary>
+		public void SaveACopy(object To, bool Stationery = false) =>
+			Write(Path.GetFullPath(Path.GetExtension((string)To).Equals(".indd", StringComparison.OrdinalIgnoreCase) ? (string)To : To + ".indd"));
 
 		/// <summary>
 		/// Exports the document. Its markup (IDML) form is the document as saved, which opens

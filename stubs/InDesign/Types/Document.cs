@@ -53,6 +53,5 @@ namespace InDesign
 		public dynamic UndoName { get => Get<object>(); set => Set((object)value); }
 		public ViewPreference ViewPreferences => Get<ViewPreference>();
 		public Windows Windows => Get<Windows>();
-		public object[] ZeroPoint { get => Get<object[]>(); set => Set(value); }
 	}
 }

@@ -11,5 +11,14 @@ Public Class FrmDeleteJob
     Public Sub New(projectName As String, jobComboBox As ComboBox)
         MyBase.New(If(String.IsNullOrEmpty(projectName), Nothing, ScrTextCollection.Find(projectName)), jobComboBox)
     End Sub
+
+    ''' <summary>The VB program's jobs are those of the project's InDesign folder, as the job specifications form lists them.</summary>
+    Protected Overrides Function JobDirectory(jobName As String) As String
+        Return Utilities.PathUtilities.GetJobPath(ScrText, jobName)
+    End Function
+
+    Protected Overrides Sub PopulateJobs()
+        FrmJobSpecifications.ShowAvailableJobsForScrText(ScrText, uiJobComboBox)
+    End Sub
 End Class
 End Namespace

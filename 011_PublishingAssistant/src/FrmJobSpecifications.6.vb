@@ -275,7 +275,7 @@ Partial Public Class FrmJobSpecifications
 	''' The jobs of a project: the folders of its InDesign folder that hold job specifications,
 	''' under the heading new jobs are put after.
 	''' </summary>
-	Private Shared Sub ShowAvailableJobsForScrText(scrText As ScrText, jobCombo As ComboBox)
+	Friend Shared Sub ShowAvailableJobsForScrText(scrText As ScrText, jobCombo As ComboBox)
 		jobCombo.Items.Clear()
 		Dim jobsFolder As String = Path.Combine(scrText.Directory, "InDesign")
 		If Not Directory.Exists(jobsFolder) Then Return

@@ -228,6 +228,12 @@ namespace PublishingAssistant.PAForms
 			})) Close();
 		}
 
+		/// <summary>The folder of the project's job of that name (the VB program's form names its own jobs' folder).</summary>
+		protected virtual string JobDirectory(string jobName) => PathUtilities.GetJobDirectory(ScrText, jobName);
+
+		/// <summary>Lists the project's jobs.</summary>
+		protected virtual void PopulateJobs() => JobSpecificationsForm.PopulateJobComboBoxForScrText(ScrText, uiJobComboBox);
+
 		protected bool DeleteJob(string jobName)
 		{
 			// Blank names and separator rows of repeated equals signs in the job list are not real
@@ -237,7 +243,7 @@ namespace PublishingAssistant.PAForms
 			// project chosen earlier keeps priority.
 			if (!string.IsNullOrEmpty(uiProjectComboBox.Text) && ScrText == null)
 				ScrText = uiProjectComboBox.GetProjectFromProjectCombo();
-			string jobDirectory = PathUtilities.GetJobDirectory(ScrText, jobName);
+			string jobDirectory = JobDirectory(jobName);
 
 			// The folder is not deleted by some other route when this call fails; the user is told
 			// to close InDesign and nothing else changes.
@@ -324,7 +330,7 @@ namespace PublishingAssistant.PAForms
 					// Delete local copy of job
 					
 					const string message = "Would you like to delete \"{0}\" from your computer?";
-					var directory = PathUtilities.GetJobDirectory(ScrText, jobName);
+					var directory = JobDirectory(jobName);
 					string msg = string.Format(message, directory);
 					string localized = string.Format(NetLoc.Localizer.Str(message), directory);
 					if (DialogResult.Yes == UI.TestableMessageBox(msg, localized, NetLoc.Localizer.Str("Delete Job"), MessageBoxButtons.YesNo, MessageBoxIcon.Warning))
@@ -347,7 +353,7 @@ namespace PublishingAssistant.PAForms
 					{
 						// Delete shared job
 
-						var directory = PathUtilities.GetJobDirectory(ScrText, jobName);
+						var directory = JobDirectory(jobName);
 						const string message = "Would you like to delete \"{0}\" from your computer and delete \"{1}\" from the Internet server?";
 						string msg = string.Format(message, directory, jobName);
 						string localized = string.Format(NetLoc.Localizer.Str(message), directory, jobName);
@@ -394,7 +400,7 @@ namespace PublishingAssistant.PAForms
 		{
 			Cursor = Cursors.WaitCursor;
 			ScrText = uiProjectComboBox.GetProjectFromProjectCombo();
-			JobSpecificationsForm.PopulateJobComboBoxForScrText(ScrText, uiJobComboBox);
+			PopulateJobs();
 			Cursor = Cursors.Default;
 			// The previous job text may not exist in the new project, so it is cleared.
 			uiJobComboBox.Text = "";

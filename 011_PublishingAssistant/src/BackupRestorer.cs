@@ -195,9 +195,9 @@ namespace PublishingAssistant
 
                 zipFile.Extract(zipEntry);
                 var configContent = Encoding.UTF8.GetString(zipEntry.Data);
-                var match = Regex.Match(configContent, "ppJobName=(.*)\r\n");
+                var match = Regex.Match(configContent, "ppJobName=(.*?)\r?\n");
                 var jobName = match.Groups[1].Value;
-                var match2 = Regex.Match(configContent, "ppProjectGuid=(.*)\r\n");
+                var match2 = Regex.Match(configContent, "ppProjectGuid=(.*?)\r?\n");
                 var filename = match2.Groups[1].Value;
                 return new Tuple<ScrText, string>(ScrTextCollection.GetById(HexId.FromStr(filename), null, false), jobName);
             }
@@ -644,7 +644,7 @@ namespace PublishingAssistant
                         {
                             if (sbCat.UseCategorySettings && sbCat.ImageFileName != "" && !File.Exists(sbCat.ImageFileName))
                             {
-                                var newCategoryImagePath = Path.Combine(bookDirectory, "Category Images\\") + FileUtils.GetFileName(sbCat.ImageFileName);
+                                var newCategoryImagePath = Path.Combine(bookDirectory, "Category Images", FileUtils.GetFileName(sbCat.ImageFileName));
                                 if (File.Exists(newCategoryImagePath))
                                 {
                                     sbCat.ImageFileName = newCategoryImagePath;
@@ -739,7 +739,7 @@ namespace PublishingAssistant
         {
             var parsedConfigJobJobFolderPath1 = jobPair1.Key;
             var diglotSecondaryProject = Regex.Match(jobPair2.Value, "ppDiglotSecondaryProject=(.*)").Groups[1].Value.Trim() +
-                                             "\\PA7\\" + Regex.Match(jobPair2.Value, "ppDiglotSecondaryProjectJob=(.*)").Groups[1].Value.Trim();
+                                             Path.DirectorySeparatorChar + "PA7" + Path.DirectorySeparatorChar + Regex.Match(jobPair2.Value, "ppDiglotSecondaryProjectJob=(.*)").Groups[1].Value.Trim();
             var isDiglotsValue = Regex.Match(jobPair2.Value, "ppDiglot=(.*)").Groups[1].Value.Trim();
             if (parsedConfigJobJobFolderPath1.Equals(diglotSecondaryProject, StringComparison.CurrentCultureIgnoreCase) &&
                 isDiglotsValue.StartsWith("y", StringComparison.OrdinalIgnoreCase))
@@ -959,8 +959,8 @@ namespace PublishingAssistant
                         if (zipEntry.FileName.EndsWith("/settings.xml", StringComparison.OrdinalIgnoreCase) ||
                             zipEntry.FileName.EndsWith("\\settings.xml", StringComparison.OrdinalIgnoreCase))
                         {
-                            var backupProjectFilePath = zipEntry.FileName.Replace("/", "\\");
-                            var index = backupProjectFilePath.IndexOf("\\", StringComparison.Ordinal);
+                            var backupProjectFilePath = zipEntry.FileName.Replace('/', Path.DirectorySeparatorChar);
+                            var index = backupProjectFilePath.IndexOf(Path.DirectorySeparatorChar);
                             var pieces = new PathPieces(Path.Combine(ScrTextCollection.SettingsDirectory,
                                                             backupProjectFilePath.Substring(index + 1)));
                             if ((pieces.ProjectSubdirectory != null) && (pieces.Jobs == null))
@@ -1180,7 +1180,7 @@ namespace PublishingAssistant
         {
             foreach (string idBookFile in idBookFiles)
             {
-                if (idBookFile.StartsWith(jobDirectory + '\\', StringComparison.OrdinalIgnoreCase))
+                if (idBookFile.StartsWith(jobDirectory + Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase))
                 {
                     try
                     {
@@ -1343,7 +1343,7 @@ namespace PublishingAssistant
 
             void RestoreJustInTimeFile(string filePath, ZipMember fileEntry)
             {
-                var restorationFilePath = (filePath.Substring(0, filePath.Length - ".bad".Length)).Replace("\\Debug\\", "\\");
+                var restorationFilePath = (filePath.Substring(0, filePath.Length - ".bad".Length)).Replace(Path.DirectorySeparatorChar + "Debug" + Path.DirectorySeparatorChar, Path.DirectorySeparatorChar.ToString());
                 ParatextAwareExtractAndWriteFile(fileEntry, restorationFilePath);
                 skipFiles.Add(restorationFilePath.ToLowerInvariant());
             }
@@ -1415,8 +1415,8 @@ namespace PublishingAssistant
         //Internal For Testing
         public static string CalculateNewParatextPath(string paratextPath)
         {
-            var transformedParatextPath = paratextPath.Replace("/", "\\");
-            if (transformedParatextPath.StartsWith(DEFAULT_PARATEXT_PROJECTS_DIRECTORY + '\\',
+            var transformedParatextPath = paratextPath.Replace('/', Path.DirectorySeparatorChar);
+            if (transformedParatextPath.StartsWith(DEFAULT_PARATEXT_PROJECTS_DIRECTORY + Path.DirectorySeparatorChar,
                 StringComparison.InvariantCultureIgnoreCase))
             {
                 transformedParatextPath = Path.Combine(PAGlobal.SettingsDirectory,
@@ -1436,7 +1436,7 @@ namespace PublishingAssistant
 
         private static bool IsPathInsideDirectory(string path, string baseDirectory)
         {
-            var fullBase = Path.GetFullPath(string.IsNullOrEmpty(baseDirectory) ? "." : baseDirectory).TrimEnd('\\', '/') + "\\";
+            var fullBase = Path.GetFullPath(string.IsNullOrEmpty(baseDirectory) ? "." : baseDirectory).TrimEnd('\\', '/') + Path.DirectorySeparatorChar;
             return Path.GetFullPath(path).StartsWith(fullBase, StringComparison.OrdinalIgnoreCase);
         }
 

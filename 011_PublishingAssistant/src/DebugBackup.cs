@@ -130,13 +130,13 @@ namespace PublishingAssistant
 					return new List<string>();
 				}
 				string jobsParentParent = PathUtilities.GetJobsDirectory(PathUtilities.GetProjectDirectory(projectSubdirectory));
-				string jobsFolderWithSlash = jobsParentParent + @"\";
+				string jobsFolderWithSlash = jobsParentParent + Path.DirectorySeparatorChar;
 				if (zipPath.StartsWith(jobsFolderWithSlash, StringComparison.OrdinalIgnoreCase) && !zipPath.EndsWith(@":\", StringComparison.Ordinal))
 				{
 					// Several strings with a similar start to the path were captured. Check that the closest possible option for how the exceptions
 					// folder is created is retained.
 					string relevantSubstring = (zipPath.Replace(jobsFolderWithSlash, "", StringComparison.OrdinalIgnoreCase));
-					relevantSubstring = relevantSubstring.Substring(0, relevantSubstring.IndexOf(@"\", StringComparison.Ordinal));
+					relevantSubstring = relevantSubstring.Substring(0, relevantSubstring.IndexOf(Path.DirectorySeparatorChar));
 					zipPath = Path.Combine(jobsParentParent, relevantSubstring);
 				}
 				else
@@ -490,8 +490,8 @@ namespace PublishingAssistant
 			if (!String.IsNullOrWhiteSpace(primaryProjectSubdirectory))
 			{
 				AddFiles(Path.Combine(PAGlobal.SettingsDirectory, primaryProjectSubdirectory + ".*"));
-				AddFiles(Path.Combine(PAGlobal.SettingsDirectory, primaryProjectSubdirectory + @"\*.*"));
-				AddFiles(Path.Combine(PAGlobal.SettingsDirectory, primaryProjectSubdirectory + @"\Gather\*.*"));
+				AddFiles(Path.Combine(PAGlobal.SettingsDirectory, primaryProjectSubdirectory, "*.*"));
+				AddFiles(Path.Combine(PAGlobal.SettingsDirectory, primaryProjectSubdirectory, "Gather", "*.*"));
 				AddCommonProjectFiles(primaryProjectSubdirectory);
 
 				AddAllIllustrationsInFiguresFolders();
@@ -661,8 +661,8 @@ namespace PublishingAssistant
 				if (String.IsNullOrEmpty(diglotSecondaryProj) == false)
 				{
 					AddFiles(Path.Combine(PAGlobal.SettingsDirectory, diglotSecondaryProj + ".*"));
-					AddFiles(Path.Combine(PAGlobal.SettingsDirectory, diglotSecondaryProj + @"\*.*"));
-					AddFiles(Path.Combine(PAGlobal.SettingsDirectory, diglotSecondaryProj + @"\Gather\*.*"));
+					AddFiles(Path.Combine(PAGlobal.SettingsDirectory, diglotSecondaryProj, "*.*"));
+					AddFiles(Path.Combine(PAGlobal.SettingsDirectory, diglotSecondaryProj, "Gather", "*.*"));
 					AddCommonProjectFiles(diglotSecondaryProj);
 
 					string diglotSecondaryJob = IDRegex.Match(jobSpecs, @"ppDiglotSecondaryProjectJob=(.*)").Groups[1].Value.Trim();
@@ -822,7 +822,7 @@ namespace PublishingAssistant
 						{
 							if (!Directory.Exists(Path.Combine(jobDirectory, "Category Images")))
 								PathUtilities.CreateFolder(Path.Combine(jobDirectory, "Category Images"));
-							string newName = Path.Combine(jobDirectory, @"Category Images\") + FileUtils.GetFileName(cat.ImageFileName);
+							string newName = Path.Combine(jobDirectory, "Category Images", FileUtils.GetFileName(cat.ImageFileName));
 							if (newName != cat.ImageFileName)
 								FileUtils.CopyFile(cat.ImageFileName, newName, true);
 							AddFiles(newName);
@@ -956,14 +956,14 @@ namespace PublishingAssistant
 			bookname = System.IO.Path.GetFileName(iddoc.FullName);
 			bookname = bookname.Left(bookname.Length - 5);
 
-			AddFiles(job.ImportDirectory + "\\" + bookname + "*.txt");
-			AddFiles(job.ImportDirectory + "\\" + bookname + ".ini");
+			AddFiles(Path.Combine(job.ImportDirectory, bookname + "*.txt"));
+			AddFiles(Path.Combine(job.ImportDirectory, bookname + ".ini"));
 
 			// For Cover doc only grab A2OTH files, which are used by Why and Update Text.
 			if (bookname.Contains("ZZCVR"))
 			{
-				AddFiles(job.ImportDirectory + "\\A2OTH*.txt");
-				AddFiles(job.ImportDirectory + "\\A2OTH*.ini");
+				AddFiles(Path.Combine(job.ImportDirectory, "A2OTH*.txt"));
+				AddFiles(Path.Combine(job.ImportDirectory, "A2OTH*.ini"));
 			}
 
 			if (m_Doc != null && m_Doc.Preferences.Diglot)
@@ -992,7 +992,7 @@ namespace PublishingAssistant
 			if (job.JobSpecs.JobType == JobTypes.CustomLayoutExtended ||
 				job.JobSpecs.JobType == JobTypes.CustomLayoutStandard)
 			{
-				AddFiles(Path.Combine(job.JobDirectory, "Libraries\\" + bookname + "_*.indl"));
+				AddFiles(Path.Combine(job.JobDirectory, "Libraries", bookname + "_*.indl"));
 			}
 
 			// Conditionally close the iddoc
@@ -1404,7 +1404,7 @@ namespace PublishingAssistant
 		{
 			if (fullname.StartsWith(PAGlobal.SettingsDirectory, StringComparison.OrdinalIgnoreCase))
 			{
-				return fullname.Replace(PAGlobal.SettingsDirectory.EnsureEndsWith(@"\", StringComparison.Ordinal), defaultParatextProjectsFolder + @"\", StringComparison.OrdinalIgnoreCase);
+				return fullname.Replace(PAGlobal.SettingsDirectory.EnsureEndsWith(Path.DirectorySeparatorChar.ToString(), StringComparison.Ordinal), defaultParatextProjectsFolder + Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase);
 			}
 			return fullname;
 		}
@@ -1426,13 +1426,13 @@ namespace PublishingAssistant
 		private void AddAllIllustrationsInFiguresFolders()
 		{
 			//two folders: local/figures and just figures
-			DirectoryInfo figsBaseDir = new DirectoryInfo(m_Scr.Directory + @"\figures");
+			DirectoryInfo figsBaseDir = new DirectoryInfo(Path.Combine(m_Scr.Directory, "figures"));
 			if (figsBaseDir.Exists)
 			{
 				foreach (FileInfo fileInfo in figsBaseDir.GetFiles("*.*"))
 					this.AddFile(fileInfo.FullName, fileInfo.FullName);
 			}
-			DirectoryInfo localFigsDir = new DirectoryInfo(m_Scr.Directory + @"\local\figures");
+			DirectoryInfo localFigsDir = new DirectoryInfo(Path.Combine(m_Scr.Directory, "local", "figures"));
 			if (localFigsDir.Exists)
 			{
 				foreach (FileInfo fileInfo in localFigsDir.GetFiles("*.*"))

@@ -243,13 +243,11 @@ namespace Paratext.Data
 			}
 		}
 
-		/// <summary>Takes a project out of the list, and deletes its folder when asked.</summary>
-		public static void Remove(ScrText scrText, bool deleteFolder)
+		/// <summary>Takes a project out of the list; its files stay (its caller reloads it from them and adds it again).</summary>
+		public static void Remove(ScrText scrText, bool unused = false)
 		{
 			lock (scrTexts)
 				scrTexts.Remove(scrText);
-			if (deleteFolder && Directory.Exists(scrText.Directory))
-				Directory.Delete(scrText.Directory, true);
 		}
 
 		/// <summary>The language of the first project whose language has that id, or null.</summary>

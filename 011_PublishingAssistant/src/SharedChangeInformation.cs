@@ -1,4 +1,5 @@
 using NetLoc;
+using PublishingAssistant.Extensions;
 
 namespace PublishingAssistant
 {
@@ -23,11 +24,11 @@ namespace PublishingAssistant
 	{
 		private readonly SharedJob job;
 
-		/// <param name="fileName">the file (for a document, its set name)</param>
+		/// <param name="fileName">the file (a document's set is named after it without .indd, as its import files are)</param>
 		/// <param name="setType">the set the file belongs to</param>
 		/// <param name="setMember">the pattern of shareable files that named it ("" for a document)</param>
 		public SharedFileChangeInformation(string fileName, SharedSetType setType, string setMember, SharedDocumentStatus status, SharedJob job)
-			: base(setType == SharedSetType.Document ? fileName : setType.ToString(), setType)
+			: base(setType == SharedSetType.Document ? fileName.EnsureNotEndsWith(".indd") : setType.ToString(), setType)
 		{
 			FileName = fileName;
 			SetMember = setMember;

@@ -844,7 +844,7 @@ namespace PublishingAssistant {
         CreateLocalRepository(null);
       else {
         // Step 1:  Copy Remote into Base and Local, even if that overwrites the local version
-        conflicts = setsToSync.Where(s => s.LocalChanges && s.RemoteChanges).ToList();
+        conflicts = setsToSync?.Where(s => s.LocalChanges && s.RemoteChanges).ToList() ?? new List<SharedSetChangeInformation>();
         // Cancel aborts the whole sync without updating LastSynchedTime.
         if (AskForUsersConflictPreference()) return;
         if (conflicts.Any() & acceptRemote) CopyRemoteIntoBaseAndLocal(conflicts);
@@ -870,13 +870,13 @@ namespace PublishingAssistant {
             PullChanges(localRepo, LibGit2Sharp.CheckoutFileConflictStrategy.Theirs);
             foreach (var remoteChange in DetectRemoteChanges()) 
               if (remoteChange.Value.Status != SharedDocumentStatus.Unchanged) {
-                var setChange = setsToSync.FirstOrDefault(s => s.SetName == remoteChange.Value.SetName);
+                var setChange = setsToSync?.FirstOrDefault(s => s.SetName == remoteChange.Value.SetName);
                 if (setChange != null) setChange.RemoteChanges = true;
               }
             // The user is asked at most once per sync. After any answer, one of the two flags is
             // false and the first choice is reused on retries.
             if (acceptLocal & acceptRemote) {
-              conflicts = setsToSync.Where(s => s.LocalChanges && s.RemoteChanges).ToList();
+              conflicts = setsToSync?.Where(s => s.LocalChanges && s.RemoteChanges).ToList() ?? new List<SharedSetChangeInformation>();
               if (AskForUsersConflictPreference()) return;
             }
             if (conflicts.Any() & acceptRemote) CopyRemoteIntoBaseAndLocal(conflicts);
@@ -1091,6 +1091,8 @@ namespace PublishingAssistant {
       } else {
         // We're creating a new shared job.
         if (LibGit2Sharp.Repository.IsValid(RemoteDirectory)) return;
+        // The job's settings hold its guid, which names its repository: they are shared with it.
+        Job.JobSettings.Save();
         MakeManyDirectories();
         CopyRemoteIntoBase(CopyLocalIntoRemote(setsToSync));
         CreateRepositories(RemoteDirectory, RepositoryName);

@@ -60,6 +60,7 @@ namespace PublishingAssistant.Tests
 			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"));
 			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
 			ScrTextCollection.Initialize(projectsFolder, false);
+			PAGlobal.SettingsDirectory = projectsFolder;
 			// The program takes its projects folder from the collection once a run; the tests change it.
 			typeof(PathUtilities).GetField("paratextSettingsDirectoryWithSlash", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
 			FontCatalog.TestInit();

@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using NetLoc;
 using Paratext.Data;
+using Paratext.Data.Users;
 using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.PAForms
@@ -30,6 +31,12 @@ namespace PublishingAssistant.PAForms
 			this.scrText = scrText;
 			this.job = job;
 			permissions = job.JobPermissions.Clone();
+			// The user who first shares the job is its administrator.
+			if (!permissions.IsSendReceivable)
+			{
+				permissions.AddUser(RegistrationInfo.DefaultUser.Name);
+				permissions.SetNewAdministrator(RegistrationInfo.DefaultUser.Name);
+			}
 			Text = job.FriendlyName + " - " + Text;
 			var canEdit = permissions.IsAdministrator();
 			uiUsersGrid.Columns.Add(new DataGridViewTextBoxColumn { HeaderText = Localizer.Str("User"), ReadOnly = true });

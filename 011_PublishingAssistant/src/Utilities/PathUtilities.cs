@@ -62,11 +62,10 @@ namespace PublishingAssistant.Utilities
         public const string OBJECT_STYLES_FILE = "ObjectStylesMasterDoc.idml";
         public const string SEND_RECEIVE_SUBDIRECTORY = ".SendReceive";
         /// <summary>
-        /// The embedded backslash makes Base and Remote nested subfolders of .SendReceive when
-        /// combined.
+        /// Base and Remote are nested subfolders of .SendReceive.
         /// </summary>
-        public const string BASE_SEND_RECEIVE_SUBDIRECTORY = ".SendReceive\\Base";
-        public const string REMOTE_SEND_RECEIVE_SUBDIRECTORY = ".SendReceive\\Remote";
+        public static readonly string BASE_SEND_RECEIVE_SUBDIRECTORY = Path.Combine(SEND_RECEIVE_SUBDIRECTORY, "Base");
+        public static readonly string REMOTE_SEND_RECEIVE_SUBDIRECTORY = Path.Combine(SEND_RECEIVE_SUBDIRECTORY, "Remote");
         public const string SEND_RECEIVE_CATALOG_FILE = "SendReceiveCatalog.xml";
         public const string SEND_RECEIVE_DOCUMENTS_SUBDIRECTORY = "Documents";
         public const string SEND_RECEIVE_SPECS_SUBDIRECTORY = "Specs";

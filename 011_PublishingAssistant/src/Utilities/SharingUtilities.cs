@@ -297,6 +297,9 @@ namespace PublishingAssistant.Utilities
 			var job = new SharedJob(new Job(catalogItem.JobName, project));
 			Directory.CreateDirectory(Path.GetDirectoryName(job.RemoteDirectory));
 			Repository.Clone(CloudRepositoryPath(catalogItem.RepositoryName), job.RemoteDirectory);
+			// The job's specifications and settings first: its folders depend on them (a diglot job has more), its repository's name on its guid.
+			foreach (string file in new[] { PathUtilities.JOB_SPECS_INI_FILE, PathUtilities.JOB_SETTINGS_FILE })
+				File.Copy(Path.Combine(job.RemoteSpecificationsDirectory, file), Path.Combine(job.LocalSpecificationsDirectory, file));
 			job.MakeManyDirectories();
 			job.UnPackGitRepo();
 			return job;

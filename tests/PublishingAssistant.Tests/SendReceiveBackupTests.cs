@@ -1,0 +1,169 @@
+using System;
+using System.Collections;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using NUnit.Framework;
+using Paratext.Base;
+using Paratext.Data.Users;
+using PublishingAssistant.PAForms;
+using PublishingAssistant.Utilities;
+
+using static PublishingAssistant.Tests.TestHelpers;
+
+namespace PublishingAssistant.Tests
+{
+	/// <summary>
+	/// A debug backup of job NT with its Ruth document, made from Help › Create Debug Backup: the job, lost,
+	/// comes back through File › Restore Job, and a file lost again through the supporters' Restore Debug Backup.
+	/// </summary>
+	[TestFixture]
+	public class BackupRestoreTests : ProgramFixture
+	{
+		[OneTimeSetUp]
+		public void CreateJobDocuments() => CreateJobWithDocuments();
+
+		[OneTimeTearDown]
+		public void RemoveJob() => RemoveProjectsFolder();
+
+		[Test]
+		public void ADebugBackupRestoresTheJob()
+		{
+			string zip = null;
+			string job = Path.Combine(projectsFolder, ProjectName, "PA7", "NT");
+			WhenShown<BackupJobForm>(form =>
+			{
+				zip = Field<TextBox>(form, "uiZipFileTextBox").Text;
+				Field<TableLayoutPanel>(form, "Rows").Controls.OfType<Button>().Single().PerformClick();
+				Field<Button>(form, "OkButton").PerformClick();
+			});
+			// Choose documents: Ruth (the program's test mode takes it as the answer), not all the illustrations.
+			UI.InputBoxResponse = Path.Combine(job, "08RUT.indd");
+			Expect("no", "backup illustrations", "The backup");
+			Click(mainForm, "BackupJobToolStripMenuItem");
+			ThrowIfFailed();
+
+			// The user closes InDesign, loses the job and chooses the zip in File › Restore Job's file dialog
+			// (which opens in the folder of the last restore).
+			PAGlobal.IDApp = null;
+			Directory.Delete(job, true);
+			PAGlobal.AppSettings.SaveSetting("General", "lastRestoreFolder", Path.GetDirectoryName(zip));
+			var timer = new Timer { Interval = 50 };
+			timer.Tick += (sender, e) =>
+			{
+				var dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(form => form.Visible && form.GetType().Name == "DialogForm");
+				if (dialog == null)
+					return;
+				timer.Dispose();
+				var fileDialog = Field<FileDialog>(dialog, "owner");
+				T Part<T>(string name) => (T)typeof(FileDialog).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(fileDialog);
+				Part<ComboBox>("fileNameComboBox").Text = zip;
+				Part<Button>("openSaveButton").PerformClick();
+			};
+			timer.Start();
+			Click(mainForm, "RestoreJobToolStripMenuItem");
+			ThrowIfFailed();
+			string[] files = { "JobSpecs.ini", "NT.indb", "08RUT.indd", Path.Combine("Import", "08RUT.txt") };
+			Assert.That(files.Where(file => !File.Exists(Path.Combine(job, file))), Is.Empty);
+			Assert.That(PAGlobal.IDApp.ActiveBook.FullName, Is.EqualTo(Path.Combine(job, "NT.indb")));
+
+			File.Delete(Path.Combine(job, files[3]));
+			UI.InputBoxResponse = zip;
+			Click(mainForm, "uiRestoreBackupToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(File.Exists(Path.Combine(job, files[3])));
+		}
+	}
+
+	/// <summary>
+	/// Job NT sent to the cloud (a folder of bare git repositories) from the Send/Receive menu, brought
+	/// back from it, and received by a second user into a second projects folder.
+	/// </summary>
+	[TestFixture]
+	public class SendReceiveTests : ProgramFixture
+	{
+		private string firstProjectsFolder;
+		private string sendReceiveFolder;
+
+		[OneTimeSetUp]
+		public void CreateJobDocuments()
+		{
+			CreateJobWithDocuments();
+			firstProjectsFolder = projectsFolder;
+			sendReceiveFolder = projectsFolder + "-SendReceive";
+			Environment.SetEnvironmentVariable("PA_SEND_RECEIVE_SERVER", Path.Combine(sendReceiveFolder, "Cloud"));
+			UseDataFolder("Test User");
+		}
+
+		[OneTimeTearDown]
+		public void RemoveJob()
+		{
+			Environment.SetEnvironmentVariable("PA_SEND_RECEIVE_SERVER", null);
+			typeof(PathUtilities).GetField("writableDataDirectory", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
+			RemoveProjectsFolder();
+			Directory.Delete(firstProjectsFolder, true);
+			Directory.Delete(sendReceiveFolder, true);
+		}
+
+		/// <summary>The user's own program files (his local copies of the cloud's catalogs among them) in a folder of the test's.</summary>
+		private void UseDataFolder(string user) =>
+			typeof(PathUtilities).GetField("writableDataDirectory", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, Path.Combine(sendReceiveFolder, user));
+
+		[Test]
+		public void ASentJobIsReceivedByASecondUser()
+		{
+			string job = Path.Combine(projectsFolder, ProjectName, "PA7", "NT");
+			// User permissions: the user who shares the job first is its administrator; he edits the books and adds a second user.
+			WhenShown<JobPermissionsForm>(form =>
+			{
+				Field<TextBox>(form, "uiNewUserTextBox").Text = "Second User";
+				var buttons = Field<TableLayoutPanel>(form, "Rows").Controls.Cast<Control>().SelectMany(c => c.Controls.Cast<Control>().Append(c)).OfType<Button>().ToList();
+				buttons.Single(b => b.Text == "Add").PerformClick();
+				WhenShown<JobBookPermissionsForm>(books =>
+				{
+					foreach (var box in Field<FlowLayoutPanel>(books, "uiCheckBoxesFlowLayoutPanel").Controls.OfType<PAForms.Controls.ScrTextSelectorBox>())
+						box.CheckedIndex = 0;
+					Field<Button>(books, "uiSaveButton").PerformClick();
+				});
+				buttons.Single(b => b.Text == "Book permissions...").PerformClick();
+				Field<Button>(form, "OkButton").PerformClick();
+			});
+			Click(mainForm, "userPermissionsToolStripMenuItem");
+			Click(mainForm, "sendReceiveThisJobToolStripMenuItem");
+			ThrowIfFailed();
+
+			// Overwrite from cloud brings back a changed file.
+			string text = Path.Combine(job, "Import", "08RUT.txt");
+			string sent = File.ReadAllText(text);
+			File.AppendAllText(text, "changed");
+			Expect("o", "successfully overwritten");
+			Click(mainForm, "uiOverwriteThisJobToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(File.ReadAllText(text), Is.EqualTo(sent));
+
+			// The second user, on a computer of his own (InDesign not started), finds the job under New in Send/Receive Jobs and receives it.
+			PAGlobal.IDApp = null;
+			UseNewProjectsFolder();
+			UseDataFolder("Second User");
+			RegistrationInfo.SetRegistration(new ParatextUser("Second User", "TEST-CODE", licenses: UserLicenseFlags.PublishingAssistant));
+			WhenShown<SharingForm>(form =>
+			{
+				var filter = Field<ComboBox>(form, "uiFilterComboBox");
+				filter.SelectedItem = filter.Items.Cast<object>().Single(item => item.ToString() == "New");
+				var list = Field<HtmlVirtualListControl>(form, "htmlVirtualListControlSendReceive");
+				Assert.That(list.ItemCount, Is.EqualTo(1));
+				list.SelectedIndex = 0;
+				// Continue reads WPF's keyboard first (PresentationCore, which Mono lacks); then it receives the selected new job.
+				var row = Field<IList>(form, "filteredData")[0];
+				object Value(string name) => row.GetType().GetField(name).GetValue(row);
+				typeof(SharingForm).GetMethod("FetchNewJob", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new[] { Value("Project"), Value("jobCatalogItem") });
+			});
+			Click(mainForm, "sendReceiveJobsToolStripMenuItem");
+			ThrowIfFailed();
+			string received = Path.Combine(projectsFolder, ProjectName, "PA7", "NT");
+			Assert.That(new[] { "JobSpecs.ini", "08RUT.indd", "32JON.indd", "Import/08RUT.txt" }.Where(file => !File.Exists(Path.Combine(received, file))), Is.Empty);
+			Assert.That(File.ReadAllText(Path.Combine(received, "Import", "08RUT.txt")), Is.EqualTo(sent));
+		}
+	}
+}

@@ -125,6 +125,12 @@ namespace PublishingAssistant
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");
+				// The book's names (the project's BookNames.xml) and running header (\h), which the document's preferences and headers read
+				vrs["ppDefaultHeader"] = System.Text.RegularExpressions.Regex.Match(vrs["ppScrBaseText"], @"\\h ([^\r\n\\]+)").Groups[1].Value.Trim();
+				var bookNames = BookNames.Get(ScrText).GetBookNames().FirstOrDefault(names => names.BookCode == vrs["Books"]);
+				var bookNameInfo = bookNames != null ? new DocBookNameInfo(bookNames) : new DocBookNameInfo(vrs["Books"]);
+				bookNameInfo.DefaultHeader = vrs["ppDefaultHeader"];
+				vrs["ppBookNameInfos"] = bookNameInfo.PackForBookMetaData();
 				var taggedText = new CreateInDesignTaggedText(ScrText, ScrText.ScrStylesheet(bookNum), vrs);
 				var (createdBooks, textVariables) = taggedText.GenerateDocumentImportFiles();
 				if (justCreateTaggedText || PAGlobal.JustCreateTaggedTextFiles || string.IsNullOrEmpty(createdBooks))

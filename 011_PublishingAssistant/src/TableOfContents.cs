@@ -71,8 +71,9 @@ namespace PublishingAssistant
                 int startIndex = startTextMetadata.StartOffset.Index;
                 int endIndex = endTextMetadata.StartOffset.Index;
 
+                // From the last, since a paragraph is found by its place in the story, which deleting one before it moves.
                 var pl = startTextMetadata.StartOffset.ParentStory.Paragraphs.IDToList()
-                    .Where(p => p.Index >= startIndex && p.Index <= endIndex).ToList();
+                    .Where(p => p.Index >= startIndex && p.Index <= endIndex).Reverse().ToList();
 
                 foreach (var p in pl)
                 {

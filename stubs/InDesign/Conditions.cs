@@ -123,7 +123,9 @@ namespace InDesign
 				var text = Owner as TextRange ?? (Owner as TextFrame)?.Shown;
 				if (text == null)
 					return base.Items;
-				return text.OwnerStory.Hidden.Where(h => text is Story || h.Offset >= text.TextStart && h.Offset <= text.TextEnd).ToList();
+				// A place between two pieces of text belongs to the one after it (the story's end to the last)
+				return text.OwnerStory.Hidden.Where(h => text is Story || h.Offset >= text.TextStart &&
+					(h.Offset < text.TextEnd || text.TextLength == 0 || text.TextEnd == text.OwnerStory.TextLength)).ToList();
 			}
 		}
 	}

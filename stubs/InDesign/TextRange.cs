@@ -42,7 +42,9 @@ namespace InDesign
 			get => ContentText;
 			set
 			{
-				// The text object then stands for the new text, as the host's does.
+				// The text object then stands for the new text, as the host's does; the hidden texts in it go.
+				if (TextLength > 0)
+					OwnerStory.Hidden.RemoveAll(h => h.Offset >= TextStart && h.Offset < TextEnd);
 				int before = OwnerStory.TextLength;
 				OwnerStory.Replace(TextStart, TextLength, ((object)value)?.ToString() ?? "");
 				length += OwnerStory.TextLength - before;
@@ -132,12 +134,17 @@ namespace InDesign
 				ApplyCharacterStyle(Using as CharacterStyle);
 		}
 
-		/// <summary>Marks the text with a condition; AppliedConditions reads the conditions back.</summary>
+		/// <summary>
+		/// Marks the text with a condition; AppliedConditions reads the conditions back. Text that a
+		/// hidden condition hides leaves the story: this text object is then the place where it is hidden.
+		/// </summary>
 		public void ApplyCondition(Condition Using, bool RemovingOthers = true)
 		{
 			var others = RemovingOthers ? new object[0] : Get<object[]>("AppliedConditions") ?? new object[0];
 			Set(others.Concat(new object[] { Using }).ToArray(), "AppliedConditions");
+			int before = OwnerStory.TextLength;
 			OwnerStory.UpdateHiddenTexts();
+			length = Math.Max(0, length - (before - OwnerStory.TextLength));
 		}
 
 		public void ClearOverrides(object OverridesToClear = null) => OwnerStory.ClearFormatting(TextStart, TextLength, keepStyles: true);

@@ -161,6 +161,8 @@ namespace PublishingAssistant.Utilities
 			{
 				condition = idDoc.Conditions.Add();
 				condition.Name = name;
+				// The program's conditions hide its entries (TextMetadata), as a document's are hidden when it is made
+				condition.Visible = false;
 			}
 			return condition;
 		}

@@ -161,6 +161,8 @@ namespace PublishingAssistant.Utilities
 			{
 				condition = idDoc.Conditions.Add();
 				condition.Name = name;
+				// The program's conditions hide its entries (TextMetadata), as a document's are hidden when it is made
+				condition.Visible = false;
 			}
 			return condition;
 		}
@@ -354,7 +356,7 @@ namespace PublishingAssistant.Utilities
 			tf != null && (tf.NextTextFrame != null || tf.PreviousTextFrame != null);
 
 		public static IEnumerable<Paragraph> GetParagraphsInFrameByStyleName(IDTextFrame tf, string styleName) =>
-			tf.Paragraphs.IDToList().Where(p => p.AppliedParagraphStyle?.Name == styleName);
+			tf.Paragraphs.IDToList().Where(p => p.IDAppliedParagraphStyle()?.Name == styleName);
 
 		public static NamedGrid GetNamedGridByName(string name, Document idDoc, bool createIfMissing)
 		{

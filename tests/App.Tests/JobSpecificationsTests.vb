@@ -12,56 +12,9 @@ Imports PublishingAssistant.Utilities
 ''' the registration check, in the program's own test mode; and the jobs run from it and the main
 ''' form on a job of the sample project.
 ''' </summary>
-<TestFixture, Apartment(ApartmentState.STA)>
+<TestFixture>
 Public Class JobSpecificationsTests
-    Private projectsFolder As String
-    Private main As FrmPublishingAssistant
-
-    <OneTimeSetUp>
-    Public Sub StartProgram()
-        UI.TestSetup()
-        ' In test mode the program leaves the font catalog to the test (no InDesign fonts here).
-        FontCatalog.TestInit()
-        RegistrationInfo.SetRegistration(New ParatextUser("Test User", "TEST-CODE", licenses:=UserLicenseFlags.PublishingAssistant))
-        ' The program opens its log once a run (closed when the application exits).
-        PAGlobal.Logger?.Close()
-        ' The program's main form is the form's default instance (My.Application makes it the
-        ' MainForm), which the program's code reaches by the form's name.
-        Dim forms = GetType(FrmPublishingAssistant).Assembly.GetType("My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-        main = CType(forms.GetType().GetProperty("FrmPublishingAssistant").GetValue(forms), FrmPublishingAssistant)
-        main.Show()
-        Application.DoEvents()
-    End Sub
-
-    <OneTimeTearDown>
-    Public Sub EndProgram()
-        main.Dispose()
-        RegistrationInfo.SetRegistration(ParatextUser.Unregistered)
-    End Sub
-
-    <SetUp>
-    Public Sub SetUp()
-        ' A new job is written into its project's folder, so the tests work on a copy of the sample,
-        ' with the program's default files installed in it as its installer does.
-        projectsFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Dim repo As String = Path.Combine(SampleProjectsFolder(), "..", "..", "..")
-        CopyFolder(Path.Combine(SampleProjectsFolder(), "SMP"), Path.Combine(projectsFolder, "SMP"))
-        CopyFolder(Path.Combine(repo, "011_PublishingAssistant", "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"))
-        CopyFolder(Path.Combine(repo, "011_PublishingAssistant", "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"))
-        ' As the program's start takes it from the host's registry value.
-        PAGlobal.SettingsFolder = projectsFolder
-        ScrTextCollection.Initialize(projectsFolder, False)
-        ' The program takes its projects folder from the collection once a run; the tests change it.
-        GetType(PathUtilities).GetField("paratextSettingsDirectoryWithSlash", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        UI.TestSetup()
-    End Sub
-
-    <TearDown>
-    Public Sub TearDown()
-        ' The next test starts InDesign afresh, without this test's documents open.
-        PAGlobal.IDApp = Nothing
-        Directory.Delete(projectsFolder, True)
-    End Sub
+    Inherits ProgramFixture
 
     <Test>
     Public Sub NewJobIsCreatedSavedAndOpenedAgain()
@@ -229,108 +182,6 @@ Public Class JobSpecificationsTests
         Assert.That(StudyBible.SBPageDefinition.InitializeFromFile(JobFile("")).MirroredPages, [Is].True)
     End Sub
 
-    ''' <summary>The job NT of the sample project with the documents of all its books (Ruth, Jonah, Philemon).</summary>
-    Private Sub CreateJobWithDocuments()
-        WithJobSpecifications(
-            Sub(form)
-                CreateJob(form, "NT")
-                ' The program sets the hyphenation it recommends. The test font is not one of InDesign's;
-                ' at the end the styles that the stylesheet gives no defaults are named.
-                UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
-                Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
-            End Sub)
-    End Sub
-
-    ''' <summary>Selects the sample project and makes a new job of that name through the form's New Job button.</summary>
-    Private Shared Sub CreateJob(form As FrmJobSpecifications, jobName As String)
-        SelectProject(form)
-        UI.InputBoxResponse = jobName
-        UI.MoreDialogResults("yn", New List(Of String) From {"use existing settings", "is POD"})
-        Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()
-        Assert.That(form.Job?.JobName, [Is].EqualTo(jobName))
-    End Sub
-
-    Private Function JobFile(name As String) As String
-        Return Path.Combine(projectsFolder, "SMP", "InDesign", "NT", name)
-    End Function
-
-    Private Shared Function InDesignApp() As InDesign.Application
-        Return CType(PAGlobal.IDApp, InDesign.Application)
-    End Function
-
-    Private Shared Function BodyStory(document As InDesign.Document, book As String) As InDesign.Story
-        Return document.Stories.Cast(Of InDesign.Story)().Single(Function(s) s.Label = book & "_body")
-    End Function
-
-    ''' <summary>
-    ''' Opens the job specifications from the main form's menu and runs the steps on the form while
-    ''' it is shown (the dialog is modal), then closes it.
-    ''' </summary>
-    Private Sub WithJobSpecifications(steps As Action(Of FrmJobSpecifications))
-        ' The form is ready once its Load is through (Load lets other events run).
-        OnForm(Sub() ClickMenu("CreateInDesignDocumentsToolStripMenuItem"), steps,
-               Function(form) CBool(GetType(FrmJobSpecifications).GetField("IsReady", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)))
-    End Sub
-
-    ''' <summary>
-    ''' Runs the steps on the form of type T that the action opens (a modal dialog: the steps run
-    ''' from a timer once it is shown and ready), then closes it if it is still open.
-    ''' </summary>
-    Private Sub OnForm(Of T As Form)(open As Action, steps As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing)
-        Dim failure As Exception = Nothing
-        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}, watchdog As New System.Windows.Forms.Timer With {.Interval = 60000}
-            AddHandler timer.Tick,
-                Sub()
-                    Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f IsNot main AndAlso f.Visible AndAlso (ready Is Nothing OrElse ready(f)))
-                    If form Is Nothing Then Return
-                    timer.Stop()
-                    Try
-                        steps(form)
-                    Catch ex As Exception
-                        failure = ex
-                    End Try
-                    If form.Visible Then form.Close()
-                End Sub
-            ' A dialog or message box that nobody answers fails the test instead of hanging the run.
-            AddHandler watchdog.Tick,
-                Sub()
-                    failure = If(failure, New TimeoutException("A window was left open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Text))))
-                    For Each openForm In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot main).ToList()
-                        openForm.Close()
-                    Next
-                End Sub
-            timer.Start()
-            watchdog.Start()
-            open()
-        End Using
-        If failure IsNot Nothing Then Assert.Fail(failure.ToString())
-    End Sub
-
-    ''' <summary>Clicks an item of the menus, which hang from the "Menu" item of the main form's top strip.</summary>
-    Private Sub ClickMenu(name As String)
-        MenuItem(main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single().Items, name).PerformClick()
-    End Sub
-
-    ''' <summary>The item of that name among the items and their drop-downs (Mono's Find looks at one level).</summary>
-    Private Shared Function MenuItem(items As ToolStripItemCollection, name As String) As ToolStripItem
-        For Each item As ToolStripItem In items
-            If item.Name = name Then Return item
-            Dim menu = TryCast(item, ToolStripMenuItem)
-            Dim found As ToolStripItem = If(menu Is Nothing, Nothing, MenuItem(menu.DropDownItems, name))
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
-    Private Shared Sub SelectProject(form As Form)
-        Dim projects = Find(Of ComboBox)(form, "ppPtwProject")
-        projects.SelectedItem = projects.Items.Cast(Of Object)().First(Function(item) item.ToString().StartsWith("SMP", StringComparison.Ordinal))
-    End Sub
-
-    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
-        Return form.Controls.Find(name, True).OfType(Of T)().Single()
-    End Function
-
     ''' <summary>Raises a control's event as the user's action does (OnLeave, OnClick).</summary>
     Private Shared Sub Raise(ctl As Control, onEvent As String)
         GetType(Control).GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ctl, {EventArgs.Empty})
@@ -342,21 +193,4 @@ Public Class JobSpecificationsTests
         Return DirectCast(provider.GetValue(form), ErrorProvider).GetError(field)
     End Function
 
-    Private Shared Function SampleProjectsFolder() As String
-        Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        Do Until dir Is Nothing OrElse Directory.Exists(Path.Combine(dir.FullName, "stubs", "ParatextData", "SampleProjects"))
-            dir = dir.Parent
-        Loop
-        Return Path.Combine(dir.FullName, "stubs", "ParatextData", "SampleProjects")
-    End Function
-
-    Private Shared Sub CopyFolder(from As String, [to] As String)
-        Directory.CreateDirectory([to])
-        For Each file As String In Directory.GetFiles(from)
-            IO.File.Copy(file, Path.Combine([to], Path.GetFileName(file)))
-        Next
-        For Each folder As String In Directory.GetDirectories(from)
-            CopyFolder(folder, Path.Combine([to], Path.GetFileName(folder)))
-        Next
-    End Sub
 End Class

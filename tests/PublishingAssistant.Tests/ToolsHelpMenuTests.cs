@@ -86,7 +86,7 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 
 			// The user's own long name for Ruth, given in the form's Edit Data (TableOfContentsDataForm; the menu shows the form outside the program's test mode).
-			var story = ((InDesign.Page)doc.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label == "intro").ParentStory;
+			var story = ((InDesign.Page)doc.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label == "intro1").ParentStory;
 			doc.Select(story.InsertionPoints.LastItem());
 			ActiveCacheUtilities.ValidateAndGetActiveDocumentLocation(out PADocument document, out PABook book);
 			using (var form = new TableOfContentsForm(IDUtilities.GetSelectedInsertionPoint(doc), document, book))

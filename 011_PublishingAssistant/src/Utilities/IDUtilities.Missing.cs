@@ -383,14 +383,17 @@ namespace PublishingAssistant.Utilities
 
 		/// <summary>
 		/// The hidden intro frame: a frame of the given bounds on the page, on the hidden layer, with
-		/// the intro file placed in it, its story running in the job's direction.
+		/// the intro file placed in it, its story running in the job's direction. It is labelled and
+		/// named as the migration's hidden frames (toc + page name, HiddenIntroFrame), so the page's
+		/// intro frame stays the only one labelled intro.
 		/// </summary>
 		public static IDTextFrame SetupHiddenIntroFrame(Page page, string introFileName, PADocPreferences docPrefs, double[] bounds)
 		{
 			Document idDoc = IDParentUntilClassEncountered<Document>(page);
 			IDTextFrame frame = page.TextFrames.IDAdd();
 			frame.GeometricBounds = bounds;
-			frame.Label = "intro";
+			frame.Label = "toc" + page.Name;
+			frame.Name = "HiddenIntroFrame";
 			frame.GetAsTextFrame().ItemLayer = EnsureLayerExists(idDoc, "PAHidden");
 			SetStoryDirection(frame, docPrefs);
 			if (!string.IsNullOrEmpty(introFileName) && File.Exists(introFileName))

@@ -173,6 +173,10 @@ namespace InDesign
 
 		internal static T Convert<T>(object value)
 		{
+			// An array is read as a copy, as the host hands out its arrays (the program's proxy
+			// wraps the items of what it is given in place).
+			if (value is Array array)
+				value = array.Clone();
 			if (value == null || value is T)
 				return (T)value;
 			var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);

@@ -235,6 +235,13 @@ namespace PublishingAssistant
 		/// ----------------------------------------------------------------------------------------
 		private string ConvertText(string text, bool isUsfm3)
 		{
+			// Documents keep their hidden entries as conditional text: a chapter's becomes the
+			// hiddenChapter style read below, a note's the noteText style, a field's its paragraph's
+			// text (the empty paragraph that keeps the space above the titles is no \id of its own).
+			text = Regex.Replace(text, @"<cConditionalText:HiddenChapter>\d+:\d+:Chapter:\w*:([^<]*)<cConditionalText:>", "<CharStyle:hiddenChapter>$1<CharStyle:>");
+			text = Regex.Replace(text, @"<cConditionalText:HiddenNote>\d+:\d+:Note:\w*:([^<]*)<cConditionalText:>", "<CharStyle:noteText>$1<CharStyle:>");
+			text = Regex.Replace(text, @"<cConditionalText:HiddenField>\d+:\d+:Field:[^:]*:([^<]*)<cConditionalText:>", "$1");
+			text = text.Replace("<ParaStyle:mt space before>\r\n", "");
 			// Convert InDesign embedded code into usable font data
 			text = Regex.Replace(text, @"<0x(.{4})>", Convert2UnicodeCharacter);
 
@@ -754,6 +761,8 @@ namespace PublishingAssistant
 			}
 			// Throws KeyNotFoundException if allPreferences has no entry for the derived id.
 			vrs = allPreferences[id];
+			// The notes are in the file the document was made with, named after the document.
+			var notesFile = Path.Combine(Path.GetDirectoryName(bodyFile), id + "_notes.txt");
 			// If this is an actual book modify the ID as requested
 			if (altId == "" && String.Compare(bookNum, "A0", StringComparison.Ordinal) >= 0)
 				id = id.Substring(2);
@@ -813,7 +822,6 @@ namespace PublishingAssistant
 
             PALog.Progress("CreateUSFMForBook", "intro 1", intro);
 			// read notes file
-			var notesFile = bodyFile.Substring(0, bodyFile.Length - 7) + "notes.txt";
 			string notes;
 			try
 			{
@@ -1014,8 +1022,8 @@ namespace PublishingAssistant
 			if (vrs["ppPA3Job"] == "True")
 			{
 				jobFolder = vrs["ppJobFolder"];
-				exportDir = jobFolder + @"\Export";
-				importDir = jobFolder + @"\Import";
+				exportDir = Path.Combine(jobFolder, "Export");
+				importDir = Path.Combine(jobFolder, "Import");
 			}
 			else
 			{
@@ -1057,18 +1065,15 @@ namespace PublishingAssistant
 			fileNames.Sort();
 			foreach (var fName in fileNames)
 			{
-				// Each file name must contain "\InDesign\" and "\Import\" with an underscore after
-				// the import folder; otherwise IndexOf returns -1 and the Substring calls throw.
+				// The file is in a job's Import folder (its project and job taken apart at the system's
+				// separator) and its name holds an underscore; otherwise the Substring call throws.
 				PALog.Progress("CreateUSFM", "fName", fName);
-				var importFolderIndex = fName.IndexOf(@"\InDesign\", StringComparison.Ordinal);
-				var irIndex = fName.IndexOf(@"\Import\", StringComparison.Ordinal);
-				var b = fName.Substring(irIndex).IndexOf("_", StringComparison.Ordinal);
-				var sID = fName.Substring(0, importFolderIndex);
-				var project = fName.Substring(importFolderIndex + @"\InDesign\".Length, irIndex - importFolderIndex - @"\InDesign\".Length);
-				// The five characters after the first underscore following "\Import\" are recorded
-				// as the short book name, so file names are expected to keep that layout.
-				var shortBook = fName.Substring(irIndex + b + 1, 5);
-				ActiveCacheUtilities.RecordActiveNames(sID, project, shortBook);
+				var pieces = new PathPieces(fName);
+				var b = pieces.Name.IndexOf("_", StringComparison.Ordinal);
+				// The five characters after the first underscore of the name are recorded as the
+				// short book name, so file names are expected to keep that layout.
+				var shortBook = pieces.Name.Substring(b + 1, 5);
+				ActiveCacheUtilities.RecordActiveNames(pieces.ProjectDirectory, pieces.JobName, shortBook);
 				CreateUSFMForBook(fName, exportDir, allPreferences);
 			}
 		}

@@ -332,7 +332,7 @@ namespace PublishingAssistant
 		protected static void CreatePtwProjectFromUsfmFiles(Job job, ScrText scrText)
 		{
 			// The USFM written by CreateUSFMFromTaggedText is read from the job's export folder.
-			var dirExportFiles = job.JobDirectory + "\\export";
+			var dirExportFiles = Path.Combine(job.JobDirectory, "Export");
 
 			var importer = new ImportSfmText(scrText);
 

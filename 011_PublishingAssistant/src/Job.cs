@@ -167,6 +167,9 @@ namespace PublishingAssistant
 				var values = new System.Collections.Specialized.NameValueCollection();
 				foreach (var value in p.Value)
 					values[value.Key] = value.Value;
+				// The tagged text is in this job's folder (a job of its own folder, as since PA 3).
+				values["ppJobFolder"] = JobDirectory;
+				values["ppPA3Job"] = "True";
 				return values;
 			});
 			new CreateUSFMFromInDesign().CreateUSFM(preferences, scrText);

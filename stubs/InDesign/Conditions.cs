@@ -47,7 +47,8 @@ namespace InDesign
 
 		internal void UpdateHiddenTexts()
 		{
-			foreach (var hidden in Hidden.Where(h => !IsHidden(h.Conditions)).OrderByDescending(h => h.Offset).ToList())
+			// Last first, so that texts hidden at one place come back in their order.
+			foreach (var hidden in Hidden.Where(h => !IsHidden(h.Conditions)).Reverse().ToList())
 			{
 				Hidden.Remove(hidden);
 				InsertCopy(hidden.Offset, hidden.Text, 0, hidden.Text.TextLength);
@@ -61,9 +62,10 @@ namespace InDesign
 					end++;
 				var hidden = new HiddenText(this, i);
 				hidden.Text.InsertCopy(0, this, i, end - i);
+				// After the texts hidden before it, also those now at its place (the list keeps story order).
+				int before = Hidden.Count(h => h.Offset <= i);
 				Replace(i, end - i, "");
-				Hidden.Add(hidden);
-				Hidden.Sort((a, b) => a.Offset.CompareTo(b.Offset));
+				Hidden.Insert(before, hidden);
 				i--;
 			}
 		}

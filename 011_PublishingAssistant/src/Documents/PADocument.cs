@@ -2232,7 +2232,7 @@ namespace PublishingAssistant.Documents
                         }
                         else
                         {
-                            currStory.ExportStoryToFile(Path.Combine(Job.ImportDirectory, dravilixlTextName + "_out.txt"), true);
+                            currStory.ExportStoryToFile(Path.Combine(Job.ImportDirectory, ScrText.Name + "_" + dravilixlTextName + "_out.txt"), true);
                             // Only the first body story of a book records preferences. Secondary
                             // diglot stories never do.
                             if (!allPreferences.ContainsKey(bookName))
@@ -2243,7 +2243,7 @@ namespace PublishingAssistant.Documents
                     }
                     else if (currStory.Label.Contains("intro"))
                     {
-                        currStory.ExportStoryToFile(Path.Combine(Job.ImportDirectory, dravilixlTextName + "_intro_out.txt"), true);
+                        currStory.ExportStoryToFile(Path.Combine(Job.ImportDirectory, ScrText.Name + "_" + dravilixlTextName + "_intro_out.txt"), true);
                     }
                 }
             }

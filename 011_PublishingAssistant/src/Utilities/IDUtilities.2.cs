@@ -714,10 +714,10 @@ namespace PublishingAssistant.Utilities
         /// </summary>
         public static bool ExportStoryToFile(InDesign.Story story, string filename, bool convertHiddenNotes = false)
         {
-            // Conditional text is shown before the export so that hidden notes are written into
-            // the file.
+            // Conditional text is shown before the export so that hidden notes (and the other
+            // hidden entries) are written into the file.
             if (convertHiddenNotes)
-                UnhideConditionalText(story);
+                story.IDParent().SetConditionalTextVisibility(true);
 
             PAGlobal.IDApp.TaggedTextExportPreferences.CharacterSet =
                 InDesign.idTagTextExportCharacterSet.idUnicode;

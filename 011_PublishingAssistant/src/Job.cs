@@ -189,7 +189,7 @@ namespace PublishingAssistant
 			templateName = templateName ?? "";
 			string path = null;
 			if (templateName == "Current")
-				path = System.IO.Path.Combine(JobDirectory, "Current.txt");
+				path = System.IO.Path.Combine(JobDirectory, "current.txt");
 			else if (templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase))
 				path = System.IO.Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "tb_" + templateName.Substring(0, templateName.Length - 3) + ".isty");
 			else if (templateName.EndsWith(".isty", StringComparison.OrdinalIgnoreCase))

@@ -50,7 +50,7 @@ namespace PublishingAssistant
 			}
 			else if (saved == "Current" && vrs.TryGetValue("ppJobFolder", out var jobFolder))
 			{
-				var currentPath = Path.Combine(jobFolder, "Current.txt");
+				var currentPath = Path.Combine(jobFolder, "current.txt");
 				if (File.Exists(currentPath))
 					return currentPath;
 				if (!suppressCurrentTxtError)

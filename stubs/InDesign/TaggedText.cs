@@ -116,20 +116,21 @@ namespace InDesign
 		internal string Text => string.Concat(runs.Select(r => r.Item1));
 
 		/// <summary>
-		/// Writes a story as a tagged-text file (UTF-16, as the host's Unicode form): each
-		/// paragraph on a line that starts with its paragraph style, and the character styles of
-		/// its runs around them.
+		/// Writes a story as a tagged-text file (UTF-16, as the host's Unicode form): first the
+		/// definitions of the styles it uses, then each paragraph on a line that starts with its
+		/// paragraph style, and the character styles of its runs around them.
 		/// </summary>
 		internal static void Write(Story story, string fileName)
 		{
-			var result = new StringBuilder("<UNICODE-WIN>\r\n");
+			var result = new StringBuilder();
+			var used = new List<ModelObject>();
 			foreach (Paragraph paragraph in story.Paragraphs)
 			{
-				result.Append("<ParaStyle:" + StyleName(paragraph, nameof(Paragraph.AppliedParagraphStyle)) + ">");
+				result.Append("<ParaStyle:" + StyleName(paragraph, nameof(Paragraph.AppliedParagraphStyle), used) + ">");
 				foreach (var run in story.Runs(paragraph.TextStart, paragraph.TextEnd))
 				{
 					var text = TextRange.Make<Text>(story, run.Item1, run.Item2);
-					var charStyle = StyleName(text, nameof(Paragraph.AppliedCharacterStyle));
+					var charStyle = StyleName(text, nameof(Paragraph.AppliedCharacterStyle), used);
 					var escaped = Regex.Replace(text.ContentText.TrimEnd('\r'), @"[<>\\]", @"\$0");
 					if (charStyle != "")
 						escaped = "<CharStyle:" + charStyle + ">" + escaped + "<CharStyle:>";
@@ -140,15 +141,31 @@ namespace InDesign
 				}
 				result.Append("\r\n");
 			}
-			File.WriteAllText(fileName, result.ToString(), Encoding.Unicode);
+			var definitions = used.Select(style => "<" + Definition(style) + ">\r\n");
+			File.WriteAllText(fileName, "<UNICODE-WIN>\r\n" + string.Concat(definitions) + result, Encoding.Unicode);
 		}
 
-		/// <summary>The name of the style applied to the text (none for no style or the default one).</summary>
-		private static string StyleName(TextRange text, string property)
+		/// <summary>The name of the style applied to the text (none for no style or the default one), which joins the styles used.</summary>
+		private static string StyleName(TextRange text, string property, List<ModelObject> used)
 		{
 			text.OwnerStory.TryGetFormat(text.TextStart, text.TextLength, property, out var style);
 			var name = ModelObject.NameOf(style ?? "") ?? "";
+			if (name != "[None]" && style is ModelObject model && !used.Contains(model))
+				used.Add(model);
 			return name == "[None]" ? "" : name;
+		}
+
+		/// <summary>A style's definition as it was placed (or its name and what it is based on), with its size and leading now.</summary>
+		private static string Definition(ModelObject style)
+		{
+			var basedOn = style.TryGetValue(nameof(ParagraphStyle.BasedOn), out var parent) && ModelObject.NameOf(parent) is string parentName ? "<BasedOn:" + parentName + ">" : "";
+			var definition = style.TryGetValue(nameof(Definition), out var placed) ? (string)placed
+				: "Define" + (style is ParagraphStyle ? "Para" : "Char") + "Style:" + ModelObject.NameOf(style) + "=" + basedOn;
+			definition = Regex.Replace(definition, @"<c(Size|Leading):[^>]*>", "");
+			foreach (var value in new[] { nameof(ParagraphStyle.PointSize), nameof(ParagraphStyle.Leading) })
+				if (style.TryGetValue(value, out var number) && number is double)
+					definition += "<c" + (value == nameof(ParagraphStyle.PointSize) ? "Size" : "Leading") + ":" + ((double)number).ToString(CultureInfo.InvariantCulture) + ">";
+			return definition;
 		}
 
 		/// <summary>Puts the text in the story in place of [at, at+count), with the named styles.</summary>
@@ -160,6 +177,7 @@ namespace InDesign
 				foreach (var definition in definitions)
 				{
 					var style = definition.Item1 ? (ModelObject)document.ParagraphStyleNamed(definition.Item2) : document.CharacterStyleNamed(definition.Item2);
+					style.Set(definition.Item4, nameof(Definition));
 					if (definition.Item3 != null)
 						style.Set(definition.Item1 ? (object)document.ParagraphStyleNamed(definition.Item3) : document.CharacterStyleNamed(definition.Item3), nameof(ParagraphStyle.BasedOn));
 					foreach (Match value in Regex.Matches(definition.Item4, @"<c(Size|Leading):(\d+(?:\.\d+)?)"))

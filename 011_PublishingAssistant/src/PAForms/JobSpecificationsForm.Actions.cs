@@ -46,7 +46,7 @@ namespace PublishingAssistant.PAForms
 			if (jobAvailable)
 			{
 				string locationFolder = Job.JobDirectory;
-				if (File.Exists(Path.Combine(locationFolder, "Current.txt")))
+				if (File.Exists(Path.Combine(locationFolder, "current.txt")))
 				{
 					currentTxtAvailable = true;
 					// More than one match is required because the "current*.txt" pattern also

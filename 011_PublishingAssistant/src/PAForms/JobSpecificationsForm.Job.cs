@@ -373,8 +373,8 @@ namespace PublishingAssistant.PAForms
 			Directory.CreateDirectory(PathUtilities.GetDebugPath(jobDirectory));
 			Directory.CreateDirectory(PathUtilities.GetImportDirectory(jobDirectory));
 			// The current job's stylesheet comes along when its settings do.
-			if (!newJobResetSpecs && ppUseSavedStylesheet == "Current" && File.Exists(Path.Combine(oldJob.JobDirectory, "Current.txt")))
-				File.Copy(Path.Combine(oldJob.JobDirectory, "Current.txt"), Path.Combine(jobDirectory, "Current.txt"), true);
+			if (!newJobResetSpecs && ppUseSavedStylesheet == "Current" && File.Exists(Path.Combine(oldJob.JobDirectory, "current.txt")))
+				File.Copy(Path.Combine(oldJob.JobDirectory, "current.txt"), Path.Combine(jobDirectory, "current.txt"), true);
 
 			creatingNewJob = true;
 			try

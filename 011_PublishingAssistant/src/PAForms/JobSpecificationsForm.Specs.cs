@@ -91,7 +91,7 @@ namespace PublishingAssistant.PAForms
 			buttonRefreshStyles.Enabled = jobOpen;
 			uiApplyTemplateButton.Enabled = jobOpen;
 			radioButtonNoTemplate.Enabled = jobOpen;
-			radioButtonCurrentTxt.Enabled = jobOpen && File.Exists(Path.Combine(Job.JobDirectory, "Current.txt"));
+			radioButtonCurrentTxt.Enabled = jobOpen && File.Exists(Path.Combine(Job.JobDirectory, "current.txt"));
 			EnableDisableCreateAppendButtons();
 			if (!jobOpen)
 				return;

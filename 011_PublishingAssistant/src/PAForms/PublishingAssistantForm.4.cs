@@ -424,7 +424,7 @@ namespace PublishingAssistant.PAForms
 					{
 						string jobDirectory = activeJob.JobDirectory;
 
-						if (File.Exists(Path.Combine(jobDirectory, "Current.txt")))
+						if (File.Exists(Path.Combine(jobDirectory, "current.txt")))
 						{
 							anyCurrent = true;
 							// This search uses a case-insensitive file system and also counts

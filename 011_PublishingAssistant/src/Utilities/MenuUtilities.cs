@@ -974,7 +974,7 @@ namespace PublishingAssistant.Utilities
 			if (job != null)
 			{
 				var jobFolder = job.JobDirectory;
-				var currentTxt = Path.Combine(jobFolder, "Current.txt");
+				var currentTxt = Path.Combine(jobFolder, "current.txt");
 				if (File.Exists(currentTxt))
 				{
 					action(jobFolder);
@@ -992,7 +992,7 @@ namespace PublishingAssistant.Utilities
 			EditCurrentTxt("EditCurrentTxt", job, 
 				jobDirectory =>
 				{
-					var currentTxt = Path.Combine(jobDirectory, "Current.txt");
+					var currentTxt = Path.Combine(jobDirectory, "current.txt");
 					AppSettings.EditTextFile(currentTxt);
 				});
 		}

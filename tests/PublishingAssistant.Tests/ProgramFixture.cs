@@ -60,8 +60,9 @@ namespace PublishingAssistant.Tests
 			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"));
 			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
 			ScrTextCollection.Initialize(projectsFolder, false);
-			// The program takes its projects folder from the collection once a run; the tests change it.
-			typeof(PathUtilities).GetField("paratextSettingsDirectoryWithSlash", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
+			// The program takes its projects folder (and its default files' folder there) once a run; the tests change it.
+			foreach (var folder in new[] { "paratextSettingsDirectoryWithSlash", "defaultFilesFolder" })
+				typeof(PathUtilities).GetField(folder, BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
 			FontCatalog.TestInit();
 			reported.Clear();
 			failures.Clear();

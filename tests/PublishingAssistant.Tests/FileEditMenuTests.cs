@@ -1,0 +1,232 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Text.RegularExpressions;
+using System.Threading;
+using System.Windows.Forms;
+using Ionic.Zip;
+using NUnit.Framework;
+using Paratext.Data;
+using PublishingAssistant.Extensions;
+using PublishingAssistant.PAForms;
+using PublishingAssistant.Utilities;
+
+using static PublishingAssistant.Tests.TestHelpers;
+
+namespace PublishingAssistant.Tests
+{
+	/// <summary>
+	/// The main form's File, Edit and Go To menu items on an open job document: job NT of the sample
+	/// project, its books Ruth and Jonah made into documents by Create Documents, open in the InDesign
+	/// stand-in.
+	/// </summary>
+	[TestFixture]
+	public class FileEditMenuTests : ProgramFixture
+	{
+		private string jobFolder;
+
+		[OneTimeSetUp]
+		public void CreateJobDocuments()
+		{
+			CreateJobWithDocuments();
+			jobFolder = PathUtilities.GetJobDirectory(Project, "NT");
+		}
+
+		[OneTimeTearDown]
+		public void RemoveJob() => RemoveProjectsFolder();
+
+		[TearDown]
+		public void TearDown() => ThrowIfFailed();
+
+		/// <summary>The job's document of that name comes to the front in InDesign.</summary>
+		private InDesign.Document Activate(string documentName) =>
+			PAGlobal.IDApp.ActiveDocument = (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(jobFolder, documentName));
+
+		/// <summary>The steps run with no document open in InDesign (the job's book stays open); then the documents open again.</summary>
+		private static void WithoutDocuments(Action steps)
+		{
+			var documents = new List<string>();
+			while (PAGlobal.IDApp.Documents.Count > 0)
+			{
+				documents.Insert(0, PAGlobal.IDApp.Documents[1].FullName);
+				PAGlobal.IDApp.Documents[1].Close(InDesign.idSaveOptions.idYes);
+			}
+			steps();
+			documents.ForEach(document => PAGlobal.IDApp.Open(document));
+		}
+
+		/// <summary>The main menu and its submenu open, as before a user chooses one of its items.</summary>
+		private void OpenMenu(string submenu)
+		{
+			Field<Button>(mainForm, "uiMenuButton").PerformClick();
+			Field<ToolStripMenuItem>(mainForm, submenu).ShowDropDown();
+			Field<ContextMenuStrip>(mainForm, "uiMenuStrip").Close();
+		}
+
+		[Test]
+		public void CopyJob()
+		{
+			// The copy may not take the open job's own name.
+			WhenShown<CopyJobForm>(form =>
+			{
+				Assert.That(Field<ComboBox>(form, "JobComboBox").Text, Is.EqualTo("NT"));
+				Field<TextBox>(form, "NewJobTextBox").Text = "NT";
+				Field<Button>(form, "CopyButton").PerformClick();
+			});
+			Expect("o", "The source and destination are the same");
+			Click(mainForm, "CopyJobToolStripMenuItem");
+			ThrowIfFailed();
+
+			WhenShown<CopyJobForm>(form => Field<Button>(form, "CopyButton").PerformClick());
+			Expect("oo", "Please close InDesign", "Copy Successful");
+			Click(mainForm, "CopyJobToolStripMenuItem");
+			var copy = PathUtilities.GetJobDirectory(Project, "NT_Copy1");
+			Assert.That(new[] { "08RUT.indd", "32JON.indd", "NT_Copy1.indb" }.Select(file => Path.Combine(copy, file)), Has.All.Exist);
+			Assert.That(new JobSpecs("NT_Copy1", Project).GetValue("ppJobName"), Is.EqualTo("NT_Copy1"));
+		}
+
+		[Test]
+		public void CreateJobArchive()
+		{
+			var archive = Path.Combine(projectsFolder, "NT.zip");
+			WhenShown<BackupJobForm>(form =>
+			{
+				var file = Field<TextBox>(form, "uiZipFileTextBox");
+				file.Text = Path.Combine(projectsFolder, "missing", "NT.zip");
+				form.AcceptButton.PerformClick();
+				file.Text = archive;
+				form.AcceptButton.PerformClick();
+			});
+			Expect("oo", "in a folder that exists", "The backup");
+			Click(mainForm, "createJobArchiveToolStripMenuItem");
+			using (var zip = ZipFile.Read(archive))
+				Assert.That(new[] { "08RUT.indd", "32JON.indd", "JobSpecs.ini" }, Has.All.Matches<string>(file => zip.EntryFileNames.Any(entry => entry.EndsWith(file))));
+		}
+
+		[Test]
+		public void EditChangesFiles()
+		{
+			// Without a document the job is not known, so no file is handed on.
+			WithoutDocuments(() => Click(mainForm, "EditChangestxtToolStripMenuItem"));
+
+			// Each changes file of the job, made from the default one, is handed to the Windows shell
+			// (which is not to be had here: the program tells that it found no application for it).
+			var items = new Dictionary<string, string>
+			{
+				["EditChangestxtToolStripMenuItem"] = "changes.txt",
+				["EditUndoChangestxtToolStripMenuItem"] = "undoChanges.txt",
+				["EditFinalChangestxtToolStripMenuItem"] = "finalChanges.txt",
+				["EditHeaderChangestxtToolStripMenuItem"] = "headerChanges.txt",
+				["EditCaptionChangestxtToolStripMenuItem"] = "captionChanges.txt",
+			};
+			Expect("ooooo", items.Values.Select(file => "open file: " + file).ToArray());
+			Click(mainForm, "EditAllChangesFilesToolStripMenuItem");
+			Assert.That(items.Values.Select(file => Path.Combine(jobFolder, file)), Has.All.Exist);
+			foreach (var item in items)
+			{
+				Expect("o", "open file: " + item.Value);
+				Click(mainForm, item.Key);
+			}
+		}
+
+		[Test]
+		public void ExportStylesToCurrentTxtAndEditIt()
+		{
+			// Before any export the job has no current.txt to edit.
+			OpenMenu("EditToolStripMenuItem");
+			Assert.That(Field<ToolStripMenuItem>(mainForm, "uiEditCurrentTxtToolStripMenuItem").Enabled, Is.False);
+
+			// A style changed in the layout is written as it differs from the job's stylesheet.
+			((InDesign.ParagraphStyle)Activate("32JON.indd").ParagraphStyles["s1"]).PointSize = 14;
+			Expect("o", "Finished exporting stylesheet");
+			Click(mainForm, "ExportStylesToCurrentStylesheetToolStripMenuItem");
+			var current = Path.Combine(jobFolder, "current.txt");
+			Assert.That(File.ReadAllText(current), Does.Contain("[DefineParaStyle:s1]\r\n\tcSize:\tcurrent=14\t"));
+			Assert.That(Path.Combine(jobFolder, "ObjectStylesMasterDoc.indd"), Does.Exist);
+
+			// Current.txt, its children (current*.txt) and both are handed to the text editor of the
+			// program's options: here a script that notes the files it is given.
+			var child = Path.Combine(jobFolder, "current_intro.txt");
+			File.WriteAllText(child, "");
+			var editor = Path.Combine(projectsFolder, "editor");
+			File.WriteAllText(editor, "#!/bin/sh\necho \"$1\" >> \"$0.log\"\n");
+			Process.Start("chmod", "+x " + editor).WaitForExit();
+			PAGlobal.AppSettings.TextEditorPath = editor;
+			OpenMenu("EditToolStripMenuItem");
+			foreach (var item in new[] { "uiEditCurrentTxtToolStripMenuItem", "uiEditCurrentTxtChildrenToolStripMenuItem", "uiEditCurrentTxtAndChildrenToolStripMenuItem" })
+				Click(mainForm, item);
+			for (int wait = 0; wait < 50 && (!File.Exists(editor + ".log") || File.ReadAllLines(editor + ".log").Length < 4); wait++)
+				Thread.Sleep(100);
+			Assert.That(File.ReadAllLines(editor + ".log"), Is.EquivalentTo(new[] { current, child, current, child }));
+		}
+
+		[Test]
+		public void ExportToUSFMWritesTheBooksToAProject()
+		{
+			WithoutDocuments(() =>
+			{
+				Expect("o", "You must have a document open in order to export");
+				Click(mainForm, "ExportToUSFMToolStripMenuItem");
+			});
+
+			// The books go into a new project of the given short and full name. The job's documents
+			// have no \toc1 (their creation takes the table of contents' texts from elsewhere), so none
+			// is written back.
+			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
+			Expect("o", "have been exported to the \"SMP2\" project");
+			Click(mainForm, "ExportToUSFMToolStripMenuItem");
+			foreach (var book in new[] { "08RUTSMP.SFM", "32JONSMP.SFM" })
+			{
+				var original = Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "");
+				Assert.That(File.ReadAllText(Path.Combine(ScrTextCollection.Find("SMP2").Directory, book)).TrimEnd(), Is.EqualTo(original.TrimEnd()), book);
+			}
+		}
+
+		[Test]
+		public void GoToChapterVerse()
+		{
+			// From Jonah's second page, chapter 1 verse 3 brings its first page, where the verse is.
+			var document = Activate("32JON.indd");
+			IDUtilities.MySetActivePage(document.Pages[2]);
+			WhenShown<ChapterVerseForm>(form =>
+			{
+				form.TextBoxChapter.Text = "1";
+				form.TextBoxVerse.Text = "3";
+				Field<Button>(form, "ButtonGoTo").PerformClick();
+			});
+			Click(mainForm, "ChapterVerseToolStripMenuItem");
+			Assert.That(PAGlobal.IDApp.IDActiveLayoutWindow().ActivePage.Name, Is.EqualTo("1"));
+			ThrowIfFailed();
+
+			// A chapter the book does not have is not found.
+			WhenShown<ChapterVerseForm>(form =>
+			{
+				form.TextBoxChapter.Text = "9";
+				form.TextBoxVerse.Text = "1";
+				Field<Button>(form, "ButtonGoTo").PerformClick();
+			});
+			Expect("o", "reference was not found");
+			Click(mainForm, "ChapterVerseToolStripMenuItem");
+		}
+
+		[Test]
+		public void SaveNoteFrameEdits()
+		{
+			WithoutDocuments(() =>
+			{
+				Expect("o", "You must have an InDesign document open in order to save the note edits");
+				Click(mainForm, "SaveNoteFrameEditsSelectedPageToolStripMenuItem");
+			});
+
+			// Ruth's notes are not placed in its note frames yet, so its notes stay as they were made.
+			Activate("08RUT.indd");
+			var notes = Path.Combine(jobFolder, "Import", "08RUT_notes.txt");
+			var made = File.ReadAllText(notes);
+			Click(mainForm, "SaveNoteFrameEditsSelectedPageToolStripMenuItem");
+			Click(mainForm, "SaveNoteFrameEditsAllPagesToolStripMenuItem");
+			Assert.That(File.ReadAllText(notes), Is.EqualTo(made));
+		}
+	}
+}

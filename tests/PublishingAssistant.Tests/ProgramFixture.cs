@@ -60,6 +60,7 @@ namespace PublishingAssistant.Tests
 			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"));
 			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
 			ScrTextCollection.Initialize(projectsFolder, false);
+			PAGlobal.SettingsDirectory = projectsFolder;
 			// The program takes its projects folder (and its default files' folder there) once a run; the tests change it.
 			foreach (var folder in new[] { "paratextSettingsDirectoryWithSlash", "defaultFilesFolder" })
 				typeof(PathUtilities).GetField(folder, BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);

@@ -170,6 +170,9 @@ namespace PublishingAssistant
 				var values = new System.Collections.Specialized.NameValueCollection();
 				foreach (var value in p.Value)
 					values[value.Key] = value.Value;
+				// The tagged text is in this job's folder (a job of its own folder, as since PA 3).
+				values["ppJobFolder"] = JobDirectory;
+				values["ppPA3Job"] = "True";
 				return values;
 			});
 			new CreateUSFMFromInDesign().CreateUSFM(preferences, scrText);
@@ -189,7 +192,7 @@ namespace PublishingAssistant
 			templateName = templateName ?? "";
 			string path = null;
 			if (templateName == "Current")
-				path = System.IO.Path.Combine(JobDirectory, "Current.txt");
+				path = System.IO.Path.Combine(JobDirectory, "current.txt");
 			else if (templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase))
 				path = System.IO.Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "tb_" + templateName.Substring(0, templateName.Length - 3) + ".isty");
 			else if (templateName.EndsWith(".isty", StringComparison.OrdinalIgnoreCase))

@@ -1066,9 +1066,10 @@ namespace PublishingAssistant
 			foreach (var fName in fileNames)
 			{
 				// The file is in a job's Import folder (its project and job taken apart at the system's
-				// separator) and its name holds an underscore; otherwise the Substring call throws.
+				// separator; the VB program's jobs stand in the project's InDesign folder) and its name
+				// holds an underscore; otherwise the Substring call throws.
 				PALog.Progress("CreateUSFM", "fName", fName);
-				var pieces = new PathPieces(fName);
+				var pieces = new PathPieces(fName, true);
 				var b = pieces.Name.IndexOf("_", StringComparison.Ordinal);
 				// The five characters after the first underscore of the name are recorded as the
 				// short book name, so file names are expected to keep that layout.

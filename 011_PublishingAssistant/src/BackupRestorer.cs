@@ -186,7 +186,8 @@ namespace PublishingAssistant
             Unzip zipFile = new();
             zipFile.Load(zipFileName);
 
-            var ourSettingsFilePathRx = new Regex(DEFAULT_PARATEXT_PROJECTS_DIRECTORY + @"[\\\/]([^\\\/]+)[\\\/]PA7[\\\/]([^\\\/]+)[\\\/]" + "JobSpecs.ini".Replace(".", "\\."));
+            // The job's folder is in the project's PA7 folder, or its InDesign folder (an earlier version's job: the VB program's)
+            var ourSettingsFilePathRx = new Regex(DEFAULT_PARATEXT_PROJECTS_DIRECTORY + @"[\\\/]([^\\\/]+)[\\\/](?:PA7|InDesign)[\\\/]([^\\\/]+)[\\\/]" + "JobSpecs.ini".Replace(".", "\\."));
             foreach (ZipMember zipEntry in zipFile.ListAll())
             {
                 var settingsMatch = ourSettingsFilePathRx.Match(zipEntry.FileName);
@@ -994,7 +995,7 @@ namespace PublishingAssistant
                             {
                                 idDocuments.Add(CalculateNewParatextPath(zipEntry.FileName));
                             }
-                            else if (zipEntry.FileName.EndsWith("JobSpecs.ini", StringComparison.OrdinalIgnoreCase) && ContainsSubDirectory(zipEntry, "PA7"))
+                            else if (zipEntry.FileName.EndsWith("JobSpecs.ini", StringComparison.OrdinalIgnoreCase) && (ContainsSubDirectory(zipEntry, "PA7") || ContainsSubDirectory(zipEntry, "InDesign")))
                             {
                                 zipFile.Extract(zipEntry);
                                 var configContent = Encoding.UTF8.GetString(zipEntry.Data);

@@ -157,9 +157,9 @@ Public Class ClsExportToPtw
 			If PtxUtils.PADeveloper.IsDeveloper AndAlso Not IO.File.Exists(fileName) Then Continue For
 
 			PAGlobal.IDApp.Open(fileName, True, idOpenOptions.idDefaultValue)
-			Dim iniName As String = IO.Path.Combine(job.ImportPath, job.ScrText.Name & "_" & IO.Path.GetFileNameWithoutExtension(fileName) & ".ini")
-			' Each document needs "<project>_<docname>.ini" in the import path. Without it the doc
-			' is skipped and listed in the errors.
+			Dim iniName As String = IO.Path.Combine(job.ImportPath, IO.Path.GetFileNameWithoutExtension(fileName) & ".ini")
+			' Each document needs "<docname>.ini" (the job's documents' settings) in the import path.
+			' Without it the doc is skipped and listed in the errors.
 			If Not IO.File.Exists(iniName) Then
 				errors &= String.Format(Localizer.Str("Ini file not found: {0}.", "", "", ""), iniName) & vbCrLf
 				Continue For
@@ -247,7 +247,7 @@ Public Class ClsExportToPtw
 	Protected Shared Sub CreatePtwProjectFromUsfmFiles(job As Job, scrText As ScrText)
 
 		'import into PT
-		Dim exportPath As String = If(job.JobCreationPaVersion >= 2, job.JobPath & "\export", job.ScrText.Directory & "\InDesign\export")
+		Dim exportPath As String = If(job.JobCreationPaVersion >= 2, IO.Path.Combine(job.JobPath, "Export"), IO.Path.Combine(job.ScrText.Directory, "InDesign", "Export"))
 		Dim baseImporter As New ImportSfmText(scrText)
 
 		If Not IO.Directory.Exists(scrText.Directory) Then PathUtilities.CreateFolder(scrText.Directory)

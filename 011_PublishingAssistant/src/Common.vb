@@ -2055,8 +2055,11 @@ Public Module Common
             Throw New InvalidPADataException(msg, locMsg)
         End If
         ' The search text is chapter and verse joined and terminated by "|". Example: chapter 3
-        ' verse 16 gives "3|16|". Only the first hit is used, and no hit produces no message.
-        Dim foundCR As List(Of Object) = IDUtilities.MyInDesignSearch(bodyFrame.ParentStory, m_Refs(0) & "|" & m_Refs(1) & "|", "hiddenChapter", "", m_Doc.IdDoc, True, False, False)
+        ' verse 16 gives "3|16|". Only the first hit is used, and no hit produces no message. The
+        ' chapters and verses are marked in the body story as the program's text metadata
+        ' (HiddenChapter entries), where the hit is the place of its entry.
+        Dim foundCR As List(Of Object) = bodyFrame.ParentStory.ExtractTextMetadata("HiddenChapter", New BreakingChanges(m_Doc.DocPrefs)) _
+            .Where(Function(tm) tm.Data.Contains(m_Refs(0) & "|" & m_Refs(1) & "|")).Select(Function(tm) CObj(tm.StartOffset)).ToList()
 
         If foundCR.Count > 0 Then
             Dim o As Object = foundCR.First

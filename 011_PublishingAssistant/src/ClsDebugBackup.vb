@@ -911,13 +911,12 @@ Namespace PublishingAssistant
 
             AddFontsInDocument(idDoc)
             AddFigsInDocument(idDoc)
-            ' Takes the file name and drops the last five characters, the ".indd" extension. For
-            ' example, "...\Job1\GEN.indd" gives "GEN", and the imports picked up are then
-            ' "<ImportPath>\<project>_GEN*.txt".
-            sFileName = Mid(idDoc.FullName, InStrRev(idDoc.FullName, "\") + 1)
-            sFileName = Left(sFileName, Len(sFileName) - 5)
-            AddFiles(job.ImportPath & "\" & m_Scr.Name & "_" & sFileName & "*.txt")
-            AddFiles(job.ImportPath & "\" & m_Scr.Name & "_" & sFileName & ".ini")
+            ' The file name without its ".indd" extension. For example, "...\Job1\GEN.indd" gives
+            ' "GEN", and the imports picked up are then "<ImportPath>\GEN*.txt" and "GEN.ini" (as the
+            ' job's documents name them).
+            sFileName = Path.GetFileNameWithoutExtension(idDoc.FullName)
+            AddFiles(Path.Combine(job.ImportPath, sFileName & "*.txt"))
+            AddFiles(Path.Combine(job.ImportPath, sFileName & ".ini"))
             If sFileName.Contains("ZZCVR") Then ' extra information about anything at the front and back of the bibles.
                 AddFiles(job.ImportPath & "\" & m_Scr.Name & "_A2OTH*.txt")
                 AddFiles(job.ImportPath & "\" & m_Scr.Name & "_A2OTH*.ini")
@@ -1225,7 +1224,7 @@ Namespace PublishingAssistant
             ' with SettingsFolder "D:\PT", the file "D:\PT\ABC\x.sfm" is stored as "My Paratext 8
             ' Projects\ABC\x.sfm".
             If fullname.StartsWith(PAGlobal.SettingsFolder, StringComparison.CurrentCultureIgnoreCase) Then
-                Return fullname.Replace(StringUtilities.EnsureEndsWith(PAGlobal.SettingsFolder, "\"), defaultParatextProjectsFolder & "\", True)
+                Return fullname.Replace(StringUtilities.EnsureEndsWith(PAGlobal.SettingsFolder, Path.DirectorySeparatorChar), defaultParatextProjectsFolder & Path.DirectorySeparatorChar, True)
             Else
                 Return fullname
             End If

@@ -67,7 +67,7 @@ Public Class FrmRevertPA5Docs
                 ' LastIndexOf returns -1 and Substring throws.
                 filenameKey = filenameKey.Substring(0,filenameKey.LastIndexOf("."c))
                 ' The ini path is ImportPath joined with "<ScrText.Name>_MAT.ini".
-                filenameKey = Path.Combine(_job.ImportPath,$"{_job.ScrText.Name}_{filenameKey}.ini")
+                filenameKey = Path.Combine(_job.ImportPath, $"{filenameKey}.ini")
                 ' Only documents with both a document backup and an ini backup are candidates,
                 ' because reverting replaces both files from their .bak copies.
                 If File.Exists(fileName) AndAlso File.Exists(fileName & ".bak") AndAlso File.Exists(filenameKey & ".bak") Then

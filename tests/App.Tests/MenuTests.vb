@@ -1,4 +1,5 @@
 Imports System.Collections.Generic
+Imports System.Data
 Imports System.IO
 Imports System.Reflection
 Imports Paratext.Data
@@ -62,9 +63,11 @@ Public Class MenuTests
             otherZip.AddEntry("notes.txt", "")
             otherZip.Save(other)
         End Using
+        ' The file dialog opens in the folder of the last restore.
+        PAGlobal.AppSettings.SaveSetting("General", "lastRestoreFolder", Path.GetDirectoryName(zip))
         UI.MoreDialogResults("oy", New List(Of String) From {"A job specs file could not be found", "previous to Publishing Assistant 7"})
-        ChooseFile(Sub() ClickMenu("RestoreJobSafeToolStripMenuItem"), other)
-        ChooseFile(Sub() ClickMenu("RestoreJobSafeToolStripMenuItem"), zip)
+        ChooseFile(Sub() ClickMenu("RestoreJobSafeToolStripMenuItem"), Path.GetFileName(other))
+        ChooseFile(Sub() ClickMenu("RestoreJobSafeToolStripMenuItem"), Path.GetFileName(zip))
         Assert.That({"JobSpecs.ini", "NT.indb", "08RUT.indd", Path.Combine("Import", "08RUT.txt")}.Where(Function(name) Not File.Exists(JobFile(name))), [Is].Empty)
         Assert.That(InDesignApp().ActiveBook.FullName, [Is].EqualTo(JobFile("NT.indb")))
 
@@ -133,14 +136,82 @@ Public Class MenuTests
         Assert.That(Common.G_ActiveClsDoc.Fullname, [Is].EqualTo(JobFile("08RUT.indd")))
     End Sub
 
-    ''' <summary>The user chooses the file in the file dialog that the action opens (in the folder of the last restore, which is the file's).</summary>
-    Private Sub ChooseFile(open As Action, file As String)
-        PAGlobal.AppSettings.SaveSetting("General", "lastRestoreFolder", Path.GetDirectoryName(file))
+    <Test>
+    Public Sub AProblemIsReportedWithTheDocumentsChosen()
+        CreateJobWithDocuments()
+        ' The service is not reachable here, so the report goes to the user's desktop to be sent by hand.
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.Combine(projectsFolder, "Desktop"))
+        ' Documents: Jonah (the program's test mode takes it as the answer), not all the pictures;
+        ' files: the job's specifications, chosen in the job's folder.
+        UI.InputBoxResponse = JobFile("32JON.indd")
+        UI.MoreDialogResults("n", New List(Of String) From {"backup pictures"})
+        OnForm(Of FrmReportProblem)(Sub() ClickMenu("ReportAProblemToolStripMenuItem"),
+            Sub(form)
+                Find(Of TextBox)(form, "txtEmail").Text = "user@example.org"
+                Assert.That(MessageOf(Sub() Find(Of Button)(form, "cmdSend").PerformClick()), Does.Contain("Please enter a description"))
+                Find(Of Button)(form, "ButtonDocuments").PerformClick()
+                OnForm(Of FrmFileListExplorer)(Sub() Find(Of Button)(form, "ButtonFiles").PerformClick(),
+                    Sub(files)
+                        ChooseFile(Sub() Find(Of Button)(files, "ButtonAddFiles").PerformClick(), "JobSpecs.ini")
+                        Find(Of Button)(files, "OK_Button").PerformClick()
+                    End Sub)
+                Find(Of TextBox)(form, "txtDescription").Text = "The verses are too small."
+                Assert.That(MessageOf(Sub() Find(Of Button)(form, "cmdSend").PerformClick()), Does.Contain("on your Desktop"))
+            End Sub)
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Nothing)
+        Assert.That(Path.Combine(projectsFolder, "Desktop", "PA6.1 Problem Report-0.p8pr"), Does.Exist)
+        Using zip = Ionic.Zip.ZipFile.Read(Path.Combine(projectsFolder, "SMP", "InDesign", "NT_Debug_Backup1.zip"))
+            Assert.That(zip.EntryFileNames, [Is].SupersetOf({"JobSpecs.ini", "32JON.indd", "Import/32JON.txt", "Import/32JON.ini"}.Select(Function(name) "My Paratext 8 Projects/SMP/InDesign/NT/" & name)))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub AdvancedItemsChangeTheDocuments()
+        CreateJobWithDocuments()
+        ' Reset Illustration Tags: a picture's frame the user marked as checked ("ok") is unmarked.
+        Dim jonah = InDesignApp().Documents("32JON.indd")
+        InDesignApp().ActiveDocument = jonah
+        Dim picture = CType(jonah.Pages(1), InDesign.Page).Rectangles.Add()
+        picture.Label = "ok"
+        ClickMenu("ResetIllustrationTagsToolStripMenuItem")
+        Assert.That(picture.Label, [Is].Empty)
+
+        ' Edit Document Metadata, once its warning is accepted: Jonah's data version made a 5.x
+        ' document's (Jonah chosen: the program's test mode takes it as the answer).
+        MessageOf(Sub() ClickMenu("EditDocumentMetadataToolStripMenuItem"))
+        UI.InputBoxResponse = jonah.FullName
+        UI.MoreDialogResults("n", New List(Of String) From {"backup pictures"})
+        OnForm(Of FrmEditDocMetadata)(Sub() MessageOf(Sub() ClickMenu("EditDocumentMetadataToolStripMenuItem"), DialogResult.OK),
+            Sub(form)
+                Find(Of ComboBox)(form, "propertyComboBox").SelectedItem = "mtPADataVersion"
+                Find(Of Button)(form, "selectDocumentsButton").PerformClick()
+                CType(form.Controls.Find("MainTableLayoutPanel", True)(0).Controls.OfType(Of DataGridView)().Single().DataSource, DataTable).Rows(0)(3) = "5.1.0.0"
+                Find(Of Button)(form, "saveButton").PerformClick()
+            End Sub)
+        Assert.That(DocumentMetadata.Metadata(InDesignApp().Documents("32JON.indd"))(MtData.mtPADataVersion), [Is].EqualTo("5.1.0.0"))
+
+        ' Revert to pre-PA 5.0: Jonah (a 5.x document) and its settings are replaced by the copies
+        ' kept when they were upgraded, from Ruth (the feature needs a document open).
+        WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("RevertJobToPrePA5StateToolStripMenuItem")), Does.Contain("You must have a document open")))
+        File.Copy(JobFile("32JON.indd"), JobFile("32JON.indd.bak"))
+        File.Copy(JobFile(Path.Combine("Import", "32JON.ini")), JobFile(Path.Combine("Import", "32JON.ini.bak")))
+        InDesignApp().ActiveDocument = InDesignApp().Documents("08RUT.indd")
+        OnForm(Of FrmRevertPA5Docs)(Sub() MessageOf(Sub() ClickMenu("RevertJobToPrePA5StateToolStripMenuItem")),
+            Sub(form)
+                Find(Of Button)(form, "ButtonSelectAll").PerformClick()
+                Assert.That(MessageOf(Sub() Find(Of Button)(form, "ButtonOK").PerformClick()), Does.Contain("Finished reverting 1 documents"))
+            End Sub)
+        Assert.That({"32JON.indd.PA5sav", Path.Combine("Import", "32JON.ini.PA5sav")}.Select(AddressOf JobFile), Has.All.Exist)
+        Assert.That(JobFile("32JON.indd.bak"), Does.Not.Exist)
+    End Sub
+
+    ''' <summary>The user chooses the file of that name, in the folder where the file dialog that the action opens starts.</summary>
+    Private Sub ChooseFile(open As Action, name As String)
         OnForm(Of Form)(open,
             Sub(dialog)
                 Dim fileDialog = dialog.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)
-                Dim part = Function(name As String) GetType(FileDialog).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fileDialog)
-                CType(part("fileNameComboBox"), ComboBox).Text = Path.GetFileName(file)
+                Dim part = Function(field As String) GetType(FileDialog).GetField(field, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fileDialog)
+                CType(part("fileNameComboBox"), ComboBox).Text = name
                 CType(part("openSaveButton"), Button).PerformClick()
             End Sub, Function(form) form.GetType().Name = "DialogForm")
     End Sub
@@ -156,11 +227,14 @@ Public Class MenuTests
         documents.ForEach(Sub(document) InDesignApp().Open(document))
     End Sub
 
-    ''' <summary>The text of the message box (the program's MsgBox) that the action shows, which the user then closes.</summary>
-    Private Function MessageOf(open As Action) As String
+    ''' <summary>The text of the message box (the program's MsgBox) that the action shows, which the user answers (or closes).</summary>
+    Private Function MessageOf(open As Action, Optional answer As DialogResult = DialogResult.None) As String
         Dim text As String = Nothing
-        OnForm(Of Form)(open, Sub(box) text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)),
-                        Function(form) form.GetType().Name = "MessageBoxForm")
+        OnForm(Of Form)(open,
+            Sub(box)
+                text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                box.DialogResult = answer
+            End Sub, Function(form) form.GetType().Name = "MessageBoxForm")
         Return text
     End Function
 End Class

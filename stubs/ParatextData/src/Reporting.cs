@@ -244,6 +244,8 @@ namespace Paratext.Data.Feedback
 			string version)
 		{
 			string desktop = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory);
+			// A system without a desktop folder (a plain Linux one) gets it, as the user's desktop is where the file goes
+			Directory.CreateDirectory(desktop);
 			string reportPath;
 			int count = 0;
 			do

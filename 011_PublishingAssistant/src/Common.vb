@@ -1137,6 +1137,15 @@ Public Module Common
         Return job
     End Function
 
+    ''' <summary>
+    ''' The VB job as the program's own classes read it: its specifications converted from the VB
+    ''' job's, as its documents' creation reads them (the program reads e.g. the job type, which a VB
+    ''' JobSpecs.ini does not name).
+    ''' </summary>
+    Public Function ProgramJob(job As Job) As Job
+        Return New Job(job.JobName, job.JobDirectory, job.ScrText, job.JobBook) With {.JobSpecs = MigrationUtilities.ConvertedJobSpecs(job)}
+    End Function
+
     Public Function ValidateIDVersion(docPrefs As ClsDocPreferences, adjustmentProps As AdjustmentProperties) As Boolean
         Dim result As Boolean
         ' An empty required version means the document has no version requirement.

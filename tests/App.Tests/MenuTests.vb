@@ -137,6 +137,89 @@ Public Class MenuTests
     End Sub
 
     <Test>
+    Public Sub APictureIsReportedAndAdjusted()
+        CreateJobWithDocuments()
+        WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("CreateFigureReportToolStripMenuItem")), Does.Contain("You must have a document open")))
+        ' A picture the user placed on Jonah's first page (it is no figure of the project's text).
+        Dim jonah = InDesignApp().Documents("32JON.indd")
+        Dim picture = CType(jonah.Pages(1), InDesign.Page).Rectangles.Add()
+        picture.GeometricBounds = {20.0, 20.0, 60.0, 80.0}
+        File.WriteAllBytes(JobFile("fish.jpg"), {0})
+        picture.Place(JobFile("fish.jpg"))
+        InDesignApp().ActiveDocument = jonah
+        ClickMenu("CreateFigureReportToolStripMenuItem")
+        Assert.That(File.ReadAllLines(JobFile("FigureReport1.csv"))(1), [Is].EqualTo("""32JON.indd"","""",""fish.jpg"","""","""",""Not in Paratext"","""","""",""1"",""10"""))
+
+        ' Selected and halved (half its width and height); then a size that is no percentage is refused.
+        picture = CType(InDesignApp().Documents("32JON.indd").Pages(1), InDesign.Page).Rectangles.Cast(Of InDesign.Rectangle)().Single()
+        picture.Select()
+        ClickMenu("AdjustPicturesToolStripMenuItem")
+        Dim adjust = Common.G_FrmFigGrp
+        Dim waited = 0
+        Do Until Find(Of Button)(adjust, "ButtonAdjustPic").Enabled OrElse waited > 100
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+            waited += 1
+        Loop
+        Find(Of CheckBox)(adjust, "CheckBoxImageSize").Checked = True
+        Find(Of RadioButton)(adjust, "RadioButtonPercentage").Checked = True
+        UI.MoreDialogResults("o", New List(Of String) From {"""half"" is not a valid percentage"})
+        For Each size In {"50", "half"}
+            Find(Of ComboBox)(adjust, "ComboBoxWidth").Text = size
+            Find(Of ComboBox)(adjust, "ComboBoxHeight").Text = size
+            Find(Of Button)(adjust, "ButtonAdjustPic").PerformClick()
+        Next
+        adjust.Close()
+        Assert.That(UI.ExpectedMessages, [Is].Empty)
+        Assert.That(picture.GeometricBounds, [Is].EqualTo({20.0, 20.0, 40.0, 50.0}))
+    End Sub
+
+    <Test>
+    Public Sub APrintOnDemandBundleIsPrepared()
+        CreateJobWithDocuments()
+        ' Without its PDFs and cover image it is refused; with them the job's documents, the files
+        ' and a backup of the job are gathered in the job's folder.
+        Dim files = {"inside.pdf", "cover.pdf", "cover.jpg"}.Select(AddressOf JobFile).ToArray()
+        UI.MoreDialogResults("oo", New List(Of String) From {"Please choose the inside and cover PDF files and the cover image", "The print-on-demand submission is prepared"})
+        OnForm(Of PAForms.SubmitPODJobForm)(Sub() ClickMenu("PrepareAndSubmitPODBundleToolStripMenuItem"),
+            Sub(form)
+                form.AcceptButton.PerformClick()
+                Dim boxes = form.Controls(0).Controls.Cast(Of Control)().SelectMany(Function(c) If(TypeOf c Is TextBox, {c}, c.Controls.Cast(Of Control)())).OfType(Of TextBox)().ToList()
+                For i = 0 To 2
+                    File.WriteAllText(files(i), files(i))
+                    boxes(i + 1).Text = files(i)
+                Next
+                form.AcceptButton.PerformClick()
+            End Sub)
+        Assert.That(UI.ExpectedMessages, [Is].Empty)
+        Assert.That(Directory.GetFiles(JobFile("POD_NT")).Select(AddressOf Path.GetFileName),
+                    [Is].SupersetOf({"08RUT.indd", "32JON.indd", "57PHM.indd", "inside.pdf", "cover.pdf", "cover.jpg", "NT_Backup.zip", "PODSpecs.xml"}))
+    End Sub
+
+    <Test>
+    Public Sub JobSettingsAreSavedAndReadBackAndTheLibraryManagerIsForCustomLayouts()
+        CreateJobWithDocuments()
+        ' The adjustment limits must cover the specifications' spacing (word 90-125 %, letter -5-5 %,
+        ' glyph 97-103 %): a maximum word spacing of 120 % is refused, 130 % is saved.
+        OnForm(Of Form)(Sub() ClickMenu("JobSettingsandAdjustmentOverridesToolStripMenuItem"),
+            Sub(settings)
+                Find(Of TextBox)(settings, "txtMinIC").Text = "-5"
+                Find(Of TextBox)(settings, "txtMaxIC").Text = "5"
+                Find(Of TextBox)(settings, "txtMinGS").Text = "97"
+                Find(Of TextBox)(settings, "txtMaxGS").Text = "103"
+                Find(Of TextBox)(settings, "txtMaxIW").Text = "120"
+                Assert.That(MessageOf(Sub() Find(Of Button)(settings, "cmdOK").PerformClick()), Does.Contain("cannot be less than the maximum word spacing"))
+                Find(Of TextBox)(settings, "txtMaxIW").Text = "130"
+                Find(Of Button)(settings, "cmdOK").PerformClick()
+            End Sub, Function(form) form.Name = "FrmJobSettings")
+        OnForm(Of Form)(Sub() ClickMenu("JobSettingsandAdjustmentOverridesToolStripMenuItem"),
+            Sub(settings) Assert.That(Find(Of TextBox)(settings, "txtMaxIW").Text, [Is].EqualTo("130 %")), Function(form) form.Name = "FrmJobSettings")
+
+        ' Job NT is no custom layout (study Bible) job.
+        Assert.That(MessageOf(Sub() ClickMenu("LibraryManagerToolStripMenuItem")), Does.Contain("Function available for Custom Layout jobs only"))
+    End Sub
+
+    <Test>
     Public Sub AProblemIsReportedWithTheDocumentsChosen()
         CreateJobWithDocuments()
         ' The service is not reachable here, so the report goes to the user's desktop to be sent by hand.

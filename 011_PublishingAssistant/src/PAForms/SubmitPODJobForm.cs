@@ -47,6 +47,12 @@ namespace PublishingAssistant.PAForms
 		{
 			if (!ActiveCacheUtilities.ValidateAndGetActiveDocumentLocation(out PADocument doc, out PABook book, out Job job))
 				return null;
+			return Prepare(job, book, doc);
+		}
+
+		/// <summary>The form on the job of the given document (the VB program hands in its own active document's).</summary>
+		public static object Prepare(Job job, PABook book, PADocument doc)
+		{
 			using (var form = new SubmitPODJobForm(job, book, doc))
 			{
 				UI.SubmitPODJobFormHook = form;
@@ -85,7 +91,8 @@ namespace PublishingAssistant.PAForms
 				return Refuse("Please choose the inside and cover PDF files and the cover image.",
 					Localizer.Str("Please choose the inside and cover PDF files and the cover image."));
 
-			var submission = new Submission(PathUtilities.GetSubmissionDirectory(job.ScrText, job.JobName, name), job);
+			// In the job's folder (a VB job's is its project's InDesign folder's)
+			var submission = new Submission(Path.Combine(job.JobDirectory, PathUtilities.POD_SUBMISSION_DIRECTORY_PREFIX + name), job);
 			var order = 0;
 			foreach (var document in book.IdBook.BookContents.IDToList<InDesign.BookContent>().Select(content => content.FullName))
 			{

@@ -125,6 +125,11 @@ namespace PublishingAssistant
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");
+				// The book's names and running header (its \h) go with its document, where the headers read them
+				var names = BookNames.Get(ScrText);
+				vrs["ppDefaultHeader"] = System.Text.RegularExpressions.Regex.Match(vrs["ppScrBaseText"], @"\\h ([^\r\n\\]+)").Groups[1].Value.Trim();
+				vrs["ppBookNameInfos"] = new DocBookNameInfo(vrs["Books"]) { Abbreviation = names.GetAbbreviation(bookNum), ShortName = names.GetShortName(bookNum),
+					LongName = names.GetLongName(bookNum), DefaultHeader = vrs["ppDefaultHeader"] }.PackForBookMetaData();
 				var taggedText = new CreateInDesignTaggedText(ScrText, ScrText.ScrStylesheet(bookNum), vrs);
 				var (createdBooks, textVariables) = taggedText.GenerateDocumentImportFiles();
 				if (justCreateTaggedText || PAGlobal.JustCreateTaggedTextFiles || string.IsNullOrEmpty(createdBooks))

@@ -230,7 +230,7 @@ namespace PublishingAssistant
 				}
 				return false;
 			}
-			return firstLine.ParentTextFrames.Count > 0 &&
+			return firstLine.IDParentTextFrames().Count > 0 &&
 			       IDUtilities.MyParentTextFrame(firstLine) != null &&
 			       IDUtilities.MyParentTextFrame(firstLine).TextFrameIndex == idCol.TextFrameIndex;
 		}

@@ -1,4 +1,5 @@
 // Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
+using System;
 using System.Collections.Generic;
 using System.Linq;
 
@@ -7,7 +8,7 @@ namespace InDesign
 	/// <summary>
 	/// The host's text settings before anything is set: what text, paragraph styles and text
 	/// defaults read when neither they nor their styles set a value. Text without a style has the
-	/// document's basic paragraph style and no character style ([None]).
+	/// document's basic paragraph style and no character style nor drop cap style ([None]).
 	/// </summary>
 	internal static class HostDefaults
 	{
@@ -55,7 +56,7 @@ namespace InDesign
 			value = null;
 			if (name == nameof(Paragraph.AppliedParagraphStyle))
 				value = document?.ParagraphStyles.Items.FirstOrDefault(s => s.Name == "[Basic Paragraph]");
-			else if (name == nameof(Paragraph.AppliedCharacterStyle))
+			else if (name == nameof(Paragraph.AppliedCharacterStyle) || name == nameof(Paragraph.DropCapStyle))
 				value = document?.CharacterStyles.Items.FirstOrDefault(s => s.Name == "[None]");
 			else
 				return TryGet(name, out value);
@@ -80,12 +81,23 @@ namespace InDesign
 {
 	public partial class TextFramePreference
 	{
-		/// <summary>A frame has one column (12 pt gutters), no inset and no auto-sizing until set.</summary>
+		/// <summary>
+		/// A frame has one column (12 pt gutters), no inset and no auto-sizing until set; its columns'
+		/// fixed width is what its width inside the insets and gutters leaves each.
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
 			value = name == nameof(TextColumnCount) ? 1 : name == nameof(TextColumnGutter) ? 12.0 : name == nameof(InsetSpacing) ? 0.0
-				: name == nameof(AutoSizingType) ? (object)idAutoSizingTypeEnum.idOff : null;
+				: name == nameof(AutoSizingType) ? (object)idAutoSizingTypeEnum.idOff
+				: name == nameof(TextColumnFixedWidth) && Owner is TextFrame frame ? (object)ColumnWidth(frame) : null;
 			return value != null;
+		}
+
+		internal double ColumnWidth(TextFrame frame)
+		{
+			var inset = Composition.Insets(Get<object>(nameof(InsetSpacing)));
+			int columns = Math.Max(1, TextColumnCount);
+			return (frame.Bounds[3] - frame.Bounds[1] - inset[1] - inset[3] - (columns - 1) * TextColumnGutter) / columns;
 		}
 
 		/// <summary>The four insets are kept as numbers, whether they were given as numbers or as text.</summary>
@@ -120,6 +132,17 @@ namespace InDesign
 		{
 			value = name == nameof(ColumnCount) ? 1 : name == nameof(ColumnGutter) ? 12.0
 				: name == nameof(Top) || name == nameof(Bottom) || name == nameof(Left) || name == nameof(Right) ? (object)36.0 : null;
+			return value != null;
+		}
+	}
+
+	public partial class TextWrapPreference
+	{
+		/// <summary>An item wraps no text, with no offsets (top, left, bottom, right), until set.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = name == nameof(TextWrapMode) ? idTextWrapModes.idNone
+				: name == nameof(TextWrapOffset) ? (object)new object[] { 0.0, 0.0, 0.0, 0.0 } : null;
 			return value != null;
 		}
 	}

@@ -14,7 +14,8 @@ namespace InDesign
 		private static int untitled;
 		private readonly string untitledName = "Untitled-" + ++untitled;
 
-		public string FullName => Get<string>();
+		/// <summary>The document's file; a closed document's reference is cut off from it, as the host's is (disconnected).</summary>
+		public string FullName => Deleted ? throw new System.Runtime.InteropServices.COMException("The document is closed.", unchecked((int)0x80010108)) : Get<string>();
 		public string FilePath => FullName == "" ? "" : Path.GetDirectoryName(FullName);
 		public string Name => FullName == "" ? untitledName : Path.GetFileName(FullName);
 		public bool Saved => FullName != "";
@@ -44,7 +45,12 @@ namespace InDesign
 			return this;
 		}
 
-		public void SaveACopy(object To, bool Stationery = false) => Write(System.IO.Path.GetFullPath((string)To));
+		/// <summary>Saves a copy; a name without the document extension gets it, as in the host.</summary>
+		public void SaveACopy(object To, bool Stationery = false)
+		{
+			var path = System.IO.Path.GetFullPath((string)To);
+			Write(path.EndsWith(".indd", StringComparison.OrdinalIgnoreCase) ? path : path + ".indd");
+		}
 
 		/// <summary>
 		/// Exports the document. Its markup (IDML) form is the document as saved, which opens

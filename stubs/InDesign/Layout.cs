@@ -238,6 +238,8 @@ namespace InDesign
 		}
 
 		public TextFrame StartTextFrame => ParentStory.FirstFrame;
+		/// <summary>The frame's place in its story's thread, from 0.</summary>
+		public new int TextFrameIndex => ParentStory.Frames.Where(f => !f.Deleted).ToList().IndexOf(this);
 		public TextFrame EndTextFrame => ParentStory.Frames.Last();
 
 		/// <summary>

@@ -153,9 +153,12 @@ namespace InDesign
 
 		protected internal virtual void Set(object value, [CallerMemberName] string name = null)
 		{
-			values[name] = value;
+			values[name] = ByValue(value);
 			ModelChanges++;
 		}
+
+		/// <summary>An array is handed over as a copy, as COM marshals it (the caller may change its own array after, or the stored one).</summary>
+		internal static object ByValue(object value) => value is Array array ? array.Clone() : value;
 
 		/// <summary>Counts the changes to the model, so that what is worked out from it (composition) is worked out again.</summary>
 		internal static int ModelChanges;
@@ -171,8 +174,10 @@ namespace InDesign
 				|| n.EndsWith("Preference") || n.EndsWith("Option") || n.EndsWith("Setting") || n.EndsWith("Default") || n.EndsWith("Information");
 		}
 
+		/// <summary>A value as the host hands it out: an array as a copy, as COM marshals it.</summary>
 		internal static T Convert<T>(object value)
 		{
+			value = ByValue(value);
 			if (value == null || value is T)
 				return (T)value;
 			var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);

@@ -106,7 +106,7 @@ namespace InDesign
 					items = OwnItems(story);
 					break;
 				case TextFrame frame:
-					items = OwnItems(frame).Concat(frame.ParentStory?.FirstFrame == frame ? OwnItems(frame.ParentStory) : new ModelObject[0]);
+					items = OwnItems(frame).Concat(frame.ParentStory == null ? new ModelObject[0] : OwnItems(frame.ParentStory).Where(i => FrameShowing(frame.ParentStory, i) == frame));
 					break;
 				case TextRange text:
 					items = OwnItems(text.OwnerStory).Where(i => i.TryGetValue(AnchorOffset, out var at)
@@ -117,6 +117,15 @@ namespace InDesign
 					break;
 			}
 			return items.Where(i => !i.Deleted).OrderByDescending(i => i.Id);
+		}
+
+		/// <summary>The frame that shows the place in the story where an item is anchored (none for overset text).</summary>
+		internal static TextFrame FrameShowing(Story story, ModelObject item)
+		{
+			if (!item.TryGetValue(AnchorOffset, out var at))
+				return story.FirstFrame;
+			var composition = story.Compose();
+			return composition.Frames.FirstOrDefault(f => composition.Shown(f).Item1 <= (int)at && (int)at < composition.Shown(f).Item1 + composition.Shown(f).Item2);
 		}
 
 		/// <summary>Every item within a holder, at any depth: groups' items and frames' graphics too.</summary>
@@ -148,6 +157,27 @@ namespace InDesign
 		}
 
 		public Link ItemLink => Get<Link>();
+
+		/// <summary>
+		/// Where a placed graphic stands: an image that can be read at its own size (its pixels at
+		/// its resolution) from the frame's top left; anything else fills the frame.
+		/// </summary>
+		internal double[] PlacedBounds(string fileName, double[] frame)
+		{
+			try
+			{
+				using (var stream = File.OpenRead(fileName))
+				using (var image = System.Drawing.Image.FromStream(stream, false, false))
+					return new[] { frame[0], frame[1], frame[0] + image.Height * 72 / Ppi(image.VerticalResolution), frame[1] + image.Width * 72 / Ppi(image.HorizontalResolution) };
+			}
+			catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is UnauthorizedAccessException)
+			{
+				return frame;
+			}
+		}
+
+		/// <summary>An image that gives no resolution is taken at 72 pixels an inch.</summary>
+		private static double Ppi(float resolution) => resolution > 0 ? resolution : 72;
 	}
 
 	/// <summary>An item's anchoring in text (the settings belong to the item).</summary>
@@ -181,22 +211,27 @@ namespace InDesign
 		public dynamic Locked { get => Get<object>(); set => Set((object)value); }
 		public dynamic ItemLayer { get => Get<object>(); set => Set((object)value); }
 		public ObjectStyle AppliedObjectStyle { get => Get<ObjectStyle>(); set => Set(value); }
-		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
+		public object FillColor { get => Get<object>(); set => Set(value); }
 		public double FillTint { get => Get<double>(); set => Set(value); }
-		public dynamic StrokeColor { get => Get<object>(); set => Set((object)value); }
+		public object StrokeColor { get => Get<object>(); set => Set(value); }
 		public dynamic StrokeWeight { get => Get<object>(); set => Set((object)value); }
 		public double AbsoluteRotationAngle { get => Get<double>(); set => Set(value); }
 		public Graphics Graphics => Get<Graphics>();
 		public Images Images => Get<Images>();
 
-		/// <summary>The page the item is on, through the groups, frames and text that hold it.</summary>
+		/// <summary>The page the item is on, through the groups, frames and text (the frame showing its anchor) that hold it.</summary>
 		public Page ParentPage
 		{
 			get
 			{
 				object o = Owner;
+				ModelObject item = this;
 				while (o is ModelObject m && !(o is Page) && !(o is Document))
-					o = o is Story story ? story.FirstFrame : m.Owner;
+				{
+					var next = o is Story story ? PageItemTree.FrameShowing(story, item) : m.Owner;
+					item = m;
+					o = next;
+				}
 				return o as Page;
 			}
 		}
@@ -318,7 +353,8 @@ namespace InDesign
 
 		/// <summary>
 		/// An item is not flipped until it is; a frame has the document's basic style for its kind, other items [None];
-		/// its stroke is its object style's, else 1 pt of the None swatch.
+		/// its stroke and fill are its object style's, else (1 pt of) the None swatch. Colors are
+		/// Variants, as the host gives them.
 		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
@@ -328,7 +364,7 @@ namespace InDesign
 				value = OwnerDocument?.ObjectStyles.Items.FirstOrDefault(s => s.Name == basic);
 				return value != null;
 			}
-			if (name == nameof(StrokeWeight) || name == nameof(StrokeColor))
+			if (name == nameof(StrokeWeight) || name == nameof(StrokeColor) || name == nameof(FillColor))
 			{
 				var style = AppliedObjectStyle;
 				if (style == null || !style.TryGetValue(name, out value))
@@ -354,7 +390,7 @@ namespace InDesign
 			foreach (var old in Graphics.Items.OfType<ModelObject>().ToList())
 				old.Delete();
 			var graphic = Graphic.For(FileName);
-			graphic.Set(ItemBounds, nameof(GeometricBounds));
+			graphic.Set(graphic.PlacedBounds(FileName, ItemBounds), nameof(GeometricBounds));
 			Graphics.Adopt(graphic);
 			return Objects.Of(graphic);
 		}

@@ -34,6 +34,78 @@ namespace InDesign
 				Record(nameof(Export) + " " + Format);
 		}
 
+		[NonSerialized]
+		private Tuple<int, List<Tuple<int, int>>> lineBreaks;
+
+		/// <summary>
+		/// The story's lines (start, length): each paragraph's words fill lines as wide as a column
+		/// of the story's first frame, less the paragraph's indents. A character is half its point
+		/// size wide (a space a quarter, a tab a whole), times its horizontal and glyph scaling (a
+		/// space's times the word spacing), plus its tracking. Without a frame a paragraph is one line.
+		/// </summary>
+		internal List<Tuple<int, int>> LineBreaks()
+		{
+			if (lineBreaks != null && lineBreaks.Item1 == ModelChanges)
+				return lineBreaks.Item2;
+			var lines = new List<Tuple<int, int>>();
+			var frame = FirstFrame;
+			double column = frame == null ? double.MaxValue : frame.TextFramePreferences.ColumnWidth(frame);
+			var widths = new Dictionary<Dictionary<string, object>, double[]>();
+			foreach (var paragraph in TextCollection<Paragraph>.SplitAfter(Text, 0, TextLength, i => text[i] == '\r'))
+			{
+				int start = paragraph.Item1, end = paragraph.Item1 + paragraph.Item2, lineStart = start;
+				double width = Number(start, nameof(Paragraph.FirstLineIndent)), room = column - Number(start, nameof(Paragraph.LeftIndent)) - Number(start, nameof(Paragraph.RightIndent));
+				for (int i = start; i < end; i++)
+				{
+					int wordEnd = i;
+					double word = 0;
+					while (wordEnd < end && !char.IsWhiteSpace(text[wordEnd]))
+						word += CharacterWidth(wordEnd++, widths, 0);
+					if (wordEnd > i && width + word > room && i > lineStart)
+					{
+						lines.Add(Tuple.Create(lineStart, i - lineStart));
+						lineStart = i;
+						width = 0;
+					}
+					width += word;
+					for (i = wordEnd; i < end && char.IsWhiteSpace(text[i]); i++)
+						width += CharacterWidth(i, widths, text[i] == '\t' ? 2 : 1);
+					i--;
+				}
+				lines.Add(Tuple.Create(lineStart, end - lineStart));
+			}
+			lineBreaks = Tuple.Create(ModelChanges, lines);
+			return lines;
+		}
+
+		/// <summary>How far across its frame a place in the text is (see LineBreaks).</summary>
+		internal double Offset(int at)
+		{
+			var frame = Compose().LineOf(at)?.Item1 ?? FirstFrame;
+			var widths = new Dictionary<Dictionary<string, object>, double[]>();
+			int lineStart = LineBreaks().LastOrDefault(l => l.Item1 <= at)?.Item1 ?? 0;
+			double x = frame == null ? 0 : frame.Bounds[1] + Composition.Insets(frame.TextFramePreferences.Get<object>(nameof(TextFramePreference.InsetSpacing)))[1];
+			for (int i = lineStart; i < at && i < TextLength; i++)
+				x += CharacterWidth(i, widths, text[i] == '\t' ? 2 : char.IsWhiteSpace(text[i]) ? 1 : 0);
+			return x;
+		}
+
+		/// <summary>A character's width (kind 0: a letter, 1: a space, 2: a tab), worked out once for each format.</summary>
+		private double CharacterWidth(int at, Dictionary<Dictionary<string, object>, double[]> widths, int kind)
+		{
+			if (!widths.TryGetValue(formats[at], out var width))
+			{
+				double size = Number(at, nameof(Paragraph.PointSize)), scale = Number(at, nameof(Paragraph.HorizontalScale)) / 100 * Number(at, nameof(Paragraph.DesiredGlyphScaling)) / 100;
+				double tracking = Number(at, nameof(Paragraph.Tracking)) * size / 1000;
+				widths[formats[at]] = width = new[] { size * scale / 2 + tracking, size * scale / 4 * Number(at, nameof(Paragraph.DesiredWordSpacing)) / 100 + tracking, size + tracking };
+			}
+			return width[kind];
+		}
+
+		/// <summary>A number the text has at a place (its own, its styles', else the host's).</summary>
+		private double Number(int at, string name) =>
+			TryGetFormat(at, 1, name, out var value) || HostDefaults.TryGetForText(OwnerDocument, name, out value) ? System.Convert.ToDouble(value) : 0;
+
 		/// <summary>Some of the text finds no room in the story's frames.</summary>
 		public bool Overflows => Compose().Overset;
 
@@ -117,6 +189,7 @@ namespace InDesign
 		internal void SetFormat(int at, int count, string name, object value)
 		{
 			ModelChanges++;
+			value = ByValue(value);
 			if (count == 0 && at >= formats.Count)
 			{
 				trailing = new Dictionary<string, object>(trailing) { [name] = value };
@@ -205,10 +278,21 @@ namespace InDesign
 			Overset = next < lines.Count;
 		}
 
-		/// <summary>A frame's insets (top, left, bottom, right): one number for all four sides, or four.</summary>
+		/// <summary>A frame's insets (top, left, bottom, right): one measurement for all four sides, or four.</summary>
 		internal static double[] Insets(object inset) =>
-			inset is Array sides && sides.Length == 4 ? sides.Cast<object>().Select(System.Convert.ToDouble).ToArray()
-			: Enumerable.Repeat(inset is IConvertible ? System.Convert.ToDouble(inset) : 0, 4).ToArray();
+			inset is Array sides && sides.Length == 4 ? sides.Cast<object>().Select(Points).ToArray()
+			: Enumerable.Repeat(inset is IConvertible ? Points(inset) : 0, 4).ToArray();
+
+		/// <summary>A measurement in points: a number, or a text with its unit (pt, p, mm, cm, in; 1p6 is a pica and 6 points).</summary>
+		internal static double Points(object value)
+		{
+			var m = value is string text ? System.Text.RegularExpressions.Regex.Match(text.Trim(), @"^(-?[\d.]*)\s*(pt|p|mm|cm|in|"")?\s*([\d.]*)$") : null;
+			if (m == null || !m.Success)
+				return System.Convert.ToDouble(value, System.Globalization.CultureInfo.InvariantCulture);
+			double number(string n) => n == "" ? 0 : double.Parse(n, System.Globalization.CultureInfo.InvariantCulture);
+			var unit = m.Groups[2].Value;
+			return number(m.Groups[1].Value) * (unit == "p" ? 12 : unit == "mm" ? 72 / 25.4 : unit == "cm" ? 72 / 2.54 : unit == "in" || unit == "\"" ? 72 : 1) + number(m.Groups[3].Value);
+		}
 
 		/// <summary>The stretch (start, length) of the story that a frame shows.</summary>
 		internal Tuple<int, int> Shown(TextFrame frame) => shown.TryGetValue(frame, out var span) ? span : Tuple.Create(0, 0);

@@ -28,10 +28,21 @@ namespace InDesign
 	public partial class CharacterStyle
 	{
 		public dynamic BasedOn { get => StyleBase.Get(this, "[None]"); set => StyleBase.Set(this, (object)value); }
+
+		/// <summary>A Variant property that the style leaves unset reads as nothing (idNothing), as in the host.</summary>
+		protected internal override T Get<T>([System.Runtime.CompilerServices.CallerMemberName] string name = null) =>
+			typeof(T) == typeof(object) && !TryGetValue(name, out _) ? (T)(object)idNothingEnum.idNothing : base.Get<T>(name);
 	}
 
 	public partial class ObjectStyle
 	{
 		public dynamic BasedOn { get => StyleBase.Get(this, "[None]"); set => StyleBase.Set(this, (object)value); }
+
+		/// <summary>An object style fills and strokes with the None swatch until set.</summary>
+		protected internal override bool TryInherited(string name, out object value)
+		{
+			value = name == nameof(FillColor) || name == nameof(StrokeColor) ? OwnerDocument?.Swatches.Items.FirstOrDefault(s => s.Name == "None") : null;
+			return value != null;
+		}
 	}
 }

@@ -21,9 +21,10 @@ namespace InDesign
 		private readonly List<Tuple<string, string, string, string>> runs = new List<Tuple<string, string, string, string>>();
 		private readonly List<Tuple<bool, string, string, string>> definitions = new List<Tuple<bool, string, string, string>>();
 
-		/// <summary>A text file (tagged or plain) is placed as text; any other file is a graphic.</summary>
+		/// <summary>A text file (tagged or plain, or any file that begins as tagged text) is placed as text; any other file is a graphic.</summary>
 		internal static bool IsText(string fileName) =>
-			new[] { ".txt", ".tag", ".xtg", "" }.Contains(Path.GetExtension(fileName).ToLowerInvariant());
+			new[] { ".txt", ".tag", ".xtg", "" }.Contains(Path.GetExtension(fileName).ToLowerInvariant())
+			|| File.Exists(fileName) && Regex.IsMatch(File.ReadAllText(fileName), @"^<(ASCII|UNICODE|ANSI)-\w+>");
 
 		internal static TaggedText Read(string fileName)
 		{

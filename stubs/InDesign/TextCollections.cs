@@ -23,11 +23,11 @@ namespace InDesign
 			SplitAfter(text, from, to, i => text[i] == '\r');
 	}
 
-	/// <summary>No composition: each paragraph makes one line.</summary>
+	/// <summary>The lines the story's text breaks into (see Story.LineBreaks).</summary>
 	public partial class Lines
 	{
 		internal override IEnumerable<Tuple<int, int>> Pieces(string text, int from, int to) =>
-			SplitAfter(text, from, to, i => text[i] == '\r');
+			Story.LineBreaks().Where(l => l.Item1 < Math.Max(to, from + 1) && l.Item1 + l.Item2 > from);
 	}
 
 	/// <summary>A word is a stretch of text up to and with the white space after it.</summary>

@@ -72,17 +72,20 @@ namespace InDesign
 			return c;
 		}
 
-		/// <summary>The frames that show this text (none for overset text).</summary>
+		/// <summary>The frames that show this text (none for overset text); empty text where no text is shown is in the empty frames there.</summary>
 		public dynamic ParentTextFrames
 		{
 			get
 			{
 				var composition = OwnerStory.Compose();
-				return Objects.Of(composition.Frames.Where(f =>
+				var frames = composition.Frames.Where(f =>
 				{
 					var span = composition.Shown(f);
 					return span.Item2 > 0 && span.Item1 < Math.Max(TextEnd, TextStart + 1) && span.Item1 + span.Item2 > TextStart;
-				}).ToArray());
+				}).ToArray();
+				if (frames.Length == 0 && TextLength == 0)
+					frames = composition.Frames.Where(f => composition.Shown(f).Equals(Tuple.Create(TextStart, 0))).ToArray();
+				return Objects.Of(frames);
 			}
 		}
 
@@ -99,6 +102,12 @@ namespace InDesign
 				return (frame == null ? 0 : frame.Bounds[0]) + (line?.Item2 ?? 0);
 			}
 		}
+
+		/// <summary>Where the text starts across its frame: the frame's left inside its inset, and the widths of its line's characters before it (see Story.LineBreaks).</summary>
+		public double HorizontalOffset => OwnerStory.Offset(TextStart);
+
+		/// <summary>Where the text ends across its frame (its paragraph's return left out).</summary>
+		public double EndHorizontalOffset => OwnerStory.Offset(TextLength > 0 && OwnerStory.Text[TextEnd - 1] == '\r' ? TextEnd - 1 : TextEnd);
 
 		/// <summary>How deep the lines of this text are, one under the other.</summary>
 		internal double Depth() => Lines.Items.Sum(line => line.LineDepth());

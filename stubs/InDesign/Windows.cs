@@ -47,7 +47,7 @@ namespace InDesign
 
 	public partial class Application
 	{
-		/// <summary>The active document's window (none when no document is open).</summary>
-		public dynamic ActiveWindow => ActiveDocument?.LayoutWindows.Items.FirstOrDefault();
+		/// <summary>The active document's window (none when no document is open), a Variant as the host gives it.</summary>
+		public object ActiveWindow => ActiveDocument?.LayoutWindows.Items.FirstOrDefault();
 	}
 }

@@ -46,8 +46,8 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 			Assert.That(PAGlobal.IDApp.ActiveBook.Name, Is.EqualTo("NT.indb"));
 
-			// A toolbar button reaches its work: the page tool tells of the active document's page.
-			Expect("o", "page \"1\"");
+			// A toolbar button reaches its work: the page tool tells of the problems of the active document's page.
+			Expect("oo", "page \"1\"", "on page 1");
 			Field<Button>(mainForm, "uiValidatePageButton").PerformClick();
 			Assert.That(ActiveCacheUtilities.ActiveJob?.JobName, Is.EqualTo("NT"));
 		}

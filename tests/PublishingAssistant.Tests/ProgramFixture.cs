@@ -110,13 +110,17 @@ namespace PublishingAssistant.Tests
 			Field<Button>(form, "buttonCreateIDDocs").PerformClick();
 		}
 
-		/// <summary>On a new copy of the projects folder, job NT with the books' documents made by Create Documents, left open in InDesign.</summary>
-		protected void CreateJobWithDocuments(string books = "RUT JON")
+		/// <summary>
+		/// On a new copy of the projects folder, job NT (its specifications given their values on the form)
+		/// with the books' documents made by Create Documents, left open in InDesign.
+		/// </summary>
+		protected void CreateJobWithDocuments(string books = "RUT JON", Action<JobSpecificationsForm> specifications = null)
 		{
 			UseNewProjectsFolder();
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT");
+				specifications?.Invoke(form);
 				CreateDocuments(form, books);
 			});
 		}

@@ -1460,11 +1460,12 @@ namespace PublishingAssistant.Documents
             });
         }
 
+        /// <summary>The book id, from the document's file name with its extension (as BookIdFromFileName takes it).</summary>
         public string BookId
         {
             get
             {
-                return IDUtilities.BookIdFromFileName(DocFileName);
+                return IDUtilities.BookIdFromFileName(IDDoc.Name);
             }
         }
         #endregion

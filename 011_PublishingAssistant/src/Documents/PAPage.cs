@@ -427,16 +427,21 @@ namespace PublishingAssistant.Documents
 
 		/// <summary>
 		/// Writes the tagged text of the notes (their lines in the notes file, each marked with its
-		/// hidden note id) to a temporary file to place into a note frame; returns its path.
+		/// hidden note id, the notes of their books read as needed) to a temporary file to place into a
+		/// note frame; returns its path.
 		/// </summary>
 		protected string CreateNotePlaceFile(List<NoteInfo> notes, PADocPreferences docPrefs, DGCols activeCol, ref Dictionary<string, string> externalNotes)
 		{
 			var text = new StringBuilder("<UNICODE-WIN>\r\n<Version:6><FeatureSet:InDesign-Roman>\r\n");
 			foreach (var note in notes)
 			{
-				if (externalNotes == null || !externalNotes.TryGetValue(note.NoteID, out var line))
+				// The notes of the note's book are read (once) when they are not at hand yet.
+				if (externalNotes == null || !externalNotes.ContainsKey(note.NoteID))
+					externalNotes = DictionaryUtilities.UnionDictionary(externalNotes, GetExternalNotes(note.NoteID.Substring(0, 5), activeCol));
+				if (!externalNotes.TryGetValue(note.NoteID, out var line))
 					continue;
-				var body = line.Substring(line.IndexOf('|') + 1);
+				// The notes file keeps the tags of a note escaped; placed, they are tags again (as the _fnotes file)
+				var body = Regex.Replace(line.Substring(line.IndexOf('|') + 1), @"\\([<>])", "$1");
 				text.Append("<ParaStyle:" + note.NoteType + ">" +
 					TaggedTextUtilities.FormatConditionalText("HiddenNote", "Note:" + note.NoteType + ":" + note.NoteID, breakingChanges, false) +
 					body + "\r\n");
@@ -481,39 +486,40 @@ namespace PublishingAssistant.Documents
 			return figs.ToDictionary(f => f.Key, f => (IllustrationInfo)f.Value);
 		}
 
-		/// <summary>True when a graphic with that label is placed on the page.</summary>
-		public bool ImageExistsOnPage(string label) => page.AllGraphics.IDToEnumerable().Any(g => IDO.Label(g) == label);
+		/// <summary>
+		/// True when a graphic with that label is among the page's illustrations (those InitFrames
+		/// has gathered so far, and those placed since), so that InitFrames finds a label twice.
+		/// </summary>
+		public bool ImageExistsOnPage(string label) => images.Any(g => IDO.Label(g) == label);
 
 		/// <summary>The graphic with that label anywhere in the document, or null.</summary>
 		public object ImageInDocument(string label) => Document.AllGraphics.IDToEnumerable().FirstOrDefault(g => IDO.Label(g) == label);
 
 		/// <summary>
-		/// Places the illustrations of the page's fig fields that are not placed yet: the image in
-		/// a rectangle, its caption below it, both grouped. Gives the page and whether all were placed.
+		/// Places the illustrations of the page's fig fields that are not placed yet (IllustrationUtilities.InsertIllustrationsOnPage,
+		/// which also deals with one placed on another page). Gives the page an illustration was moved from (or null) and whether all went on.
 		/// </summary>
 		public virtual Tuple<Page, bool> InsertIllustrations(OperationOptions options)
 		{
 			figFields = GatherFigFieldsInIntroAndBodyFrames();
-			var allPlaced = true;
-			foreach (var fig in figFields.Values)
-			{
-				if (ImageExistsOnPage(fig.FullLinkID))
-					continue;
-				object image = null;
-				var rectangle = PlaceImage(fig, ref image, options);
-				if (rectangle == null)
-				{
-					allPlaced = false;
-					continue;
-				}
-				images.Add(image);
-				var caption = fig.HasCaption ? PlaceCaption(fig, image, rectangle) : null;
-				var group = caption == null ? null : page.Groups.IDAdd(rectangle, caption.GetBackingTextFrame());
-				if (group != null)
-					group.Label = fig.FullLinkID;
-			}
 			needToRecalculateGutterRule = true;
-			return new Tuple<Page, bool>(page, allPlaced);
+			return IllustrationUtilities.InsertIllustrationsOnPage(figFields.ToDictionary(f => f.Key, f => (Illustration)f.Value), this, AddIllustration, options);
+		}
+
+		/// <summary>Places an illustration on the page: the image in a rectangle, its caption below it, both grouped. True when it was placed.</summary>
+		private bool AddIllustration(Illustration illustration, OperationOptions options)
+		{
+			var fig = (IllustrationInfo)illustration;
+			object image = null;
+			var rectangle = PlaceImage(fig, ref image, options);
+			if (rectangle == null)
+				return false;
+			images.Add(image);
+			var caption = fig.HasCaption ? PlaceCaption(fig, image, rectangle) : null;
+			var group = caption == null ? null : page.Groups.IDAdd(rectangle, caption.GetBackingTextFrame());
+			if (group != null)
+				group.Label = fig.FullLinkID;
+			return true;
 		}
 
 		/// <summary>Places the image of an illustration in a new rectangle at the page's top margin, as wide as the illustration's size asks.</summary>

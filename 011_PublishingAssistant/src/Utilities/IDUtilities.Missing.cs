@@ -381,14 +381,17 @@ namespace PublishingAssistant.Utilities
 
 		/// <summary>
 		/// The hidden intro frame: a frame of the given bounds on the page, on the hidden layer, with
-		/// the intro file placed in it, its story running in the job's direction.
+		/// the intro file placed in it, its story running in the job's direction. It is labelled and
+		/// named as the migration's hidden frame ("toc" and the page's name, HiddenIntroFrame), so
+		/// that the page's own frames (intro, body, ...) are found once.
 		/// </summary>
 		public static IDTextFrame SetupHiddenIntroFrame(Page page, string introFileName, PADocPreferences docPrefs, double[] bounds)
 		{
 			Document idDoc = IDParentUntilClassEncountered<Document>(page);
 			IDTextFrame frame = page.TextFrames.IDAdd();
 			frame.GeometricBounds = bounds;
-			frame.Label = "intro";
+			frame.Label = "toc" + page.Name;
+			frame.Name = "HiddenIntroFrame";
 			frame.GetAsTextFrame().ItemLayer = EnsureLayerExists(idDoc, "PAHidden");
 			SetStoryDirection(frame, docPrefs);
 			if (!string.IsNullOrEmpty(introFileName) && File.Exists(introFileName))

@@ -25,7 +25,6 @@ namespace InDesign
 		public dynamic DropCapCharacters { get => Get<object>(); set => Set((object)value); }
 		public dynamic DropCapLines { get => Get<object>(); set => Set((object)value); }
 		public dynamic DropCapStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic EndHorizontalOffset { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();
 		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
@@ -33,7 +32,6 @@ namespace InDesign
 		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
 		public Groups Groups => Get<Groups>();
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
-		public dynamic HorizontalOffset { get => Get<object>(); set => Set((object)value); }
 		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
 		public dynamic Hyphenation { get => Get<object>(); set => Set((object)value); }
 		public dynamic IgnoreEdgeAlignment { get => Get<object>(); set => Set((object)value); }

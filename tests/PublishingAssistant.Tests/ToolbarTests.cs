@@ -1,0 +1,135 @@
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using NUnit.Framework;
+using PublishingAssistant.PAForms;
+using PublishingAssistant.Utilities;
+
+using static PublishingAssistant.Tests.TestHelpers;
+
+namespace PublishingAssistant.Tests
+{
+	/// <summary>
+	/// The page tools of the main form's toolbar on an open job document: job NT of the sample project in
+	/// two columns, with gutter rules and verse numbers in the margin; Ruth (an illustration at 1:2, a
+	/// footnote at 2:1, a poem that runs onto a second page) made into a document by Create Documents, open
+	/// in the InDesign stand-in. The tests follow a user's order of work on the document.
+	/// </summary>
+	[TestFixture]
+	public class ToolbarTests : ProgramFixture
+	{
+		[OneTimeSetUp]
+		public void CreateJobDocument() => CreateJobWithDocuments("RUT", form =>
+		{
+			File.AppendAllText(Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM"),
+				string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
+			Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
+			Field<CheckBox>(form, "ppColumnGutterRule").Checked = true;
+			Field<CheckBox>(form, "ppMarginalVerses").Checked = true;
+		});
+
+		[OneTimeTearDown]
+		public void RemoveJob() => RemoveProjectsFolder();
+
+		[TearDown]
+		public void TearDown() => ThrowIfFailed();
+
+		private static InDesign.Application Host => (InDesign.Application)PAGlobal.IDApp;
+		private static InDesign.Document Ruth => Host.Documents.Cast<InDesign.Document>().Single(d => d.Name == "08RUT.indd");
+		private static InDesign.Page Page(int number) => (InDesign.Page)Ruth.Pages[number];
+		private static InDesign.Paragraph Paragraph(int number) =>
+			(InDesign.Paragraph)Ruth.Stories.Cast<InDesign.Story>().Single(s => s.Label == "08RUT_body").Paragraphs[number];
+		private static InDesign.TextFrame Frame(int page, string label) => Page(page).TextFrames.Cast<InDesign.TextFrame>().Single(f => f.Label.StartsWith(label));
+		private static string Text(int page, string label) =>
+			Frame(page, label).ParentStory.Paragraphs.Cast<InDesign.Paragraph>().Aggregate("", (text, p) => text + p.Contents);
+
+		/// <summary>Clicks a toolbar button in Ruth, on the page or in the text selected, answering the messages (by part of their text) expected.</summary>
+		private void Press(string button, object selected, string answers = "", params string[] messages)
+		{
+			Host.ActiveDocument = Ruth;
+			Ruth.Select(selected as InDesign.Paragraph);
+			(selected as InDesign.Page)?.Select();
+			Expect(answers, messages);
+			Field<Button>(mainForm, button).PerformClick();
+			ThrowIfFailed();
+			Assert.That(UI.ExpectedMessages, Is.Empty, "a message did not come");
+		}
+
+		[Test, Order(1)]
+		public void IllustrationsAndNotesArePlacedOnTheirPage()
+		{
+			Press("uiImportIllustrationsButton", Page(1));
+			Assert.That(Page(1).AllGraphics.Cast<InDesign.Graphic>().Single().ItemLink.Name, Is.EqualTo("naomi.jpg"));
+
+			Press("uiPlaceNotesButton", Page(1));
+			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
+		}
+
+		[Test, Order(2)]
+		public void HeadersShowTheVersesOfTheirPage()
+		{
+			// A book's first page has no header; a left page shows its number and the verses on it.
+			Press("uiUpdateAllHeadersButton", Page(1));
+			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:37\u200b-\u200b62\b" }));
+			Frame(2, "header").ParentStory.Contents = "";
+			Press("uiUpdateHeaderButton", Page(2));
+			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:37\u200b-\u200b62\b"));
+		}
+
+		[Test, Order(3)]
+		public void GutterRulesAndMarginalVersesAreDrawnAgain()
+		{
+			// A rule between the columns (on the first page below the book's title); a number in the margin beside each verse.
+			Press("uiRebuildAllGuttersButton", Page(1));
+			Assert.That(Page(2).GraphicLines.Cast<InDesign.GraphicLine>().Single(l => l.Label == "gutter").GeometricBounds,
+				Is.EqualTo(new[] { 51.95, 191.34, 576.35, 191.34 }).Within(0.01));
+			Page(2).GraphicLines.Cast<InDesign.GraphicLine>().Single().Delete();
+			Press("uiRebuildGutterButton", Page(2));
+			Assert.That(Page(2).GraphicLines.Count, Is.EqualTo(1));
+
+			Press("uiRebuildAllMarginalVersesButton", Page(1));
+			var verses = Page(2).AllPageItems.Cast<object>().OfType<InDesign.TextFrame>().Where(f => f.Label.StartsWith("AnchoredVerse"));
+			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(38, 25)));
+		}
+
+		[Test, Order(4)]
+		public void FittingChangesTheTrackingAndLinesOfTheText()
+		{
+			Press("uiShrinkParagraphButton", null, "o", "click in a paragraph");
+			var lines = Paragraph(3).Lines.Count;
+			Press("uiExpandParagraphButton", Paragraph(3));
+			Assert.That(new[] { Paragraph(3).Lines.Count, Paragraph(3).Tracking }, Is.EqualTo(new[] { lines + 1.0, 15 }));
+			Press("uiShrinkParagraphButton", Paragraph(3));
+			Assert.That(Paragraph(3).Lines.Count, Is.EqualTo(lines));
+			Press("uiResetParagraphButton", Paragraph(3));
+			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
+		}
+
+		[Test, Order(5)]
+		public void PagesAreAddedAndAdjusted()
+		{
+			var pages = Ruth.Pages.Count;
+			Press("uiAddPageButton", Page(2));
+			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages + 1));
+
+			// The illustration goes onto the baseline grid; the columns of the first page do not come out even here.
+			var top = ((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0];
+			Press("uiAdjustPageButton", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page \"1\"");
+			Assert.That(((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0], Is.Not.EqualTo(top));
+		}
+
+		[Test, Order(6)]
+		public void ValidateTellsOfTheProblemsOnThePages()
+		{
+			Press("uiValidatePageButton", Page(2), "o", "columns are not balanced on page \"2\"");
+			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"1\"");
+		}
+
+		[Test, Order(7)]
+		public void TheNextBooksDocumentIsMade()
+		{
+			Press("uiCreateNextBookButton", Page(1), "oo", "problem with the font", "has no defaults");
+			Assert.That(Host.ActiveDocument.Name, Is.EqualTo("32JON.indd"));
+		}
+	}
+}

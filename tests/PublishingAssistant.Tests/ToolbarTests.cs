@@ -103,6 +103,18 @@ namespace PublishingAssistant.Tests
 			Assert.That(Paragraph(3).Lines.Count, Is.EqualTo(lines));
 			Press("uiResetParagraphButton", Paragraph(3));
 			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
+
+			// The paragraphs of the column, then of the page, where the text is clicked.
+			Press("uiExpandColumnButton", Paragraph(3));
+			Assert.That(Paragraph(3).Tracking, Is.GreaterThan(0));
+			Press("uiResetColumnButton", Paragraph(3));
+			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
+			Press("uiExpandPageButton", Paragraph(3));
+			Assert.That(Paragraph(3).Tracking, Is.GreaterThan(0));
+			Press("uiShrinkPageButton", Paragraph(3));
+			Assert.That(Paragraph(3).Lines.Count, Is.EqualTo(lines));
+			Press("uiResetPageButton", Paragraph(3));
+			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
 		}
 
 		[Test, Order(5)]
@@ -126,10 +138,17 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test, Order(7)]
-		public void TheNextBooksDocumentIsMade()
+		public void TheNextBooksDocumentIsMadeAndAToolNeedsADocument()
 		{
 			Press("uiCreateNextBookButton", Page(1), "oo", "problem with the font", "has no defaults");
 			Assert.That(Host.ActiveDocument.Name, Is.EqualTo("32JON.indd"));
+
+			// With no document open a tool says so.
+			foreach (var document in Host.Documents.Cast<InDesign.Document>().ToList())
+				document.Close(InDesign.idSaveOptions.idNo);
+			Expect("o", "must have an InDesign document open");
+			Field<Button>(mainForm, "uiPlaceNotesButton").PerformClick();
+			Assert.That(UI.ExpectedMessages, Is.Empty);
 		}
 	}
 }

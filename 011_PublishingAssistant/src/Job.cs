@@ -87,7 +87,7 @@ namespace PublishingAssistant
 		/// <summary>Opens the job's InDesign book, making it when it does not exist yet; true when it was made.</summary>
 		public bool InitJobBook()
 		{
-			var bookPath = PathUtilities.GetBookFilePath(ScrText, JobName);
+			var bookPath = Path.Combine(JobDirectory, JobName + ".indb");
 			var isNew = !File.Exists(bookPath);
 			var idBook = isNew
 				? PAGlobal.IDApp.Books.Add(bookPath)
@@ -104,6 +104,9 @@ namespace PublishingAssistant
 		public void AddDocsToJob(BookSet books, Form owner, bool createFromCurrentBook, bool appendToOpenDoc,
 			bool justCreateTaggedText = false)
 		{
+			// An older version's job (the VB program's: its folder given) is read through the migration's conversion
+			if (jobDirectory != null)
+				JobSpecs = MigrationUtilities.ConvertedJobSpecs(this);
 			var vrs = JobSpecs.GetSavedSpecs();
 			// A spec left at its default is saved with an empty pp value and its value in effect as ss (JobSpecificationsForm);
 			// the documents' preferences read it under the pp name (PADocPreferences, from the tagged text's ini file)
@@ -125,11 +128,12 @@ namespace PublishingAssistant
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");
-				// The book's names and running header (its \h) go with its document, where the headers read them
-				var names = BookNames.Get(ScrText);
+				// The book's names (the project's BookNames.xml) and running header (\h), which the document's preferences and headers read
 				vrs["ppDefaultHeader"] = System.Text.RegularExpressions.Regex.Match(vrs["ppScrBaseText"], @"\\h ([^\r\n\\]+)").Groups[1].Value.Trim();
-				vrs["ppBookNameInfos"] = new DocBookNameInfo(vrs["Books"]) { Abbreviation = names.GetAbbreviation(bookNum), ShortName = names.GetShortName(bookNum),
-					LongName = names.GetLongName(bookNum), DefaultHeader = vrs["ppDefaultHeader"] }.PackForBookMetaData();
+				var bookNames = BookNames.Get(ScrText).GetBookNames().FirstOrDefault(names => names.BookCode == vrs["Books"]);
+				var bookNameInfo = bookNames != null ? new DocBookNameInfo(bookNames) : new DocBookNameInfo(vrs["Books"]);
+				bookNameInfo.DefaultHeader = vrs["ppDefaultHeader"];
+				vrs["ppBookNameInfos"] = bookNameInfo.PackForBookMetaData();
 				var taggedText = new CreateInDesignTaggedText(ScrText, ScrText.ScrStylesheet(bookNum), vrs);
 				var (createdBooks, textVariables) = taggedText.GenerateDocumentImportFiles();
 				if (justCreateTaggedText || PAGlobal.JustCreateTaggedTextFiles || string.IsNullOrEmpty(createdBooks))
@@ -166,6 +170,9 @@ namespace PublishingAssistant
 				var values = new System.Collections.Specialized.NameValueCollection();
 				foreach (var value in p.Value)
 					values[value.Key] = value.Value;
+				// The tagged text is in this job's folder (a job of its own folder, as since PA 3).
+				values["ppJobFolder"] = JobDirectory;
+				values["ppPA3Job"] = "True";
 				return values;
 			});
 			new CreateUSFMFromInDesign().CreateUSFM(preferences, scrText);
@@ -185,7 +192,7 @@ namespace PublishingAssistant
 			templateName = templateName ?? "";
 			string path = null;
 			if (templateName == "Current")
-				path = System.IO.Path.Combine(JobDirectory, "Current.txt");
+				path = System.IO.Path.Combine(JobDirectory, "current.txt");
 			else if (templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase))
 				path = System.IO.Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "tb_" + templateName.Substring(0, templateName.Length - 3) + ".isty");
 			else if (templateName.EndsWith(".isty", StringComparison.OrdinalIgnoreCase))

@@ -174,9 +174,10 @@ namespace InDesign
 				|| n.EndsWith("Preference") || n.EndsWith("Option") || n.EndsWith("Setting") || n.EndsWith("Default") || n.EndsWith("Information");
 		}
 
-		/// <summary>A value as the host hands it out: an array as a copy, as COM marshals it.</summary>
 		internal static T Convert<T>(object value)
 		{
+			// An array is read as a copy, as the host hands out its arrays (the program's proxy
+			// wraps the items of what it is given in place).
 			value = ByValue(value);
 			if (value == null || value is T)
 				return (T)value;

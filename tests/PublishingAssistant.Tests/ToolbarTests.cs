@@ -11,9 +11,9 @@ namespace PublishingAssistant.Tests
 {
 	/// <summary>
 	/// The page tools of the main form's toolbar on an open job document: job NT of the sample project in
-	/// two columns, with gutter rules and verse numbers in the margin; Ruth (an illustration at 1:2, a
-	/// footnote at 2:1, a poem that runs onto a second page) made into a document by Create Documents, open
-	/// in the InDesign stand-in. The tests follow a user's order of work on the document.
+	/// two columns, with gutter rules and verse numbers in the margin; Ruth (given an illustration at 1:2 from
+	/// the project's figures folder and a poem that runs onto a second page; a footnote at 2:1) made into a
+	/// document by Create Documents, open in the InDesign stand-in. The tests follow a user's order of work on the document.
 	/// </summary>
 	[TestFixture]
 	public class ToolbarTests : ProgramFixture
@@ -21,8 +21,9 @@ namespace PublishingAssistant.Tests
 		[OneTimeSetUp]
 		public void CreateJobDocument() => CreateJobWithDocuments("RUT", form =>
 		{
-			File.AppendAllText(Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM"),
-				string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
+			var ruth = Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM");
+			File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("called Naomi.", "called Naomi.\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"\\fig*")
+				+ string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
 			Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
 			Field<CheckBox>(form, "ppColumnGutterRule").Checked = true;
 			Field<CheckBox>(form, "ppMarginalVerses").Checked = true;

@@ -161,6 +161,8 @@ namespace PublishingAssistant.Utilities
 			{
 				condition = idDoc.Conditions.Add();
 				condition.Name = name;
+				// The program's conditions hide its entries (TextMetadata), as a document's are hidden when it is made
+				condition.Visible = false;
 			}
 			return condition;
 		}
@@ -354,7 +356,7 @@ namespace PublishingAssistant.Utilities
 			tf != null && (tf.NextTextFrame != null || tf.PreviousTextFrame != null);
 
 		public static IEnumerable<Paragraph> GetParagraphsInFrameByStyleName(IDTextFrame tf, string styleName) =>
-			tf.Paragraphs.IDToList().Where(p => p.AppliedParagraphStyle?.Name == styleName);
+			tf.Paragraphs.IDToList().Where(p => p.IDAppliedParagraphStyle()?.Name == styleName);
 
 		public static NamedGrid GetNamedGridByName(string name, Document idDoc, bool createIfMissing)
 		{
@@ -382,8 +384,8 @@ namespace PublishingAssistant.Utilities
 		/// <summary>
 		/// The hidden intro frame: a frame of the given bounds on the page, on the hidden layer, with
 		/// the intro file placed in it, its story running in the job's direction. It is labelled and
-		/// named as the migration's hidden frame ("toc" and the page's name, HiddenIntroFrame), so
-		/// that the page's own frames (intro, body, ...) are found once.
+		/// named as the migration's hidden frames (toc + page name, HiddenIntroFrame), so the page's
+		/// intro frame stays the only one labelled intro.
 		/// </summary>
 		public static IDTextFrame SetupHiddenIntroFrame(Page page, string introFileName, PADocPreferences docPrefs, double[] bounds)
 		{

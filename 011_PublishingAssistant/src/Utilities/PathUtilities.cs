@@ -62,11 +62,10 @@ namespace PublishingAssistant.Utilities
         public const string OBJECT_STYLES_FILE = "ObjectStylesMasterDoc.idml";
         public const string SEND_RECEIVE_SUBDIRECTORY = ".SendReceive";
         /// <summary>
-        /// The embedded backslash makes Base and Remote nested subfolders of .SendReceive when
-        /// combined.
+        /// Base and Remote are nested subfolders of .SendReceive.
         /// </summary>
-        public const string BASE_SEND_RECEIVE_SUBDIRECTORY = ".SendReceive\\Base";
-        public const string REMOTE_SEND_RECEIVE_SUBDIRECTORY = ".SendReceive\\Remote";
+        public static readonly string BASE_SEND_RECEIVE_SUBDIRECTORY = Path.Combine(SEND_RECEIVE_SUBDIRECTORY, "Base");
+        public static readonly string REMOTE_SEND_RECEIVE_SUBDIRECTORY = Path.Combine(SEND_RECEIVE_SUBDIRECTORY, "Remote");
         public const string SEND_RECEIVE_CATALOG_FILE = "SendReceiveCatalog.xml";
         public const string SEND_RECEIVE_DOCUMENTS_SUBDIRECTORY = "Documents";
         public const string SEND_RECEIVE_SPECS_SUBDIRECTORY = "Specs";
@@ -804,9 +803,9 @@ namespace PublishingAssistant.Utilities
 
         public static string JobNameFromPath(string path)
         {
-            // The job name is taken from PathPieces parsing of the path, with false as its second
-            // argument.
-            return new PathPieces(path, false).JobName;
+            // The job name is taken from PathPieces parsing of the path; its callers (the VB program's) name
+            // jobs of the InDesign folder, so old jobs are allowed.
+            return new PathPieces(path, true).JobName;
         }
 
         public static string GetPAProjectSettingsPath(ScrText project)

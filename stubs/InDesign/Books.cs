@@ -30,7 +30,10 @@ namespace InDesign
 			if (To is string path)
 				FullName = Path.GetFullPath(path);
 			using (var stream = File.Create(FullName))
+			{
+				FileHeader.Write(stream, "BOOKBOOK", (Owner as Application)?.Version);
 				new BinaryFormatter().Serialize(stream, this);
+			}
 			Modified = false;
 		}
 
@@ -48,7 +51,10 @@ namespace InDesign
 		{
 			Book book;
 			using (var stream = File.OpenRead(path))
+			{
+				FileHeader.Skip(stream);
 				book = (Book)new BinaryFormatter().Deserialize(stream);
+			}
 			book.FullName = path;
 			book.Modified = false;
 			return book;

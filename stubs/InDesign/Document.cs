@@ -65,18 +65,24 @@ namespace InDesign
 			(Owner as Application)?.Documents.Remove(this);
 		}
 
-		/// <summary>The whole document, without its link to the application, goes to the file.</summary>
+		/// <summary>The whole document, without its link to the application, goes to the file (after the host's file header).</summary>
 		private void Write(string path)
 		{
 			using (var stream = File.Create(path))
+			{
+				FileHeader.Write(stream, "DOCUMENT", (Owner as Application)?.Version);
 				new BinaryFormatter().Serialize(stream, this);
+			}
 		}
 
 		internal static Document Load(string path)
 		{
 			Document document;
 			using (var stream = File.OpenRead(path))
+			{
+				FileHeader.Skip(stream);
 				document = (Document)new BinaryFormatter().Deserialize(stream);
+			}
 			document.Set(path, nameof(FullName));
 			document.Modified = false;
 			return document;
@@ -107,5 +113,37 @@ namespace InDesign
 
 		internal CharacterStyle CharacterStyleNamed(string name) =>
 			CharacterStyles.Items.FirstOrDefault(s => s.Name == name) ?? CharacterStyles.AddNew(new CharacterStyle { Name = name });
+	}
+
+	/// <summary>
+	/// The host's file header, from which the program reads the release that saved a document or
+	/// book (IDFileVersionChecker): the files' 16-byte mark, an 8-byte hint, the byte order (1:
+	/// least significant byte first), 4 bytes, then the host's major and minor version.
+	/// </summary>
+	internal static class FileHeader
+	{
+		private static readonly byte[] mark = { 0x06, 0x06, 0xED, 0xF5, 0xD8, 0x1D, 0x46, 0xE5, 0xBD, 0x31, 0xEF, 0xE7, 0xFE, 0x74, 0xB7, 0x1D };
+		private const int Length = 16 + 8 + 1 + 4 + 4 + 4;
+
+		internal static void Write(Stream stream, string hint, string version)
+		{
+			var parts = (version ?? new Application().Version).Split('.');
+			var writer = new BinaryWriter(stream);
+			writer.Write(mark);
+			writer.Write(System.Text.Encoding.ASCII.GetBytes(hint));
+			writer.Write((byte)1);
+			writer.Write(0);
+			writer.Write(int.Parse(parts[0]));
+			writer.Write(parts.Length > 1 ? int.Parse(parts[1]) : 0);
+			writer.Flush();
+		}
+
+		/// <summary>Goes past the header (a file without one is read from its start).</summary>
+		internal static void Skip(Stream stream)
+		{
+			var start = new byte[mark.Length];
+			stream.Read(start, 0, start.Length);
+			stream.Position = start.SequenceEqual(mark) ? Length : 0;
+		}
 	}
 }

@@ -173,6 +173,9 @@ namespace InDesign
 
 		internal static T Convert<T>(object value)
 		{
+			// Each read gives a new array, as the host's does (the program's proxy wraps the elements of what it is handed in place)
+			if (value is Array array)
+				value = array.Clone();
 			if (value == null || value is T)
 				return (T)value;
 			var target = Nullable.GetUnderlyingType(typeof(T)) ?? typeof(T);

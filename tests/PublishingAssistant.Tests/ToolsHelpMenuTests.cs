@@ -120,5 +120,79 @@ namespace PublishingAssistant.Tests
 			Click(mainForm, "uiUpdateTableOfContentsToolStripMenuItem");
 			Assert.That(story.Contents, Does.Contain("Jonah\t1\r").And.Not.Contain("Jonah\t9"));
 		}
+
+		[Test]
+		public void TheReleaseThatSavedTheJobsFilesIsReported()
+		{
+			// Cancelled: nothing is reported. The job's document and book, saved by the InDesign 2024 stand-in, tell that release.
+			ChooseFile(null);
+			Click(mainForm, "DetermineInDesignFileVersionToolStripMenuItem");
+			Assert.That(UI.DisplayedMessage, Is.Empty);
+			foreach (var file in new[] { PAGlobal.IDApp.ActiveDocument.FullName, PAGlobal.IDApp.ActiveBook.FullName })
+			{
+				ChooseFile(file);
+				Expect("o", "File Version = ID 2024 (v 19)");
+				Click(mainForm, "DetermineInDesignFileVersionToolStripMenuItem");
+			}
+		}
+
+		[Test]
+		public void DocumentMetadataIsEdited()
+		{
+			// The warning answered Cancel: nothing is edited.
+			Expect("c", "Editing the metadata of a document can seriously damage the document");
+			Click(mainForm, "UserEditDocumentMetadataToolStripMenuItem");
+			ThrowIfFailed();
+
+			// Jonah's default header changed, saved on choosing other documents (Ruth), Ruth's changed and saved on OK.
+			Expect("oyoy", "Editing the metadata", "Save these changes?", "backup illustrations", "Save these changes?");
+			InDesign.Document jonah = PAGlobal.IDApp.ActiveDocument;
+			var ruth = jonah.FullName.Replace("32JON", "08RUT");
+			UI.InputBoxResponse = ruth;
+			WhenShown<UserEditDocMetadataForm>(form =>
+			{
+				var property = Field<ComboBox>(form, "propertyComboBox");
+				property.SelectedItem = nameof(MtData.mtDefaultHeader);
+				var rows = ((DataTable)Field<DataGridView>(form, "dataGridView").DataSource).Rows;
+				rows[0]["New Value"] = "Jonah the Prophet";
+				Field<Button>(form, "selectDocumentsButton").PerformClick();
+				rows = ((DataTable)Field<DataGridView>(form, "dataGridView").DataSource).Rows;
+				rows[0]["New Value"] = "Ruth of Moab";
+				Field<Button>(form, "ButtonOK").PerformClick();
+			});
+			Click(mainForm, "UserEditDocumentMetadataToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(DocumentMetadata.Metadata(jonah)[MtData.mtDefaultHeader], Is.EqualTo("Jonah the Prophet"));
+			Assert.That(DocumentMetadata.Metadata((InDesign.Document)PAGlobal.IDApp.Open(ruth))[MtData.mtDefaultHeader], Is.EqualTo("Ruth of Moab"));
+
+			// The supporters' editing of every item, on the active document.
+			WhenShown<AdvancedEditDocumentMetadataForm>(form =>
+			{
+				var row = Field<DataGridView>(form, "uiMetadataGrid").Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == nameof(MtData.mtDefaultHeader));
+				row.Cells[2].Value = "Ruth";
+				Field<Button>(form, "OkButton").PerformClick();
+			});
+			Click(mainForm, "uiAdvancedEditDocumentMetadataToolStripMenuItem");
+			Assert.That(DocumentMetadata.Metadata(PAGlobal.IDApp.ActiveDocument)[MtData.mtDefaultHeader], Is.EqualTo("Ruth"));
+		}
+
+		/// <summary>Opens the file in the next file dialog (the system's), or cancels it when null.</summary>
+		private static void ChooseFile(string path)
+		{
+			// Mono's file dialog starts in the desktop folder and refuses to open while it is missing (a machine without a desktop).
+			Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.GetTempPath());
+			var timer = new Timer { Interval = 50 };
+			timer.Tick += (sender, e) =>
+			{
+				var dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(form => form.Visible && form.Text == "Select InDesign File");
+				if (dialog == null)
+					return;
+				timer.Dispose();
+				if (path != null)
+					dialog.Controls.OfType<ComboBox>().First(box => box.Text == "").Text = path;
+				dialog.Controls.OfType<Button>().First(button => button.Text == (path == null ? "Cancel" : "Open")).PerformClick();
+			};
+			timer.Start();
+		}
 	}
 }

@@ -14,11 +14,16 @@ namespace InDesign
 		private static int untitled;
 		private readonly string untitledName = "Untitled-" + ++untitled;
 
-		public string FullName => Get<string>();
+		/// <summary>The document's file; a closed document answers no more, as the host's does.</summary>
+		public string FullName => Deleted ? throw new System.Runtime.InteropServices.COMException("The document is closed.") : Get<string>();
 		public string FilePath => FullName == "" ? "" : Path.GetDirectoryName(FullName);
 		public string Name => FullName == "" ? untitledName : Path.GetFileName(FullName);
 		public bool Saved => FullName != "";
-		public bool Modified { get; internal set; } = true;
+		/// <summary>Changed since it was saved or opened (a change anywhere in the model counts).</summary>
+		public bool Modified { get => savedAt != ModelChanges; internal set => savedAt = value ? -1 : ModelChanges; }
+
+		[NonSerialized]
+		private int savedAt = -1;
 		public bool Visible { get; set; } = true;
 
 		/// <summary>
@@ -44,7 +49,12 @@ namespace InDesign
 			return this;
 		}
 
-		public void SaveACopy(object To, bool Stationery = false) => Write(System.IO.Path.GetFullPath((string)To));
+		/// <summary>Saves a copy; a file name without the document extension gets it, as in the host.</summary>
+		public void SaveACopy(object To, bool Stationery = false)
+		{
+			var path = System.IO.Path.GetFullPath((string)To);
+			Write(path.EndsWith(".indd", StringComparison.OrdinalIgnoreCase) ? path : path + ".indd");
+		}
 
 		/// <summary>
 		/// Exports the document. Its markup (IDML) form is the document as saved, which opens

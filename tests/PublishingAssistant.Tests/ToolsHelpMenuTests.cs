@@ -3,7 +3,9 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using Newtonsoft.Json.Linq;
 using NUnit.Framework;
 using PublishingAssistant.Documents;
 using PublishingAssistant.PAForms;
@@ -20,8 +22,18 @@ namespace PublishingAssistant.Tests
 	[TestFixture]
 	public class ToolsHelpMenuTests : ProgramFixture
 	{
+		/// <summary>Job NT in two columns (as a Bible's pages are; the augmented reality JSON reads both).</summary>
 		[OneTimeSetUp]
-		public void CreateJobDocuments() => CreateJobWithDocuments();
+		public void CreateJobDocuments()
+		{
+			UseNewProjectsFolder();
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT");
+				Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
+				CreateDocuments(form, "RUT JON");
+			});
+		}
 
 		[OneTimeTearDown]
 		public void RemoveJob() => RemoveProjectsFolder();
@@ -73,7 +85,42 @@ namespace PublishingAssistant.Tests
 			Click(mainForm, "uiCreateTemplateToolStripMenuItem");
 			ThrowIfFailed();
 			var template = Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "NT layout.isty");
-			Assert.That(File.ReadAllText(template), Does.Contain("ppNumberOfColumns=1"));
+			Assert.That(File.ReadAllText(template), Does.Contain("ppNumberOfColumns=2"));
+		}
+
+		[Test]
+		public void ADamagedDocumentIsRepaired()
+		{
+			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			PAGlobal.IDApp.ActiveDocument = jonah;
+			var body = ((InDesign.Page)jonah.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label.StartsWith("body")).ParentStory;
+			var text = (string)body.Contents;
+
+			// The numbers of the first verse's entry damaged: No leaves them, Yes numbers the entries in story order again.
+			var entry = (InDesign.Text)((InDesign.HiddenText)body.HiddenTexts.FirstItem()).Texts.FirstItem();
+			entry.Contents = Regex.Replace((string)entry.Contents, "^000000:000001", "000007:000009");
+			Expect("n", "Do you wish to renumber the conditional text");
+			Click(mainForm, "uiRenumberConditionalTextToolStripMenuItem");
+			Assert.That(entry.Contents, Does.StartWith("000007:000009:"));
+			Expect("y", "Do you wish to renumber the conditional text");
+			Click(mainForm, "uiRenumberConditionalTextToolStripMenuItem");
+			Assert.That(entry.Contents, Does.StartWith("000000:000001:"));
+
+			// An illustration's frame the user marked as checked ("ok") is unmarked.
+			var illustration = ((InDesign.Page)jonah.Pages.FirstItem()).Rectangles.Add();
+			illustration.Label = "ok";
+			Click(mainForm, "ResetIllustrationTagsToolStripMenuItem");
+			Assert.That(illustration.Label, Is.Empty);
+
+			// The font catalog is built again (the program's test mode does not start it, so it stays empty).
+			Click(mainForm, "uiRebuildFontCatalogToolStripMenuItem");
+			Click(mainForm, "uiQuickRebuildFontCatalogToolStripMenuItem");
+
+			// Salvaged: saved through its markup (IDML) and opened again from its file, with its text.
+			Click(mainForm, "uiSalvageDocumentToolStripMenuItem");
+			var salvaged = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().Single(document => document.Name == "32JON.indd");
+			Assert.That(salvaged, Is.Not.EqualTo(jonah));
+			Assert.That(((InDesign.Page)salvaged.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label.StartsWith("body")).ParentStory.Contents, Is.EqualTo(text));
 		}
 
 		[Test]
@@ -119,6 +166,61 @@ namespace PublishingAssistant.Tests
 			((InDesign.Character)jonah.Characters[-2]).Contents = "9";
 			Click(mainForm, "uiUpdateTableOfContentsToolStripMenuItem");
 			Assert.That(story.Contents, Does.Contain("Jonah\t1\r").And.Not.Contain("Jonah\t9"));
+		}
+
+		[Test]
+		public void APrintOnDemandBundleIsPrepared()
+		{
+			// Without its PDFs and cover image it is refused; with them the job's documents, the files and a backup are gathered.
+			var job = ActiveCacheUtilities.ActiveJob ?? throw new InvalidOperationException();
+			var files = new[] { "inside.pdf", "cover.pdf", "cover.jpg" }.Select(name => Path.Combine(job.JobDirectory, name)).ToArray();
+			WhenShown<SubmitPODJobForm>(form =>
+			{
+				Expect("o", "Please choose the inside and cover PDF files and the cover image");
+				Field<Button>(form, "OkButton").PerformClick();
+				Assert.That(form.Visible);
+				foreach (var file in files)
+					File.WriteAllText(file, file);
+				Field<TextBox>(form, "uiInsidePdfTextBox").Text = files[0];
+				Field<TextBox>(form, "uiCoverPdfTextBox").Text = files[1];
+				Field<TextBox>(form, "uiCoverImageTextBox").Text = files[2];
+				Expect("o", "The print-on-demand submission is prepared");
+				Field<Button>(form, "OkButton").PerformClick();
+			});
+			Click(mainForm, "PrepareAndSubmitPODBundleToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(Directory.GetFiles(Path.Combine(job.JobDirectory, "POD_NT")).Select(Path.GetFileName),
+				Is.SupersetOf(new[] { "08RUT.indd", "32JON.indd", "inside.pdf", "cover.pdf", "cover.jpg", "NT_Backup.zip", "PODSpecs.xml" }));
+		}
+
+		[Test]
+		public void PagesAreReflectedAndVersesMarked()
+		{
+			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			PAGlobal.IDApp.ActiveDocument = jonah;
+			var path = jonah.FullName;
+
+			// Each page's frames mirrored across the page (their width kept); reflected again, they are back.
+			var frame = ((InDesign.Page)jonah.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(f => f.Label.StartsWith("body"));
+			var before = ((object[])frame.GeometricBounds).Cast<double>().ToArray();
+			Click(mainForm, "uiReflectPagesInDocumentToolStripMenuItem");
+			var reflected = ((object[])frame.GeometricBounds).Cast<double>().ToArray();
+			Assert.That(reflected[1], Is.Not.EqualTo(before[1]).Within(1));
+			Assert.That(reflected[3] - reflected[1], Is.EqualTo(before[3] - before[1]).Within(0.001));
+			Click(mainForm, "uiReflectPagesInDocumentToolStripMenuItem");
+			Assert.That(frame.GeometricBounds, Is.EqualTo(before).Within(0.001));
+
+			// Each verse's number as ruby over its first letter, in the Chinese numerals' number script.
+			Click(mainForm, "uiExperimentalRubyToolStripMenuItem");
+			var rubies = jonah.Stories.Cast<InDesign.Story>().SelectMany(story => story.Characters.Cast<InDesign.Character>()).Where(c => c.RubyFlag).Select(c => c.RubyString);
+			Assert.That(rubies, Is.EqualTo(new[] { "一", "二", "三", "一" }));
+
+			// The augmented reality JSON beside each document: the verses of each column on its pages.
+			Click(mainForm, "ProduceAugmentedRealityJSONToolStripMenuItem");
+			ThrowIfFailed();
+			var json = JObject.Parse(File.ReadAllText(Path.ChangeExtension(path, "json")));
+			Assert.That(json.SelectTokens("pages[0].squares[*].book").Select(book => (string)book), Is.EqualTo(new[] { "JON", "JON" }));
+			Assert.That(File.Exists(path.Replace("32JON.indd", "08RUT.json")));
 		}
 
 		[Test]

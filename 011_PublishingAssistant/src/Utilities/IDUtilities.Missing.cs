@@ -356,7 +356,7 @@ namespace PublishingAssistant.Utilities
 			tf != null && (tf.NextTextFrame != null || tf.PreviousTextFrame != null);
 
 		public static IEnumerable<Paragraph> GetParagraphsInFrameByStyleName(IDTextFrame tf, string styleName) =>
-			tf.Paragraphs.IDToList().Where(p => p.AppliedParagraphStyle?.Name == styleName);
+			tf.Paragraphs.IDToList().Where(p => p.IDAppliedParagraphStyle()?.Name == styleName);
 
 		public static NamedGrid GetNamedGridByName(string name, Document idDoc, bool createIfMissing)
 		{

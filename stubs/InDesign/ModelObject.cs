@@ -173,7 +173,8 @@ namespace InDesign
 
 		internal static T Convert<T>(object value)
 		{
-			// Each read gives a new array, as the host's does (the program's proxy wraps the elements of what it is handed in place)
+			// An array is read as a copy, as the host hands out its arrays (the program's proxy
+			// wraps the items of what it is given in place).
 			if (value is Array array)
 				value = array.Clone();
 			if (value == null || value is T)

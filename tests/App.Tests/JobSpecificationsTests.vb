@@ -5,53 +5,16 @@ Imports System.Threading
 Imports Paratext.Data
 Imports Paratext.Data.Users
 Imports PublishingAssistant
+Imports PublishingAssistant.Utilities
 
 ''' <summary>
 ''' The job specifications form as the program opens it: from the main form's File menu, behind
-''' the registration check, in the program's own test mode.
+''' the registration check, in the program's own test mode; and the jobs run from it and the main
+''' form on a job of the sample project.
 ''' </summary>
-<TestFixture, Apartment(ApartmentState.STA)>
+<TestFixture>
 Public Class JobSpecificationsTests
-    Private projectsFolder As String
-    Private main As FrmPublishingAssistant
-
-    <OneTimeSetUp>
-    Public Sub StartProgram()
-        UI.TestSetup()
-        ' In test mode the program leaves the font catalog to the test (no InDesign fonts here).
-        FontCatalog.TestInit()
-        RegistrationInfo.SetRegistration(New ParatextUser("Test User", "TEST-CODE", licenses:=UserLicenseFlags.PublishingAssistant))
-        ' The program opens its log once a run (closed when the application exits).
-        PAGlobal.Logger?.Close()
-        main = New FrmPublishingAssistant()
-        main.Show()
-        Application.DoEvents()
-    End Sub
-
-    <OneTimeTearDown>
-    Public Sub EndProgram()
-        main.Dispose()
-        RegistrationInfo.SetRegistration(ParatextUser.Unregistered)
-    End Sub
-
-    <SetUp>
-    Public Sub SetUp()
-        ' A new job is written into its project's folder, so the tests work on a copy of the sample.
-        projectsFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Dim sample As String = Path.Combine(SampleProjectsFolder(), "SMP")
-        Directory.CreateDirectory(Path.Combine(projectsFolder, "SMP"))
-        For Each file As String In Directory.GetFiles(sample)
-            IO.File.Copy(file, Path.Combine(projectsFolder, "SMP", Path.GetFileName(file)))
-        Next
-        ScrTextCollection.Initialize(projectsFolder, False)
-        UI.TestSetup()
-    End Sub
-
-    <TearDown>
-    Public Sub TearDown()
-        PAGlobal.IDApp = Nothing
-        Directory.Delete(projectsFolder, True)
-    End Sub
+    Inherits ProgramFixture
 
     <Test>
     Public Sub NewJobIsCreatedSavedAndOpenedAgain()
@@ -109,62 +72,115 @@ Public Class JobSpecificationsTests
             End Sub)
     End Sub
 
-    ''' <summary>
-    ''' Opens the job specifications from the main form's menu and runs the steps on the form while
-    ''' it is shown (the dialog is modal), then closes it.
-    ''' </summary>
-    Private Sub WithJobSpecifications(steps As Action(Of FrmJobSpecifications))
-        Dim failure As Exception = Nothing
-        Using timer As New System.Windows.Forms.Timer With {.Interval = 100}, watchdog As New System.Windows.Forms.Timer With {.Interval = 60000}
-            AddHandler timer.Tick,
-                Sub()
-                    Dim form = TryCast(UI.JobSpecificationsHook, FrmJobSpecifications)
-                    ' The form is ready once its Load is through (Load lets other events run).
-                    If form Is Nothing OrElse Not CBool(GetType(FrmJobSpecifications).GetField("IsReady", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form)) Then Return
-                    timer.Stop()
-                    Try
-                        steps(form)
-                    Catch ex As Exception
-                        failure = ex
-                    End Try
-                    form.DialogResult = DialogResult.Cancel
-                End Sub
-            ' A dialog or message box that nobody answers fails the test instead of hanging the run.
-            AddHandler watchdog.Tick,
-                Sub()
-                    failure = If(failure, New TimeoutException("A window was left open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Text))))
-                    For Each open In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot main).ToList()
-                        open.Close()
-                    Next
-                End Sub
-            timer.Start()
-            watchdog.Start()
-            ' The menus hang from the "Menu" item of the main form's top strip.
-            Dim menus As ToolStrip = main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single()
-            MenuItem(menus.Items, "CreateInDesignDocumentsToolStripMenuItem").PerformClick()
-        End Using
-        If failure IsNot Nothing Then Assert.Fail(failure.ToString())
-    End Sub
+    <Test>
+    Public Sub CreateDocumentsPlacesEachBooksTextInItsDocumentOfTheJobsBook()
+        CreateJobWithDocuments()
 
-    ''' <summary>The item of that name among the items and their drop-downs (Mono's Find looks at one level).</summary>
-    Private Shared Function MenuItem(items As ToolStripItemCollection, name As String) As ToolStripItem
-        For Each item As ToolStripItem In items
-            If item.Name = name Then Return item
-            Dim menu = TryCast(item, ToolStripMenuItem)
-            Dim found As ToolStripItem = If(menu Is Nothing, Nothing, MenuItem(menu.DropDownItems, name))
-            If found IsNot Nothing Then Return found
+        Dim app = InDesignApp()
+        Assert.That(app.Books(1).FullName, [Is].EqualTo(JobFile("NT.indb")))
+        Assert.That(app.Books(1).BookContents.Count, [Is].EqualTo(3))
+        For Each book In {({"08RUT", "Naomi"}), ({"32JON", "Nineveh"}), ({"57PHM", "Timothy"})}
+            Dim body = BodyStory(app.Documents(book(0) & ".indd"), book(0))
+            Assert.That(body.Contents.ToString(), Does.Contain(book(1)), book(0))
+            Assert.That(body.Overflows, [Is].False, book(0))
         Next
-        Return Nothing
-    End Function
-
-    Private Shared Sub SelectProject(form As Form)
-        Dim projects = Find(Of ComboBox)(form, "ppPtwProject")
-        projects.SelectedItem = projects.Items.Cast(Of Object)().First(Function(item) item.ToString().StartsWith("SMP", StringComparison.Ordinal))
     End Sub
 
-    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
-        Return form.Controls.Find(name, True).OfType(Of T)().Single()
-    End Function
+    <Test>
+    Public Sub OpenJobOpensTheJobsBook()
+        CreateJobWithDocuments()
+        ' InDesign is started again, without the job's book open.
+        PAGlobal.IDApp = Nothing
+
+        OnForm(Of FrmOpenJob)(
+            Sub() ClickMenu("OpenJobToolStripMenuItem"),
+            Sub(openForm)
+                Dim projects = Find(Of ComboBox)(openForm, "ProjectComboBox")
+                projects.SelectedIndex = projects.Items.Cast(Of Object)().ToList().FindIndex(Function(item) item.ToString().StartsWith("SMP", StringComparison.Ordinal))
+                Find(Of ComboBox)(openForm, "JobComboBox").SelectedItem = "NT"
+                Find(Of Button)(openForm, "OpenButton").PerformClick()
+                Assert.That(openForm.DialogResult, [Is].EqualTo(DialogResult.OK))
+            End Sub)
+
+        Assert.That(InDesignApp().Books.Cast(Of InDesign.Book)().Select(Function(b) b.FullName), [Is].EqualTo({JobFile("NT.indb")}))
+    End Sub
+
+    <Test>
+    Public Sub AppendAddsOneBookToTheOpenDocument()
+        CreateJobWithDocuments()
+        Dim openDocument = InDesignApp().ActiveDocument
+
+        WithJobSpecifications(
+            Sub(form)
+                OnForm(Of Paratext.Base.CommonForms.BookChooserForm)(
+                    Sub() Find(Of Button)(form, "cmdBooks").PerformClick(),
+                    Sub(chooser)
+                        Find(Of Paratext.Base.Filters.BookChooserControl)(chooser, "bookChooserCtrl").Setup(ScrTextCollection.Get("SMP").Settings.BooksPresentSet, New SIL.Scripture.BookSet({"RUT"}))
+                        Find(Of Button)(chooser, "cmdOK").PerformClick()
+                    End Sub)
+                UI.MoreDialogResults("ynyo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "has no defaults"})
+                Find(Of Button)(form, "ButtonAppendToOpenDocument").PerformClick()
+            End Sub)
+
+        Assert.That(openDocument.Name, [Is].EqualTo("57PHM.indd"))
+        Assert.That(openDocument.Stories.Cast(Of InDesign.Story)().Select(Function(s) s.Contents.ToString()), Has.Some.Contains("Elimelech"))
+    End Sub
+
+    <Test>
+    Public Sub JobSettingsOpenOnTheOpenDocumentAndAreSavedInTheJob()
+        CreateJobWithDocuments()
+
+        OnForm(Of Form)(
+            Sub() ClickMenu("JobSettingsandAdjustmentOverridesToolStripMenuItem"),
+            Sub(settings)
+                ' The adjustment limits must cover the specifications' spacing (word 90-125 %,
+                ' letter -5-5 %, glyph 97-103 %).
+                Find(Of TextBox)(settings, "txtMaxIW").Text = "130"
+                Find(Of TextBox)(settings, "txtMinIC").Text = "-5"
+                Find(Of TextBox)(settings, "txtMaxIC").Text = "5"
+                Find(Of TextBox)(settings, "txtMinGS").Text = "97"
+                Find(Of TextBox)(settings, "txtMaxGS").Text = "103"
+                Find(Of Button)(settings, "cmdOK").PerformClick()
+            End Sub, Function(form) form.Name = "FrmJobSettings")
+
+        Assert.That(New AdjustmentProperties(JobFile("AdjustmentProps.ini")).MaxWordSpacing, [Is].EqualTo(130))
+    End Sub
+
+    <Test>
+    Public Sub DeleteJobRemovesTheJobFromItsProject()
+        WithJobSpecifications(Sub(form) CreateJob(form, "NT"))
+
+        OnForm(Of FrmDeleteJob)(
+            Sub() ClickMenu("DeleteJobsToolStripMenuItem"),
+            Sub(delete)
+                Dim projects = Find(Of ComboBox)(delete, "uiProjectComboBox")
+                projects.SelectedItem = projects.Items.Cast(Of Object)().First(Function(item) item.ToString().StartsWith("SMP", StringComparison.Ordinal))
+                Find(Of ComboBox)(delete, "uiJobComboBox").SelectedItem = "NT"
+                UI.MoreDialogResults("oy", New List(Of String) From {"close InDesign", "delete"})
+                Find(Of Button)(delete, "uiOKButton").PerformClick()
+            End Sub)
+
+        Assert.That(Directory.Exists(JobFile("")), [Is].False)
+    End Sub
+
+    <Test>
+    Public Sub StudyBibleJobEditsAndSavesItsCustomPageLayout()
+        WithJobSpecifications(
+            Sub(form)
+                CreateJob(form, "NT")
+                Find(Of ComboBox)(form, "ppStudyBible").Text = "Yes"
+                Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageCustomLayout")
+                UI.MoreDialogResults("yn", New List(Of String) From {"Would you like to use the Standard Project default page layout", "save"})
+                OnForm(Of FrmCustomPageLayout)(
+                    Sub() Find(Of Button)(form, "ButtonEditSbLayout").PerformClick(),
+                    Sub(layout)
+                        Find(Of CheckBox)(layout, "CheckBoxMirrorPages").Checked = True
+                        Find(Of Button)(layout, "cmdOK").PerformClick()
+                    End Sub)
+            End Sub)
+
+        Assert.That(StudyBible.SBPageDefinition.InitializeFromFile(JobFile("")).MirroredPages, [Is].True)
+    End Sub
 
     ''' <summary>Raises a control's event as the user's action does (OnLeave, OnClick).</summary>
     Private Shared Sub Raise(ctl As Control, onEvent As String)
@@ -177,11 +193,4 @@ Public Class JobSpecificationsTests
         Return DirectCast(provider.GetValue(form), ErrorProvider).GetError(field)
     End Function
 
-    Private Shared Function SampleProjectsFolder() As String
-        Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        Do Until dir Is Nothing OrElse Directory.Exists(Path.Combine(dir.FullName, "stubs", "ParatextData", "SampleProjects"))
-            dir = dir.Parent
-        Loop
-        Return Path.Combine(dir.FullName, "stubs", "ParatextData", "SampleProjects")
-    End Function
 End Class

@@ -19,11 +19,7 @@ namespace InDesign
 		public string FilePath => FullName == "" ? "" : Path.GetDirectoryName(FullName);
 		public string Name => FullName == "" ? untitledName : Path.GetFileName(FullName);
 		public bool Saved => FullName != "";
-		/// <summary>Changed since it was saved or opened (a change anywhere in the model counts).</summary>
-		public bool Modified { get => savedAt != ModelChanges; internal set => savedAt = value ? -1 : ModelChanges; }
-
-		[NonSerialized]
-		private int savedAt = -1;
+		public bool Modified { get; internal set; } = true;
 		public bool Visible { get; set; } = true;
 
 		/// <summary>

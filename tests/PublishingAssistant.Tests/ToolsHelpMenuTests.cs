@@ -171,8 +171,10 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void APrintOnDemandBundleIsPrepared()
 		{
-			// Without its PDFs and cover image it is refused; with them the job's documents, the files and a backup are gathered.
+			// Without its PDFs and cover image it is refused; with them the job's documents (saved first), the files and a backup are gathered.
 			var job = ActiveCacheUtilities.ActiveJob ?? throw new InvalidOperationException();
+			foreach (InDesign.Document document in PAGlobal.IDApp.Documents)
+				document.Save();
 			var files = new[] { "inside.pdf", "cover.pdf", "cover.jpg" }.Select(name => Path.Combine(job.JobDirectory, name)).ToArray();
 			WhenShown<SubmitPODJobForm>(form =>
 			{
@@ -191,6 +193,9 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 			Assert.That(Directory.GetFiles(Path.Combine(job.JobDirectory, "POD_NT")).Select(Path.GetFileName),
 				Is.SupersetOf(new[] { "08RUT.indd", "32JON.indd", "inside.pdf", "cover.pdf", "cover.jpg", "NT_Backup.zip", "PODSpecs.xml" }));
+			// The backup closes the saved documents it took: they are opened again, as the user would.
+			foreach (var book in new[] { "08RUT", "32JON" })
+				PAGlobal.IDApp.Open(Path.Combine(job.JobDirectory, book + ".indd"));
 		}
 
 		[Test]

@@ -306,6 +306,20 @@ namespace InDesign
 			}
 		}
 
+		/// <summary>A new scale (in percent) makes the item that much wider or higher than the scale it had, from its top left.</summary>
+		private void Scale(object value, bool horizontal)
+		{
+			var name = horizontal ? nameof(HorizontalScale) : nameof(VerticalScale);
+			double scale = System.Convert.ToDouble(value), factor = scale / System.Convert.ToDouble(Get<object>(name));
+			var b = ItemBounds;
+			if (horizontal)
+				b[3] = b[1] + (b[3] - b[1]) * factor;
+			else
+				b[2] = b[0] + (b[2] - b[0]) * factor;
+			ItemBounds = b;
+			Set(scale, name);
+		}
+
 		/// <summary>Flips the item (its content is not drawn here, so only its flip is kept): flipping twice one way undoes it.</summary>
 		public void FlipItem(idFlip Flip, object Around = null)
 		{
@@ -317,11 +331,16 @@ namespace InDesign
 		}
 
 		/// <summary>
-		/// An item is not flipped until it is; a frame has the document's basic style for its kind, other items [None];
+		/// An item is not flipped until it is, and at 100 % of its size; a frame has the document's basic style for its kind, other items [None];
 		/// its stroke is its object style's, else 1 pt of the None swatch.
 		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
+			if (name == nameof(HorizontalScale) || name == nameof(VerticalScale))
+			{
+				value = 100.0;
+				return true;
+			}
 			if (name == nameof(AppliedObjectStyle))
 			{
 				var basic = this is TextFrame ? "[Basic Text Frame]" : this is Rectangle || this is Polygon ? "[Basic Graphics Frame]" : "[None]";

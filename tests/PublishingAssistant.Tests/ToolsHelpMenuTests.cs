@@ -22,11 +22,16 @@ namespace PublishingAssistant.Tests
 	[TestFixture]
 	public class ToolsHelpMenuTests : ProgramFixture
 	{
-		/// <summary>Job NT in two columns (as a Bible's pages are; the augmented reality JSON reads both).</summary>
+		/// <summary>Job NT in two columns (as a Bible's pages are; the augmented reality JSON reads both), Jonah with an illustration.</summary>
 		[OneTimeSetUp]
 		public void CreateJobDocuments()
 		{
 			UseNewProjectsFolder();
+			var jonah = Path.Combine(Project.Directory, "32JONSMP.SFM");
+			File.WriteAllText(jonah, File.ReadAllText(jonah).Replace("\\v 3 ", "\\fig A ship at sea|src=\"ship.jpg\" size=\"col\" ref=\"1:3\"\\fig*\n\\v 3 "));
+			Directory.CreateDirectory(Path.Combine(Project.Directory, "figures"));
+			using (var picture = new System.Drawing.Bitmap(300, 200))
+				picture.Save(Path.Combine(Project.Directory, "figures", "ship.jpg"), System.Drawing.Imaging.ImageFormat.Jpeg);
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT");
@@ -43,6 +48,33 @@ namespace PublishingAssistant.Tests
 
 		[TearDown]
 		public void TearDown() => ThrowIfFailed();
+
+		[Test]
+		public void IllustrationsAreResizedAndReported()
+		{
+			// The user places Jonah's illustration (toolbar); with nothing selected, Increase Size does nothing.
+			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			PAGlobal.IDApp.ActiveDocument = jonah;
+			jonah.Select(null);
+			Field<Button>(mainForm, "uiImportIllustrationsButton").PerformClick();
+			ThrowIfFailed();
+			var group = ((InDesign.Page)jonah.Pages.FirstItem()).Groups.Cast<InDesign.Group>().First(g => g.Label.StartsWith("fig"));
+			var picture = (InDesign.PageItem)group.AllGraphics.FirstItem();
+			Click(mainForm, "IncreaseSizeOfIllustration");
+			Assert.That(picture.HorizontalScale, Is.EqualTo(100));
+
+			// Selected, it grows by the job's 5 % and shrinks back.
+			jonah.Select(group);
+			Click(mainForm, "IncreaseSizeOfIllustration");
+			Assert.That(picture.HorizontalScale, Is.EqualTo(105).Within(0.001));
+			Click(mainForm, "DecreaseSizeOfIllustration");
+			Assert.That(picture.VerticalScale, Is.EqualTo(100).Within(0.5));
+
+			// The report lists it, with its file, size, caption and page.
+			Click(mainForm, "CreateIllustrationReportToolStripMenuItem");
+			var report = Directory.GetFiles(Path.GetDirectoryName(jonah.FullName), "IllustrationReport*.csv").Single();
+			Assert.That(File.ReadAllLines(report)[1], Is.EqualTo("\"32JON.indd\",\"\",\"ship.jpg\",\"col\",\" \",\"\",\"A ship at sea (1:3)\",\" 1:3\",\"1\",\"10\""));
+		}
 
 		[Test]
 		public void JobSettingsAreSavedAndReadBack()

@@ -21,7 +21,7 @@ namespace InDesign
 		public Groups Groups => Get<Groups>();
 		public HiddenTexts HiddenTexts => Get<HiddenTexts>();
 		public dynamic HorizontalLayoutConstraints { get => Get<object>(); set => Set((object)value); }
-		public dynamic HorizontalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic HorizontalScale { get => Get<object>(); set => Scale((object)value, true); }
 		public dynamic LocalDisplaySetting { get => Get<object>(); set => Set((object)value); }
 		public dynamic Nonprinting { get => Get<object>(); set => Set((object)value); }
 		public dynamic Overridden { get => Get<object>(); set => Set((object)value); }
@@ -43,6 +43,6 @@ namespace InDesign
 		public dynamic TopRightCornerRadius { get => Get<object>(); set => Set((object)value); }
 		public dynamic TransparencySettings { get => Get<object>(); set => Set((object)value); }
 		public dynamic VerticalLayoutConstraints { get => Get<object>(); set => Set((object)value); }
-		public dynamic VerticalScale { get => Get<object>(); set => Set((object)value); }
+		public dynamic VerticalScale { get => Get<object>(); set => Scale((object)value, false); }
 	}
 }

@@ -315,6 +315,21 @@ namespace PublishingAssistant.Tests
 			Assert.That(DocumentMetadata.Metadata(PAGlobal.IDApp.ActiveDocument)[MtData.mtDefaultHeader], Is.EqualTo("Ruth"));
 		}
 
+		[Test]
+		public void ToolsOfOtherJobTypesAreRefused()
+		{
+			// The Library Manager is for custom layout (study Bible) jobs, the white space report for diglot jobs:
+			// the Library Manager says so, and on opening, the Tools menu disables both for job NT.
+			Expect("o", "Function available for Custom Layout jobs only");
+			Click(mainForm, "LibraryManagerToolStripMenuItem");
+			ThrowIfFailed();
+			Field<Button>(mainForm, "uiMenuButton").PerformClick();
+			Field<ToolStripMenuItem>(mainForm, "ToolsToolStripMenuItem").ShowDropDown();
+			Field<ContextMenuStrip>(mainForm, "uiMenuStrip").Close();
+			Assert.That(new[] { "CreateDiglotWhiteSpaceReportToolStripMenuItem", "LibraryManagerToolStripMenuItem" }.Select(item => Field<ToolStripMenuItem>(mainForm, item).Enabled), Is.All.False);
+			Assert.That(Field<ToolStripMenuItem>(mainForm, "CreateIllustrationReportToolStripMenuItem").Enabled);
+		}
+
 		/// <summary>Opens the file in the next file dialog (the system's), or cancels it when null.</summary>
 		private static void ChooseFile(string path)
 		{

@@ -47,7 +47,7 @@ namespace PublishingAssistant.Tests
 			Assert.That(PAGlobal.IDApp.ActiveBook.Name, Is.EqualTo("NT.indb"));
 
 			// A toolbar button reaches its work on the active document's job (what the page tool tells then is the toolbar's).
-			Expect("o", "");
+			Expect("oo", "", "");
 			Field<Button>(mainForm, "uiValidatePageButton").PerformClick();
 			Assert.That(ActiveCacheUtilities.ActiveJob?.JobName, Is.EqualTo("NT"));
 		}

@@ -3,7 +3,9 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using Newtonsoft.Json.Linq;
 using NUnit.Framework;
 using PublishingAssistant.Documents;
 using PublishingAssistant.PAForms;
@@ -20,8 +22,23 @@ namespace PublishingAssistant.Tests
 	[TestFixture]
 	public class ToolsHelpMenuTests : ProgramFixture
 	{
+		/// <summary>Job NT in two columns (as a Bible's pages are; the augmented reality JSON reads both), Jonah with an illustration.</summary>
 		[OneTimeSetUp]
-		public void CreateJobDocuments() => CreateJobWithDocuments();
+		public void CreateJobDocuments()
+		{
+			UseNewProjectsFolder();
+			var jonah = Path.Combine(Project.Directory, "32JONSMP.SFM");
+			File.WriteAllText(jonah, File.ReadAllText(jonah).Replace("\\v 3 ", "\\fig A ship at sea|src=\"ship.jpg\" size=\"col\" ref=\"1:3\"\\fig*\n\\v 3 "));
+			Directory.CreateDirectory(Path.Combine(Project.Directory, "figures"));
+			using (var picture = new System.Drawing.Bitmap(300, 200))
+				picture.Save(Path.Combine(Project.Directory, "figures", "ship.jpg"), System.Drawing.Imaging.ImageFormat.Jpeg);
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT");
+				Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
+				CreateDocuments(form, "RUT JON");
+			});
+		}
 
 		[OneTimeTearDown]
 		public void RemoveJob() => RemoveProjectsFolder();
@@ -31,6 +48,33 @@ namespace PublishingAssistant.Tests
 
 		[TearDown]
 		public void TearDown() => ThrowIfFailed();
+
+		[Test]
+		public void IllustrationsAreResizedAndReported()
+		{
+			// The user places Jonah's illustration (toolbar); with nothing selected, Increase Size does nothing.
+			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			PAGlobal.IDApp.ActiveDocument = jonah;
+			jonah.Select(null);
+			Field<Button>(mainForm, "uiImportIllustrationsButton").PerformClick();
+			ThrowIfFailed();
+			var group = ((InDesign.Page)jonah.Pages.FirstItem()).Groups.Cast<InDesign.Group>().First(g => g.Label.StartsWith("fig"));
+			var picture = (InDesign.PageItem)group.AllGraphics.FirstItem();
+			Click(mainForm, "IncreaseSizeOfIllustration");
+			Assert.That(picture.HorizontalScale, Is.EqualTo(100));
+
+			// Selected, it grows by the job's 5 % and shrinks back.
+			jonah.Select(group);
+			Click(mainForm, "IncreaseSizeOfIllustration");
+			Assert.That(picture.HorizontalScale, Is.EqualTo(105).Within(0.001));
+			Click(mainForm, "DecreaseSizeOfIllustration");
+			Assert.That(picture.VerticalScale, Is.EqualTo(100).Within(0.5));
+
+			// The report lists it, with its file, size, caption and page.
+			Click(mainForm, "CreateIllustrationReportToolStripMenuItem");
+			var report = Directory.GetFiles(Path.GetDirectoryName(jonah.FullName), "IllustrationReport*.csv").Single();
+			Assert.That(File.ReadAllLines(report)[1], Is.EqualTo("\"32JON.indd\",\"\",\"ship.jpg\",\"col\",\" \",\"\",\"A ship at sea (1:3)\",\" 1:3\",\"1\",\"10\""));
+		}
 
 		[Test]
 		public void JobSettingsAreSavedAndReadBack()
@@ -73,7 +117,42 @@ namespace PublishingAssistant.Tests
 			Click(mainForm, "uiCreateTemplateToolStripMenuItem");
 			ThrowIfFailed();
 			var template = Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "NT layout.isty");
-			Assert.That(File.ReadAllText(template), Does.Contain("ppNumberOfColumns=1"));
+			Assert.That(File.ReadAllText(template), Does.Contain("ppNumberOfColumns=2"));
+		}
+
+		[Test]
+		public void ADamagedDocumentIsRepaired()
+		{
+			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			PAGlobal.IDApp.ActiveDocument = jonah;
+			var body = ((InDesign.Page)jonah.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label.StartsWith("body")).ParentStory;
+			var text = (string)body.Contents;
+
+			// The numbers of the first verse's entry damaged: No leaves them, Yes numbers the entries in story order again.
+			var entry = (InDesign.Text)((InDesign.HiddenText)body.HiddenTexts.FirstItem()).Texts.FirstItem();
+			entry.Contents = Regex.Replace((string)entry.Contents, "^000000:000001", "000007:000009");
+			Expect("n", "Do you wish to renumber the conditional text");
+			Click(mainForm, "uiRenumberConditionalTextToolStripMenuItem");
+			Assert.That(entry.Contents, Does.StartWith("000007:000009:"));
+			Expect("y", "Do you wish to renumber the conditional text");
+			Click(mainForm, "uiRenumberConditionalTextToolStripMenuItem");
+			Assert.That(entry.Contents, Does.StartWith("000000:000001:"));
+
+			// An illustration's frame the user marked as checked ("ok") is unmarked.
+			var illustration = ((InDesign.Page)jonah.Pages.FirstItem()).Rectangles.Add();
+			illustration.Label = "ok";
+			Click(mainForm, "ResetIllustrationTagsToolStripMenuItem");
+			Assert.That(illustration.Label, Is.Empty);
+
+			// The font catalog is built again (the program's test mode does not start it, so it stays empty).
+			Click(mainForm, "uiRebuildFontCatalogToolStripMenuItem");
+			Click(mainForm, "uiQuickRebuildFontCatalogToolStripMenuItem");
+
+			// Salvaged: saved through its markup (IDML) and opened again from its file, with its text.
+			Click(mainForm, "uiSalvageDocumentToolStripMenuItem");
+			var salvaged = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().Single(document => document.Name == "32JON.indd");
+			Assert.That(salvaged, Is.Not.EqualTo(jonah));
+			Assert.That(((InDesign.Page)salvaged.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label.StartsWith("body")).ParentStory.Contents, Is.EqualTo(text));
 		}
 
 		[Test]
@@ -119,6 +198,155 @@ namespace PublishingAssistant.Tests
 			((InDesign.Character)jonah.Characters[-2]).Contents = "9";
 			Click(mainForm, "uiUpdateTableOfContentsToolStripMenuItem");
 			Assert.That(story.Contents, Does.Contain("Jonah\t1\r").And.Not.Contain("Jonah\t9"));
+		}
+
+		[Test]
+		public void APrintOnDemandBundleIsPrepared()
+		{
+			// Without its PDFs and cover image it is refused; with them the job's documents (saved first), the files and a backup are gathered.
+			var job = ActiveCacheUtilities.ActiveJob ?? throw new InvalidOperationException();
+			foreach (InDesign.Document document in PAGlobal.IDApp.Documents)
+				document.Save();
+			var files = new[] { "inside.pdf", "cover.pdf", "cover.jpg" }.Select(name => Path.Combine(job.JobDirectory, name)).ToArray();
+			WhenShown<SubmitPODJobForm>(form =>
+			{
+				Expect("o", "Please choose the inside and cover PDF files and the cover image");
+				Field<Button>(form, "OkButton").PerformClick();
+				Assert.That(form.Visible);
+				foreach (var file in files)
+					File.WriteAllText(file, file);
+				Field<TextBox>(form, "uiInsidePdfTextBox").Text = files[0];
+				Field<TextBox>(form, "uiCoverPdfTextBox").Text = files[1];
+				Field<TextBox>(form, "uiCoverImageTextBox").Text = files[2];
+				Expect("o", "The print-on-demand submission is prepared");
+				Field<Button>(form, "OkButton").PerformClick();
+			});
+			Click(mainForm, "PrepareAndSubmitPODBundleToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(Directory.GetFiles(Path.Combine(job.JobDirectory, "POD_NT")).Select(Path.GetFileName),
+				Is.SupersetOf(new[] { "08RUT.indd", "32JON.indd", "inside.pdf", "cover.pdf", "cover.jpg", "NT_Backup.zip", "PODSpecs.xml" }));
+			// The backup closes the saved documents it took: they are opened again, as the user would.
+			foreach (var book in new[] { "08RUT", "32JON" })
+				PAGlobal.IDApp.Open(Path.Combine(job.JobDirectory, book + ".indd"));
+		}
+
+		[Test]
+		public void PagesAreReflectedAndVersesMarked()
+		{
+			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			PAGlobal.IDApp.ActiveDocument = jonah;
+			var path = jonah.FullName;
+
+			// Each page's frames mirrored across the page (their width kept); reflected again, they are back.
+			var frame = ((InDesign.Page)jonah.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(f => f.Label.StartsWith("body"));
+			var before = ((object[])frame.GeometricBounds).Cast<double>().ToArray();
+			Click(mainForm, "uiReflectPagesInDocumentToolStripMenuItem");
+			var reflected = ((object[])frame.GeometricBounds).Cast<double>().ToArray();
+			Assert.That(reflected[1], Is.Not.EqualTo(before[1]).Within(1));
+			Assert.That(reflected[3] - reflected[1], Is.EqualTo(before[3] - before[1]).Within(0.001));
+			Click(mainForm, "uiReflectPagesInDocumentToolStripMenuItem");
+			Assert.That(frame.GeometricBounds, Is.EqualTo(before).Within(0.001));
+
+			// Each verse's number as ruby over its first letter, in the Chinese numerals' number script.
+			Click(mainForm, "uiExperimentalRubyToolStripMenuItem");
+			var rubies = jonah.Stories.Cast<InDesign.Story>().SelectMany(story => story.Characters.Cast<InDesign.Character>()).Where(c => c.RubyFlag).Select(c => c.RubyString);
+			Assert.That(rubies, Is.EqualTo(new[] { "一", "二", "三", "一" }));
+
+			// The augmented reality JSON beside each document: the verses of each column on its pages.
+			Click(mainForm, "ProduceAugmentedRealityJSONToolStripMenuItem");
+			ThrowIfFailed();
+			var json = JObject.Parse(File.ReadAllText(Path.ChangeExtension(path, "json")));
+			Assert.That(json.SelectTokens("pages[0].squares[*].book").Select(book => (string)book), Is.EqualTo(new[] { "JON", "JON" }));
+			Assert.That(File.Exists(path.Replace("32JON.indd", "08RUT.json")));
+		}
+
+		[Test]
+		public void TheReleaseThatSavedTheJobsFilesIsReported()
+		{
+			// Cancelled: nothing is reported. The job's document and book, saved by the InDesign 2024 stand-in, tell that release.
+			ChooseFile(null);
+			Click(mainForm, "DetermineInDesignFileVersionToolStripMenuItem");
+			Assert.That(UI.DisplayedMessage, Is.Empty);
+			foreach (var file in new[] { PAGlobal.IDApp.ActiveDocument.FullName, PAGlobal.IDApp.ActiveBook.FullName })
+			{
+				ChooseFile(file);
+				Expect("o", "File Version = ID 2024 (v 19)");
+				Click(mainForm, "DetermineInDesignFileVersionToolStripMenuItem");
+			}
+		}
+
+		[Test]
+		public void DocumentMetadataIsEdited()
+		{
+			// The warning answered Cancel: nothing is edited.
+			Expect("c", "Editing the metadata of a document can seriously damage the document");
+			Click(mainForm, "UserEditDocumentMetadataToolStripMenuItem");
+			ThrowIfFailed();
+
+			// Jonah's default header changed, saved on choosing other documents (Ruth), Ruth's changed and saved on OK.
+			Expect("oyoy", "Editing the metadata", "Save these changes?", "backup illustrations", "Save these changes?");
+			InDesign.Document jonah = PAGlobal.IDApp.ActiveDocument;
+			var ruth = jonah.FullName.Replace("32JON", "08RUT");
+			UI.InputBoxResponse = ruth;
+			WhenShown<UserEditDocMetadataForm>(form =>
+			{
+				var property = Field<ComboBox>(form, "propertyComboBox");
+				property.SelectedItem = nameof(MtData.mtDefaultHeader);
+				var rows = ((DataTable)Field<DataGridView>(form, "dataGridView").DataSource).Rows;
+				rows[0]["New Value"] = "Jonah the Prophet";
+				Field<Button>(form, "selectDocumentsButton").PerformClick();
+				rows = ((DataTable)Field<DataGridView>(form, "dataGridView").DataSource).Rows;
+				rows[0]["New Value"] = "Ruth of Moab";
+				Field<Button>(form, "ButtonOK").PerformClick();
+			});
+			Click(mainForm, "UserEditDocumentMetadataToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(DocumentMetadata.Metadata(jonah)[MtData.mtDefaultHeader], Is.EqualTo("Jonah the Prophet"));
+			Assert.That(DocumentMetadata.Metadata((InDesign.Document)PAGlobal.IDApp.Open(ruth))[MtData.mtDefaultHeader], Is.EqualTo("Ruth of Moab"));
+
+			// The supporters' editing of every item, on the active document.
+			WhenShown<AdvancedEditDocumentMetadataForm>(form =>
+			{
+				var row = Field<DataGridView>(form, "uiMetadataGrid").Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == nameof(MtData.mtDefaultHeader));
+				row.Cells[2].Value = "Ruth";
+				Field<Button>(form, "OkButton").PerformClick();
+			});
+			Click(mainForm, "uiAdvancedEditDocumentMetadataToolStripMenuItem");
+			Assert.That(DocumentMetadata.Metadata(PAGlobal.IDApp.ActiveDocument)[MtData.mtDefaultHeader], Is.EqualTo("Ruth"));
+		}
+
+		[Test]
+		public void ToolsOfOtherJobTypesAreRefused()
+		{
+			// The Library Manager is for custom layout (study Bible) jobs, the white space report for diglot jobs:
+			// the Library Manager says so, and on opening, the Tools menu disables both for job NT.
+			Expect("o", "Function available for Custom Layout jobs only");
+			Click(mainForm, "LibraryManagerToolStripMenuItem");
+			ThrowIfFailed();
+			Field<Button>(mainForm, "uiMenuButton").PerformClick();
+			Field<ToolStripMenuItem>(mainForm, "ToolsToolStripMenuItem").ShowDropDown();
+			Field<ContextMenuStrip>(mainForm, "uiMenuStrip").Close();
+			Assert.That(new[] { "CreateDiglotWhiteSpaceReportToolStripMenuItem", "LibraryManagerToolStripMenuItem" }.Select(item => Field<ToolStripMenuItem>(mainForm, item).Enabled), Is.All.False);
+			Assert.That(Field<ToolStripMenuItem>(mainForm, "CreateIllustrationReportToolStripMenuItem").Enabled);
+		}
+
+		/// <summary>Opens the file in the next file dialog (the system's), or cancels it when null.</summary>
+		private static void ChooseFile(string path)
+		{
+			// Mono's file dialog starts in the desktop folder and refuses to open while it is missing (a machine without a desktop).
+			Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.GetTempPath());
+			var timer = new Timer { Interval = 50 };
+			timer.Tick += (sender, e) =>
+			{
+				var dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(form => form.Visible && form.Text == "Select InDesign File");
+				if (dialog == null)
+					return;
+				timer.Dispose();
+				if (path != null)
+					dialog.Controls.OfType<ComboBox>().First(box => box.Text == "").Text = path;
+				dialog.Controls.OfType<Button>().First(button => button.Text == (path == null ? "Cancel" : "Open")).PerformClick();
+			};
+			timer.Start();
 		}
 	}
 }

@@ -283,7 +283,7 @@ Public Class MenuTests
             Sub(form)
                 Find(Of Button)(form, "ButtonSelectAll").PerformClick()
                 Assert.That(MessageOf(Sub() Find(Of Button)(form, "ButtonOK").PerformClick()), Does.Contain("Finished reverting 1 documents"))
-            End Sub)
+            End Sub, Function(form) Find(Of CheckedListBox)(form, "CheckedListBoxDocuments").Items.Count > 0)
         Assert.That({"32JON.indd.PA5sav", Path.Combine("Import", "32JON.ini.PA5sav")}.Select(AddressOf JobFile), Has.All.Exist)
         Assert.That(JobFile("32JON.indd.bak"), Does.Not.Exist)
     End Sub

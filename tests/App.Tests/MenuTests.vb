@@ -36,6 +36,31 @@ Public Class MenuTests
     End Sub
 
     <Test>
+    Public Sub NoteFrameEditsAreSaved()
+        CreateJobWithDocuments()
+        Dim notes = JobFile(Path.Combine("Import", "08RUT_notes.txt"))
+        Dim made = File.ReadAllText(notes)
+        WithoutDocuments(Sub() ClickMenu("SaveNoteFrameEditsSelectedPageToolStripMenuItem"))
+        Assert.That(File.ReadAllText(notes), [Is].EqualTo(made))
+
+        ' Ruth's notes placed on its pages (the toolbar's Place Notes); the user corrects the note
+        ' in its frame on the first page, then again.
+        Dim ruth = InDesignApp().Documents("08RUT.indd")
+        InDesignApp().ActiveDocument = ruth
+        main.Controls.Find("ToolStripPlaceNotes", True).OfType(Of ToolStrip)().Single().Items("ToolStripButtonPlaceNotes").PerformClick()
+        Dim note = CType(ruth.Pages(1), InDesign.Page).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(frame) frame.Label = "note1").ParentStory
+        For Each edit In {({"town", "city", "SaveNoteFrameEditsSelectedPageToolStripMenuItem"}), ({"city", "village", "SaveNoteFrameEditsAllPagesToolStripMenuItem"})}
+            note.Words.Cast(Of InDesign.Word)().First(Function(word) CStr(word.Contents).StartsWith(edit(0))).Contents = edit(1) & "."
+            ClickMenu(edit(2))
+            Assert.That(File.ReadAllText(notes), Does.StartWith("f0001|").And.Contain("A man of standing in the " & edit(1) & "."))
+        Next
+
+        ' All pages, going on to the books after Ruth: the last book's document is open at the end.
+        ClickMenu("SaveNoteFrameEditsAllPagesContinueToNextBooksToolStripMenuItem")
+        Assert.That(InDesignApp().ActiveDocument.Name, [Is].EqualTo("57PHM.indd"))
+    End Sub
+
+    <Test>
     Public Sub ADebugBackupRestoresTheJob()
         CreateJobWithDocuments()
         ' The backup goes into a folder that exists; its documents: Ruth (the program's test mode

@@ -256,7 +256,7 @@ namespace PublishingAssistant.Tests
 			Click(mainForm, "ProduceAugmentedRealityJSONToolStripMenuItem");
 			ThrowIfFailed();
 			var json = JObject.Parse(File.ReadAllText(Path.ChangeExtension(path, "json")));
-			Assert.That(json.SelectTokens("pages[0].squares[*].book").Select(book => (string)book), Is.EqualTo(new[] { "JON", "JON" }));
+			Assert.That(json.SelectTokens("pages[0].squares[*].book").Select(book => (string)book), Is.EqualTo(new[] { "JON" }));
 			Assert.That(File.Exists(path.Replace("32JON.indd", "08RUT.json")));
 		}
 

@@ -1,5 +1,6 @@
 Imports PublishingAssistant.Utilities
 Imports NetLoc
+Imports NetLoc.Localizer
 
 Namespace PublishingAssistant
 Public Class FrmDiglotWhiteSpaceReport

@@ -311,6 +311,12 @@ Public Class MenuTests
             End Sub, Function(form) Find(Of CheckedListBox)(form, "CheckedListBoxDocuments").Items.Count > 0)
         Assert.That({"32JON.indd.PA5sav", Path.Combine("Import", "32JON.ini.PA5sav")}.Select(AddressOf JobFile), Has.All.Exist)
         Assert.That(JobFile("32JON.indd.bak"), Does.Not.Exist)
+
+        ' Produce Augmented Reality JSON reads the program's own (PA 7) jobs: a VB job's document is
+        ' refused as an older version's, to be migrated.
+        UI.MoreDialogResults("o", New List(Of String) From {"is a Publishing Assistant 6.x document. You should migrate it"})
+        ClickMenu("ProduceAugmentedRealityJSONToolStripMenuItem")
+        Assert.That(UI.ExpectedMessages, [Is].Empty)
     End Sub
 
     ''' <summary>The user chooses the file of that name, in the folder where the file dialog that the action opens starts.</summary>

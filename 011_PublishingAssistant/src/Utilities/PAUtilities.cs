@@ -303,11 +303,13 @@ namespace PublishingAssistant.Utilities
 		// Create a new Job instance
 		public static Job InitJob(PABook book)
 		{
-			PathPieces thePathPieces = new PathPieces(book.IdBook.FilePath);
+			// An older version's job (in its project's InDesign folder: the VB program's) is found in its own folder,
+			// so that the document's location is checked (and such a document refused) as the program means to
+			PathPieces thePathPieces = new PathPieces(book.IdBook.FilePath, true);
 			string jobName = thePathPieces.JobName;
 			ScrText thisProject = thePathPieces.Project;
 			
-			return new Job(jobName, thisProject, book);
+			return new Job(jobName, thePathPieces.PA6 ? thePathPieces.JobDirectory : null, thisProject, book);
 		}
 
 		#region Housekeeping functions : Cleanup et al

@@ -114,6 +114,14 @@ namespace PublishingAssistant
 				vrs[key] = JobSpecs.GetValue(key);
 			vrs["ppJobFolder"] = JobDirectory;
 			vrs["ppJobName"] = JobName;
+			var studyBible = JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended;
+			if (studyBible)
+			{
+				// The body frame of the job's custom page layout gives the tagged text its columns and the width of its tables
+				var body = SBPageDefinition.FrameDefs["body"];
+				vrs["ppSBBodyColCount"] = body.SbfCols.ToString(System.Globalization.CultureInfo.InvariantCulture);
+				(vrs["ppSBBodyFrameLeft"], vrs["ppSBBodyFrameRight"]) = (body.SbfGeometricBounds[1], body.SbfGeometricBounds[3]);
+			}
 			var options = new OperationOptions();
 			// The stylesheets' problems (styles without defaults) are collected for all books and shown at the end
 			PALog.Init();
@@ -123,7 +131,7 @@ namespace PublishingAssistant
 				vrs["Books"] = Canon.BookNumberToId(bookNum);
 				// The book's text: a study Bible's split into body and notes (SBUtilities.SplitBook), else the
 				// book's USFM with the job's changes applied (as SplitBook reads it)
-				if (JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended)
+				if (studyBible)
 					(vrs["ppScrBaseText"], vrs["ppSBNotes"]) = SBUtilities.SplitBook(bookNum, ScrText, this, vrs["ppTypesetFNotes"] != "No", vrs["ppTypesetXRefs"] != "No");
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,

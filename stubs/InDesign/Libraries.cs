@@ -99,11 +99,11 @@ namespace InDesign
 		internal System.Collections.Generic.IEnumerable<PageItem> Items =>
 			PageItemTree.Direct(Get<Document>(nameof(Items)).Pages.Items.First()).OfType<PageItem>();
 
-		/// <summary>Places copies of the stored items on the document's first page; it answers them.</summary>
-		public object[] PlaceAsset(Document On)
+		/// <summary>Places copies of the stored items on the document's first page; it answers them (a list, as the host does).</summary>
+		public object PlaceAsset(Document On)
 		{
 			var page = On.Pages.Items.First();
-			return Items.Select(item => (object)item.CopyTo(page)).ToArray();
+			return Objects.Of(Items.Select(item => (object)item.CopyTo(page)).ToArray());
 		}
 
 		/// <summary>A change to an asset is written to its library's file.</summary>

@@ -408,6 +408,8 @@ namespace PublishingAssistant.Extensions
 
 		/***/
 
+		/// <summary>A page item's bounds (a page's, a rectangle's and a group's have their own extensions, which win here).</summary>
+		public static Geometry.Bounds GetBounds(this Object o) => PublishingAssistant.IDO.GetBounds(o);
 		public static double IDBaseline(this TextColumn o) => (double)o.Baseline;
 		public static string IDContents(this TextColumn o) => o.Contents.ToString();
 		/// <summary>

@@ -63,7 +63,6 @@ namespace PublishingAssistant
 		public static string Contents(this Object o) => PublishingAssistant.IDO.Contents(o);
 		public static object FirstItem(this Object o) => PublishingAssistant.IDO.FirstItem(o);
 		public static double[] GeometricBounds(this Object o) => PublishingAssistant.IDO.GeometricBounds(o);
-		public static Geometry.Bounds GetBounds(this Object o) => PublishingAssistant.IDO.GetBounds(o);
 		public static int Id(this Object o) => PublishingAssistant.IDO.Id(o);
 		public static InDesign.Link ItemLink(this Object o) => PublishingAssistant.IDO.ItemLink(o);
 		public static string Label(this Object o) => PublishingAssistant.IDO.Label(o);

@@ -85,11 +85,13 @@ namespace PublishingAssistant.Geometry
         public bool IsVeryCloseTo(Bounds other) => MathUtilities.PrettyDarnClose(this, other);
         public bool IsVeryCloseTo(Bounds other, double tolerance) => MathUtilities.PrettyDarnClose(this, other, tolerance);
 
-        /// <summary>Gives an InDesign page item (or an IDTextFrame) these bounds.</summary>
+        /// <summary>Gives an InDesign page item (or an IDTextFrame, or a PARectangle) these bounds.</summary>
         public void SetOn(object pageItem)
         {
             if (pageItem is IDTextFrame textFrame)
                 textFrame.Bounds = this;
+            else if (pageItem is StudyBible.PARectangle rectangle)
+                rectangle.Bounds = this;
             else
                 IDO.SetGeometricBounds(pageItem, ToArray());
         }

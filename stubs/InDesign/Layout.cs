@@ -62,7 +62,7 @@ namespace InDesign
 				? spread.OwnerDocument.Pages.Items.Where(p => p.Owner == spread).ToList()
 				: base.Items;
 
-		/// <summary>A new page at the end of the document (or of the master), in a spread of its own.</summary>
+		/// <summary>A new page at the end of the document (or of the master), in a spread of its own or its facing page's.</summary>
 		public Page Add(idLocationOptions At = idLocationOptions.idAtEnd, object Reference = null, object WithProperties = null)
 		{
 			var document = Owner as Document ?? (Owner as Spread)?.OwnerDocument;
@@ -77,8 +77,8 @@ namespace InDesign
 			Insert(at, page);
 			if (document != null)
 			{
-				var spread = document.Spreads.AddNew(new Spread());
-				page.Owner = spread;
+				// Facing pages: a right-hand page after the first joins the left-hand page before it in its spread
+				page.Owner = at > 0 && at % 2 == 0 && document.DocumentPreferences.FacingPages ? base.Items[at - 1].Owner : document.Spreads.AddNew(new Spread());
 				page.AppliedMaster = document.MasterSpreads.Items.FirstOrDefault();
 				Renumber();
 			}
@@ -148,7 +148,8 @@ namespace InDesign
 		{
 			var document = OwnerDocument;
 			base.Delete();
-			(Owner as Spread)?.Delete();
+			if ((Owner as Spread)?.Pages.Count == 0)
+				((Spread)Owner).Delete();
 			document?.Pages.Renumber();
 		}
 	}
@@ -204,6 +205,9 @@ namespace InDesign
 			}
 		}
 
+		/// <summary>A frame after the end of its story's text has no paragraphs or text columns (where an insertion point there has the last paragraph).</summary>
+		private bool AfterText => Shown.TextLength == 0 && Shown.TextStart >= ParentStory.TextLength;
+
 		public object Contents
 		{
 			get => Shown.ContentText;
@@ -213,10 +217,10 @@ namespace InDesign
 		public Characters Characters => Shown.Characters;
 		public Words Words => Shown.Words;
 		public Lines Lines => Shown.Lines;
-		public Paragraphs Paragraphs => Shown.Paragraphs;
+		public Paragraphs Paragraphs => AfterText ? new Paragraphs() : Shown.Paragraphs;
 		public InsertionPoints InsertionPoints => Shown.InsertionPoints;
 		public TextStyleRanges TextStyleRanges => Shown.TextStyleRanges;
-		public TextColumns TextColumns => Shown.TextColumns;
+		public TextColumns TextColumns => AfterText ? new TextColumns() : Shown.TextColumns;
 		public Texts Texts => Shown.Texts;
 		/// <summary>The last frame of a story overflows when some of the text finds no room.</summary>
 		public bool Overflows => ParentStory.Frames.LastOrDefault(f => !f.Deleted) == this && ParentStory.Overflows;

@@ -1,5 +1,7 @@
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using NUnit.Framework;
 using PublishingAssistant.PAForms;
@@ -68,6 +70,40 @@ namespace PublishingAssistant.Tests
 
 			Press("uiPlaceNotesButton", Page(1), "o", "Header/Footer is incorrect on page 1");
 			Assert.That(Frame(1, "notes").Contents, Does.Contain("A man of standing in the town."));
+		}
+
+		[Test, Order(2)]
+		public void ANoteIsMovedAndItsFramesThreaded()
+		{
+			// Clicked in Ruth's footnote and then (at the program's question) in the body on page 2, the note goes to page 2's notes frame.
+			UI.suppliedActions = new List<System.Action> { () => Ruth.Select(Frame(2, "body").InsertionPoints[20]) };
+			Press("uiMoveNoteButton", Frame(1, "notes").InsertionPoints[3], "o", "Click with the InDesign text cursor in the body frame");
+			Assert.That(Frame(1, "notes").Contents, Is.Empty);
+			Assert.That(Frame(2, "notes").Contents, Does.Contain("A man of standing in the town."));
+
+			// With a facing page 3 added, page 2's notes frame is threaded on to it, and (with Control held) unthreaded.
+			Press("uiAddPageButton", Page(2));
+			Press("uiThreadNoteFramesButton", Frame(2, "notes").InsertionPoints[3]);
+			var next = (InDesign.TextFrame)Frame(2, "notes").NextTextFrame;
+			Assert.That(new[] { next.Label, next.ParentPage.Name }, Is.EqualTo(new[] { "notes", "3" }));
+			var withControl = typeof(PublishingAssistantForm).GetMethods(BindingFlags.NonPublic | BindingFlags.Instance).Single(m => m.Name == "PageToolsExecute" && m.GetParameters().Length == 4);
+			var threadNoteFrames = typeof(PublishingAssistantForm).GetMethod("ClickThreadNoteFrames", BindingFlags.NonPublic | BindingFlags.Static);
+			withControl.Invoke(mainForm, new object[] { System.Delegate.CreateDelegate(withControl.GetParameters()[0].ParameterType, threadNoteFrames), false, true, false });
+			Assert.That(Frame(2, "notes").NextTextFrame, Is.Null);
+		}
+
+		[Test, Order(3)]
+		public void TheLibraryManagerFindsAPlacedItem()
+		{
+			// The Library Manager of Ruth's libraries: the illustration chosen in the used items library is selected on its page.
+			Host.ActiveDocument = Ruth;
+			Click(mainForm, "LibraryManagerToolStripMenuItem");
+			var manager = Application.OpenForms.OfType<LibraryManagerForm>().Single();
+			var illustration = Host.Libraries.Cast<InDesign.Library>().Single(l => l.Name.Contains("Used Items")).Assets.Cast<InDesign.Asset>().Single();
+			illustration.Select();
+			Field<Button>(manager, "ButtonGotoItemLocation").PerformClick();
+			Assert.That(((InDesign.Group)((InDesign.Objects)Ruth.Selection).FirstItem()).ParentPage.Name, Is.EqualTo("2"));
+			manager.Close();
 		}
 	}
 }

@@ -14,8 +14,8 @@ namespace PublishingAssistant.Tests
 	/// <summary>
 	/// The tools for custom layout (study Bible) jobs on an open job document: job NT of the sample project
 	/// in the default custom layout (a body frame in two columns over a notes frame), with Ruth (given an
-	/// illustration at 1:2 and a poem that runs on past its first page; a footnote at 2:1) and Jonah made into
-	/// documents by Create Documents, open in the InDesign stand-in.
+	/// illustration at 1:2 and a poem that runs on past its first page; a footnote at 2:1) and Jonah (given an
+	/// illustration at 1:1) made into documents by Create Documents, open in the InDesign stand-in.
 	/// </summary>
 	[TestFixture]
 	public class CustomLayoutTests : ProgramFixture
@@ -28,6 +28,8 @@ namespace PublishingAssistant.Tests
 				var ruth = Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM");
 				File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("called Naomi.", "called Naomi.\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"\\fig*")
 					+ string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
+				var jonah = Path.Combine(projectsFolder, ProjectName, "32JONSMP.SFM");
+				File.WriteAllText(jonah, File.ReadAllText(jonah).Replace("son of Amittai:", "son of Amittai:\\fig Jonah|src=\"naomi.jpg\" size=\"col\" ref=\"1:1\"\\fig*"));
 				var jobTypes = Field<ComboBox>(form, "ppJobType");
 				jobTypes.SelectedItem = jobTypes.Items.Cast<ListItem>().First(t => (JobTypes)t.Key == JobTypes.CustomLayoutStandard);
 			});
@@ -44,6 +46,8 @@ namespace PublishingAssistant.Tests
 		private static InDesign.Application Host => (InDesign.Application)PAGlobal.IDApp;
 		private static InDesign.Document Ruth => Host.Documents.Cast<InDesign.Document>().Single(d => d.Name == "08RUT.indd");
 		private static InDesign.Page Page(int number) => (InDesign.Page)Ruth.Pages[number];
+		private static InDesign.Asset[] Assets(string library) =>
+			Host.Libraries.Cast<InDesign.Library>().Single(l => l.Name.StartsWith(library)).Assets.Cast<InDesign.Asset>().ToArray();
 		private static InDesign.TextFrame Frame(int page, string label) => Page(page).TextFrames.Cast<InDesign.TextFrame>().Single(f => f.Label == label);
 
 		/// <summary>Clicks a toolbar button in Ruth with the page or text selected, answering the messages (by part of their text) expected.</summary>
@@ -66,7 +70,7 @@ namespace PublishingAssistant.Tests
 			Press("uiAddAllPagesButton", Page(1), "y", "Library");
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(2));
 			Assert.That(Frame(2, "body").Overflows, Is.False);
-			Assert.That(Host.Libraries.Cast<InDesign.Library>().SelectMany(l => l.Assets.Cast<InDesign.Asset>()).Single().Description, Does.EndWith("Placed on page 2."));
+			Assert.That(Assets("08RUT_Used").Single().Description, Does.EndWith("Placed on page 2."));
 
 			Press("uiPlaceNotesButton", Page(1), "o", "Header/Footer is incorrect on page 1");
 			Assert.That(Frame(1, "notes").Contents, Does.Contain("A man of standing in the town."));
@@ -93,16 +97,36 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test, Order(3)]
-		public void TheLibraryManagerFindsAPlacedItem()
+		public void TheLibraryManagerFindsAnItemAndSetsItsStatus()
 		{
-			// The Library Manager of Ruth's libraries: the illustration chosen in the used items library is selected on its page.
-			Host.ActiveDocument = Ruth;
+			// Ruth's Library Manager: the illustration chosen in the used items library is selected on its page.
+			OpenLibraryManager("08RUT.indd", manager =>
+			{
+				Assets("08RUT_Used").Single().Select();
+				Field<Button>(manager, "ButtonGotoItemLocation").PerformClick();
+				Assert.That(((InDesign.Group)((InDesign.Objects)Host.ActiveDocument.Selection).FirstItem()).ParentPage.Name, Is.EqualTo("2"));
+			});
+			// Jonah's illustration, not placed yet, is set as not to be used (it goes to the used items) and back.
+			OpenLibraryManager("32JON.indd", manager =>
+			{
+				Assets("32JON_Available").Single().Select();
+				Field<Button>(manager, "ButtonSetUsingStatus").PerformClick();
+				Assert.That(Assets("32JON_Used").Single().Description, Does.EndWith("Not Using Item"));
+				Assets("32JON_Used").Single().Select();
+				Field<Button>(manager, "ButtonResetNotUsingStatus").PerformClick();
+				Assert.That(Assets("32JON_Used"), Is.Empty);
+				Assert.That(Assets("32JON_Available").Single().Description, Does.EndWith("item available"));
+			});
+		}
+
+		/// <summary>Opens Tools › Library Manager on the document, runs the steps on it and closes it.</summary>
+		private void OpenLibraryManager(string document, System.Action<LibraryManagerForm> steps)
+		{
+			Host.ActiveDocument = Host.Documents.Cast<InDesign.Document>().Single(d => d.Name == document);
 			Click(mainForm, "LibraryManagerToolStripMenuItem");
-			var manager = Application.OpenForms.OfType<LibraryManagerForm>().Single();
-			var illustration = Host.Libraries.Cast<InDesign.Library>().Single(l => l.Name.Contains("Used Items")).Assets.Cast<InDesign.Asset>().Single();
-			illustration.Select();
-			Field<Button>(manager, "ButtonGotoItemLocation").PerformClick();
-			Assert.That(((InDesign.Group)((InDesign.Objects)Ruth.Selection).FirstItem()).ParentPage.Name, Is.EqualTo("2"));
+			var manager = Application.OpenForms.OfType<LibraryManagerForm>().Single(f => f.Visible);
+			steps(manager);
+			ThrowIfFailed();
 			manager.Close();
 		}
 	}

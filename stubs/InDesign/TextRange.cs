@@ -120,8 +120,14 @@ namespace InDesign
 			var leading = Get<object>(nameof(Paragraph.Leading));
 			if (leading is IConvertible && !(leading is Enum) && !(leading is string) && System.Convert.ToDouble(leading) > 0)
 				return System.Convert.ToDouble(leading);
-			return System.Convert.ToDouble(Get<object>(nameof(Paragraph.PointSize)) ?? 12.0) * System.Convert.ToDouble(Get<object>(nameof(Paragraph.AutoLeading)) ?? 120.0) / 100;
+			return Size * System.Convert.ToDouble(Get<object>(nameof(Paragraph.AutoLeading)) ?? 120.0) / 100;
 		}
+
+		private double Size => System.Convert.ToDouble(Get<object>(nameof(Paragraph.PointSize)) ?? 12.0);
+
+		/// <summary>How far the text reaches above and below its baseline: three quarters and a quarter of its point size.</summary>
+		public dynamic Ascent => Size * 0.75;
+		public dynamic Descent => Size * 0.25;
 
 		public void ApplyParagraphStyle(ParagraphStyle Using, bool ClearingOverrides = true)
 		{

@@ -77,7 +77,7 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test, Order(2)]
-		public void ANoteIsMovedAndItsFramesThreaded()
+		public void ANoteIsMovedItsFramesThreadedAndItsPageAdjusted()
 		{
 			// Clicked in Ruth's footnote and then (at the program's question) in the body on page 2, the note goes to page 2's notes frame.
 			UI.suppliedActions = new List<System.Action> { () => Ruth.Select(Frame(2, "body").InsertionPoints[20]) };
@@ -94,6 +94,11 @@ namespace PublishingAssistant.Tests
 			var threadNoteFrames = typeof(PublishingAssistantForm).GetMethod("ClickThreadNoteFrames", BindingFlags.NonPublic | BindingFlags.Static);
 			withControl.Invoke(mainForm, new object[] { System.Delegate.CreateDelegate(withControl.GetParameters()[0].ParameterType, threadNoteFrames), false, true, false });
 			Assert.That(Frame(2, "notes").NextTextFrame, Is.Null);
+
+			// Adjust Page fits page 2's body frame (half full) up to its last line.
+			var bottom = ((object[])Frame(2, "body").GeometricBounds)[2];
+			Press("uiAdjustPageButton", Page(2));
+			Assert.That(((object[])Frame(2, "body").GeometricBounds)[2], Is.LessThan(bottom));
 		}
 
 		[Test, Order(3)]

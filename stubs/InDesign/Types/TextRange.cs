@@ -10,7 +10,6 @@ namespace InDesign
 		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedNestedStyles { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic Ascent { get => Get<object>(); set => Set((object)value); }
 		public dynamic AutoLeading { get => Get<object>(); set => Set((object)value); }
 		public dynamic BaselineShift { get => Get<object>(); set => Set((object)value); }
 		public dynamic Capitalization { get => Get<object>(); set => Set((object)value); }
@@ -18,7 +17,6 @@ namespace InDesign
 		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
 		public dynamic CharacterRotation { get => Get<object>(); set => Set((object)value); }
 		public dynamic Composer { get => Get<object>(); set => Set((object)value); }
-		public dynamic Descent { get => Get<object>(); set => Set((object)value); }
 		public double DesiredGlyphScaling { get => Get<double>(); set => Set(value); }
 		public dynamic DesiredLetterSpacing { get => Get<object>(); set => Set((object)value); }
 		public double DesiredWordSpacing { get => Get<double>(); set => Set(value); }

@@ -138,12 +138,22 @@ namespace InDesign
 
 	public partial class TextWrapPreference
 	{
-		/// <summary>An item wraps no text, with no offsets (top, left, bottom, right), until set.</summary>
+		/// <summary>
+		/// An item wraps text as its object style does (where the style sets text wrap), else no text,
+		/// with no offsets (top, left, bottom, right), until set.
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
+			if (Owner is PageItem item && item.AppliedObjectStyle is ObjectStyle style && style.EnableTextWrapAndOthers
+				&& style.TextWrapPreferences.TryGetValue(name, out value))
+				return true;
 			value = name == nameof(TextWrapMode) ? idTextWrapModes.idNone
 				: name == nameof(TextWrapOffset) ? (object)new object[] { 0.0, 0.0, 0.0, 0.0 } : null;
 			return value != null;
 		}
+
+		/// <summary>The four offsets are kept as numbers (points), whether they were given as numbers or as text.</summary>
+		protected internal override void Set(object value, [System.Runtime.CompilerServices.CallerMemberName] string name = null) =>
+			base.Set(name == nameof(TextWrapOffset) && value is System.Array ? Composition.Insets(value).Cast<object>().ToArray() : value, name);
 	}
 }

@@ -144,9 +144,12 @@ namespace InDesign
 			return frame.Place(FileName, ShowingOptions, WithProperties);
 		}
 
+		/// <summary>The page goes with the items on it (a story's text runs on in the frames left).</summary>
 		public override void Delete()
 		{
 			var document = OwnerDocument;
+			foreach (var item in PageItemTree.Direct(this).ToList())
+				item.Delete();
 			base.Delete();
 			(Owner as Spread)?.Delete();
 			document?.Pages.Renumber();

@@ -232,7 +232,7 @@ namespace InDesign
 	/// <summary>
 	/// Where a story's lines stand: the stretch of text each frame shows, and each line's depth in
 	/// its frame. A frame's columns (inside its insets) each take the lines that fit one under the
-	/// other; a line too deep for any column is overset.
+	/// other, below the wraps of the items on its page; a line too deep for any column is overset.
 	/// </summary>
 	internal class Composition
 	{
@@ -255,18 +255,23 @@ namespace InDesign
 				bool vertical = Equals(frame.ParentStory.StoryPreferences.Get<object>(nameof(StoryPreference.StoryOrientation)), idHorizontalOrVertical.idVertical);
 				double column = vertical ? b[3] - b[1] - inset[1] - inset[3] : b[2] - b[0] - inset[0] - inset[2];
 				int columns = Math.Max(1, preferences.TextColumnCount), current = 0;
-				double used = 0;
+				double used = 0, width = preferences.ColumnWidth(frame), top = b[0] + inset[0];
+				var wraps = vertical ? new List<double[]>() : Wraps(frame);
 				int start = next < lines.Count ? lines[next].TextStart : story.TextLength;
 				while (next < lines.Count)
 				{
-					double depth = lines[next].LineDepth();
+					double depth = lines[next].LineDepth(), left = b[1] + inset[1] + current * (width + preferences.TextColumnGutter);
+					// A line that would run into an item's wrap goes below it, where the wrap takes half the column's width or more (else it passes beside it).
+					double[] Blocking() => wraps.FirstOrDefault(w => Math.Min(w[3], left + width) - Math.Max(w[1], left) >= width / 2
+						&& w[0] < top + used + depth - 1e-6 && w[2] > top + used + 1e-6);
+					for (var wrap = Blocking(); wrap != null; wrap = Blocking())
+						used = wrap[2] - top;
 					if (used + depth > column + 1e-6)
 					{
 						if (++current >= columns)
 							break;
 						used = 0;
-						if (depth > column + 1e-6)
-							continue;
+						continue;
 					}
 					used += depth;
 					lineBottoms.Add(Tuple.Create(lines[next].TextStart, frame, inset[0] + used));
@@ -276,6 +281,30 @@ namespace InDesign
 				shown[frame] = Tuple.Create(start, end - start);
 			}
 			Overset = next < lines.Count;
+		}
+
+		/// <summary>
+		/// Where the items on a frame's page keep text off (top, left, bottom, right, with their wrap
+		/// offsets): those (and those in its groups) that wrap text (a bounding box), other than the frame,
+		/// the frames of its story and what holds the frame.
+		/// </summary>
+		private static List<double[]> Wraps(TextFrame frame)
+		{
+			var holders = new List<object>();
+			for (object o = frame.Owner; o is ModelObject m && !(o is Page); o = m.Owner)
+				holders.Add(o);
+			IEnumerable<PageItem> items(ModelObject holder) =>
+				PageItemTree.Direct(holder).OfType<PageItem>().SelectMany(i => new[] { i }.Concat(i is Group ? items(i) : new PageItem[0]));
+			var page = frame.ParentPage;
+			return (page == null ? new PageItem[0] : items(page))
+				.Where(i => i != frame && !holders.Contains(i) && !(i is TextFrame f && f.ParentStory == frame.ParentStory)
+					&& i.TextWrapPreferences.TextWrapMode != idTextWrapModes.idNone)
+				.Select(i =>
+				{
+					var b = i.ItemBounds;
+					var offset = Insets(i.TextWrapPreferences.TextWrapOffset);
+					return new[] { b[0] - offset[0], b[1] - offset[1], b[2] + offset[2], b[3] + offset[3] };
+				}).ToList();
 		}
 
 		/// <summary>A frame's insets (top, left, bottom, right): one measurement for all four sides, or four.</summary>

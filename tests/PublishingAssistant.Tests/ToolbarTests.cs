@@ -71,10 +71,10 @@ namespace PublishingAssistant.Tests
 		{
 			// A book's first page has no header; a left page shows its number and the verses on it.
 			Press("uiUpdateAllHeadersButton", Page(1));
-			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:37\u200b-\u200b62\b" }));
+			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:31\u200b-\u200b62\b" }));
 			Frame(2, "header").ParentStory.Contents = "";
 			Press("uiUpdateHeaderButton", Page(2));
-			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:37\u200b-\u200b62\b"));
+			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:31\u200b-\u200b62\b"));
 		}
 
 		[Test, Order(3)]
@@ -90,7 +90,7 @@ namespace PublishingAssistant.Tests
 
 			Press("uiRebuildAllMarginalVersesButton", Page(1));
 			var verses = Page(2).AllPageItems.Cast<object>().OfType<InDesign.TextFrame>().Where(f => f.Label.StartsWith("AnchoredVerse"));
-			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(38, 25)));
+			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(32, 31)));
 		}
 
 		[Test, Order(4)]
@@ -121,21 +121,29 @@ namespace PublishingAssistant.Tests
 		[Test, Order(5)]
 		public void PagesAreAddedAndAdjusted()
 		{
+			// Create Documents left no empty page at the end; Adjust Page puts the illustration onto the baseline grid and takes off the page added.
 			var pages = Ruth.Pages.Count;
+			Assert.That(pages, Is.EqualTo(2));
 			Press("uiAddPageButton", Page(2));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages + 1));
-
-			// The illustration goes onto the baseline grid; the columns of the first page do not come out even here.
 			var top = ((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0];
-			Press("uiAdjustPageButton", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page \"1\"");
+			Press("uiAdjustPageButton", Page(1), "y", "moved a little to help align text to the baseline grid");
 			Assert.That(((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0], Is.Not.EqualTo(top));
+			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages));
+
+			// Adjust All moves lines of the last page's first column into its second, and saves the document.
+			double LastBaseline(string column) => Frame(2, column).Lines.Cast<InDesign.Line>().Last().Baseline;
+			var lastBaseline = LastBaseline("body1");
+			Press("uiAdjustAllPagesButton", Page(1));
+			Assert.That(LastBaseline("body1"), Is.LessThan(lastBaseline).And.EqualTo(LastBaseline("body2")).Within(12));
+			Assert.That(Ruth.Modified, Is.False);
 		}
 
 		[Test, Order(6)]
 		public void ValidateTellsOfTheProblemsOnThePages()
 		{
 			Press("uiValidatePageButton", Page(2), "o", "columns are not balanced on page \"2\"");
-			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"1\"");
+			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"2\"");
 		}
 
 		[Test, Order(7)]

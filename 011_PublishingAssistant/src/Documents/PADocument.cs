@@ -2597,6 +2597,9 @@ namespace PublishingAssistant.Documents
             // The story label "{DocCanonName}_body" is what DoExportToTaggedText later splits on
             // "_".
             stTextStory.Label = DocCanonName + "_body";
+            // The conditions of the placed text hide their text (as the document keeps them) before
+            // the intro is placed and pages are added, so that pages are added for the text shown only.
+            IDDoc.SetConditionalTextVisibility(BreakingChanges);
             IDTextFrame firstMainTextFrameOfNewDoc = startingPage.TextFrames.IDFirst();
             firstMainTextFrameOfNewDoc.SetStoryDirection(Preferences);
             firstMainTextFrameOfNewDoc = firstMainTextFrameOfNewDoc.IDStartTextFrame();  // Even if it's the start it shouldn't hurt

@@ -506,7 +506,7 @@ namespace PublishingAssistant.Documents
 			return IllustrationUtilities.InsertIllustrationsOnPage(figFields.ToDictionary(f => f.Key, f => (Illustration)f.Value), this, AddIllustration, options);
 		}
 
-		/// <summary>Places an illustration on the page: the image in a rectangle, its caption below it, both grouped. True when it was placed.</summary>
+		/// <summary>Places an illustration on the page: the image in a rectangle, its caption below it, both grouped (the text wraps around the group as its default object style says). True when it was placed.</summary>
 		private bool AddIllustration(Illustration illustration, OperationOptions options)
 		{
 			var fig = (IllustrationInfo)illustration;
@@ -518,7 +518,10 @@ namespace PublishingAssistant.Documents
 			var caption = fig.HasCaption ? PlaceCaption(fig, image, rectangle) : null;
 			var group = caption == null ? null : page.Groups.IDAdd(rectangle, caption.GetBackingTextFrame());
 			if (group != null)
+			{
 				group.Label = fig.FullLinkID;
+				IDUtilities.ApplyObjectStyleToObject(Document, group, IDUtilities.IMAGE_GROUP_STYLE_NAME);
+			}
 			return true;
 		}
 

@@ -121,15 +121,18 @@ namespace PublishingAssistant.Tests
 		[Test, Order(5)]
 		public void PagesAreAddedAndAdjusted()
 		{
-			// Create Documents left no empty page at the end; Adjust Page puts the illustration onto the baseline grid and takes off the page added.
+			// Create Documents left no empty page at the end; Adjust Page puts the illustration onto the baseline grid,
+			// places the notes again (with no message that they do not match) and takes off the page added.
 			var pages = Ruth.Pages.Count;
 			Assert.That(pages, Is.EqualTo(2));
 			Press("uiAddPageButton", Page(2));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages + 1));
 			var top = ((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0];
+			Frame(1, "note").ParentStory.Contents = "";
 			Press("uiAdjustPageButton", Page(1), "y", "moved a little to help align text to the baseline grid");
 			Assert.That(((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0], Is.Not.EqualTo(top));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages));
+			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
 
 			// Adjust All moves lines of the last page's first column into its second, and saves the document.
 			double LastBaseline(string column) => Frame(2, column).Lines.Cast<InDesign.Line>().Last().Baseline;

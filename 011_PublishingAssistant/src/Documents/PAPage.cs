@@ -664,13 +664,14 @@ namespace PublishingAssistant.Documents
 			return false;
 		}
 
-		/// <summary>Checks that the notes in the note frame are the ones whose callers are on the page, in the same order.</summary>
+		/// <summary>Checks that the notes in the note frame are the ones whose callers are on the page, in the same order (reported with showStatus).</summary>
 		protected bool ValidateNotesLocal(bool showStatus, OperationOptions options)
 		{
 			var called = GatherNotesOnPage("f", "x").Select(n => n.NoteID.Substring(n.NoteID.IndexOf('_') + 1)).ToList();
 			var placed = GatherNoteIdsInNoteFrame(NoteFrame).Select(n => n.NoteID.Substring(n.NoteID.IndexOf('_') + 1)).ToList();
-			if (called.SequenceEqual(placed))
-				return true;
+			var matching = called.SequenceEqual(placed);
+			if (matching || !showStatus)
+				return matching;
 			var msg = string.Format("The notes on page \"{0}\" do not match their callers. Place the notes again.", page.Name);
 			var details = string.Format(Localizer.Str("The notes on page \"{0}\" do not match their callers. Place the notes again."), page.Name);
 			LogError(msg, details, Localizer.Str("Note Problem"), options);

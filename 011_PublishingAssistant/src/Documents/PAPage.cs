@@ -506,7 +506,7 @@ namespace PublishingAssistant.Documents
 			return IllustrationUtilities.InsertIllustrationsOnPage(figFields.ToDictionary(f => f.Key, f => (Illustration)f.Value), this, AddIllustration, options);
 		}
 
-		/// <summary>Places an illustration on the page: the image in a rectangle, its caption below it, both grouped. True when it was placed.</summary>
+		/// <summary>Places an illustration on the page: the image in a rectangle, its caption below it, both grouped (the text wraps around the group as its default object style says). True when it was placed.</summary>
 		private bool AddIllustration(Illustration illustration, OperationOptions options)
 		{
 			var fig = (IllustrationInfo)illustration;
@@ -518,7 +518,10 @@ namespace PublishingAssistant.Documents
 			var caption = fig.HasCaption ? PlaceCaption(fig, image, rectangle) : null;
 			var group = caption == null ? null : page.Groups.IDAdd(rectangle, caption.GetBackingTextFrame());
 			if (group != null)
+			{
 				group.Label = fig.FullLinkID;
+				IDUtilities.ApplyObjectStyleToObject(Document, group, IDUtilities.IMAGE_GROUP_STYLE_NAME);
+			}
 			return true;
 		}
 
@@ -661,13 +664,14 @@ namespace PublishingAssistant.Documents
 			return false;
 		}
 
-		/// <summary>Checks that the notes in the note frame are the ones whose callers are on the page, in the same order.</summary>
+		/// <summary>Checks that the notes in the note frame are the ones whose callers are on the page, in the same order (reported with showStatus).</summary>
 		protected bool ValidateNotesLocal(bool showStatus, OperationOptions options)
 		{
 			var called = GatherNotesOnPage("f", "x").Select(n => n.NoteID.Substring(n.NoteID.IndexOf('_') + 1)).ToList();
 			var placed = GatherNoteIdsInNoteFrame(NoteFrame).Select(n => n.NoteID.Substring(n.NoteID.IndexOf('_') + 1)).ToList();
-			if (called.SequenceEqual(placed))
-				return true;
+			var matching = called.SequenceEqual(placed);
+			if (matching || !showStatus)
+				return matching;
 			var msg = string.Format("The notes on page \"{0}\" do not match their callers. Place the notes again.", page.Name);
 			var details = string.Format(Localizer.Str("The notes on page \"{0}\" do not match their callers. Place the notes again."), page.Name);
 			LogError(msg, details, Localizer.Str("Note Problem"), options);

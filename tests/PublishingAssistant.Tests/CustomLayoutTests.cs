@@ -68,8 +68,8 @@ namespace PublishingAssistant.Tests
 			// Ruth's body runs over: pages are added until it does not, and the illustration from the book's library is placed.
 			Assert.That(Frame(1, "body").Overflows, Is.True);
 			Press("uiAddAllPagesButton", Page(1), "y", "Library");
-			Assert.That(Ruth.Pages.Count, Is.EqualTo(2));
-			Assert.That(Frame(2, "body").Overflows, Is.False);
+			Assert.That(Ruth.Pages.Count, Is.EqualTo(3));
+			Assert.That(Frame(3, "body").Overflows, Is.False);
 			Assert.That(Assets("08RUT_Used").Single().Description, Does.EndWith("Placed on page 2."));
 
 			Press("uiPlaceNotesButton", Page(1), "o", "Header/Footer is incorrect on page 1");
@@ -85,8 +85,7 @@ namespace PublishingAssistant.Tests
 			Assert.That(Frame(1, "notes").Contents, Is.Empty);
 			Assert.That(Frame(2, "notes").Contents, Does.Contain("A man of standing in the town."));
 
-			// With a facing page 3 added, page 2's notes frame is threaded on to it, and (with Control held) unthreaded.
-			Press("uiAddPageButton", Page(2));
+			// Page 2's notes frame is threaded on to that of its facing page 3, and (with Control held) unthreaded.
 			Press("uiThreadNoteFramesButton", Frame(2, "notes").InsertionPoints[3]);
 			var next = (InDesign.TextFrame)Frame(2, "notes").NextTextFrame;
 			Assert.That(new[] { next.Label, next.ParentPage.Name }, Is.EqualTo(new[] { "notes", "3" }));
@@ -95,7 +94,7 @@ namespace PublishingAssistant.Tests
 			withControl.Invoke(mainForm, new object[] { System.Delegate.CreateDelegate(withControl.GetParameters()[0].ParameterType, threadNoteFrames), false, true, false });
 			Assert.That(Frame(2, "notes").NextTextFrame, Is.Null);
 
-			// Adjust Page fits page 2's body frame (half full) up to its last line.
+			// Adjust Page fits page 2's body frame up to its last line.
 			var bottom = ((object[])Frame(2, "body").GeometricBounds)[2];
 			Press("uiAdjustPageButton", Page(2));
 			Assert.That(((object[])Frame(2, "body").GeometricBounds)[2], Is.LessThan(bottom));

@@ -111,8 +111,8 @@ namespace PublishingAssistant
 			}
 		}
 
-		/// <summary>The same for the text of study Bible notes, which goes into their own frames.</summary>
-		public void MarkUsedSBNoteMarkers(string noteText) => MarkUsedMarkers(noteText);
+		/// <summary>The same for the text of study Bible notes, which goes into their own frames (its tags escaped in the hidden text that carries it).</summary>
+		public void MarkUsedSBNoteMarkers(string noteText) => MarkUsedMarkers(noteText.Replace(@"\<", "<").Replace(@"\>", ">"));
 
 		public void LogCharStyles(string method, string label) =>
 			PALog.Progress(method, label, string.Join(", ", CharStyles.Where(s => s.Value.Used).Select(s => s.Key)));

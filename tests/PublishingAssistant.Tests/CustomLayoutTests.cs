@@ -65,6 +65,8 @@ namespace PublishingAssistant.Tests
 		[Test, Order(1)]
 		public void PagesAreAddedToTheEndAndNotesPlaced()
 		{
+			// Create Documents took the styles of Ruth's notes by their names, though their tags are escaped in the hidden note text.
+			Assert.That(UI.DisplayedMessage, Does.Contain("style \"f\" has no defaults").And.Not.Contain("\\\" has no defaults"));
 			// Ruth's body runs over: pages are added until it does not, and the illustration from the book's library is placed.
 			Assert.That(Frame(1, "body").Overflows, Is.True);
 			Press("uiAddAllPagesButton", Page(1), "y", "Library");

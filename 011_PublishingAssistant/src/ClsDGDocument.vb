@@ -1093,7 +1093,8 @@ Friend Class ClsDGDocument
                     Localizer.Str("Your diglot text is missing the ""foot"" style. Create it again with a current version of Publishing Assistant."))
             End If
         Else
-            paraStyleScripture = m_IdDoc.ParagraphStyles.IDItem("foot")
+            ' A job without footers has no "foot" style yet: it is made as the program's footer frames make it
+            paraStyleScripture = IDUtilities.EnsureParagraphStyleExists("foot", m_IdDoc, "head")
         End If
 
         ' The footer's leading in document units sets its height.

@@ -31,6 +31,8 @@ namespace PublishingAssistant
 		private readonly ScrStylesheet scrStylesheet;
 		private PAHyphenate paHyphenate;
 		private ScrText scrDiglot;
+		// The secondary job is in its project's jobs folder of the same name as this job's (PA7, or InDesign for an older version's job)
+		private string DiglotJobFolder => Path.Combine(scrDiglot.Directory, Path.GetFileName(Path.GetDirectoryName(vrs["ppJobFolder"])), vrs["ppDiglotSecondaryProjectJob"]);
 		private int noteIdNumber;
 		private List<string> unconvertedMarkers;
 		private PrimaryInDesignStylesheet inDesignStylesheet;
@@ -2740,7 +2742,7 @@ namespace PublishingAssistant
 
 				vrsDiglot = new Dictionary<string, string>();
 				string jobSel = vrs["ppDiglotSecondaryProjectJob"];
-				var ini = new IniFile(PathUtilities.GetJobSpecsPath(scrDiglot, jobSel));
+				var ini = new IniFile(PathUtilities.GetJobSpecsPath(DiglotJobFolder));
 				ini.Load();
 				foreach (var p in ini.ReadSection("TypesettingSpecs"))
 				{
@@ -2755,7 +2757,7 @@ namespace PublishingAssistant
 				List<string> createdBooks = GetFileNames(bookFilter, vrs["ppScrBaseText"], PathUtilities.GetJobDirectory(scrText, vrs["ppJobName"]), vrs);
 				if (Path.GetFileName(createdBooks.First())?.Length == 5)
 				{
-					var pathName = Path.Combine(PathUtilities.GetImportDirectory(scrDiglot, vrs["ppDiglotSecondaryProjectJob"]), strBkNum + strBkId + ".txt");
+					var pathName = Path.Combine(PathUtilities.GetImportDirectory(DiglotJobFolder), strBkNum + strBkId + ".txt");
 					if (!File.Exists(pathName))
 					{
 						PALog.Error($"{jobSel}: {strBkId}: Publishing Assistant could not find the tagged text files for this book in your secondary project. You can click on Diglot > Create Secondary for any book that you wish to include in the diglot. (The missing file is \"{pathName}\".)",
@@ -2769,7 +2771,7 @@ namespace PublishingAssistant
 					foreach (string book in createdBooks)
 					{
 						string bookFile = book.Substring(book.LastIndexOf("\\", StringComparison.Ordinal) + 1);
-						var pathName = Path.Combine(PathUtilities.GetImportDirectory(scrDiglot, vrs["ppDiglotSecondaryProjectJob"]), bookFile + ".txt");
+						var pathName = Path.Combine(PathUtilities.GetImportDirectory(DiglotJobFolder), bookFile + ".txt");
 						if (!File.Exists(pathName))
 						{
 							PALog.Error($"{jobSel}: {strBkId}: Publishing Assistant could not find the tagged text files for this book in your secondary project. You can click on Diglot > Create Secondary for any book that you wish to include in the diglot. (The missing file is \"{pathName}\".)",
@@ -3040,8 +3042,8 @@ namespace PublishingAssistant
 				foreach (string sourcePath in createdBooks)
 				{
 					string bookFile = Path.GetFileName(sourcePath);
-					string sourceBasePath = Path.Combine(PathUtilities.GetImportDirectory(scrDiglot, vrs["ppDiglotSecondaryProjectJob"]), bookFile);
-					string destinationBasePath = vrs["ppJobFolder"] + "\\ImportDiglot\\" + bookFile;
+					string sourceBasePath = Path.Combine(PathUtilities.GetImportDirectory(DiglotJobFolder), bookFile);
+					string destinationBasePath = Path.Combine(vrs["ppJobFolder"], "ImportDiglot", bookFile);
 					ConvertBookDiglotSecondaryFiles(sourceBasePath, destinationBasePath);
 				}
 			}

@@ -44,7 +44,7 @@ Partial Public Class FrmJobSpecifications
     Friend WithEvents ppDiglotColumnLayout As System.Windows.Forms.ComboBox
     Friend WithEvents ppDiglotRunningHeaderSource As System.Windows.Forms.ComboBox
     Friend WithEvents ppDiglotAlignmentOptions As System.Windows.Forms.ComboBox
-    Friend WithEvents ppDiglotSecondaryProject As System.Windows.Forms.ComboBox
+    Friend WithEvents ppDiglotSecondaryProject As Paratext.Base.ScrTextComboBox
     Friend WithEvents ppDiglot As System.Windows.Forms.ComboBox
     Friend WithEvents LabelppDiglotFnFrameAtBottom As System.Windows.Forms.LinkLabel
     ''' <summary>

@@ -354,7 +354,7 @@ Partial Class FrmJobSpecifications
         Me.ppDiglotRespectVersification = New System.Windows.Forms.ComboBox()
         Me.LabelppDiglotRespectVersification = New System.Windows.Forms.LinkLabel()
         Me.ppDiglot = New System.Windows.Forms.ComboBox()
-        Me.ppDiglotSecondaryProject = New System.Windows.Forms.ComboBox()
+        Me.ppDiglotSecondaryProject = New Paratext.Base.ScrTextComboBox()
         Me.ppDiglotSecondaryProjectJob = New System.Windows.Forms.ComboBox()
         Me.LabelppDiglotSecondaryProjectJob = New System.Windows.Forms.LinkLabel()
         Me.ppDiglotFnFrameAtBottom = New System.Windows.Forms.ComboBox()

@@ -127,12 +127,22 @@ namespace InDesign
 
 	public partial class MarginPreference
 	{
-		/// <summary>Margins are half an inch, with one column (12 pt gutters), until set.</summary>
+		/// <summary>
+		/// Margins are half an inch, with one column (12 pt gutters), until set; a page's columns
+		/// share the width between its margins (their edges measured from the left margin).
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
 			value = name == nameof(ColumnCount) ? 1 : name == nameof(ColumnGutter) ? 12.0
-				: name == nameof(Top) || name == nameof(Bottom) || name == nameof(Left) || name == nameof(Right) ? (object)36.0 : null;
+				: name == nameof(Top) || name == nameof(Bottom) || name == nameof(Left) || name == nameof(Right) ? (object)36.0
+				: name == nameof(ColumnsPositions) && Owner is Page page ? Columns(page.PageBounds[3] - Left - Right) : null;
 			return value != null;
+		}
+
+		private double[] Columns(double width)
+		{
+			double column = (width - (ColumnCount - 1) * ColumnGutter) / ColumnCount;
+			return Enumerable.Range(0, 2 * ColumnCount).Select(edge => edge / 2 * (column + ColumnGutter) + edge % 2 * column).ToArray();
 		}
 	}
 

@@ -50,6 +50,12 @@ namespace InDesign
 			var master = MasterSpreads.AddNew(new MasterSpread());
 			master.Named("A-Master");
 			master.Pages.Add();
+			// Facing pages: the master is a spread of a left and a right page
+			if (DocumentPreferences.FacingPages)
+			{
+				master.Pages.Items[0].SetSide(idPageSideOptions.idLeftHand);
+				master.Pages.Add().SetSide(idPageSideOptions.idRightHand);
+			}
 			Pages.Add();
 		}
 	}

@@ -8,7 +8,7 @@ namespace InDesign
 		public int ColumnCount { get => Get<int>(); set => Set(value); }
 		public dynamic ColumnDirection { get => Get<object>(); set => Set((object)value); }
 		public double ColumnGutter { get => Get<double>(); set => Set(value); }
-		public double[] ColumnsPositions { get => Get<double[]>(); set => Set(value); }
+		public object ColumnsPositions { get => Get<object>() is System.Array edges ? System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Cast<object>(edges)) : null; set => Set(value); }
 		public dynamic CustomColumns { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();

@@ -1,0 +1,46 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports Paratext.Data
+Imports PublishingAssistant
+Imports PublishingAssistant.Utilities
+
+''' <summary>
+''' The VB program's other kinds of job (diglot, study Bible): their documents made by Create
+''' Documents and the Tools menu's jobs for them on an open document.
+''' </summary>
+<TestFixture>
+Public Class JobTypesTests
+    Inherits ProgramFixture
+
+    <Test>
+    Public Sub ADiglotJobsDocumentsAndWhiteSpaceReport()
+        ' The diglot's project: a copy of the sample under another name; its secondary text: job NT of the sample.
+        Dim second = Path.Combine(projectsFolder, "SMP2")
+        CopyFolder(Path.Combine(projectsFolder, "SMP"), second)
+        File.WriteAllText(Path.Combine(second, "Settings.xml"), File.ReadAllText(Path.Combine(second, "Settings.xml")).Replace("<Name>SMP</Name>", "<Name>SMP2</Name>").Replace("0000a</Guid>", "0000b</Guid>"))
+        ScrTextCollection.Initialize(projectsFolder, False)
+        CreateJobWithDocuments()
+        WithJobSpecifications(
+            Sub(form)
+                Find(Of ComboBox)(form, "ppPtwProject").SelectedItem = ScrTextCollection.Get("SMP2")
+                UI.InputBoxResponse = "DG"
+                UI.MoreDialogResults("yn", New List(Of String) From {"use existing settings", "is POD"})
+                Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()
+                Find(Of ComboBox)(form, "ppDiglot").Text = "Yes"
+                Find(Of ComboBox)(form, "ppDiglotSecondaryProject").SelectedItem = ScrTextCollection.Get("SMP")
+                Find(Of ComboBox)(form, "ppDiglotSecondaryProjectJob").SelectedItem = "NT"
+                UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
+                Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
+            End Sub)
+        Assert.That(UI.ExpectedMessages, [Is].Empty)
+        Dim ruth = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(d) d.FullName = Path.Combine(second, "InDesign", "DG", "08RUT.indd"))
+        Assert.That(ruth.Stories.Cast(Of InDesign.Story)().Single(Function(story) story.Label = "08RUT_body_secondary").Contents.ToString(), Does.Contain("Naomi"))
+
+        ' Tools › Create Diglot White Space Report on Ruth (the program's test mode takes it as the answer).
+        InDesignApp().ActiveDocument = ruth
+        UI.InputBoxResponse = ruth.FullName
+        UI.MoreDialogResults("n", New List(Of String) From {"backup pictures"})
+        OnForm(Of FrmDiglotWhiteSpaceReport)(Sub() ClickMenu("CreateDiglotWhiteSpaceReportToolStripMenuItem"),
+            Sub(report) Assert.That(report.txtStats.Text, Does.Contain("Total analyzed InDesign pages = 1")))
+    End Sub
+End Class

@@ -293,7 +293,8 @@ Public Class ClsSBDocument
         m_CommonDoc = New ClsCommonDocumentProcedures()
         m_CommonDoc.Init(idDoc, docPreferences, scrText, adjustmentProperties, doc, idBook, job, ClsCommonDocumentProcedures.PageTypeClass.StudyBible)
 
-        If m_CommonDoc.DocPrefs.CJKLayout <> CJKLayoutEnum.Horizontal Then
+        ' A document that is not Chinese or Japanese has no layout (0, see ClsDocPreferences): only a vertical one needs InDesign CJK
+        If m_CommonDoc.DocPrefs.CJKLayout = CJKLayoutEnum.Vertical Then
             If Not IDUtilities.CJKIdInstalled() Then
                 MsgBox(Localizer.Str("You must have InDesign Chinese or InDesign Japanese installed to typeset this project"))
                 Trace.TraceInformation("~~~ {0}", "You must have InDesign Chinese or InDesign Japanese installed to typeset this project")

@@ -124,7 +124,12 @@ namespace PublishingAssistant
 				// The book's text: a study Bible's split into body and notes (SBUtilities.SplitBook), else the
 				// book's USFM with the job's changes applied (as SplitBook reads it)
 				if (JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended)
+				{
 					(vrs["ppScrBaseText"], vrs["ppSBNotes"]) = SBUtilities.SplitBook(bookNum, ScrText, this, vrs["ppTypesetFNotes"] != "No", vrs["ppTypesetXRefs"] != "No");
+					// The body text's columns and width, as the tagged text reads them: those of the body frame of the job's page layout
+					var body = StudyBible.SBPageDefinition.InitializeFromFile(JobDirectory).FrameDefs["body"];
+					(vrs["ppSBBodyColCount"], vrs["ppSBBodyFrameLeft"], vrs["ppSBBodyFrameRight"]) = (body.SbfCols.ToString(), body.SbfGeometricBounds[1], body.SbfGeometricBounds[3]);
+				}
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");

@@ -167,12 +167,7 @@ Public Class JobSpecificationsTests
     Public Sub StudyBibleJobEditsAndSavesItsCustomPageLayout()
         WithJobSpecifications(
             Sub(form)
-                CreateJob(form, "NT")
-                Find(Of ComboBox)(form, "ppStudyBible").Text = "Yes"
-                Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageCustomLayout")
-                UI.MoreDialogResults("yn", New List(Of String) From {"Would you like to use the Standard Project default page layout", "save"})
-                OnForm(Of FrmCustomPageLayout)(
-                    Sub() Find(Of Button)(form, "ButtonEditSbLayout").PerformClick(),
+                CreateStudyBibleJob(form,
                     Sub(layout)
                         Find(Of CheckBox)(layout, "CheckBoxMirrorPages").Checked = True
                         Find(Of Button)(layout, "cmdOK").PerformClick()

@@ -43,4 +43,24 @@ Public Class JobTypesTests
         OnForm(Of FrmDiglotWhiteSpaceReport)(Sub() ClickMenu("CreateDiglotWhiteSpaceReportToolStripMenuItem"),
             Sub(report) Assert.That(report.txtStats.Text, Does.Contain("Total analyzed InDesign pages = 1")))
     End Sub
+
+    <Test>
+    Public Sub AStudyBibleJobsDocumentsAndLibraryManager()
+        WithJobSpecifications(
+            Sub(form)
+                CreateStudyBibleJob(form, Sub(layout) Find(Of Button)(layout, "cmdOK").PerformClick())
+                UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
+                Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
+            End Sub)
+        Dim ruth = InDesignApp().Documents("08RUT.indd")
+        Assert.That(BodyStory(ruth, "08RUT").Contents.ToString(), Does.Contain("Naomi"))
+
+        ' Tools › Library Manager opens on the study Bible's document (a job of no custom layout is refused).
+        InDesignApp().ActiveDocument = ruth
+        ClickMenu("LibraryManagerToolStripMenuItem")
+        Dim manager = Application.OpenForms.OfType(Of FrmLibraryManager)().Single()
+        Assert.That(manager.Visible, [Is].True)
+        Find(Of Button)(manager, "ButtonRefreshLibraries").PerformClick()
+        manager.Close()
+    End Sub
 End Class

@@ -51,8 +51,10 @@ Public MustInherit Class ProgramFixture
         ' As the program's start takes it from the host's registry value.
         PAGlobal.SettingsFolder = projectsFolder
         ScrTextCollection.Initialize(projectsFolder, False)
-        ' The program takes its projects folder from the collection once a run; the tests change it.
-        GetType(PathUtilities).GetField("paratextSettingsDirectoryWithSlash", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        ' The program takes its projects folder (and its default files' folder there) once a run; the tests change it.
+        For Each folder In {"paratextSettingsDirectoryWithSlash", "defaultFilesFolder"}
+            GetType(PathUtilities).GetField(folder, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
         UI.TestSetup()
     End Sub
 
@@ -82,6 +84,15 @@ Public MustInherit Class ProgramFixture
         UI.MoreDialogResults("yn", New List(Of String) From {"use existing settings", "is POD"})
         Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()
         Assert.That(form.Job?.JobName, [Is].EqualTo(jobName))
+    End Sub
+
+    ''' <summary>Makes the job NT a study Bible job, whose page layout (the default one) the steps edit.</summary>
+    Protected Sub CreateStudyBibleJob(form As FrmJobSpecifications, layoutSteps As Action(Of FrmCustomPageLayout))
+        CreateJob(form, "NT")
+        Find(Of ComboBox)(form, "ppStudyBible").Text = "Yes"
+        Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageCustomLayout")
+        UI.MoreDialogResults("yn", New List(Of String) From {"Would you like to use the Standard Project default page layout", "save"})
+        OnForm(Sub() Find(Of Button)(form, "ButtonEditSbLayout").PerformClick(), layoutSteps)
     End Sub
 
     Protected Function JobFile(name As String) As String

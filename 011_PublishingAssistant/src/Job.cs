@@ -114,14 +114,6 @@ namespace PublishingAssistant
 				vrs[key] = JobSpecs.GetValue(key);
 			vrs["ppJobFolder"] = JobDirectory;
 			vrs["ppJobName"] = JobName;
-			var studyBible = JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended;
-			if (studyBible)
-			{
-				// The body frame of the job's custom page layout gives the tagged text its columns and the width of its tables
-				var body = SBPageDefinition.FrameDefs["body"];
-				vrs["ppSBBodyColCount"] = body.SbfCols.ToString(System.Globalization.CultureInfo.InvariantCulture);
-				(vrs["ppSBBodyFrameLeft"], vrs["ppSBBodyFrameRight"]) = (body.SbfGeometricBounds[1], body.SbfGeometricBounds[3]);
-			}
 			var options = new OperationOptions();
 			// The stylesheets' problems (styles without defaults) are collected for all books and shown at the end
 			PALog.Init();
@@ -131,8 +123,13 @@ namespace PublishingAssistant
 				vrs["Books"] = Canon.BookNumberToId(bookNum);
 				// The book's text: a study Bible's split into body and notes (SBUtilities.SplitBook), else the
 				// book's USFM with the job's changes applied (as SplitBook reads it)
-				if (studyBible)
+				if (JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended)
+				{
 					(vrs["ppScrBaseText"], vrs["ppSBNotes"]) = SBUtilities.SplitBook(bookNum, ScrText, this, vrs["ppTypesetFNotes"] != "No", vrs["ppTypesetXRefs"] != "No");
+					// The body text's columns and width, as the tagged text reads them: those of the body frame of the job's page layout
+					var body = StudyBible.SBPageDefinition.InitializeFromFile(JobDirectory).FrameDefs["body"];
+					(vrs["ppSBBodyColCount"], vrs["ppSBBodyFrameLeft"], vrs["ppSBBodyFrameRight"]) = (body.SbfCols.ToString(), body.SbfGeometricBounds[1], body.SbfGeometricBounds[3]);
+				}
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");

@@ -236,10 +236,11 @@ namespace PublishingAssistant
 		private string ConvertText(string text, bool isUsfm3)
 		{
 			// Documents keep their hidden entries as conditional text: a chapter's becomes the
-			// hiddenChapter style read below, a note's the noteText style, a field's its paragraph's
-			// text (the empty paragraph that keeps the space above the titles is no \id of its own).
+			// hiddenChapter style read below, a note's the noteText style, an illustration's the fig style, a field's its
+			// paragraph's text (the empty paragraph that keeps the space above the titles is no \id of its own).
 			text = Regex.Replace(text, @"<cConditionalText:HiddenChapter>\d+:\d+:Chapter:\w*:([^<]*)<cConditionalText:>", "<CharStyle:hiddenChapter>$1<CharStyle:>");
 			text = Regex.Replace(text, @"<cConditionalText:HiddenNote>\d+:\d+:Note:\w*:([^<]*)<cConditionalText:>", "<CharStyle:noteText>$1<CharStyle:>");
+			text = Regex.Replace(text, @"<cConditionalText:HiddenIllustration>\d+:\d+:Illustration::([^<]*)<cConditionalText:>", "<CharStyle:fig>$1<CharStyle:>");
 			text = Regex.Replace(text, @"<cConditionalText:HiddenField>\d+:\d+:Field:[^:]*:([^<]*)<cConditionalText:>", "$1");
 			text = text.Replace("<ParaStyle:mt space before>\r\n", "");
 			// Convert InDesign embedded code into usable font data
@@ -319,9 +320,9 @@ namespace PublishingAssistant
 
 			// Replace pictures
 			PALog.Progress("ConvertText", "text 21", text);
-			// The four-digit "iNNNN|" prefix and an optional word joiner before a figure are
-			// removed, leaving only the figure data.
-			text = Regex.Replace(text, @"(?s)⁠?<CharStyle:fig>i\d{4}\|(.*?<CharStyle:>)", @"<CharStyle:fig>$1");
+			// The four-digit "iNNNN|" prefix (with the book's id before the digits where the job appends
+			// books' illustrations) and an optional word joiner before a figure are removed, leaving only the figure data.
+			text = Regex.Replace(text, @"(?s)⁠?<CharStyle:fig>i(\w{3})?\d{4}\|(.*?<CharStyle:>)", @"<CharStyle:fig>$2");
 
 			PALog.Progress("ConvertText", "text 22", text);
 			// Convert Glossary

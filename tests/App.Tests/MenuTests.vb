@@ -165,7 +165,7 @@ Public Class MenuTests
     Public Sub APictureIsReportedAndAdjusted()
         CreateJobWithDocuments()
         WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("CreateFigureReportToolStripMenuItem")), Does.Contain("You must have a document open")))
-        ' A picture the user placed on Jonah's first page (it is no figure of the project's text).
+        ' A picture the user placed on Jonah's first page (it is no figure of the project's text), reported after Ruth's figure.
         Dim jonah = InDesignApp().Documents("32JON.indd")
         Dim picture = CType(jonah.Pages(1), InDesign.Page).Rectangles.Add()
         picture.GeometricBounds = {20.0, 20.0, 60.0, 80.0}
@@ -173,7 +173,7 @@ Public Class MenuTests
         picture.Place(JobFile("fish.jpg"))
         InDesignApp().ActiveDocument = jonah
         ClickMenu("CreateFigureReportToolStripMenuItem")
-        Assert.That(File.ReadAllLines(JobFile("FigureReport1.csv"))(1), [Is].EqualTo("""32JON.indd"","""",""fish.jpg"","""","""",""Not in Paratext"","""","""",""1"",""10"""))
+        Assert.That(File.ReadAllLines(JobFile("FigureReport1.csv"))(2), [Is].EqualTo("""32JON.indd"","""",""fish.jpg"","""","""",""Not in Paratext"","""","""",""1"",""11"""))
 
         ' Selected and halved (half its width and height); then a size that is no percentage is refused.
         picture = CType(InDesignApp().Documents("32JON.indd").Pages(1), InDesign.Page).Rectangles.Cast(Of InDesign.Rectangle)().Single()

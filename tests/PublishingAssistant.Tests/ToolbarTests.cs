@@ -11,8 +11,8 @@ namespace PublishingAssistant.Tests
 {
 	/// <summary>
 	/// The page tools of the main form's toolbar on an open job document: job NT of the sample project in
-	/// two columns, with gutter rules and verse numbers in the margin; Ruth (given an illustration at 1:2 from
-	/// the project's figures folder and a poem that runs onto a second page; a footnote at 2:1) made into a
+	/// two columns, with gutter rules and verse numbers in the margin; Ruth (with its illustration at 1:2 from
+	/// the project's figures folder, given a poem that runs onto a second page; a footnote at 2:1) made into a
 	/// document by Create Documents, open in the InDesign stand-in. The tests follow a user's order of work on the document.
 	/// </summary>
 	[TestFixture]
@@ -22,7 +22,7 @@ namespace PublishingAssistant.Tests
 		public void CreateJobDocument() => CreateJobWithDocuments("RUT", form =>
 		{
 			var ruth = Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM");
-			File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("called Naomi.", "called Naomi.\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"\\fig*")
+			File.WriteAllText(ruth, File.ReadAllText(ruth)
 				+ string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
 			Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
 			Field<CheckBox>(form, "ppColumnGutterRule").Checked = true;

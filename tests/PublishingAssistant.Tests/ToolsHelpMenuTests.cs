@@ -73,7 +73,7 @@ namespace PublishingAssistant.Tests
 			// The report lists it, with its file, size, caption and page.
 			Click(mainForm, "CreateIllustrationReportToolStripMenuItem");
 			var report = Directory.GetFiles(Path.GetDirectoryName(jonah.FullName), "IllustrationReport*.csv").Single();
-			Assert.That(File.ReadAllLines(report)[1], Is.EqualTo("\"32JON.indd\",\"\",\"ship.jpg\",\"col\",\" \",\"\",\"A ship at sea (1:3)\",\" 1:3\",\"1\",\"10\""));
+			Assert.That(File.ReadAllLines(report), Does.Contain("\"32JON.indd\",\"\",\"ship.jpg\",\"col\",\" \",\"\",\"A ship at sea (1:3)\",\" 1:3\",\"1\",\"10\""));
 		}
 
 		[Test]

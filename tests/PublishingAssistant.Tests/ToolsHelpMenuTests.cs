@@ -52,10 +52,10 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void IllustrationsAreResizedAndReported()
 		{
-			// The user places Jonah's illustration (toolbar); with nothing selected, Increase Size does nothing.
+			// The user clicks in Jonah's text and places its illustration (toolbar); with no illustration selected, Increase Size does nothing.
 			InDesign.Document jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
 			PAGlobal.IDApp.ActiveDocument = jonah;
-			jonah.Select(null);
+			jonah.Select(((InDesign.Page)jonah.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(f => f.Label.StartsWith("body")).InsertionPoints.FirstItem());
 			Field<Button>(mainForm, "uiImportIllustrationsButton").PerformClick();
 			ThrowIfFailed();
 			var group = ((InDesign.Page)jonah.Pages.FirstItem()).Groups.Cast<InDesign.Group>().First(g => g.Label.StartsWith("fig"));

@@ -554,8 +554,9 @@ namespace PublishingAssistant {
       try {
         if (!File.Exists(filePath1)) return false;
         if (!File.Exists(filePath2)) return false;
-        var text1 = File.ReadAllText(filePath1);
-        var text2 = File.ReadAllText(filePath2);
+        // Line ends are compared as "\r\n" (a file saved under Mono or Linux ends its lines with "\n" alone).
+        var text1 = Regex.Replace(File.ReadAllText(filePath1), "\r?\n", "\r\n");
+        var text2 = Regex.Replace(File.ReadAllText(filePath2), "\r?\n", "\r\n");
         // Guid substitution is applied to both texts, so files that differ only in which project
         // guid they carry compare equal.
         if (shareableFile == "JobSettings.xml" || shareableFile == "JobSpecs.ini")
@@ -577,7 +578,7 @@ namespace PublishingAssistant {
 
           // The book list, job folder and program/data versions differ per machine and are
           // ignored. The patterns need a preceding "\n" and a trailing "\r". That means a key on
-          // the very first line, or a file with LF-only line endings, is not stripped.
+          // the very first line is not stripped.
           text1 = Regex.Replace(text1, @"\nBooks=[^\r]*\r", "");
           text1 = Regex.Replace(text1, @"\nppJobFolder=[^\r]*\r", "");
           text1 = Regex.Replace(text1, @"\nppPADataVersion=[^\r]*\r", "");

@@ -164,6 +164,19 @@ namespace PublishingAssistant.Tests
 			string received = Path.Combine(projectsFolder, ProjectName, "PA7", "NT");
 			Assert.That(new[] { "JobSpecs.ini", "08RUT.indd", "32JON.indd", "Import/08RUT.txt" }.Where(file => !File.Exists(Path.Combine(received, file))), Is.Empty);
 			Assert.That(File.ReadAllText(Path.Combine(received, "Import", "08RUT.txt")), Is.EqualTo(sent));
+
+			// Received, and its specifications saved by the second user (they differ from the cloud's only in his job folder), the job has no changes of its own.
+			WithJobSpecificationsForm(form => Field<ToolStripMenuItem>(form, "saveToolStripMenuItem").PerformClick());
+			int changed = -1;
+			WhenShown<SharingForm>(form =>
+			{
+				var filter = Field<ComboBox>(form, "uiFilterComboBox");
+				filter.SelectedItem = filter.Items.Cast<object>().Single(item => item.ToString() == "Changed");
+				changed = Field<HtmlVirtualListControl>(form, "htmlVirtualListControlSendReceive").ItemCount;
+				form.Close();
+			});
+			Click(mainForm, "sendReceiveJobsToolStripMenuItem");
+			Assert.That(changed, Is.Zero);
 		}
 	}
 }

@@ -50,6 +50,8 @@ namespace InDesign
 			var master = MasterSpreads.AddNew(new MasterSpread());
 			master.Named("A-Master");
 			master.Pages.Add();
+			if (DocumentPreferences.FacingPages)
+				master.Pages.Add(); // facing pages: a left and a right master page
 			Pages.Add();
 		}
 	}
@@ -90,7 +92,12 @@ namespace InDesign
 			page.MarginPreferences.ColumnCount = margins?.ColumnCount ?? 1;
 			page.MarginPreferences.ColumnGutter = margins?.ColumnGutter ?? 12.0;
 			if (document == null)
+			{
 				page.Named("A");
+				// a master spread's pages: the left- and right-hand page (one alone is a right-hand page)
+				foreach (var master in base.Items)
+					master.SetSide(master == base.Items.Last() ? idPageSideOptions.idRightHand : idPageSideOptions.idLeftHand);
+			}
 			return page;
 		}
 

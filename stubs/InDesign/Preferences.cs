@@ -66,6 +66,16 @@ namespace InDesign
 {
 	public partial class MarginPreference
 	{
+		/// <summary>The columns' left and right edges from the left margin: as set, else the column count's equal columns between the page's margins.</summary>
+		internal double[] Positions()
+		{
+			if (Get<object>(nameof(ColumnsPositions)) is double[] positions)
+				return positions;
+			var page = (Owner as Page)?.PageBounds ?? new[] { 0.0, 0.0, 792.0, 612.0 };
+			double column = (page[3] - page[1] - Left - Right - (ColumnCount - 1) * ColumnGutter) / ColumnCount;
+			return Enumerable.Range(0, ColumnCount).SelectMany(i => new[] { i * (column + ColumnGutter), i * (column + ColumnGutter) + column }).ToArray();
+		}
+
 		/// <summary>A master page's margins and columns change those of the document pages it is applied to that had its value.</summary>
 		protected internal override void Set(object value, [System.Runtime.CompilerServices.CallerMemberName] string name = null)
 		{

@@ -88,13 +88,13 @@ namespace PublishingAssistant.Tests
 			UI.MoreDialogResults(answers, messages.ToList());
 		}
 
-		/// <summary>Selects the sample project and InDesign 2024 and makes a new job through the form's New Job button.</summary>
-		protected static void CreateJob(JobSpecificationsForm form, string jobName)
+		/// <summary>Selects the sample project (or the one named) and InDesign 2024 and makes a new job through the form's New Job button.</summary>
+		protected static void CreateJob(JobSpecificationsForm form, string jobName, string project = ProjectName)
 		{
 			Field<ComboBox>(form, "ppIDVersion").SelectedItem = new IDApplicationVersion(IDReleases.ID2024).ReleaseName;
 			Field<ComboBox>(form, "ppIDVersionRegion").SelectedItem = "Roman";
 			var projects = Field<ComboBox>(form, "ppPtwProject");
-			projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName, StringComparison.Ordinal));
+			projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(project, StringComparison.Ordinal));
 			UI.InputBoxResponse = jobName;
 			Field<Button>(form, "buttonCreateNewJob").PerformClick();
 			Assert.That(form.Job?.JobName, Is.EqualTo(jobName), UI.DisplayedMessage);

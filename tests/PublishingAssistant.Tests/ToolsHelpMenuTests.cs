@@ -349,4 +349,57 @@ namespace PublishingAssistant.Tests
 			timer.Start();
 		}
 	}
+
+	/// <summary>Tools › Diglot White Space Report on a diglot job (two projects' texts side by side), made by Create Documents.</summary>
+	[TestFixture]
+	public class DiglotToolsTests : ProgramFixture
+	{
+		[OneTimeTearDown]
+		public void RemoveJob() => RemoveProjectsFolder();
+
+		[Test]
+		public void WhiteSpaceOfADiglotJobIsReported()
+		{
+			// A second project (the sample's books under another name) with its job NT, and a diglot job DG of the sample
+			// project on it: its secondary text made (Diglot > Create Secondary), then its documents.
+			UseNewProjectsFolder();
+			var second = Path.Combine(projectsFolder, "SM2");
+			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), second);
+			foreach (var book in Directory.GetFiles(second, "*SMP.SFM"))
+				File.Move(book, book.Replace("SMP.SFM", "SM2.SFM"));
+			var settings = Path.Combine(second, "Settings.xml");
+			File.WriteAllText(settings, File.ReadAllText(settings).Replace("SMP", "SM2").Replace("a</Guid>", "b</Guid>"));
+			Paratext.Data.ScrTextCollection.Initialize(projectsFolder, false);
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT", "SM2");
+				Expect("y", "save your Job Specification changes");
+				CreateJob(form, "DG");
+				Field<CheckBox>(form, "ppDiglot").Checked = true;
+				var project = Field<ComboBox>(form, "ppDiglotSecondaryProject");
+				project.SelectedItem = project.Items.Cast<object>().First(p => p.ToString().StartsWith("SM2", StringComparison.Ordinal));
+				Field<ComboBox>(form, "ppDiglotSecondaryProjectJob").SelectedItem = "NT";
+				UI.InputBoxResponse = "RUT JON";
+				Field<Button>(form, "buttonBooks").PerformClick();
+				Field<TabControl>(form, "tabControlJobSpecifications").SelectedTab = Field<TabPage>(form, "tabPageDiglot");
+				Expect("yo", "font does not seem to be available", "has no defaults");
+				Field<Button>(form, "buttonCreateSecondaryTaggedText").PerformClick();
+				// The confirmation before Create Documents (which the program's test mode skips) starts with "just create tagged text" unchecked.
+				PAGlobal.JustCreateTaggedTextFiles = false;
+				CreateDocuments(form, "RUT JON");
+			});
+
+			// Ruth chosen (the program's test mode takes the answer; the illustrations' question answered too), the report compares the two texts' share of the column on its pages.
+			UI.InputBoxResponse = Path.Combine(projectsFolder, ProjectName, "PA7", "DG", "08RUT.indd");
+			string report = null;
+			WhenShown<DiglotWhitespaceReportForm>(form =>
+			{
+				report = Field<TextBox>(form, "uiStatsTextBox").Text;
+				form.Close();
+			});
+			Expect("n", "backup illustrations");
+			Click(mainForm, "CreateDiglotWhiteSpaceReportToolStripMenuItem");
+			Assert.That(report, Does.Contain("Total analyzed InDesign pages = 1").And.Contain("Secondary Text Statistics:"));
+		}
+	}
 }

@@ -1,4 +1,6 @@
 // Stand-in for the page-layout host program's COM API (generated surface: the members the program calls).
+using System.Linq;
+
 namespace InDesign
 {
 	[System.Serializable]
@@ -8,7 +10,7 @@ namespace InDesign
 		public int ColumnCount { get => Get<int>(); set => Set(value); }
 		public dynamic ColumnDirection { get => Get<object>(); set => Set((object)value); }
 		public double ColumnGutter { get => Get<double>(); set => Set(value); }
-		public double[] ColumnsPositions { get => Get<double[]>(); set => Set(value); }
+		public object ColumnsPositions { get => Positions().Cast<object>().ToArray(); set => Set(((System.Array)value).Cast<object>().Select(System.Convert.ToDouble).ToArray()); }
 		public dynamic CustomColumns { get => Get<object>(); set => Set((object)value); }
 		public EventListeners EventListeners => Get<EventListeners>();
 		public Events Events => Get<Events>();

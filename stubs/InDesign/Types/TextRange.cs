@@ -18,7 +18,7 @@ namespace InDesign
 		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
 		public dynamic CharacterRotation { get => Get<object>(); set => Set((object)value); }
 		public dynamic Composer { get => Get<object>(); set => Set((object)value); }
-		public dynamic Descent { get => Get<object>(); set => Set((object)value); }
+		public dynamic Descent { get => Get<object>() ?? System.Convert.ToDouble(Get<object>(nameof(PointSize)) ?? 12.0) / 4; set => Set((object)value); } // the plain font's: a quarter of its size
 		public double DesiredGlyphScaling { get => Get<double>(); set => Set(value); }
 		public dynamic DesiredLetterSpacing { get => Get<object>(); set => Set((object)value); }
 		public double DesiredWordSpacing { get => Get<double>(); set => Set(value); }

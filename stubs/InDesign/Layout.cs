@@ -50,8 +50,12 @@ namespace InDesign
 			var master = MasterSpreads.AddNew(new MasterSpread());
 			master.Named("A-Master");
 			master.Pages.Add();
+			// Facing pages: the master is a spread of a left and a right page
 			if (DocumentPreferences.FacingPages)
-				master.Pages.Add(); // facing pages: a left and a right master page
+			{
+				master.Pages.Items[0].SetSide(idPageSideOptions.idLeftHand);
+				master.Pages.Add().SetSide(idPageSideOptions.idRightHand);
+			}
 			Pages.Add();
 		}
 	}
@@ -92,12 +96,7 @@ namespace InDesign
 			page.MarginPreferences.ColumnCount = margins?.ColumnCount ?? 1;
 			page.MarginPreferences.ColumnGutter = margins?.ColumnGutter ?? 12.0;
 			if (document == null)
-			{
 				page.Named("A");
-				// a master spread's pages: the left- and right-hand page (one alone is a right-hand page)
-				foreach (var master in base.Items)
-					master.SetSide(master == base.Items.Last() ? idPageSideOptions.idRightHand : idPageSideOptions.idLeftHand);
-			}
 			return page;
 		}
 
@@ -151,9 +150,12 @@ namespace InDesign
 			return frame.Place(FileName, ShowingOptions, WithProperties);
 		}
 
+		/// <summary>The page goes with the items on it (a story's text runs on in the frames left).</summary>
 		public override void Delete()
 		{
 			var document = OwnerDocument;
+			foreach (var item in PageItemTree.Direct(this).ToList())
+				item.Delete();
 			base.Delete();
 			(Owner as Spread)?.Delete();
 			document?.Pages.Renumber();

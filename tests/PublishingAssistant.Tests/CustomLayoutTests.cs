@@ -13,8 +13,8 @@ namespace PublishingAssistant.Tests
 {
 	/// <summary>
 	/// The tools for custom layout (study Bible) jobs on an open job document: job NT of the sample project
-	/// in the default custom layout (a body frame in two columns over a notes frame), with Ruth (given an
-	/// illustration at 1:2 and a poem that runs on past its first page; a footnote at 2:1) and Jonah (given an
+	/// in the default custom layout (a body frame in two columns over a notes frame), with Ruth (its
+	/// illustration at 1:2, given a poem that runs on past its first page; a footnote at 2:1) and Jonah (given an
 	/// illustration at 1:1) made into documents by Create Documents, open in the InDesign stand-in.
 	/// </summary>
 	[TestFixture]
@@ -26,8 +26,7 @@ namespace PublishingAssistant.Tests
 			CreateJobWithDocuments("RUT JON", form =>
 			{
 				var ruth = Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM");
-				File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("called Naomi.", "called Naomi.\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"\\fig*")
-					+ string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
+				File.AppendAllText(ruth, string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
 				var jonah = Path.Combine(projectsFolder, ProjectName, "32JONSMP.SFM");
 				File.WriteAllText(jonah, File.ReadAllText(jonah).Replace("son of Amittai:", "son of Amittai:\\fig Jonah|src=\"naomi.jpg\" size=\"col\" ref=\"1:1\"\\fig*"));
 				var jobTypes = Field<ComboBox>(form, "ppJobType");

@@ -82,26 +82,15 @@ Namespace PublishingAssistant
         End Sub
 
         ''' <summary>
-        ''' Returns Object: a page passed through from InsertFigures, False when insertion failed,
-        ''' or True, including when the page has no inline figures.
+        ''' Returns Object: the page an illustration was moved from (for the caller to redo), False
+        ''' when insertion failed, or True, including when the page has no illustrations. The
+        ''' program's page places them, as its documents mark them (hidden illustration entries).
         ''' </summary>
         Public Shadows Function InsertIllustrations(ByRef doNotValidatePics As Boolean)
-            GatherInlineFigsOnPage() ' ensure the list of inline figures is right.
-            Dim weHaveInlineFigs As Boolean = m_InlineFigs.Any()
-            If weHaveInlineFigs Then
-                Dim inlineFigsResult = InsertFigures(doNotValidatePics)
-                ' InsertFigures can return a page instead of a Boolean, so the type test must come
-                ' before Not, which would fail converting a page to Boolean. The page is handed
-                ' back to the caller unchanged.
-                If TypeOf inlineFigsResult Is InDesign.Page Then
-                    Return inlineFigsResult
-                End If
-                If Not inlineFigsResult Then
-                    Return False
-                End If
-                needToRecalculateGutterRule = True
-            End If
-            Return True
+            Dim inlineFigsResult = PAPage.InsertIllustrations(New OperationOptions().SetDoNotValidateIllustrations(doNotValidatePics))
+            needToRecalculateGutterRule = True
+            If inlineFigsResult.Item1 IsNot Nothing Then Return inlineFigsResult.Item1
+            Return inlineFigsResult.Item2
         End Function
 
         ''' <summary>

@@ -78,7 +78,7 @@ Partial Public Class ClsBBPage
         ' The first rule ends just above the highest object on the page, less its top wrap offset.
         ' For example, an object top of 500 with a wrap offset of 6 gives 494. It is clamped to
         ' the bottom margin below.
-        Dim FStartingRuleBottom As Double = Module1.DoubleArray(LowestFig.GeometricBounds)(0) - IDUtilities.MyTextWrapOffset(LowestFig.TextWrapPreferences.TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
+        Dim FStartingRuleBottom As Double = IDO.GeometricBounds(LowestFig)(0) - IDUtilities.MyTextWrapOffset(IDO.TextWrapPreferences(LowestFig).TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
 
         Dim FPageMarginBottom As Double = m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom 'rules don't go below the bottom margin
         If FStartingRuleBottom > FPageMarginBottom Then FStartingRuleBottom = FPageMarginBottom
@@ -117,7 +117,7 @@ Partial Public Class ClsBBPage
 
                 ' The figure's own bounds are not used; the bounds of the group two parents up
                 ' are.
-                fFigGroup = mPg.Parent.Parent
+                fFigGroup = IDO.Parent(IDO.Parent(mPg))
 
                 picGBo = fFigGroup.IDGeometricBounds
                 ' Figure bounds use the same scale as gbInt but are not widened. gbInt still holds
@@ -302,7 +302,7 @@ Partial Public Class ClsBBPage
             For FCnt As Integer = 0 To m_figImages.Count - 2
                 Dim image1 As Object = m_figImages(FCnt)
                 Dim image2 As Object = m_figImages(FCnt + 1)
-                If Module1.DoubleArray(image2.GeometricBounds)(0) < Module1.DoubleArray(image1.GeometricBounds)(0) Then
+                If IDO.GeometricBounds(image2)(0) < IDO.GeometricBounds(image1)(0) Then
                     'rearrange
                     m_figImages.RemoveAt(FCnt + 1)
                     m_figImages.Insert(FCnt, image2)
@@ -317,12 +317,12 @@ Partial Public Class ClsBBPage
 
     Private Sub AdjustAndCreateRulesForPic(ByVal curPic As Object, ByRef curRule As InDesign.GraphicLine, ByVal ruleBottom As Double)
 
-        Dim picGB() = Module1.DoubleArray(curPic.GeometricBounds)
+        Dim picGB() = IDO.GeometricBounds(curPic)
         Dim gbInt = Module1.DoubleArray(curRule.GeometricBounds)
         Dim offset As Double 'Progress #5
         Dim limitedLines As Tuple(Of Double, Double) = LimitedBaseLines(picGB(0))
 
-        gbInt(2) = picGB(0) - IDUtilities.MyTextWrapOffset(curPic.TextWrapPreferences.TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
+        gbInt(2) = picGB(0) - IDUtilities.MyTextWrapOffset(IDO.TextWrapPreferences(curPic).TextWrapOffset)(0) 'the rule we create will leave a little of a gap around graphics and text wrapped objects
 
         ' If the cut lands less than one body line below a baseline, the rule ends at that
         ' baseline plus descender and offset. The next-lowest baseline is tried before the lowest.
@@ -341,10 +341,10 @@ Partial Public Class ClsBBPage
         End If
 
         'If the picture is very near the top of the page then we will often not want a gutter rule next to it.
-        If DoubleEquals(curPic.GeometricBounds(2), m_NoteFrame.GeometricBounds(0), m_docPrefs.BodyLineSize) Then Exit Sub
+        If DoubleEquals(IDO.GeometricBounds(curPic)(2), m_NoteFrame.GeometricBounds(0), m_docPrefs.BodyLineSize) Then Exit Sub
 
-        offset = IDUtilities.MyTextWrapOffset(curPic.TextWrapPreferences.textWrapOffset)(2) 'Progress #5
-        Dim loc2 As Double = curPic.GeometricBounds(2) + offset + m_docPrefs.ColumnGutterRuleTopOffset
+        offset = IDUtilities.MyTextWrapOffset(IDO.TextWrapPreferences(curPic).TextWrapOffset)(2) 'Progress #5
+        Dim loc2 As Double = IDO.GeometricBounds(curPic)(2) + offset + m_docPrefs.ColumnGutterRuleTopOffset
         ' The new rule runs from under the picture, past its bottom wrap offset, down to
         ' ruleBottom. ByRef hands it back to the caller.
         curRule = CreateGutterRule(m_Pg, m_IdDoc, m_docPrefs, ruleBottom, loc2)

@@ -233,7 +233,7 @@ Partial Public Class ClsBBPage
                 Exit For
             End Try
             ' The first non-whitespace character whose fill is not "None" makes the text visible.
-            If c.FillColor.Name <> m_IdDoc.Swatches.Item("None").Name Then
+            If CType(c.FillColor, Swatch).Name <> m_IdDoc.Swatches.Item("None").Name Then
                 foundVisibleText = True
                 Exit For
             End If
@@ -305,28 +305,28 @@ Partial Public Class ClsBBPage
                 Dim lastJ As Integer = DirectCast(obj, InDesign.Rectangle).AllGraphics.Count
                 For j = 1 To lastJ
                     gr = DirectCast(obj, InDesign.Rectangle).AllGraphics.Item(j)
-                    If Not gr.AppliedObjectStyle.Name = "Image" Then ApplyObjectStyleToObject(m_IdDoc, gr, m_IdDoc.ObjectStyles.IDItem("Image"), False, False, False)
+                    If Not IDO.AppliedObjectStyle(gr).Name = "Image" Then ApplyObjectStyleToObject(m_IdDoc, gr, m_IdDoc.ObjectStyles.IDItem("Image"), False, False, False)
                 Next
-                If Not obj.AppliedObjectStyle.Name = "ImageRectangle" Then ApplyObjectStyleToObject(m_IdDoc, obj, m_IdDoc.ObjectStyles.IDItem("ImageRectangle"), False, False, False)
+                If Not IDO.AppliedObjectStyle(obj).Name = "ImageRectangle" Then ApplyObjectStyleToObject(m_IdDoc, obj, m_IdDoc.ObjectStyles.IDItem("ImageRectangle"), False, False, False)
             ElseIf TypeOf obj Is InDesign.TextFrame OrElse TypeOf obj Is EndnoteTextFrame Then ' This is somewhat iffy.  If any other type of TextFrame can be part of an Illustration Group, a different approach will 
                 'need to be taken, but for now this will suffice.
                 If Not foundCaption Then
                     If Not IsNothing(captionName) Then
-                        If obj.AppliedObjectStyle.Name <> captionName Then
+                        If IDO.AppliedObjectStyle(obj).Name <> captionName Then
                             ApplyObjectStyleToObject(m_IdDoc, obj, m_IdDoc.ObjectStyles.IDItem(captionName), False, False, False)
                         End If
                     Else
                         ' With no stored style, a caption counts as empty if its story is empty or
                         ' it holds only a figure space (U+2007). Empty captions get
                         ' ImageEmptyCaption.
-                        If Not (Len(obj.ParentStory.Contents) <> 0 AndAlso
-                     (Not [Enum].IsDefined(GetType(idSpecialCharacters), obj.Contents) OrElse Not obj.Contents = idSpecialCharacters.idFigureSpace)) OrElse
-                     obj.Contents = ChrW(&H2007) Then
-                            If obj.AppliedObjectStyle.Name <> "ImageEmptyCaption" Then
+                        If Not (Len(IDO.ParentStory(obj).Contents) <> 0 AndAlso
+                     (Not [Enum].IsDefined(GetType(idSpecialCharacters), IDO.Contents(obj)) OrElse Not IDO.Contents(obj) = idSpecialCharacters.idFigureSpace)) OrElse
+                     IDO.Contents(obj) = ChrW(&H2007) Then
+                            If IDO.AppliedObjectStyle(obj).Name <> "ImageEmptyCaption" Then
                                 ApplyObjectStyleToObject(m_IdDoc, obj, m_IdDoc.ObjectStyles.IDItem("ImageEmptyCaption"), False, False, False)
                             End If
-                        ElseIf obj.AppliedObjectStyle.Name <> "ImageHiddenCaption" Then
-                            If obj.AppliedObjectStyle.Name <> "ImageCaption" Then
+                        ElseIf IDO.AppliedObjectStyle(obj).Name <> "ImageHiddenCaption" Then
+                            If IDO.AppliedObjectStyle(obj).Name <> "ImageCaption" Then
                                 ApplyObjectStyleToObject(m_IdDoc, obj, m_IdDoc.ObjectStyles.IDItem("ImageCaption"), False, False, False)
                             End If
                         End If

@@ -95,11 +95,12 @@ Partial Public Class ClsBBPage
     End Function
 
     ''' <summary>
-    ''' The lowest baseline of the column's line grid (counted up from the bottom of the column in
-    ''' whole body lines) that is not below location.
+    ''' The lowest baseline of the column's line grid (counted up from the bottom of the column, or
+    ''' of the page's first body frame when no column is given, in whole body lines) that is not
+    ''' below location.
     ''' </summary>
     Private Function LastPossibleBaselineAboveLocation(location As Double, idCol As IDTextFrame) As Double
-        Dim bottom As Double = idCol.IDGeometricBounds()(2)
+        Dim bottom As Double = If(idCol, m_BodyFrames.First()).IDGeometricBounds()(2)
         Dim lineCount As Integer = CInt(Math.Ceiling((bottom - location) / m_DocPrefs.BodyLineSize - 0.000001))
         Return bottom - lineCount * m_DocPrefs.BodyLineSize
     End Function

@@ -220,14 +220,14 @@ Partial Public Class ClsBBPage
                     ' in turn until a "fig" label is found. A graphic with no enclosing group
                     ' reaches the document and is never collected.
                     Do
-                        graphicsParent = graphicsParent.parent
+                        graphicsParent = IDO.Parent(graphicsParent)
                         If TypeOf graphicsParent Is InDesign.Group Then
                             ' BB files are generally not set up correctly because of the crazy way the font-less
                             ' characters are stored. This section sets the label of the pictures if they are the children
                             ' of groups and the label of the group starts with fig.
 
                             ' Only do this if the graphic doesn't have a label yet
-                            If m_Pg.AllGraphics(f).Label.Length = 0 Then
+                            If IDO.Label(m_Pg.AllGraphics(f)).Length = 0 Then
                                 Dim g As InDesign.Group = CType(graphicsParent, InDesign.Group)
                                 Dim figLabel As String = ""
                                 ' If several rectangles or text frames in the group start with
@@ -253,14 +253,14 @@ Partial Public Class ClsBBPage
                             End If
 
                             ' If the graphic (or group) has a label which starts with "fig", add it to the figure list
-                            If LCase(Utilities.StringUtilities.Left(CStr(m_Pg.AllGraphics(f).label), 3)) = "fig" Then
+                            If LCase(Utilities.StringUtilities.Left(IDO.Label(m_Pg.AllGraphics(f)), 3)) = "fig" Then
                                 ' BEP issue 4441: Avoid duplicate labels in the same document/section.
-                                If ImageExistsOnPage(CStr(m_Pg.AllGraphics(f).label)) Then
+                                If ImageExistsOnPage(IDO.Label(m_Pg.AllGraphics(f))) Then
                                     Throw New InvalidPADataException(
                                                         String.Format("Page {0} contains a figure with a duplicate label ({1}). You could " _
-                                                           & "try deleting it and updating the page again.", m_Pg.Name, m_Pg.AllGraphics(f).label),
+                                                           & "try deleting it and updating the page again.", m_Pg.Name, IDO.Label(m_Pg.AllGraphics(f))),
                                                         String.Format(Localizer.Str("Page {0} contains a figure with a duplicate label ({1}). You could " _
-                                                           & "try deleting it and updating the page again."), m_Pg.Name, m_Pg.AllGraphics(f).label)
+                                                           & "try deleting it and updating the page again."), m_Pg.Name, IDO.Label(m_Pg.AllGraphics(f)))
                                                 )
                                 Else
                                     ' The label test above is case-insensitive, unlike the group

@@ -108,6 +108,15 @@ Public Module Common
 
     End Sub
 
+    ''' <summary>
+    ''' After a task that stopped, the program's cleanup, then this program's main form shown again
+    ''' (InitTask hid it), as FinalizeTask shows it; the program's own relaunch shows its own form.
+    ''' </summary>
+    Public Sub CleanupAndRelaunchMainForm(options As OperationOptions)
+        PAUtilities.CleanupProgram()
+        If Not Exiting Then FinalizeTask()
+    End Sub
+
     Public Sub ClickViewIgnoredProblemsLog()
         ShellUtilities.OpenFileInApplication("IgnoredProblemsLog.txt", Paratext.Data.ScrTextCollection.SettingsDirectory, "")
     End Sub

@@ -8,7 +8,8 @@ namespace InDesign
 	/// <summary>
 	/// The host's text settings before anything is set: what text, paragraph styles and text
 	/// defaults read when neither they nor their styles set a value. Text without a style has the
-	/// document's basic paragraph style and no character style nor drop cap style ([None]).
+	/// document's basic paragraph style and no character style nor drop cap style ([None]), and is
+	/// filled Black.
 	/// </summary>
 	internal static class HostDefaults
 	{
@@ -58,6 +59,8 @@ namespace InDesign
 				value = document?.ParagraphStyles.Items.FirstOrDefault(s => s.Name == "[Basic Paragraph]");
 			else if (name == nameof(Paragraph.AppliedCharacterStyle) || name == nameof(Paragraph.DropCapStyle))
 				value = document?.CharacterStyles.Items.FirstOrDefault(s => s.Name == "[None]");
+			else if (name == nameof(Paragraph.FillColor))
+				value = document?.Swatches.Items.FirstOrDefault(s => s.Name == "Black");
 			else
 				return TryGet(name, out value);
 			return value != null;

@@ -144,9 +144,12 @@ namespace InDesign
 			return frame.Place(FileName, ShowingOptions, WithProperties);
 		}
 
+		/// <summary>Deletes the page with its items (a deleted text frame leaves its thread).</summary>
 		public override void Delete()
 		{
 			var document = OwnerDocument;
+			foreach (var item in PageItemTree.Direct(this).ToList())
+				item.Delete();
 			base.Delete();
 			(Owner as Spread)?.Delete();
 			document?.Pages.Renumber();

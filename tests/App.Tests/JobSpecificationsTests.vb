@@ -112,12 +112,7 @@ Public Class JobSpecificationsTests
 
         WithJobSpecifications(
             Sub(form)
-                OnForm(Of Paratext.Base.CommonForms.BookChooserForm)(
-                    Sub() Find(Of Button)(form, "cmdBooks").PerformClick(),
-                    Sub(chooser)
-                        Find(Of Paratext.Base.Filters.BookChooserControl)(chooser, "bookChooserCtrl").Setup(ScrTextCollection.Get("SMP").Settings.BooksPresentSet, New SIL.Scripture.BookSet({"RUT"}))
-                        Find(Of Button)(chooser, "cmdOK").PerformClick()
-                    End Sub)
+                ChooseBooks(form, "RUT")
                 UI.MoreDialogResults("ynyo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "has no defaults"})
                 Find(Of Button)(form, "ButtonAppendToOpenDocument").PerformClick()
             End Sub)

@@ -63,15 +63,31 @@ Public MustInherit Class ProgramFixture
         Directory.Delete(projectsFolder, True)
     End Sub
 
-    ''' <summary>The job NT of the sample project with the documents of all its books (Ruth, Jonah, Philemon).</summary>
-    Protected Sub CreateJobWithDocuments()
+    ''' <summary>
+    ''' The job NT of the sample project with the documents of all its books (Ruth, Jonah, Philemon),
+    ''' or of the books given; its specifications first changed by the steps given.
+    ''' </summary>
+    Protected Sub CreateJobWithDocuments(Optional books As String() = Nothing, Optional specifications As Action(Of FrmJobSpecifications) = Nothing)
         WithJobSpecifications(
             Sub(form)
                 CreateJob(form, "NT")
+                specifications?.Invoke(form)
+                If books IsNot Nothing Then ChooseBooks(form, books)
                 ' The program sets the hyphenation it recommends. The test font is not one of InDesign's;
                 ' at the end the styles that the stylesheet gives no defaults are named.
-                UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
+                Dim fonts = Enumerable.Repeat("problem with the font", If(books?.Length, 3))
+                UI.MoreDialogResults("yny" & New String("o"c, fonts.Count() + 1), {"no hyphenation", "not again", "do not contain page numbers"}.Concat(fonts).Concat({"has no defaults"}).ToList())
                 Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
+            End Sub)
+    End Sub
+
+    ''' <summary>Chooses the books (their ids) to typeset in the form's book chooser.</summary>
+    Protected Sub ChooseBooks(form As FrmJobSpecifications, ParamArray books As String())
+        OnForm(Of Paratext.Base.CommonForms.BookChooserForm)(
+            Sub() Find(Of Button)(form, "cmdBooks").PerformClick(),
+            Sub(chooser)
+                Find(Of Paratext.Base.Filters.BookChooserControl)(chooser, "bookChooserCtrl").Setup(ScrTextCollection.Get("SMP").Settings.BooksPresentSet, New SIL.Scripture.BookSet(books))
+                Find(Of Button)(chooser, "cmdOK").PerformClick()
             End Sub)
     End Sub
 
@@ -139,6 +155,17 @@ Public MustInherit Class ProgramFixture
         End Using
         If failure IsNot Nothing Then Assert.Fail(failure.ToString())
     End Sub
+
+    ''' <summary>The text of the message box (the program's MsgBox) that the action shows, which the user answers (or closes).</summary>
+    Protected Function MessageOf(open As Action, Optional answer As DialogResult = DialogResult.None) As String
+        Dim text As String = Nothing
+        OnForm(Of Form)(open,
+            Sub(box)
+                text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                box.DialogResult = answer
+            End Sub, Function(form) form.GetType().Name = "MessageBoxForm")
+        Return text
+    End Function
 
     ''' <summary>Clicks an item of the menus, which hang from the "Menu" item of the main form's top strip.</summary>
     Protected Sub ClickMenu(name As String)

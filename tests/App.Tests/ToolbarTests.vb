@@ -1,0 +1,205 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports Paratext.Data.ProblemReporter
+Imports PublishingAssistant
+
+''' <summary>
+''' The VB program's toolbar on an open job document: job NT of the sample project in two columns,
+''' with gutter rules and verse numbers in the margin; Ruth (given an illustration at 1:2 and a poem
+''' that runs onto a second page; a footnote at 2:1) and Jonah made into documents by Create
+''' Documents, open in the InDesign stand-in. Each button is clicked in Ruth, on the page or in the
+''' text selected, as a user does.
+''' </summary>
+<TestFixture>
+Public Class ToolbarTests
+    Inherits ProgramFixture
+
+    ''' <summary>An exception the program reports (instead of telling the user) fails the test.</summary>
+    Private Class FailingReporter
+        Inherits ErrorReporter
+        Public Overrides Sub ReportException(exception As Exception)
+            Assert.Fail(exception.ToString())
+        End Sub
+    End Class
+
+    <SetUp>
+    Public Sub CreateJobDocuments()
+        ErrorReporter.Default = New FailingReporter()
+        CreateJobWithDocuments({"RUT", "JON"},
+            Sub(form)
+                Dim ruth As String = Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM")
+                File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("called Naomi.", "called Naomi.\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""\fig*") &
+                    String.Concat(Enumerable.Range(3, 60).Select(Function(v) vbLf & "\q1 \v " & v & " A line of the poem that runs on and on.")))
+                Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
+                Find(Of ComboBox)(form, "ppColumnGutterRule").Text = "Yes"
+                Find(Of ComboBox)(form, "ppMarginalVerses").Text = "Yes"
+            End Sub)
+    End Sub
+
+    <TearDown>
+    Public Sub ReportAgain()
+        ErrorReporter.Default = New ErrorReporter()
+    End Sub
+
+    Private Shared ReadOnly Property Ruth As InDesign.Document
+        Get
+            Return InDesignApp().Documents("08RUT.indd")
+        End Get
+    End Property
+
+    Private Shared Function Page(number As Integer) As InDesign.Page
+        Return CType(Ruth.Pages(number), InDesign.Page)
+    End Function
+
+    Private Shared Function Paragraph(number As Integer) As InDesign.Paragraph
+        Return CType(BodyStory(Ruth, "08RUT").Paragraphs(number), InDesign.Paragraph)
+    End Function
+
+    ''' <summary>The text of the page's frame whose label starts so (its story's paragraphs).</summary>
+    Private Shared Function Text(pageNumber As Integer, label As String) As String
+        Dim frame = Page(pageNumber).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label.StartsWith(label, StringComparison.Ordinal))
+        Return String.Concat(frame.ParentStory.Paragraphs.Cast(Of InDesign.Paragraph)().Select(Function(p) p.Contents.ToString()))
+    End Function
+
+    ''' <summary>
+    ''' Clicks a toolbar button in Ruth, on the page or in the text selected, answering the messages
+    ''' (by part of their text) expected; then the main form is shown again.
+    ''' </summary>
+    Private Sub Press(button As String, selected As Object, answers As String, ParamArray messages As String())
+        InDesignApp().ActiveDocument = Ruth
+        Ruth.Select(TryCast(selected, InDesign.Paragraph))
+        TryCast(selected, InDesign.Page)?.Select()
+        UI.TestSetup(answers, messages.ToList())
+        Try
+            Click(button)
+        Catch ex As Exception
+            Assert.Fail(ex.Message & " " & UI.DisplayedMessage)
+        End Try
+        Assert.That(UI.ExpectedMessages, [Is].Empty, "a message did not come: " & UI.DisplayedMessage)
+        Assert.That(main.Visible, [Is].True)
+    End Sub
+
+    Private Sub Click(button As String)
+        main.Controls.OfType(Of ToolStrip)().Select(Function(strip) MenuItem(strip.Items, button)).Single(Function(item) item IsNot Nothing).PerformClick()
+    End Sub
+
+    ''' <summary>The first page of Ruth's master, where a page tool does not work.</summary>
+    Private Shared ReadOnly Property MasterPage As InDesign.Page
+        Get
+            Return CType(Ruth.MasterSpreads.FirstItem(), InDesign.MasterSpread).Pages.FirstItem()
+        End Get
+    End Property
+
+    <Test>
+    Public Sub IllustrationsAndNotesArePlacedOnTheirPage()
+        Press("ToolStripButtonImportPic", MasterPage, "o", "is a master page")
+        Press("ToolStripButtonImportPic", Page(1), "")
+        Assert.That(Page(1).AllGraphics.Cast(Of InDesign.Graphic)().Single().ItemLink.Name, [Is].EqualTo("naomi.jpg"))
+
+        Press("ToolStripButtonPlaceNotes", Page(1), "")
+        Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."))
+    End Sub
+
+    <Test>
+    Public Sub HeadersShowTheVersesOfTheirPage()
+        ' A book's first page has no header; a left page shows its chapter and the verses on it.
+        Dim header = "Ruth" & ChrW(&H2007) & "2" & vbTab & "Ruth" & ChrW(&H2007) & "2.38" & ChrW(&H200B) & "-" & ChrW(&H200B) & "62" & vbBack
+        Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
+        Assert.That({Text(1, "header"), Text(2, "header")}, [Is].EqualTo({"", header}))
+        Page(2).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label.StartsWith("header", StringComparison.Ordinal)).ParentStory.Contents = ""
+        Press("ToolStripButtonUpdateHeaderPage", Page(2), "")
+        Assert.That(Text(2, "header"), [Is].EqualTo(header))
+        Press("ToolStripButtonUpdateHeaderPage", MasterPage, "o", "is a master page")
+    End Sub
+
+    <Test>
+    Public Sub GutterRulesAndMarginalVersesAreDrawnAgain()
+        ' A rule between the columns; a number in the margin beside each verse.
+        Press("ToolStripButtonRebuildRuleAll", Page(1), "")
+        Assert.That(Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single(Function(l) l.Label = "gutter").GeometricBounds, [Is].EqualTo({46.7, 191.3, 570.1, 191.3}).Within(0.1))
+        Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single().Delete()
+        Press("ToolStripButtonRebuildRulePg", Page(2), "")
+        Assert.That(Page(2).GraphicLines.Count, [Is].EqualTo(1))
+
+        Dim verses = Function(p As Integer) Page(p).AllPageItems.Cast(Of Object)().OfType(Of InDesign.TextFrame)().Where(Function(f) f.Label.StartsWith("AnchoredVerse", StringComparison.Ordinal)).Select(Function(f) CInt(f.Contents.ToString()))
+        Press("ToolStripButtonExMarginalVerses", Page(2), "")
+        Assert.That(verses(2), [Is].EquivalentTo(Enumerable.Range(39, 24)))
+        Assert.That(verses(1), [Is].Empty)
+        Press("ToolStripButtonExMarginalVersesAll", Page(1), "")
+        Assert.That(verses(1), [Is].EquivalentTo({1, 2, 3}.Concat(Enumerable.Range(1, 38))))
+        Press("ToolStripButtonExMarginalVersesAll", MasterPage, "o", "is a master page")
+    End Sub
+
+    <Test>
+    Public Sub FittingChangesTheTrackingAndLinesOfTheText()
+        ' A tool that fits the text validates the page after: its headers are made, its illustration not.
+        Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
+        Const unplaced As String = "missing the illustration"
+        Press("ToolStripButtonParaShrink", Nothing, "o", "click in a paragraph")
+        Dim lines = Paragraph(4).Lines.Count
+        Press("ToolStripButtonParaExpand", Paragraph(4), "o", unplaced)
+        Assert.That({Paragraph(4).Lines.Count, Paragraph(4).Tracking}, [Is].EqualTo({lines + 1.0, 10}))
+        Press("ToolStripButtonParaShrink", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Lines.Count, [Is].EqualTo(lines))
+        Press("ToolStripButtonParaReset", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Tracking, [Is].EqualTo(0))
+
+        ' The paragraphs of the column, then of the page, where the text is clicked.
+        Press("ToolStripButtonColShrink", Nothing, "o", "click in a column")
+        Press("ToolStripButtonColExpand", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Tracking, [Is].GreaterThan(0))
+        Press("ToolStripButtonColReset", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Tracking, [Is].EqualTo(0))
+        Press("ToolStripButtonPageExpand", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Tracking, [Is].GreaterThan(0))
+        Press("ToolStripButtonPageShrink", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Lines.Count, [Is].EqualTo(lines))
+        Press("ToolStripButtonPageReset", Paragraph(4), "o", unplaced)
+        Assert.That(Paragraph(4).Tracking, [Is].EqualTo(0))
+    End Sub
+
+    <Test>
+    Public Sub PagesAreAddedAndAdjusted()
+        Dim pages = Ruth.Pages.Count
+        Press("ToolStripButtonAddPage", Page(2), "")
+        Assert.That(Ruth.Pages.Count, [Is].EqualTo(pages + 1))
+
+        ' The illustration goes onto the baseline grid, by the page, or by all pages after the user moved it off.
+        Press("ToolStripButtonImportPic", Page(1), "")
+        Press("ToolStripButtonPlaceNotes", Page(1), "")
+        Dim group = Function() Page(1).Groups.Cast(Of InDesign.Group)().Single()
+        Dim top = Function() CDbl(CType(group().GeometricBounds, Object())(0))
+        Dim placed = top()
+        Press("ToolStripButtonAdjustPage", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""1""")
+        Assert.That(top(), [Is].Not.EqualTo(placed))
+        group().Move(Type.Missing, New Object() {0, placed - top()})
+        Press("ToolStripButtonAdjustAll", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""1""")
+        Assert.That(top(), [Is].Not.EqualTo(placed))
+        Press("ToolStripButtonAdjustPage", MasterPage, "o", "is a master page")
+    End Sub
+
+    <Test>
+    Public Sub ValidateTellsOfTheProblemsOnThePages()
+        ' The headers are not made yet, nor the illustration placed.
+        Press("ToolStripButtonValidatePage", Page(2), "oo", "columns are not balanced on page ""2""", "Header and/or footer information")
+        Press("ToolStripButtonValidateAll", Page(1), "oo", "missing the illustration ""naomi.jpg""", "Header and/or footer information or location on page 1")
+        Press("ToolStripButtonValidateAll", MasterPage, "o", "is a master page")
+    End Sub
+
+    <Test>
+    Public Sub TheNextBooksDocumentIsMadeUntilTheLastBook()
+        InDesignApp().ActiveDocument = InDesignApp().Documents("32JON.indd")
+        UI.MoreDialogResults("oo", New List(Of String) From {"problem with the font", "has no defaults"})
+        Click("ToolStripButtonNextBook")
+        Assert.That(InDesignApp().ActiveDocument.Name, [Is].EqualTo("57PHM.indd"))
+        Assert.That(MessageOf(Sub() Click("ToolStripButtonNextBook")), Does.Contain("The last book in this project is already open"))
+
+        ' With no document open a page is not added.
+        Do While InDesignApp().Documents.Count > 0
+            InDesignApp().Documents(1).Close(InDesign.idSaveOptions.idNo)
+        Loop
+        UI.MoreDialogResults("o", New List(Of String) From {"must have an InDesign document open"})
+        Click("ToolStripButtonAddPage")
+        Assert.That(UI.ExpectedMessages, [Is].Empty)
+    End Sub
+End Class

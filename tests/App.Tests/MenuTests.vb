@@ -329,26 +329,4 @@ Public Class MenuTests
                 CType(part("openSaveButton"), Button).PerformClick()
             End Sub, Function(form) form.GetType().Name = "DialogForm")
     End Sub
-
-    ''' <summary>The steps run with no document open in InDesign (the job's book stays open); then the documents open again.</summary>
-    Private Shared Sub WithoutDocuments(steps As Action)
-        Dim documents As New List(Of String)
-        Do While InDesignApp().Documents.Count > 0
-            documents.Insert(0, InDesignApp().Documents(1).FullName)
-            InDesignApp().Documents(1).Close(InDesign.idSaveOptions.idYes)
-        Loop
-        steps()
-        documents.ForEach(Sub(document) InDesignApp().Open(document))
-    End Sub
-
-    ''' <summary>The text of the message box (the program's MsgBox) that the action shows, which the user answers (or closes).</summary>
-    Private Function MessageOf(open As Action, Optional answer As DialogResult = DialogResult.None) As String
-        Dim text As String = Nothing
-        OnForm(Of Form)(open,
-            Sub(box)
-                text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
-                box.DialogResult = answer
-            End Sub, Function(form) form.GetType().Name = "MessageBoxForm")
-        Return text
-    End Function
 End Class

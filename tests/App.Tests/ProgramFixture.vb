@@ -167,6 +167,17 @@ Public MustInherit Class ProgramFixture
         Return text
     End Function
 
+    ''' <summary>The steps run with no document open in InDesign (the job's book stays open); then the documents open again.</summary>
+    Protected Shared Sub WithoutDocuments(steps As Action)
+        Dim documents As New List(Of String)
+        Do While InDesignApp().Documents.Count > 0
+            documents.Insert(0, InDesignApp().Documents(1).FullName)
+            InDesignApp().Documents(1).Close(InDesign.idSaveOptions.idYes)
+        Loop
+        steps()
+        documents.ForEach(Sub(document) InDesignApp().Open(document))
+    End Sub
+
     ''' <summary>Clicks an item of the menus, which hang from the "Menu" item of the main form's top strip.</summary>
     Protected Sub ClickMenu(name As String)
         MenuItem(main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single().Items, name).PerformClick()

@@ -293,7 +293,7 @@ Public Class ClsSBDocument
         m_CommonDoc = New ClsCommonDocumentProcedures()
         m_CommonDoc.Init(idDoc, docPreferences, scrText, adjustmentProperties, doc, idBook, job, ClsCommonDocumentProcedures.PageTypeClass.StudyBible)
 
-        If m_CommonDoc.DocPrefs.CJKLayout <> CJKLayoutEnum.Horizontal Then
+        If m_CommonDoc.DocPrefs.CJKLayout <> 0 Then
             If Not IDUtilities.CJKIdInstalled() Then
                 MsgBox(Localizer.Str("You must have InDesign Chinese or InDesign Japanese installed to typeset this project"))
                 Trace.TraceInformation("~~~ {0}", "You must have InDesign Chinese or InDesign Japanese installed to typeset this project")
@@ -1004,7 +1004,7 @@ Public Class ClsSBDocument
         Dim efFigs As New Dictionary(Of String, Figure)
         Dim sbFigs As New Dictionary(Of String, Figure)
 
-        GatherFigsInFile(Path.Combine(m_CommonDoc.Job.JobPath, "import\" & m_CommonDoc.ScrText.Name & "_" & m_CommonDoc.DocName & "_notes.txt"), sbFigs, efFigs)
+        GatherFigsInFile(Path.Combine(m_CommonDoc.Job.ImportPath, m_CommonDoc.DocName & "_notes.txt"), sbFigs, efFigs)
         ' A missing hiddenChapter marker is fatal only for canonical books. Other books continue,
         ' and their sidebars get the reference "0|0|" plus the book id.
         If Not hiddenChapMarkers.Any Then
@@ -1390,7 +1390,7 @@ Public Class ClsSBDocument
         ' read again on every call, and a failed read shows its message box each time.
         If Not m_ExternalNotes Is Nothing AndAlso m_ExternalNotes.Any Then Return m_ExternalNotes
 
-        Dim sNoteFiles As String = Path.Combine(m_CommonDoc.Job.ImportPath, m_CommonDoc.ScrText.Name & "_" & m_CommonDoc.DocName & "_notes.txt")
+        Dim sNoteFiles As String = Path.Combine(m_CommonDoc.Job.ImportPath, m_CommonDoc.DocName & "_notes.txt")
 
         If Not File.Exists(sNoteFiles) Then
             Dim engMsg As String = String.Format("{0} is missing from your computer.", sNoteFiles)

@@ -216,10 +216,12 @@ namespace InDesign
 		public Characters Characters => Shown.Characters;
 		public Words Words => Shown.Words;
 		public Lines Lines => Shown.Lines;
-		public Paragraphs Paragraphs => Shown.Paragraphs;
+		/// <summary>A frame after the end of its story's text shows no paragraph nor text column.</summary>
+		public Paragraphs Paragraphs => PastItsText ? new Paragraphs() : Shown.Paragraphs;
 		public InsertionPoints InsertionPoints => Shown.InsertionPoints;
 		public TextStyleRanges TextStyleRanges => Shown.TextStyleRanges;
-		public TextColumns TextColumns => Shown.TextColumns;
+		public TextColumns TextColumns => PastItsText ? new TextColumns() : Shown.TextColumns;
+		private bool PastItsText => Shown.TextStart >= ParentStory.Text.Length;
 		public Texts Texts => Shown.Texts;
 		/// <summary>The last frame of a story overflows when some of the text finds no room.</summary>
 		public bool Overflows => ParentStory.Frames.LastOrDefault(f => !f.Deleted) == this && ParentStory.Overflows;

@@ -23,8 +23,12 @@ Public Class ToolbarTests
     End Class
 
     <SetUp>
-    Public Sub CreateJobDocuments()
+    Public Sub ReportToTheTest()
         ErrorReporter.Default = New FailingReporter()
+    End Sub
+
+    ''' <summary>The job's documents; a study Bible's with the program's default page layout.</summary>
+    Private Sub CreateJobDocuments(Optional studyBible As Boolean = False)
         CreateJobWithDocuments({"RUT", "JON"},
             Sub(form)
                 Dim ruth As String = Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM")
@@ -33,6 +37,11 @@ Public Class ToolbarTests
                 Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
                 Find(Of ComboBox)(form, "ppColumnGutterRule").Text = "Yes"
                 Find(Of ComboBox)(form, "ppMarginalVerses").Text = "Yes"
+                If Not studyBible Then Return
+                Find(Of ComboBox)(form, "ppStudyBible").Text = "Yes"
+                Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageCustomLayout")
+                UI.MoreDialogResults("yn", New List(Of String) From {"use the Standard Project default page layout", "save"})
+                OnForm(Of FrmCustomPageLayout)(Sub() Find(Of Button)(form, "ButtonEditSbLayout").PerformClick(), Sub(layout) Find(Of Button)(layout, "cmdOK").PerformClick())
             End Sub)
     End Sub
 
@@ -92,6 +101,7 @@ Public Class ToolbarTests
 
     <Test>
     Public Sub IllustrationsAndNotesArePlacedOnTheirPage()
+        CreateJobDocuments()
         Press("ToolStripButtonImportPic", MasterPage, "o", "is a master page")
         Press("ToolStripButtonImportPic", Page(1), "")
         Assert.That(Page(1).AllGraphics.Cast(Of InDesign.Graphic)().Single().ItemLink.Name, [Is].EqualTo("naomi.jpg"))
@@ -102,6 +112,7 @@ Public Class ToolbarTests
 
     <Test>
     Public Sub HeadersShowTheVersesOfTheirPage()
+        CreateJobDocuments()
         ' A book's first page has no header; a left page shows its chapter and the verses on it.
         Dim header = "Ruth" & ChrW(&H2007) & "2" & vbTab & "Ruth" & ChrW(&H2007) & "2.38" & ChrW(&H200B) & "-" & ChrW(&H200B) & "62" & vbBack
         Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
@@ -114,6 +125,7 @@ Public Class ToolbarTests
 
     <Test>
     Public Sub GutterRulesAndMarginalVersesAreDrawnAgain()
+        CreateJobDocuments()
         ' A rule between the columns; a number in the margin beside each verse.
         Press("ToolStripButtonRebuildRuleAll", Page(1), "")
         Assert.That(Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single(Function(l) l.Label = "gutter").GeometricBounds, [Is].EqualTo({46.7, 191.3, 570.1, 191.3}).Within(0.1))
@@ -132,6 +144,7 @@ Public Class ToolbarTests
 
     <Test>
     Public Sub FittingChangesTheTrackingAndLinesOfTheText()
+        CreateJobDocuments()
         ' A tool that fits the text validates the page after: its headers are made, its illustration not.
         Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
         Const unplaced As String = "missing the illustration"
@@ -160,6 +173,7 @@ Public Class ToolbarTests
 
     <Test>
     Public Sub PagesAreAddedAndAdjusted()
+        CreateJobDocuments()
         Dim pages = Ruth.Pages.Count
         Press("ToolStripButtonAddPage", Page(2), "")
         Assert.That(Ruth.Pages.Count, [Is].EqualTo(pages + 1))
@@ -180,6 +194,7 @@ Public Class ToolbarTests
 
     <Test>
     Public Sub ValidateTellsOfTheProblemsOnThePages()
+        CreateJobDocuments()
         ' The headers are not made yet, nor the illustration placed.
         Press("ToolStripButtonValidatePage", Page(2), "oo", "columns are not balanced on page ""2""", "Header and/or footer information")
         Press("ToolStripButtonValidateAll", Page(1), "oo", "missing the illustration ""naomi.jpg""", "Header and/or footer information or location on page 1")
@@ -187,7 +202,22 @@ Public Class ToolbarTests
     End Sub
 
     <Test>
+    Public Sub AStudyBiblesPagesAreAddedUntilItsTextFitsAndItsNotesAreClickedInTheirFrame()
+        CreateJobDocuments(studyBible:=True)
+        Press("ToolStripButtonAddAllPages", Page(1), "")
+        Assert.That(Ruth.Pages.Count, [Is].EqualTo(2))
+        Assert.That(Page(2).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label = "body").Contents, Does.Contain("62" & vbTab & "A line of the poem"))
+        Assert.That(BodyStory(Ruth, "08RUT").Overflows, [Is].False)
+
+        ' The notes frame is split, or a note moved, where the user clicks in a note, not in the text.
+        Ruth.Select(Paragraph(4))
+        Assert.That(MessageOf(Sub() Click("ToolStripButtonSBSplitNotesFrame")), Does.Contain("click in a note frame"))
+        Assert.That(MessageOf(Sub() Click("ToolStripButtonSBMoveNote")), Does.Contain("click on the note in a note frame"))
+    End Sub
+
+    <Test>
     Public Sub TheNextBooksDocumentIsMadeUntilTheLastBook()
+        CreateJobDocuments()
         InDesignApp().ActiveDocument = InDesignApp().Documents("32JON.indd")
         UI.MoreDialogResults("oo", New List(Of String) From {"problem with the font", "has no defaults"})
         Click("ToolStripButtonNextBook")

@@ -219,6 +219,8 @@ namespace PublishingAssistant.Utilities
 			RenameField("ppFootnoteIncludeReference", "ppFNoteIncludeReference", "Yes");
 			newIniFile.Write("TypesettingSpecs", "ppEFNoteCallerSequence", TaggedTextUtilities.GetDefaultCallerSequence("ef", newProject));
 			RenameField("ppEFnoteNumbering", "ppEFNoteNumbering", "Original");
+			newIniFile.Write("TypesettingSpecs", "ppEFNoteIncludeReference", GetValue("EFNoteIncludeReference", "Yes"));
+			newIniFile.Write("TypesettingSpecs", "ppSBBodyColCount", GetValue("SBBodyColCount", "2"));
 			newIniFile.Write("TypesettingSpecs", "ppXRefOnNewline", GetValue("XRefOnNewLine", "No"));
 			newIniFile.Write("TypesettingSpecs", "ppXRefUseFNoteSequence", string.IsNullOrWhiteSpace(newProject.Language.CrossReferenceCallers) ? "Yes" : "No");
 			newIniFile.Write("TypesettingSpecs", "ppXRefCallerSequence", TaggedTextUtilities.GetDefaultCallerSequence("x", newProject));

@@ -130,23 +130,43 @@ namespace InDesign
 
 	public partial class MarginPreference
 	{
-		/// <summary>Margins are half an inch, with one column (12 pt gutters), until set.</summary>
+		/// <summary>
+		/// Margins are half an inch, with one column (12 pt gutters), until set; a page's columns
+		/// share the width between its margins (their edges measured from the left margin).
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
 			value = name == nameof(ColumnCount) ? 1 : name == nameof(ColumnGutter) ? 12.0
-				: name == nameof(Top) || name == nameof(Bottom) || name == nameof(Left) || name == nameof(Right) ? (object)36.0 : null;
+				: name == nameof(Top) || name == nameof(Bottom) || name == nameof(Left) || name == nameof(Right) ? (object)36.0
+				: name == nameof(ColumnsPositions) && Owner is Page page ? Columns(page.PageBounds[3] - Left - Right) : null;
 			return value != null;
+		}
+
+		private double[] Columns(double width)
+		{
+			double column = (width - (ColumnCount - 1) * ColumnGutter) / ColumnCount;
+			return Enumerable.Range(0, 2 * ColumnCount).Select(edge => edge / 2 * (column + ColumnGutter) + edge % 2 * column).ToArray();
 		}
 	}
 
 	public partial class TextWrapPreference
 	{
-		/// <summary>An item wraps no text, with no offsets (top, left, bottom, right), until set.</summary>
+		/// <summary>
+		/// An item wraps text as its object style does (where the style sets text wrap), else no text,
+		/// with no offsets (top, left, bottom, right), until set.
+		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
+			if (Owner is PageItem item && item.AppliedObjectStyle is ObjectStyle style && style.EnableTextWrapAndOthers
+				&& style.TextWrapPreferences.TryGetValue(name, out value))
+				return true;
 			value = name == nameof(TextWrapMode) ? idTextWrapModes.idNone
 				: name == nameof(TextWrapOffset) ? (object)new object[] { 0.0, 0.0, 0.0, 0.0 } : null;
 			return value != null;
 		}
+
+		/// <summary>The four offsets are kept as numbers (points), whether they were given as numbers or as text.</summary>
+		protected internal override void Set(object value, [System.Runtime.CompilerServices.CallerMemberName] string name = null) =>
+			base.Set(name == nameof(TextWrapOffset) && value is System.Array ? Composition.Insets(value).Cast<object>().ToArray() : value, name);
 	}
 }

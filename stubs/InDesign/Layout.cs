@@ -50,6 +50,12 @@ namespace InDesign
 			var master = MasterSpreads.AddNew(new MasterSpread());
 			master.Named("A-Master");
 			master.Pages.Add();
+			// Facing pages: the master is a spread of a left and a right page
+			if (DocumentPreferences.FacingPages)
+			{
+				master.Pages.Items[0].SetSide(idPageSideOptions.idLeftHand);
+				master.Pages.Add().SetSide(idPageSideOptions.idRightHand);
+			}
 			Pages.Add();
 		}
 	}
@@ -144,7 +150,7 @@ namespace InDesign
 			return frame.Place(FileName, ShowingOptions, WithProperties);
 		}
 
-		/// <summary>Deletes the page with its items (a deleted text frame leaves its thread).</summary>
+		/// <summary>The page goes with the items on it (a story's text runs on in the frames left).</summary>
 		public override void Delete()
 		{
 			var document = OwnerDocument;

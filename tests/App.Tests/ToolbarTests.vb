@@ -37,11 +37,7 @@ Public Class ToolbarTests
                 Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
                 Find(Of ComboBox)(form, "ppColumnGutterRule").Text = "Yes"
                 Find(Of ComboBox)(form, "ppMarginalVerses").Text = "Yes"
-                If Not studyBible Then Return
-                Find(Of ComboBox)(form, "ppStudyBible").Text = "Yes"
-                Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageCustomLayout")
-                UI.MoreDialogResults("yn", New List(Of String) From {"use the Standard Project default page layout", "save"})
-                OnForm(Of FrmCustomPageLayout)(Sub() Find(Of Button)(form, "ButtonEditSbLayout").PerformClick(), Sub(layout) Find(Of Button)(layout, "cmdOK").PerformClick())
+                If studyBible Then MakeStudyBible(form, Sub(layout) Find(Of Button)(layout, "cmdOK").PerformClick())
             End Sub)
     End Sub
 

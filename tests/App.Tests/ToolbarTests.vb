@@ -5,7 +5,7 @@ Imports PublishingAssistant
 
 ''' <summary>
 ''' The VB program's toolbar on an open job document: job NT of the sample project in two columns,
-''' with gutter rules and verse numbers in the margin; Ruth (given an illustration at 1:2 and a poem
+''' with gutter rules and verse numbers in the margin; Ruth (its illustration at 1:2, given a poem
 ''' that runs onto a second page; a footnote at 2:1) and Jonah made into documents by Create
 ''' Documents, open in the InDesign stand-in. Each button is clicked in Ruth, on the page or in the
 ''' text selected, as a user does.
@@ -31,8 +31,7 @@ Public Class ToolbarTests
     Private Sub CreateJobDocuments(Optional studyBible As Boolean = False)
         CreateJobWithDocuments({"RUT", "JON"},
             Sub(form)
-                Dim ruth As String = Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM")
-                File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("called Naomi.", "called Naomi.\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""\fig*") &
+                File.AppendAllText(Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM"),
                     String.Concat(Enumerable.Range(3, 60).Select(Function(v) vbLf & "\q1 \v " & v & " A line of the poem that runs on and on.")))
                 Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
                 Find(Of ComboBox)(form, "ppColumnGutterRule").Text = "Yes"

@@ -214,9 +214,6 @@ namespace InDesign
 			}
 		}
 
-		/// <summary>A frame after the end of its story's text has no paragraphs or text columns (where an insertion point there has the last paragraph).</summary>
-		private bool AfterText => Shown.TextLength == 0 && Shown.TextStart >= ParentStory.TextLength;
-
 		public object Contents
 		{
 			get => Shown.ContentText;
@@ -226,10 +223,12 @@ namespace InDesign
 		public Characters Characters => Shown.Characters;
 		public Words Words => Shown.Words;
 		public Lines Lines => Shown.Lines;
-		public Paragraphs Paragraphs => AfterText ? new Paragraphs() : Shown.Paragraphs;
+		/// <summary>A frame after the end of its story's text shows no paragraph nor text column.</summary>
+		public Paragraphs Paragraphs => PastItsText ? new Paragraphs() : Shown.Paragraphs;
 		public InsertionPoints InsertionPoints => Shown.InsertionPoints;
 		public TextStyleRanges TextStyleRanges => Shown.TextStyleRanges;
-		public TextColumns TextColumns => AfterText ? new TextColumns() : Shown.TextColumns;
+		public TextColumns TextColumns => PastItsText ? new TextColumns() : Shown.TextColumns;
+		private bool PastItsText => Shown.TextStart >= ParentStory.Text.Length;
 		public Texts Texts => Shown.Texts;
 		/// <summary>The last frame of a story overflows when some of the text finds no room.</summary>
 		public bool Overflows => ParentStory.Frames.LastOrDefault(f => !f.Deleted) == this && ParentStory.Overflows;

@@ -65,15 +65,31 @@ Public MustInherit Class ProgramFixture
         Directory.Delete(projectsFolder, True)
     End Sub
 
-    ''' <summary>The job NT of the sample project with the documents of all its books (Ruth, Jonah, Philemon).</summary>
-    Protected Sub CreateJobWithDocuments()
+    ''' <summary>
+    ''' The job NT of the sample project with the documents of all its books (Ruth, Jonah, Philemon),
+    ''' or of the books given; its specifications first changed by the steps given.
+    ''' </summary>
+    Protected Sub CreateJobWithDocuments(Optional books As String() = Nothing, Optional specifications As Action(Of FrmJobSpecifications) = Nothing)
         WithJobSpecifications(
             Sub(form)
                 CreateJob(form, "NT")
+                specifications?.Invoke(form)
+                If books IsNot Nothing Then ChooseBooks(form, books)
                 ' The program sets the hyphenation it recommends. The test font is not one of InDesign's;
                 ' at the end the styles that the stylesheet gives no defaults are named.
-                UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
+                Dim fonts = Enumerable.Repeat("problem with the font", If(books?.Length, 3))
+                UI.MoreDialogResults("yny" & New String("o"c, fonts.Count() + 1), {"no hyphenation", "not again", "do not contain page numbers"}.Concat(fonts).Concat({"has no defaults"}).ToList())
                 Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
+            End Sub)
+    End Sub
+
+    ''' <summary>Chooses the books (their ids) to typeset in the form's book chooser.</summary>
+    Protected Sub ChooseBooks(form As FrmJobSpecifications, ParamArray books As String())
+        OnForm(Of Paratext.Base.CommonForms.BookChooserForm)(
+            Sub() Find(Of Button)(form, "cmdBooks").PerformClick(),
+            Sub(chooser)
+                Find(Of Paratext.Base.Filters.BookChooserControl)(chooser, "bookChooserCtrl").Setup(ScrTextCollection.Get("SMP").Settings.BooksPresentSet, New SIL.Scripture.BookSet(books))
+                Find(Of Button)(chooser, "cmdOK").PerformClick()
             End Sub)
     End Sub
 
@@ -89,6 +105,11 @@ Public MustInherit Class ProgramFixture
     ''' <summary>Makes the job NT a study Bible job, whose page layout (the default one) the steps edit.</summary>
     Protected Sub CreateStudyBibleJob(form As FrmJobSpecifications, layoutSteps As Action(Of FrmCustomPageLayout))
         CreateJob(form, "NT")
+        MakeStudyBible(form, layoutSteps)
+    End Sub
+
+    ''' <summary>Makes the form's job a study Bible job, whose page layout (the default one) the steps edit.</summary>
+    Protected Sub MakeStudyBible(form As FrmJobSpecifications, layoutSteps As Action(Of FrmCustomPageLayout))
         Find(Of ComboBox)(form, "ppStudyBible").Text = "Yes"
         Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageCustomLayout")
         UI.MoreDialogResults("yn", New List(Of String) From {"Would you like to use the Standard Project default page layout", "save"})
@@ -149,6 +170,28 @@ Public MustInherit Class ProgramFixture
             open()
         End Using
         If failure IsNot Nothing Then Assert.Fail(failure.ToString())
+    End Sub
+
+    ''' <summary>The text of the message box (the program's MsgBox) that the action shows, which the user answers (or closes).</summary>
+    Protected Function MessageOf(open As Action, Optional answer As DialogResult = DialogResult.None) As String
+        Dim text As String = Nothing
+        OnForm(Of Form)(open,
+            Sub(box)
+                text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                box.DialogResult = answer
+            End Sub, Function(form) form.GetType().Name = "MessageBoxForm")
+        Return text
+    End Function
+
+    ''' <summary>The steps run with no document open in InDesign (the job's book stays open); then the documents open again.</summary>
+    Protected Shared Sub WithoutDocuments(steps As Action)
+        Dim documents As New List(Of String)
+        Do While InDesignApp().Documents.Count > 0
+            documents.Insert(0, InDesignApp().Documents(1).FullName)
+            InDesignApp().Documents(1).Close(InDesign.idSaveOptions.idYes)
+        Loop
+        steps()
+        documents.ForEach(Sub(document) InDesignApp().Open(document))
     End Sub
 
     ''' <summary>Clicks an item of the menus, which hang from the "Menu" item of the main form's top strip.</summary>

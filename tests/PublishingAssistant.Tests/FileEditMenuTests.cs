@@ -228,6 +228,16 @@ namespace PublishingAssistant.Tests
 			Click(mainForm, "SaveNoteFrameEditsSelectedPageToolStripMenuItem");
 			Click(mainForm, "SaveNoteFrameEditsAllPagesToolStripMenuItem");
 			Assert.That(File.ReadAllText(notes), Is.EqualTo(made));
+
+			// Placed by the toolbar's Place Notes and corrected by the user in their frame, the edit is saved.
+			var page = (InDesign.Page)Activate("08RUT.indd").Pages[1];
+			page.Select();
+			Expect("o", "is missing the illustration");
+			Field<Button>(mainForm, "uiPlaceNotesButton").PerformClick();
+			var note = page.TextFrames.Cast<InDesign.TextFrame>().Single(f => f.Label.StartsWith("note")).ParentStory;
+			note.Words.Cast<InDesign.Word>().First(w => ((string)w.Contents).StartsWith("town")).Contents = "city.";
+			Click(mainForm, "SaveNoteFrameEditsSelectedPageToolStripMenuItem");
+			Assert.That(File.ReadAllText(notes), Does.Contain("A man of standing in the city."));
 		}
 	}
 }

@@ -102,16 +102,16 @@ namespace InDesign
 			return Objects.Of(found.ToArray());
 		}
 
-		/// <summary>A character has the asked style (a style or a style's name) when one is asked for.</summary>
+		/// <summary>A character has the asked style (a style or a style's name) when one is asked for; [No Paragraph Style] asks for none.</summary>
 		private static bool Matches(Story story, int at, string name, object wanted)
 		{
-			if (wanted == null || wanted is idNothingEnum)
+			var wantedName = wanted as string ?? (wanted as CharacterStyle)?.Name ?? (wanted as ParagraphStyle)?.Name;
+			if (wanted == null || wanted is idNothingEnum || wantedName == "[No Paragraph Style]")
 				return true;
 			story.TryGetFormat(at, 1, name, out var style);
-			var wantedName = wanted as string ?? (wanted as CharacterStyle)?.Name ?? (wanted as ParagraphStyle)?.Name;
 			var styleName = (style as CharacterStyle)?.Name ?? (style as ParagraphStyle)?.Name;
 			return style == wanted || styleName == wantedName
-				|| styleName == null && (wantedName == "[None]" || wantedName == "[No Paragraph Style]");
+				|| styleName == null && wantedName == "[None]";
 		}
 	}
 }

@@ -12,7 +12,7 @@ namespace InDesign
 		public dynamic CharacterDirection { get => Get<object>(); set => Set((object)value); }
 		public dynamic DigitsType { get => Get<object>(); set => Set((object)value); }
 		public CharacterStyle Duplicate() => Duplicated<CharacterStyle>();
-		public idNothingEnum FillColor { get => Get<idNothingEnum>(); set => Set(value); }
+		public dynamic FillColor { get => Get<object>(); set => Set((object)value); }
 		public dynamic FontStyle { get => Get<object>(); set => Set((object)value); }
 		public int HorizontalScale { get => Get<int>(); set => Set(value); }
 		public dynamic Imported { get => Get<object>(); set => Set((object)value); }

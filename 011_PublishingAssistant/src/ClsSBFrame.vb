@@ -2174,7 +2174,7 @@ Namespace PublishingAssistant
 
             ' The temporary place file sits next to the active document and is overwritten on
             ' every call. Frames with the same name share it.
-            m_NotesPlaceFile = CType(PAGlobal.IDApp, InDesign._Application).ActiveDocument.FilePath & "\" & "temp_" & Name & ".txt"
+            m_NotesPlaceFile = Path.Combine(CType(PAGlobal.IDApp, InDesign._Application).ActiveDocument.FilePath, "temp_" & Name & ".txt")
 
             Const simplifyForTesting As Boolean = False
             Dim tt As String = GenerateNoteTaggedText(inlineNotes, externalNotes, bWritten, catFound, simplifyForTesting)

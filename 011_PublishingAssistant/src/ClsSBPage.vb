@@ -1220,7 +1220,7 @@ Public Class ClsSBPage
                 End If
             Next 'sfm
         Next 'de
-        Return GatherNotesInObject(m_SBBodyFrame.InDesignTextFrame, m_IdDoc, m_DocPrefs, s)
+        Return GatherNotesInObject(m_SBBodyFrame.InDesignTextFrame, m_IdDoc, m_DocPrefs, s.Split("|"c))
     End Function
 
     ''' <summary>

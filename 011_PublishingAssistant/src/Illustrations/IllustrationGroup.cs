@@ -258,7 +258,7 @@ namespace PublishingAssistant.Illustrations
 
             // The document's preferences come from the active document location, not from the
             // group's own document.
-            ActiveCacheUtilities.GetActiveDocument(out paBook, out PABook? _);
+            ActiveCacheUtilities.ValidateAndGetActiveDocumentLocation(out paBook, out PABook? _);
             this.PADocument = paBook;
             this.DocPrefs = paBook.Preferences;
             this.ReportSelection("Group");

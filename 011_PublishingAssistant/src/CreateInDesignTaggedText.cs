@@ -2770,7 +2770,7 @@ namespace PublishingAssistant
 				{
 					foreach (string book in createdBooks)
 					{
-						string bookFile = book.Substring(book.LastIndexOf("\\", StringComparison.Ordinal) + 1);
+						string bookFile = Path.GetFileName(book);
 						var pathName = Path.Combine(PathUtilities.GetImportDirectory(DiglotJobFolder), bookFile + ".txt");
 						if (!File.Exists(pathName))
 						{

@@ -55,6 +55,10 @@ Public Class ToolbarTests
         Return CType(Ruth.Pages(number), InDesign.Page)
     End Function
 
+    Private Shared Function Frame(pageNumber As Integer, label As String) As InDesign.TextFrame
+        Return Page(pageNumber).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label = label)
+    End Function
+
     Private Shared Function Paragraph(number As Integer) As InDesign.Paragraph
         Return CType(BodyStory(Ruth, "08RUT").Paragraphs(number), InDesign.Paragraph)
     End Function
@@ -71,7 +75,7 @@ Public Class ToolbarTests
     ''' </summary>
     Private Sub Press(button As String, selected As Object, answers As String, ParamArray messages As String())
         InDesignApp().ActiveDocument = Ruth
-        Ruth.Select(TryCast(selected, InDesign.Paragraph))
+        Ruth.Select(If(TypeOf selected Is InDesign.Page, Nothing, selected))
         TryCast(selected, InDesign.Page)?.Select()
         UI.TestSetup(answers, messages.ToList())
         Try
@@ -208,6 +212,12 @@ Public Class ToolbarTests
         Ruth.Select(Paragraph(4))
         Assert.That(MessageOf(Sub() Click("ToolStripButtonSBSplitNotesFrame")), Does.Contain("click in a note frame"))
         Assert.That(MessageOf(Sub() Click("ToolStripButtonSBMoveNote")), Does.Contain("click on the note in a note frame"))
+
+        ' Ruth's footnote is placed in page 1's notes frame; clicked in, that frame is split: threaded on to the notes frame of a page added as its partner.
+        Press("ToolStripButtonPlaceNotes", Page(1), "")
+        Assert.That(Frame(1, "notes").Contents, Does.Contain("A man of standing in the town."))
+        Press("ToolStripButtonSBSplitNotesFrame", Frame(1, "notes").InsertionPoints(3), "")
+        Assert.That(CType(Frame(1, "notes").NextTextFrame, InDesign.TextFrame).ParentPage.Name, [Is].EqualTo("3"))
     End Sub
 
     <Test>

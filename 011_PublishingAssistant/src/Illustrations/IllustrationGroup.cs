@@ -256,9 +256,9 @@ namespace PublishingAssistant.Illustrations
                 this.OriginalYMMs = boundingbox[2].ConvertUnits(MeasuringUnits.MuRulerUnits, MeasuringUnits.MuMillimeters, 2, Document) - boundingbox[0].ConvertUnits(MeasuringUnits.MuRulerUnits, MeasuringUnits.MuMillimeters, 2, Document);
             }
 
-            // The document's preferences come from the active document location, not from the
-            // group's own document.
-            ActiveCacheUtilities.ValidateAndGetActiveDocumentLocation(out paBook, out PABook? _);
+            // The document's preferences come from the active document, not from the group's own
+            // document (the tool that made the group has checked its location).
+            ActiveCacheUtilities.GetActiveDocument(out paBook, out PABook? _);
             this.PADocument = paBook;
             this.DocPrefs = paBook.Preferences;
             this.ReportSelection("Group");

@@ -197,7 +197,7 @@ Friend Class ClsDGDocument
         FileName = IO.Path.Combine(m_JobPrimary.ImportPath, m_ScrDGPrimary.Name & "_" & docName)
         ' The secondary file set: the secondary project name under ImportPathDiglot. ValidateFile
         ' stops creation at the first missing or invalid file.
-        FileNameDGPrimary = m_JobPrimary.ImportPathDiglot & "\" & m_DocPrefsDGPrimary.DiglotSecondaryProjectName & "_" & docName
+        FileNameDGPrimary = IO.Path.Combine(m_JobPrimary.ImportPathDiglot, m_DocPrefsDGPrimary.DiglotSecondaryProjectName & "_" & docName)
 
         ' verify that the files exist
         ValidateFile(FileName & "_intro.txt", False)
@@ -824,7 +824,7 @@ Friend Class ClsDGDocument
         Else
             ' The secondary notes file is found under ImportPathDiglot with the secondary project
             ' name.
-            filename = m_JobPrimary.ImportPathDiglot & "\" & m_DocPrefsDGPrimary.DiglotSecondaryProjectName & "_" & docName & "_notes.txt"
+            filename = IO.Path.Combine(m_JobPrimary.ImportPathDiglot, m_DocPrefsDGPrimary.DiglotSecondaryProjectName & "_" & docName & "_notes.txt")
             If Not m_ExternalNotesDGSecondary Is Nothing AndAlso Not appendToCollection Then
                 If m_ExternalNotesDGSecondary.Any() Then
                     Return m_ExternalNotesDGSecondary
@@ -1973,7 +1973,7 @@ Friend Class ClsDGDocument
         m_Doc.ProgressFormSetValue(1, False)
 
         ' The primary file is written to <ImportPath>\<doc>.txt.
-        destPrimary = m_JobPrimary.ImportPath & "\" & m_DocName & ".txt"
+        destPrimary = IO.Path.Combine(m_JobPrimary.ImportPath, m_DocName & ".txt")
         ' Any earlier output is removed before the concatenated file is written. IO.File.Delete
         ' does nothing when the file does not exist.
         IO.File.Delete(destPrimary)

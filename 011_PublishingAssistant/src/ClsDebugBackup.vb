@@ -175,7 +175,7 @@ Namespace PublishingAssistant
                     Return New List(Of String)
                 End If
 
-                Dim scrDir As String = System.IO.Path.Combine(PAGlobal.SettingsFolder, scrTextName, "InDesign\")
+                Dim scrDir As String = System.IO.Path.Combine(PAGlobal.SettingsFolder, scrTextName, "InDesign") & Path.DirectorySeparatorChar
                 Dim shortFilename As String
                 ' If the remembered path lies under "<settings>\<project>\InDesign\", the backup
                 ' is named after the first folder below that, usually the job. For example,
@@ -183,7 +183,7 @@ Namespace PublishingAssistant
                 ' other path, and a bare drive root, fall back to "Exceptions" in that folder.
                 If zipPath.StartsWith(scrDir, StringComparison.CurrentCultureIgnoreCase) AndAlso Not zipPath.EndsWith(":\") Then
                     shortFilename = zipPath.Replace(scrDir, "", True)
-                    shortFilename = shortFilename.Substring(0, shortFilename.IndexOf("\", StringComparison.Ordinal))
+                    shortFilename = shortFilename.Substring(0, shortFilename.IndexOf(Path.DirectorySeparatorChar))
                     zipPath = scrDir & shortFilename
                 Else
                     zipPath = scrDir & "Exceptions"
@@ -890,7 +890,7 @@ Namespace PublishingAssistant
             sFileName = PathUtilities.JobNameFromPath(docFileSpec)
 
             If m_Job.JobCreationPaVersion >= JobCreatedTypes.PA5 AndAlso sFileName <> m_Job.JobName Then
-                job = New Job(sFileName, docFileSpec.Substring(0, docFileSpec.LastIndexOf("\", StringComparison.Ordinal)), m_Scr, m_Book)
+                job = New Job(sFileName, docFileSpec.Substring(0, docFileSpec.LastIndexOf(Path.DirectorySeparatorChar)), m_Scr, m_Book)
                 AddCommonFiles(m_Scr, job) ' these only matter if the settings have been modified.
             Else
                 job = m_Job
@@ -918,17 +918,17 @@ Namespace PublishingAssistant
             AddFiles(Path.Combine(job.ImportPath, sFileName & "*.txt"))
             AddFiles(Path.Combine(job.ImportPath, sFileName & ".ini"))
             If sFileName.Contains("ZZCVR") Then ' extra information about anything at the front and back of the bibles.
-                AddFiles(job.ImportPath & "\" & m_Scr.Name & "_A2OTH*.txt")
-                AddFiles(job.ImportPath & "\" & m_Scr.Name & "_A2OTH*.ini")
+                AddFiles(Path.Combine(job.ImportPath, m_Scr.Name & "_A2OTH*.txt"))
+                AddFiles(Path.Combine(job.ImportPath, m_Scr.Name & "_A2OTH*.ini"))
             End If
 
             If Not m_Doc Is Nothing Then
                 If m_Doc.DocPrefs.Diglot Then
-                    AddFiles(job.ImportPathDiglot & "\" & m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & "*.txt")
-                    AddFiles(diglotSecondaryJob.ImportPath & "\" & m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & "*.txt")
-                    AddFiles(job.ImportPathDiglot & "\" & sFileName & "*.txt")
-                    AddFiles(job.ImportPathDiglot & "\" & m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & ".ini")
-                    AddFiles(diglotSecondaryJob.ImportPath & "\" & m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & ".ini")
+                    AddFiles(Path.Combine(job.ImportPathDiglot, m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & "*.txt"))
+                    AddFiles(Path.Combine(diglotSecondaryJob.ImportPath, m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & "*.txt"))
+                    AddFiles(Path.Combine(job.ImportPathDiglot, sFileName & "*.txt"))
+                    AddFiles(Path.Combine(job.ImportPathDiglot, m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & ".ini"))
+                    AddFiles(Path.Combine(diglotSecondaryJob.ImportPath, m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & ".ini"))
                     If Not AddPtwBookFiles(sFileName, m_ScrDiglotSecondary, addedPeriphs, idDoc) Then _
                         success = False
                 End If

@@ -405,7 +405,7 @@ Public Class ClsDocument
 		System.Threading.Thread.Sleep(1500)
 		' Builds the same folder and name that Save combines, so the reopened file is the one just
 		' written.
-		IdDoc = OpenDocumentAndWindow(mIdDocFolder & "\" & mDocName)
+		IdDoc = OpenDocumentAndWindow(IO.Path.Combine(mIdDocFolder, mDocName))
 
 		If IDScriptVersion >= IDReleases.CS6 Then
 			If UI.TestMode Then

@@ -146,9 +146,9 @@ Public Class ClsExportStyles
             currentFilespec = Path.Combine(m_Job.JobPath, docPrefix & "current.txt")
         End If
         docCurrentFilespec = Path.Combine(m_Job.ImportPath, m_Scr.Name & "_" & docName & "_current.txt")
-        ' Takes the file name after the last backslash, in lower case, with ".indd" removed. For
+        ' Takes the file name after the last folder separator, in lower case, with ".indd" removed. For
         ' example, "C:\Jobs\Mark.indd" gives "mark", which becomes "<project>_mark_styles.txt".
-        originalDocumentStylesheetFileSpec = LCase(Right(m_IdDoc.FullName, Len(m_IdDoc.FullName) - InStrRev(m_IdDoc.FullName, "\")))
+        originalDocumentStylesheetFileSpec = LCase(Right(m_IdDoc.FullName, Len(m_IdDoc.FullName) - InStrRev(m_IdDoc.FullName, Path.DirectorySeparatorChar)))
         originalDocumentStylesheetFileSpec = Left(originalDocumentStylesheetFileSpec, InStr(originalDocumentStylesheetFileSpec, ".indd") - 1)
         originalDocumentStylesheetFileSpec = Path.Combine(m_Job.ImportPath, m_Scr.Name & "_" & originalDocumentStylesheetFileSpec & "_styles.txt")
 

@@ -86,8 +86,8 @@ Public Class ClsTemplate
         End If
         ' Move all the created files to the StylesAndTemplates folder and add the isty to the list of stylesheets
         For Each createdFile As String In newFiles
-            ' The file name is taken after the last backslash, which assumes Windows paths.
-            Dim newFileName As String = Path.Combine(StylesAndTemplatesFolder, createdFile.Substring(createdFile.LastIndexOf("\", StringComparison.Ordinal) + 1))
+            ' The file name is taken after the last folder separator.
+            Dim newFileName As String = Path.Combine(StylesAndTemplatesFolder, createdFile.Substring(createdFile.LastIndexOf(Path.DirectorySeparatorChar) + 1))
             FileUtils.CopyFile(createdFile, newFileName, True)
             hLs.Add(newFileName)
             File.Delete(createdFile)

@@ -80,9 +80,9 @@ Public Class FrmEditDocMetadata
         ' Add rows to the table
         For Each path In selectedDocuments.ToArray
             Dim filename As String
-            ' Shows the text after the last backslash, e.g. "C:\Books\ch1.indd" gives "ch1.indd".
-            ' With no backslash, LastIndexOf gives -1, so the whole path is shown.
-            filename = path.Substring(path.LastIndexOf("\", StringComparison.InvariantCulture) + 1)
+            ' Shows the text after the last folder separator, e.g. "C:\Books\ch1.indd" gives "ch1.indd".
+            ' With no separator, LastIndexOf gives -1, so the whole path is shown.
+            filename = path.Substring(path.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
             ' Placeholder rows shown until FillTable loads the real values.
             table.Rows.Add(filename, "??", "??", "??")
         Next

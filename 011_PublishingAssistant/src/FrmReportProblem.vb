@@ -409,7 +409,7 @@ Public Class FrmReportProblem
         FeedbackManager.EncodeZipFile(zipPath, desktopPath)
 
         ' Only the file name is shown, since the message already says the file is on the Desktop.
-        Dim reportFileName As String = desktopPath.Substring(desktopPath.LastIndexOf("\", StringComparison.Ordinal) + 1)
+        Dim reportFileName As String = desktopPath.Substring(desktopPath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
         Dim options As MsgBoxStyle = IIf(PAGlobal.UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0)
         MsgBox(String.Format(Localizer.Str("Please email the problem report file ""{0}"" located on your Desktop to ""{1}""") & vbCrLf & vbCrLf & vbCrLf &

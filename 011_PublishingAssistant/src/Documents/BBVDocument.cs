@@ -713,7 +713,7 @@ namespace PublishingAssistant.Documents
             // The intro and body are joined into one combo file beside the imports so they flow as
             // a single story. File.Delete does not throw when the file is absent, so an old combo
             // file is simply removed first.
-            string comboFileName = Job.ImportDirectory + @"\" + DocFileName + @"_combo.txt";
+            string comboFileName = Path.Combine(Job.ImportDirectory, DocFileName + @"_combo.txt");
             File.Delete(comboFileName);
             TaggedTextUtilities.ConcatTaggedTextFiles(introFileName, bodyFileName, comboFileName);
 

@@ -117,8 +117,8 @@ namespace PublishingAssistant.PAForms
 			// Create new DataRow objects and add to DataTable.  
 			foreach (string docPath in selectedDocuments.ToArray()) // ToArray to allow modification
 			{
-				// With no backslash LastIndexOf gives -1, so the whole path is shown.
-				string doc = docPath.Substring(docPath.LastIndexOf(@"\", StringComparison.InvariantCulture)+1);
+				// With no folder separator LastIndexOf gives -1, so the whole path is shown.
+				string doc = docPath.Substring(docPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar)+1);
 				row = table.NewRow();
 				row[0] = doc;
 				row[1] = "??";

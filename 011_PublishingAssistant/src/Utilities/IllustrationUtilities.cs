@@ -196,7 +196,7 @@ namespace PublishingAssistant.Utilities
             string captionText = "";
             // The temporary caption file sits beside the active document and has a fixed name, so
             // every caption overwrites the previous one.
-            string tempCaptionFile = PAGlobal.IDApp.ActiveDocument.FilePath + @"\" + $@"temp_caption.txt";
+            string tempCaptionFile = Path.Combine(PAGlobal.IDApp.ActiveDocument.FilePath, "temp_caption.txt");
            
             if (f.Caption.Length > 0)
             {

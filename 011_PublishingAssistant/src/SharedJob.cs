@@ -917,14 +917,15 @@ namespace PublishingAssistant {
       List<string> offendingDocuments = new List<string>();
       foreach (BookContent bookContent in book.BookContents.IDToEnumerable()) {
         var fullName = bookContent.FullName;
-        var isFineIfNotInJobDir = true;
+        var isInJobDir = false;
+        var separator = Path.DirectorySeparatorChar.ToString();
         if (fullName.StartsWith(LocalDocumentDirectory, StringComparison.InvariantCultureIgnoreCase)) {
-          var remainder = fullName.Substring(LocalDocumentDirectory.EnsureNotEndsWith("\\").Length);
-          if (remainder.StartsWith("\\", StringComparison.InvariantCulture) && !remainder.Substring(1).Contains("\\"))
-            isFineIfNotInJobDir = false;
+          var remainder = fullName.Substring(LocalDocumentDirectory.EnsureNotEndsWith(separator).Length);
+          if (remainder.StartsWith(separator, StringComparison.InvariantCulture) && !remainder.Substring(1).Contains(separator))
+            isInJobDir = true;
         }
 
-        if (isFineIfNotInJobDir) continue;
+        if (isInJobDir) continue;
         offendingDocuments.Add(fullName);
       }
       if (offendingDocuments.Any()) {

@@ -130,6 +130,12 @@ namespace PublishingAssistant.Tests
 				Field<Button>(form, "OkButton").PerformClick();
 			});
 			Click(mainForm, "userPermissionsToolStripMenuItem");
+			// A document of the book that is not in the job's folder is refused before anything is sent.
+			var stray = PAGlobal.IDApp.ActiveBook.BookContents.Add(Path.Combine(projectsFolder, "08RUT.indd"));
+			Expect("o", "not in the correct folder. You must resolve");
+			Click(mainForm, "sendReceiveThisJobToolStripMenuItem");
+			ThrowIfFailed();
+			stray.Delete();
 			Click(mainForm, "sendReceiveThisJobToolStripMenuItem");
 			ThrowIfFailed();
 

@@ -79,11 +79,15 @@ namespace PublishingAssistant.Tests
 			Click(mainForm, "CopyJobToolStripMenuItem");
 			ThrowIfFailed();
 
+			// A book's exported styles (<book>_current.txt) are named current_<book>.txt in the copy.
+			var current = Path.Combine(PathUtilities.GetJobDirectory(Project, "NT"), "08RUT_current.txt");
+			File.WriteAllText(current, "");
 			WhenShown<CopyJobForm>(form => Field<Button>(form, "CopyButton").PerformClick());
 			Expect("oo", "Please close InDesign", "Copy Successful");
 			Click(mainForm, "CopyJobToolStripMenuItem");
+			File.Delete(current);
 			var copy = PathUtilities.GetJobDirectory(Project, "NT_Copy1");
-			Assert.That(new[] { "08RUT.indd", "32JON.indd", "NT_Copy1.indb" }.Select(file => Path.Combine(copy, file)), Has.All.Exist);
+			Assert.That(new[] { "08RUT.indd", "32JON.indd", "NT_Copy1.indb", "current_08RUT.txt" }.Select(file => Path.Combine(copy, file)), Has.All.Exist);
 			Assert.That(new JobSpecs("NT_Copy1", Project).GetValue("ppJobName"), Is.EqualTo("NT_Copy1"));
 		}
 

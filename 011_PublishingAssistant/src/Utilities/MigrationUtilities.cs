@@ -509,9 +509,9 @@ namespace PublishingAssistant.Utilities
 			{
 				if (curFile.EndsWith("_current.txt", StringComparison.InvariantCultureIgnoreCase))
 				{
-					// Assumes a backslash-separated path. For example, "C:\Job\Gen_current.txt"
+					// Cut at the system's folder separator. For example, "C:\Job\Gen_current.txt"
 					// becomes "C:\Job\current_Gen.txt".
-					var lastSlashPos = curFile.LastIndexOf('\\');
+					var lastSlashPos = curFile.LastIndexOf(Path.DirectorySeparatorChar);
 					var newCurFile = curFile.Substring(0, lastSlashPos + 1) + "current_" +
 									 curFile.Substring(lastSlashPos + 1, curFile.Length - lastSlashPos - "_current.txt".Length - 1) + ".txt";
 					File.Move(curFile, newCurFile);

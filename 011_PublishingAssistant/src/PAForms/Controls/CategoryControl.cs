@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Drawing;
 using System.Windows.Forms;
 using NetLoc;
@@ -107,9 +108,9 @@ namespace PublishingAssistant.PAForms.Controls
 				if (FormUtilities.PAShowDialog(dialog) != DialogResult.Cancel)
 				{
 					cat.ImageFileName = dialog.FileName;
-					// The button shows only the file name after the last backslash, and the
+					// The button shows only the file name after the last folder separator, and the
 					// tooltip holds the full path.
-					uiSelectImageButton.Text = dialog.FileName.Substring(dialog.FileName.LastIndexOf("\\", StringComparison.Ordinal) + 1);
+					uiSelectImageButton.Text = dialog.FileName.Substring(dialog.FileName.LastIndexOf(Path.DirectorySeparatorChar) + 1);
 					ToolTipControl.SetToolTip(uiSelectImageButton, dialog.FileName);
 				}
 			}
@@ -120,9 +121,9 @@ namespace PublishingAssistant.PAForms.Controls
 
 		private void ComboCatType_SelectedIndexChanged(object sender, EventArgs e)
 		{
-			// Choosing None drops the image, and so does a stored name without a backslash,
+			// Choosing None drops the image, and so does a stored name without a folder separator,
 			// meaning only a full path survives a placement change.
-			if (uiImagePlacementTypeComboBox.SelectedIndex == 0 || !cat.ImageFileName.Contains("\\"))
+			if (uiImagePlacementTypeComboBox.SelectedIndex == 0 || !cat.ImageFileName.Contains(Path.DirectorySeparatorChar.ToString()))
 			{
 				cat.ImageFileName = "";
 			}
@@ -138,9 +139,9 @@ namespace PublishingAssistant.PAForms.Controls
 			uiSelectImageButton.Enabled = uiUseCategorySettingsCheckBox.Checked && uiImagePlacementTypeComboBox.SelectedIndex != 0;
 			if (cat.ImageFileName != "")
 			{
-				if (cat.ImageFileName.Contains("\\"))
+				if (cat.ImageFileName.Contains(Path.DirectorySeparatorChar.ToString()))
 				{
-					uiSelectImageButton.Text = cat.ImageFileName.Substring(cat.ImageFileName.LastIndexOf("\\", StringComparison.Ordinal) + 1);
+					uiSelectImageButton.Text = cat.ImageFileName.Substring(cat.ImageFileName.LastIndexOf(Path.DirectorySeparatorChar) + 1);
 				}
 				else
 				{

@@ -257,7 +257,8 @@ namespace PublishingAssistant.Illustrations
             }
 
             // The document's preferences come from the active document, not from the group's own
-            // document (the tool that made the group has checked its location).
+            // document. Its location is not checked here: the VB program's documents, under
+            // <project>/InDesign/<job>, hold groups too.
             ActiveCacheUtilities.GetActiveDocument(out paBook, out PABook? _);
             this.PADocument = paBook;
             this.DocPrefs = paBook.Preferences;

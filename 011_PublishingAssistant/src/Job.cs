@@ -117,19 +117,21 @@ namespace PublishingAssistant
 			var options = new OperationOptions();
 			// The stylesheets' problems (styles without defaults) are collected for all books and shown at the end
 			PALog.Init();
+			var customLayout = JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended;
+			if (customLayout)
+			{
+				// The body text's columns and width, as the tagged text reads them: those of the body frame of the job's page layout
+				var body = StudyBible.SBPageDefinition.InitializeFromFile(JobDirectory).FrameDefs["body"];
+				(vrs["ppSBBodyColCount"], vrs["ppSBBodyFrameLeft"], vrs["ppSBBodyFrameRight"]) = (body.SbfCols.ToString(), body.SbfGeometricBounds[1], body.SbfGeometricBounds[3]);
+			}
 			foreach (var bookNum in books.SelectedBookNumbers)
 			{
 				CancelUtilities.CheckCancel();
 				vrs["Books"] = Canon.BookNumberToId(bookNum);
 				// The book's text: a study Bible's split into body and notes (SBUtilities.SplitBook), else the
 				// book's USFM with the job's changes applied (as SplitBook reads it)
-				if (JobSpecs.JobType == JobTypes.CustomLayoutStandard || JobSpecs.JobType == JobTypes.CustomLayoutExtended)
-				{
+				if (customLayout)
 					(vrs["ppScrBaseText"], vrs["ppSBNotes"]) = SBUtilities.SplitBook(bookNum, ScrText, this, vrs["ppTypesetFNotes"] != "No", vrs["ppTypesetXRefs"] != "No");
-					// The body text's columns and width, as the tagged text reads them: those of the body frame of the job's page layout
-					var body = StudyBible.SBPageDefinition.InitializeFromFile(JobDirectory).FrameDefs["body"];
-					(vrs["ppSBBodyColCount"], vrs["ppSBBodyFrameLeft"], vrs["ppSBBodyFrameRight"]) = (body.SbfCols.ToString(), body.SbfGeometricBounds[1], body.SbfGeometricBounds[3]);
-				}
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");

@@ -915,10 +915,10 @@ namespace PublishingAssistant {
     {
       if (bookDocumentsValidated) return;
       List<string> offendingDocuments = new List<string>();
+      var separator = Path.DirectorySeparatorChar.ToString();
       foreach (BookContent bookContent in book.BookContents.IDToEnumerable()) {
         var fullName = bookContent.FullName;
         var isInJobDir = false;
-        var separator = Path.DirectorySeparatorChar.ToString();
         if (fullName.StartsWith(LocalDocumentDirectory, StringComparison.InvariantCultureIgnoreCase)) {
           var remainder = fullName.Substring(LocalDocumentDirectory.EnsureNotEndsWith(separator).Length);
           if (remainder.StartsWith(separator, StringComparison.InvariantCulture) && !remainder.Substring(1).Contains(separator))

@@ -955,9 +955,11 @@ Public Module Common
         m_ActiveClsBook = book
         m_ActiveJob = job
 
-        ' The program records the document's, its book's and its job's paths (from the document's
-        ' path) and traces them only when a name changes.
-        ActiveCacheUtilities.RecordActiveNames(doc.Fullname)
+        ' The program records the document's, its book's and its job's own paths (this program's job
+        ' folder, <project>/InDesign/<job>, is not the one that RecordActiveNames builds from names).
+        ActiveCacheUtilities.LastActiveDocumentPath = doc.Fullname
+        ActiveCacheUtilities.LastActiveBookPath = book.IdBook.FullName
+        ActiveCacheUtilities.LastActiveJobDirectory = job.JobDirectory
     End Sub
 
     ''' <summary>

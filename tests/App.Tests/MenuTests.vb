@@ -266,8 +266,23 @@ Public Class MenuTests
                 Find(Of TextBox)(form, "txtDescription").Text = "The verses are too small."
                 Assert.That(MessageOf(Sub() Find(Of Button)(form, "cmdSend").PerformClick()), Does.Contain("on your Desktop"))
             End Sub)
+        ' Then a new job VB2 (no documents yet); with Ruth of NT active and no documents chosen, the backup
+        ' takes NT's folder (the boxes in turn: go on without documents, no upload, the report on the desktop).
+        WithJobSpecifications(
+            Sub(form)
+                UI.InputBoxResponse = "VB2"
+                UI.MoreDialogResults("yn", New List(Of String) From {"use existing settings", "is POD"})
+                Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()
+            End Sub)
+        InDesignApp().ActiveDocument = InDesignApp().Documents("08RUT.indd")
+        OnForm(Of FrmReportProblem)(Sub() ClickMenu("ReportAProblemToolStripMenuItem"),
+            Sub(form)
+                Find(Of TextBox)(form, "txtEmail").Text = "user@example.org"
+                Find(Of TextBox)(form, "txtDescription").Text = "Ruth's verses are too small."
+                MessageOf(Sub() MessageOf(Sub() MessageOf(Sub() Find(Of Button)(form, "cmdSend").PerformClick()), DialogResult.No), DialogResult.Yes)
+            End Sub)
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Nothing)
-        Assert.That(Path.Combine(projectsFolder, "Desktop", "PA6.1 Problem Report-0.p8pr"), Does.Exist)
+        Assert.That({"PA6.1 Problem Report-0.p8pr", "PA6.1 Problem Report-1.p8pr"}.Select(Function(name) Path.Combine(projectsFolder, "Desktop", name)), Has.All.Exist)
         Using zip = Ionic.Zip.ZipFile.Read(Path.Combine(projectsFolder, "SMP", "InDesign", "NT_Debug_Backup1.zip"))
             Assert.That(zip.EntryFileNames, [Is].SupersetOf({"JobSpecs.ini", "32JON.indd", "Import/32JON.txt", "Import/32JON.ini"}.Select(Function(name) "My Paratext 8 Projects/SMP/InDesign/NT/" & name)))
         End Using

@@ -24,11 +24,11 @@ namespace PublishingAssistant.Utilities
             set;
         }
 
-        public static string LastActiveDocumentPath { get; private set; }
+        public static string LastActiveDocumentPath { get; set; }
 
-        public static string LastActiveBookPath { get; private set; }
+        public static string LastActiveBookPath { get; set; }
 
-        public static string LastActiveJobDirectory { get; private set; }
+        public static string LastActiveJobDirectory { get; set; }
 
         public static PADocument ActiveDocument
         {

@@ -539,12 +539,12 @@ Public Class ClsDocument
 				' Preferences are added once per config name, and the first body story seen
 				' supplies them.
 				If InStr(iStory.Label, "body") > 0 Then
-					ExportStoryToFile(iStory, Path.Combine(mJob.ImportPath, ScrText.Name & "_" & fullFileName & "_out.txt"))
+					ExportStoryToFile(iStory, Path.Combine(mJob.ImportPath, ScrText.Name & "_" & fullFileName & "_out.txt"), True)
 					If Not allPreferences.ContainsKey(prefConfigname) Then
 						allPreferences.Add(prefConfigname, DocPrefs.GetSavedPreferences)
 					End If
 				ElseIf InStr(iStory.Label, "intro") > 0 Then
-					ExportStoryToFile(iStory, Path.Combine(mJob.ImportPath, ScrText.Name & "_" & fullFileName & "_intro_out.txt"))
+					ExportStoryToFile(iStory, Path.Combine(mJob.ImportPath, ScrText.Name & "_" & fullFileName & "_intro_out.txt"), True)
 				End If
 			End If
 		Next

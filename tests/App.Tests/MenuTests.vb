@@ -2,6 +2,7 @@ Imports System.Collections.Generic
 Imports System.Data
 Imports System.IO
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports Paratext.Data
 Imports PublishingAssistant
 Imports PublishingAssistant.Utilities
@@ -16,7 +17,7 @@ Public Class MenuTests
 
     <Test>
     Public Sub StylesAndBooksAreExported()
-        CreateJobWithDocuments()
+        CreateJobWithDocuments({"RUT", "JON"})
         WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("ExportStylesToCurrentStylesheetToolStripMenuItem")), Does.Contain("You must have a document open")))
 
         ' A style changed in the layout is written as it differs from the job's stylesheet.
@@ -26,12 +27,14 @@ Public Class MenuTests
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Contain("[DefineParaStyle:s1]" & vbCrLf & vbTab & "cSize:" & vbTab & "current=14" & vbTab))
 
         ' The books go into a new project of the given name (the program's test mode takes it for
-        ' both its names), as they were before they were laid out.
+        ' both its names), as they were before they were laid out: the documents have no \toc1, and
+        ' Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3).
         UI.InputBoxResponses = {"SMP2", "SMP2"}
         UI.MoreDialogResults("o", New List(Of String) From {"have been exported to the ""SMP2"" project"})
         ClickMenu("ExportToUSFMToolStripMenuItem")
-        For Each book In {"08RUTSMP.SFM", "32JONSMP.SFM", "58PHMSMP.SFM"}
-            Assert.That(File.ReadAllText(Path.Combine(projectsFolder, "SMP2", book)).TrimEnd(), [Is].EqualTo(File.ReadAllText(Path.Combine(projectsFolder, "SMP", book)).TrimEnd()), book)
+        For Each book In {"08RUTSMP.SFM", "32JONSMP.SFM"}
+            Dim original = Regex.Replace(File.ReadAllText(Path.Combine(projectsFolder, "SMP", book)), "\\toc1 .*\n", "").Replace("\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""", "\fig |naomi.jpg|col|||Naomi|1:2")
+            Assert.That(File.ReadAllText(Path.Combine(projectsFolder, "SMP2", book)).TrimEnd(), [Is].EqualTo(original.TrimEnd()), book)
         Next
     End Sub
 

@@ -135,16 +135,16 @@ namespace InDesign
 
 		/// <summary>
 		/// Places a file on the page with its top left at a point: a text file in a new text frame
-		/// one column wide, anything else as a graphic in a new rectangle. It answers what was placed.
+		/// as wide as the page's first column (its edges measured from the left margin), anything else
+		/// as a graphic in a new rectangle. It answers what was placed.
 		/// </summary>
 		public object Place(string FileName, object PlacePoint = null, object DestinationLayer = null, bool ShowingOptions = false, bool Autoflowing = false, object WithProperties = null)
 		{
 			var margins = MarginPreferences;
 			bool text = TaggedText.IsText(FileName);
 			PageItem frame = text ? (PageItem)TextFrames.Add(DestinationLayer) : Rectangles.Add(DestinationLayer);
-			int columns = text ? Math.Max(1, margins.ColumnCount) : 1;
-			double width = (PageBounds[3] - margins.Left - margins.Right - (columns - 1) * margins.ColumnGutter) / columns;
-			frame.ItemBounds = new double[] { margins.Top, margins.Left, PageBounds[2] - margins.Bottom, margins.Left + width };
+			var edges = text ? ((object[])margins.ColumnsPositions).Select(System.Convert.ToDouble).ToArray() : new[] { 0, PageBounds[3] - margins.Left - margins.Right };
+			frame.ItemBounds = new double[] { margins.Top, margins.Left + edges[0], PageBounds[2] - margins.Bottom, margins.Left + edges[1] };
 			if (PlacePoint != null)
 				frame.Move(PlacePoint);
 			return frame.Place(FileName, ShowingOptions, WithProperties);

@@ -66,13 +66,13 @@ namespace InDesign
 {
 	public partial class MarginPreference
 	{
-		/// <summary>A master page's margins and columns change those of the document pages it is applied to that had its value.</summary>
+		/// <summary>A master page's margins and columns (their positions too) change those of the document pages it is applied to that had its value.</summary>
 		protected internal override void Set(object value, [System.Runtime.CompilerServices.CallerMemberName] string name = null)
 		{
 			var old = Get<object>(name);
 			base.Set(value, name);
 			if (Owner is Page page && page.Owner is MasterSpread master && page.OwnerDocument is Document document)
-				foreach (var applied in document.Pages.Items.Where(p => p.AppliedMaster == master && Equals(p.MarginPreferences.Get<object>(name), old)))
+				foreach (var applied in document.Pages.Items.Where(p => p.AppliedMaster == master && System.Collections.StructuralComparisons.StructuralEqualityComparer.Equals(p.MarginPreferences.Get<object>(name), old)))
 					applied.MarginPreferences.Set(value, name);
 		}
 	}

@@ -35,6 +35,9 @@ Public Class JobTypesTests
         Assert.That(UI.ExpectedMessages, [Is].Empty)
         Dim ruth = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(d) d.FullName = Path.Combine(second, "InDesign", "DG", "08RUT.indd"))
         Assert.That(ruth.Stories.Cast(Of InDesign.Story)().Single(Function(story) story.Label = "08RUT_body_secondary").Contents.ToString(), Does.Contain("Naomi"))
+        ' The primary text's column stands beside the secondary one (its right edge before the other's left).
+        Dim bounds = Function(label As String) CType(CType(ruth.Pages(1), InDesign.Page).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(frame) frame.Label = label).GeometricBounds, Object())
+        Assert.That(bounds("body")(3), [Is].LessThan(bounds("body_DiglotSecondaryText")(1)))
 
         ' Tools › Create Diglot White Space Report on Ruth (the program's test mode takes it as the answer).
         InDesignApp().ActiveDocument = ruth

@@ -72,7 +72,7 @@ namespace InDesign
 			set => Books.MoveToEnd(value);
 		}
 
-		/// <summary>Opens a saved document or book (or returns it if it is open already).</summary>
+		/// <summary>Opens a saved document or book (or brings it to the front if it is open already).</summary>
 		public object Open(object From, bool ShowingWindow = true, idOpenOptions OpenOption = default)
 		{
 			var path = Path.GetFullPath((string)From);
@@ -80,7 +80,7 @@ namespace InDesign
 				return ActiveBook = Books.Items.FirstOrDefault(b => b.FullName == path) ?? Books.AddNew(Book.Load(path));
 			var open = Documents.Items.FirstOrDefault(d => d.FullName == path);
 			if (open != null && OpenOption != idOpenOptions.idOpenCopy)
-				return open;
+				return ActiveDocument = open;
 			var document = Document.Load(path);
 			document.Visible = ShowingWindow;
 			return Documents.AddNew(document);

@@ -52,7 +52,11 @@ namespace InDesign
 		public Objects AllGraphics => Objects.Of(PageItemTree.All(this).OfType<Graphic>().ToArray());
 		public string Label { get => Get<string>(); set => Set(value); }
 
-		public void InsertLabel(string Key, string Value) => labels[Key] = Value ?? "";
+		public void InsertLabel(string Key, string Value)
+		{
+			labels[Key] = Value ?? "";
+			Changed();
+		}
 		public string ExtractLabel(string Key) => labels.TryGetValue(Key, out var value) ? value : "";
 
 		/// <summary>A host object stays valid until it is deleted from its collection.</summary>
@@ -68,6 +72,7 @@ namespace InDesign
 			Container?.Remove(this);
 			Container = null;
 			Deleted = true;
+			Changed();
 		}
 
 		/// <summary>A copy of the object's properties, put beside it in its collection.</summary>
@@ -154,7 +159,7 @@ namespace InDesign
 		protected internal virtual void Set(object value, [CallerMemberName] string name = null)
 		{
 			values[name] = ByValue(value);
-			ModelChanges++;
+			Changed();
 		}
 
 		/// <summary>An array is handed over as a copy, as COM marshals it (the caller may change its own array after, or the stored one).</summary>
@@ -162,6 +167,17 @@ namespace InDesign
 
 		/// <summary>Counts the changes to the model, so that what is worked out from it (composition) is worked out again.</summary>
 		internal static int ModelChanges;
+
+		/// <summary>
+		/// Every change to the model comes here: it is counted, and the document it belongs to is
+		/// modified until it is saved (what its window shows is no change to the document).
+		/// </summary>
+		internal void Changed()
+		{
+			ModelChanges++;
+			if (!(this is LayoutWindow) && OwnerDocument is Document document)
+				document.Modified = true;
+		}
 
 		/// <summary>Forgets a property's value: it reads as unset again.</summary>
 		protected internal void Clear(string name) => values.Remove(name);

@@ -127,7 +127,7 @@ namespace InDesign
 
 		internal void Replace(int at, int count, string value)
 		{
-			ModelChanges++;
+			Changed();
 			var format = FormatAt(at, count);
 			int before = text.Length;
 			text.Remove(at, count);
@@ -141,7 +141,7 @@ namespace InDesign
 		/// <summary>Inserts a copy of another story's text, with its formats.</summary>
 		internal void InsertCopy(int at, Story source, int start, int count)
 		{
-			ModelChanges++;
+			Changed();
 			var part = source.text.ToString(start, count);
 			var partFormats = source.formats.GetRange(start, count);
 			text.Insert(at, part);
@@ -188,7 +188,7 @@ namespace InDesign
 
 		internal void SetFormat(int at, int count, string name, object value)
 		{
-			ModelChanges++;
+			Changed();
 			value = ByValue(value);
 			if (count == 0 && at >= formats.Count)
 			{
@@ -202,7 +202,7 @@ namespace InDesign
 
 		internal void ClearFormatting(int at, int count, bool keepStyles = false)
 		{
-			ModelChanges++;
+			Changed();
 			for (int i = at; i < at + count && i < formats.Count; i++)
 			{
 				formats[i] = keepStyles

@@ -247,8 +247,9 @@ Public Class MenuTests
     <Test>
     Public Sub AProblemIsReportedWithTheDocumentsChosen()
         CreateJobWithDocuments()
-        ' The service is not reachable here, so the report goes to the user's desktop to be sent by hand.
+        ' The service is not reachable here, so the report goes to the user's desktop folder to be sent by hand.
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.Combine(projectsFolder, "Desktop"))
+        Directory.CreateDirectory(Path.Combine(projectsFolder, "Desktop"))
         ' Documents: Jonah (the program's test mode takes it as the answer), not all the pictures;
         ' files: the job's specifications, chosen in the job's folder.
         UI.InputBoxResponse = JobFile("32JON.indd")
@@ -264,7 +265,11 @@ Public Class MenuTests
                         Find(Of Button)(files, "OK_Button").PerformClick()
                     End Sub)
                 Find(Of TextBox)(form, "txtDescription").Text = "The verses are too small."
-                Assert.That(MessageOf(Sub() Find(Of Button)(form, "cmdSend").PerformClick()), Does.Contain("on your Desktop"))
+                ' Jonah, laid out and not saved, makes the report larger than 100 KB: not uploaded, it is
+                ' left on the desktop to be sent by hand.
+                Dim upload As String = Nothing
+                Assert.That(MessageOf(Sub() upload = MessageOf(Sub() Find(Of Button)(form, "cmdSend").PerformClick(), DialogResult.No), part:="on your Desktop"), Does.Contain("on your Desktop"))
+                Assert.That(upload, Does.Contain("Is it OK to automatically upload"))
             End Sub)
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Nothing)
         Assert.That(Path.Combine(projectsFolder, "Desktop", "PA6.1 Problem Report-0.p8pr"), Does.Exist)

@@ -172,14 +172,18 @@ Public MustInherit Class ProgramFixture
         If failure IsNot Nothing Then Assert.Fail(failure.ToString())
     End Sub
 
-    ''' <summary>The text of the message box (the program's MsgBox) that the action shows, which the user answers (or closes).</summary>
-    Protected Function MessageOf(open As Action, Optional answer As DialogResult = DialogResult.None) As String
+    ''' <summary>
+    ''' The text of the message box (the program's MsgBox) that the action shows (the first whose text
+    ''' holds the part given), which the user answers (or closes).
+    ''' </summary>
+    Protected Function MessageOf(open As Action, Optional answer As DialogResult = DialogResult.None, Optional part As String = "") As String
         Dim text As String = Nothing
+        Dim textOf = Function(box As Form) CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
         OnForm(Of Form)(open,
             Sub(box)
-                text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                text = textOf(box)
                 box.DialogResult = answer
-            End Sub, Function(form) form.GetType().Name = "MessageBoxForm")
+            End Sub, Function(form) form.GetType().Name = "MessageBoxForm" AndAlso textOf(form).Contains(part))
         Return text
     End Function
 

@@ -175,18 +175,25 @@ namespace PublishingAssistant.Tests
 				Click(mainForm, "ExportToUSFMToolStripMenuItem");
 			});
 
-			// The books go into a new project of the given short and full name. The job's documents
-			// have no \toc1 (their creation takes the table of contents' texts from elsewhere), so none
-			// is written back; Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3).
+			// The books go into a new project of the given short and full name, Ruth with a word added in
+			// InDesign and not saved (Jonah in front). The job's documents have no \toc1 (their creation
+			// takes the table of contents' texts from elsewhere), so none is written back; Ruth's
+			// illustration comes back in USFM 2 form (the book names no \usfm 3).
+			Activate("08RUT.indd").Stories.Cast<InDesign.Story>().SelectMany(s => s.Words.Cast<InDesign.Word>()).First(w => ((string)w.Contents).StartsWith("hunger")).InsertionPoints[1].Contents = "great ";
+			Activate("32JON.indd");
 			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
 			Expect("o", "have been exported to the \"SMP2\" project");
 			Click(mainForm, "ExportToUSFMToolStripMenuItem");
 			foreach (var book in new[] { "08RUTSMP.SFM", "32JONSMP.SFM" })
 			{
 				var original = Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "")
-					.Replace("\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"", "\\fig |naomi.jpg|col|||Naomi|1:2");
+					.Replace("\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"", "\\fig |naomi.jpg|col|||Naomi|1:2").Replace("a hunger", "a great hunger");
 				Assert.That(File.ReadAllText(Path.Combine(ScrTextCollection.Find("SMP2").Directory, book)).TrimEnd(), Is.EqualTo(original.TrimEnd()), book);
 			}
+
+			// Ruth's file, opened again, holds its frames with the text as exported.
+			Activate("08RUT.indd").Close(InDesign.idSaveOptions.idNo);
+			Assert.That(Activate("08RUT.indd").TextFrames.Cast<InDesign.TextFrame>().Select(f => (string)f.ParentStory.Contents), Has.Some.Contains("a great hunger came"));
 		}
 
 		[Test]

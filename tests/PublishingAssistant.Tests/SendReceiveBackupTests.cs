@@ -15,8 +15,9 @@ using static PublishingAssistant.Tests.TestHelpers;
 namespace PublishingAssistant.Tests
 {
 	/// <summary>
-	/// A debug backup of job NT with its Ruth document, made from Help › Create Debug Backup: the job, lost,
-	/// comes back through File › Restore Job, and a file lost again through the supporters' Restore Debug Backup.
+	/// A debug backup of job NT with its Ruth document (laid out by Create Documents, not saved since), made from
+	/// Help › Create Debug Backup: the job, lost, comes back through File › Restore Job, Ruth as it was laid out, and
+	/// a file lost again through the supporters' Restore Debug Backup.
 	/// </summary>
 	[TestFixture]
 	public class BackupRestoreTests : ProgramFixture
@@ -43,6 +44,7 @@ namespace PublishingAssistant.Tests
 			Expect("no", "backup illustrations", "The backup");
 			Click(mainForm, "BackupJobToolStripMenuItem");
 			ThrowIfFailed();
+			Assert.That(PAGlobal.IDApp.Documents.Cast<InDesign.Document>().Select(document => document.Name), Has.Member("08RUT.indd"));
 
 			// The user closes InDesign, loses the job and chooses the zip in File › Restore Job's file dialog
 			// (which opens in the folder of the last restore).
@@ -67,6 +69,8 @@ namespace PublishingAssistant.Tests
 			string[] files = { "JobSpecs.ini", "NT.indb", "08RUT.indd", Path.Combine("Import", "08RUT.txt") };
 			Assert.That(files.Where(file => !File.Exists(Path.Combine(job, file))), Is.Empty);
 			Assert.That(PAGlobal.IDApp.ActiveBook.FullName, Is.EqualTo(Path.Combine(job, "NT.indb")));
+			var ruth = (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(job, files[2]));
+			Assert.That(ruth.TextFrames.Cast<InDesign.TextFrame>().Select(f => (string)f.ParentStory.Contents), Has.Some.Contains("Elimelech"));
 
 			File.Delete(Path.Combine(job, files[3]));
 			UI.InputBoxResponse = zip;

@@ -134,12 +134,11 @@ namespace PublishingAssistant.Tests
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages));
 			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
 
-			// Adjust All moves lines of the last page's first column into its second, and saves the document.
+			// Adjust All moves lines of the last page's first column into its second.
 			double LastBaseline(string column) => Frame(2, column).Lines.Cast<InDesign.Line>().Last().Baseline;
 			var lastBaseline = LastBaseline("body1");
 			Press("uiAdjustAllPagesButton", Page(1));
 			Assert.That(LastBaseline("body1"), Is.LessThan(lastBaseline).And.EqualTo(LastBaseline("body2")).Within(12));
-			Assert.That(Ruth.Modified, Is.False);
 		}
 
 		[Test, Order(6)]

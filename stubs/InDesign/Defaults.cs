@@ -86,15 +86,27 @@ namespace InDesign
 	{
 		/// <summary>
 		/// A frame has one column (12 pt gutters), no inset and no auto-sizing until set; its columns'
-		/// fixed width is what its width inside the insets and gutters leaves each.
+		/// fixed width is what its width inside the insets and gutters leaves each. Its first baseline
+		/// is its object style's (where the style sets baseline options), else the ascent's.
 		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
+			if (name.Contains(nameof(FirstBaselineOffset)) && Owner is TextFrame styled && styled.AppliedObjectStyle is ObjectStyle style
+				&& style.EnableTextFrameBaselineOptions && style.TextFramePreferences.TryGetValue(name, out value))
+				return true;
 			value = name == nameof(TextColumnCount) ? 1 : name == nameof(TextColumnGutter) ? 12.0 : name == nameof(InsetSpacing) ? 0.0
 				: name == nameof(AutoSizingType) ? (object)idAutoSizingTypeEnum.idOff
 				: name == nameof(TextColumnFixedWidth) && Owner is TextFrame frame ? (object)ColumnWidth(frame) : null;
 			return value != null;
 		}
+
+		/// <summary>
+		/// How far below the top of a column its first line's baseline is: the line's leading or a
+		/// fixed offset where the frame sets one, else its ascent; never less than the frame's minimum.
+		/// </summary>
+		internal double FirstBaseline(TextRange line) =>
+			Math.Max(FirstBaselineOffset == idFirstBaseline.idLeadingOffset ? line.LineDepth()
+				: FirstBaselineOffset == idFirstBaseline.idFixedHeight ? 0 : System.Convert.ToDouble((object)line.Ascent), MinimumFirstBaselineOffset);
 
 		internal double ColumnWidth(TextFrame frame)
 		{

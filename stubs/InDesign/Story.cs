@@ -113,9 +113,10 @@ namespace InDesign
 		private Composition composition;
 
 		/// <summary>
-		/// Simple composition: each paragraph is one line, as deep as its leading; lines fill the
-		/// story's frames in thread order, each frame taking the lines that fit in its height (its
-		/// width, for vertical text); the rest is overset. Worked out again after any change.
+		/// Simple composition: each line is as deep as its leading (a column's first line, down to
+		/// its frame's first baseline); lines fill the story's frames in thread order, each frame
+		/// taking the lines that fit in its height (its width, for vertical text); the rest is
+		/// overset. Worked out again after any change.
 		/// </summary>
 		internal Composition Compose()
 		{
@@ -260,7 +261,7 @@ namespace InDesign
 				int start = next < lines.Count ? lines[next].TextStart : story.TextLength;
 				while (next < lines.Count)
 				{
-					double depth = lines[next].LineDepth(), left = b[1] + inset[1] + current * (width + preferences.TextColumnGutter);
+					double depth = used == 0 ? preferences.FirstBaseline(lines[next]) : lines[next].LineDepth(), left = b[1] + inset[1] + current * (width + preferences.TextColumnGutter);
 					// A line that would run into an item's wrap goes below it, where the wrap takes half the column's width or more (else it passes beside it).
 					double[] Blocking() => wraps.FirstOrDefault(w => Math.Min(w[3], left + width) - Math.Max(w[1], left) >= width / 2
 						&& w[0] < top + used + depth - 1e-6 && w[2] > top + used + 1e-6);

@@ -119,6 +119,7 @@ Public Class ToolbarTests
         Page(2).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label.StartsWith("header", StringComparison.Ordinal)).ParentStory.Contents = ""
         Press("ToolStripButtonUpdateHeaderPage", Page(2), "")
         Assert.That(Text(2, "header"), [Is].EqualTo(header))
+        Assert.That(Frame(2, "headerRef").Overflows, [Is].False)
         Press("ToolStripButtonUpdateHeaderPage", MasterPage, "o", "is a master page")
     End Sub
 

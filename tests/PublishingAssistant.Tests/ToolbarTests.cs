@@ -69,9 +69,10 @@ namespace PublishingAssistant.Tests
 		[Test, Order(2)]
 		public void HeadersShowTheVersesOfTheirPage()
 		{
-			// A book's first page has no header; a left page shows its number and the verses on it.
+			// A book's first page has no header; a left page shows its number and the verses on it, in its one line.
 			Press("uiUpdateAllHeadersButton", Page(1));
 			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:31\u200b-\u200b62\b" }));
+			Assert.That(Frame(2, "header").Overflows, Is.False);
 			Frame(2, "header").ParentStory.Contents = "";
 			Press("uiUpdateHeaderButton", Page(2));
 			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:31\u200b-\u200b62\b"));

@@ -10,7 +10,7 @@ namespace InDesign
 		public dynamic AppliedLanguage { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedNestedStyles { get => Get<object>(); set => Set((object)value); }
 		public dynamic AppliedParagraphStyle { get => Get<object>(); set => Set((object)value); }
-		public dynamic Ascent { get => Get<object>(); set => Set((object)value); }
+		public dynamic Ascent { get => Get<object>() ?? System.Convert.ToDouble(Get<object>(nameof(PointSize)) ?? 12.0) * 3 / 4; set => Set((object)value); } // the plain font's: three quarters of its size
 		public dynamic AutoLeading { get => Get<object>(); set => Set((object)value); }
 		public dynamic BaselineShift { get => Get<object>(); set => Set((object)value); }
 		public dynamic Capitalization { get => Get<object>(); set => Set((object)value); }

@@ -83,7 +83,8 @@ namespace InDesign
 				return open;
 			var document = Document.Load(path);
 			document.Visible = ShowingWindow;
-			return Documents.AddNew(document);
+			Documents.AddNew(document).Pages.Renumber(); // numbered on from the book's documents before it, as they are now
+			return document;
 		}
 
 		public void Quit(idSaveOptions SaveOptions = idSaveOptions.idAsk)

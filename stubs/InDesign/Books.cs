@@ -44,8 +44,25 @@ namespace InDesign
 			(Owner as Application)?.Books.Remove(this);
 		}
 
-		/// <summary>Page numbers run on from document to document; with no layout engine there is nothing to renumber.</summary>
-		public object UpdateAllNumbers() => Call<object>(nameof(UpdateAllNumbers));
+		/// <summary>Page numbers run on from document to document: the book's open documents are numbered again.</summary>
+		public object UpdateAllNumbers()
+		{
+			foreach (var document in (Owner as Application)?.Documents.Items.Where(d => BookContents.Items.Any(c => c.FullName == d.FullName)) ?? new Document[0])
+				document.Pages.Renumber();
+			return null;
+		}
+
+		/// <summary>Turned on, the book numbers its documents' pages again (its automatic pagination).</summary>
+		public bool AutomaticPagination
+		{
+			get => Get<bool>();
+			set
+			{
+				Set(value);
+				if (value)
+					UpdateAllNumbers();
+			}
+		}
 
 		internal static Book Load(string path)
 		{
@@ -61,13 +78,39 @@ namespace InDesign
 		}
 	}
 
+	public partial class Document
+	{
+		private Book OwnerBook => (Owner as Application)?.Books.Items.FirstOrDefault(b => b.BookContents.Items.Any(c => c.FullName == FullName));
+
+		/// <summary>
+		/// The number of the document's first page: in an open book, it follows the pages of the
+		/// book's documents before it (open, or as saved), else 1.
+		/// </summary>
+		internal int FirstPageNumber()
+		{
+			var documents = (Owner as Application)?.Documents.Items;
+			return 1 + (OwnerBook?.BookContents.Items.Select(c => c.FullName).TakeWhile(name => name != FullName).Sum(name =>
+				documents.FirstOrDefault(d => d.FullName == name)?.Pages.Count ?? (File.Exists(name) ? Load(name).Pages.Count : 0)) ?? 0);
+		}
+
+		/// <summary>Its pages added or taken away, the document is numbered again; in a book whose automatic pagination is on, so are the book's documents.</summary>
+		internal void Repaginate()
+		{
+			if (OwnerBook?.AutomaticPagination == true)
+				OwnerBook.UpdateAllNumbers();
+			else
+				Pages.Renumber();
+		}
+	}
+
 	public partial class BookContents
 	{
-		/// <summary>A document file joins the book, at the end or at a place (from 0).</summary>
+		/// <summary>A document file joins the book, at the end or at a place (from 0); the book's open documents are numbered again.</summary>
 		public BookContent Add(string FullName, int At = -1)
 		{
 			var content = new BookContent { FullName = Path.GetFullPath(FullName) };
 			Insert(At < 0 || At > Count ? Count : At, content);
+			(Owner as Book)?.UpdateAllNumbers();
 			return content;
 		}
 	}
@@ -78,7 +121,7 @@ namespace InDesign
 		public string Size => File.Exists(FullName) ? new FileInfo(FullName).Length + " bytes" : "";
 		public dynamic Date => File.Exists(FullName) ? File.GetLastWriteTime(FullName).ToString() : "";
 
-		/// <summary>Moves the document in the book: to its start or end, or before or after another.</summary>
+		/// <summary>Moves the document in the book: to its start or end, or before or after another (the book's open documents are numbered again).</summary>
 		public void Move(idLocationOptions To = idLocationOptions.idAtEnd, BookContent Reference = null)
 		{
 			var list = Container;
@@ -87,6 +130,7 @@ namespace InDesign
 				: Reference != null && list.Contains(Reference) ? list.IndexOf(Reference) + (To == idLocationOptions.idAfter ? 1 : 0)
 				: list.Count;
 			list.Insert(at, this);
+			(Owner as Book)?.UpdateAllNumbers();
 		}
 	}
 }

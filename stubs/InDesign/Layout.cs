@@ -86,7 +86,7 @@ namespace InDesign
 				// Facing pages: a right-hand page after the first joins the left-hand page before it in its spread
 				page.Owner = at > 0 && at % 2 == 0 && document.DocumentPreferences.FacingPages ? base.Items[at - 1].Owner : document.Spreads.AddNew(new Spread());
 				page.AppliedMaster = document.MasterSpreads.Items.FirstOrDefault();
-				Renumber();
+				document.Repaginate();
 			}
 			var margins = document?.MarginPreferences;
 			page.MarginPreferences.Top = margins?.Top ?? 36.0;
@@ -100,13 +100,14 @@ namespace InDesign
 			return page;
 		}
 
-		/// <summary>Pages are named by their number; odd pages are right-hand pages.</summary>
+		/// <summary>Pages are named by their number (in a book, on from its documents before); the document's odd pages are right-hand pages.</summary>
 		internal void Renumber()
 		{
 			var pages = base.Items;
+			int first = (Owner as Document)?.FirstPageNumber() ?? 1;
 			for (int i = 0; i < pages.Count; i++)
 			{
-				pages[i].Named((i + 1).ToString());
+				pages[i].Named((first + i).ToString());
 				pages[i].SetSide(i % 2 == 0 ? idPageSideOptions.idRightHand : idPageSideOptions.idLeftHand);
 			}
 		}
@@ -159,7 +160,7 @@ namespace InDesign
 			base.Delete();
 			if ((Owner as Spread)?.Pages.Count == 0)
 				((Spread)Owner).Delete();
-			document?.Pages.Renumber();
+			document?.Repaginate();
 		}
 	}
 

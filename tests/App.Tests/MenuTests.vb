@@ -142,10 +142,10 @@ Public Class MenuTests
     Public Sub GoToChapterVerseAndRefresh()
         CreateJobWithDocuments()
         ' From Jonah's second page, a chapter the book does not have is not found; chapter 2 verse 1
-        ' brings its first page, where the verse is.
+        ' brings its first page, where the verse is (its pages numbered on from Ruth's two in the book).
         InDesignApp().ActiveDocument = InDesignApp().Documents("32JON.indd")
         IDUtilities.MySetActivePage(InDesignApp().ActiveDocument.Pages(2))
-        For Each reference In {({"9", "2"}), ({"2", "1"})}
+        For Each reference In {({"9", "4"}), ({"2", "3"})}
             OnForm(Of FrmChapterVerse)(Sub() ClickMenu("ChapterVerseToolStripMenuItem"),
                 Sub(form)
                     Find(Of TextBox)(form, "TextBoxChapter").Text = reference(0)
@@ -173,7 +173,7 @@ Public Class MenuTests
         picture.Place(JobFile("fish.jpg"))
         InDesignApp().ActiveDocument = jonah
         ClickMenu("CreateFigureReportToolStripMenuItem")
-        Assert.That(File.ReadAllLines(JobFile("FigureReport1.csv"))(2), [Is].EqualTo("""32JON.indd"","""",""fish.jpg"","""","""",""Not in Paratext"","""","""",""1"",""11"""))
+        Assert.That(File.ReadAllLines(JobFile("FigureReport1.csv"))(2), [Is].EqualTo("""32JON.indd"","""",""fish.jpg"","""","""",""Not in Paratext"","""","""",""3"",""30"""))
 
         ' Selected and halved (half its width and height); then a size that is no percentage is refused.
         picture = CType(InDesignApp().Documents("32JON.indd").Pages(1), InDesign.Page).Rectangles.Cast(Of InDesign.Rectangle)().Single()

@@ -192,7 +192,7 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void GoToChapterVerse()
 		{
-			// From Jonah's second page, chapter 1 verse 3 brings its first page, where the verse is.
+			// From Jonah's second page, chapter 1 verse 3 brings its first page, where the verse is (page 3, after Ruth's two in the book).
 			var document = Activate("32JON.indd");
 			IDUtilities.MySetActivePage(document.Pages[2]);
 			WhenShown<ChapterVerseForm>(form =>
@@ -202,7 +202,7 @@ namespace PublishingAssistant.Tests
 				Field<Button>(form, "ButtonGoTo").PerformClick();
 			});
 			Click(mainForm, "ChapterVerseToolStripMenuItem");
-			Assert.That(PAGlobal.IDApp.IDActiveLayoutWindow().ActivePage.Name, Is.EqualTo("1"));
+			Assert.That(PAGlobal.IDApp.IDActiveLayoutWindow().ActivePage.Name, Is.EqualTo("3"));
 			ThrowIfFailed();
 
 			// A chapter the book does not have is not found.

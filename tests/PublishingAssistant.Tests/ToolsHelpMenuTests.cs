@@ -73,7 +73,7 @@ namespace PublishingAssistant.Tests
 			// The report lists it, with its file, size, caption and page.
 			Click(mainForm, "CreateIllustrationReportToolStripMenuItem");
 			var report = Directory.GetFiles(Path.GetDirectoryName(jonah.FullName), "IllustrationReport*.csv").Single();
-			Assert.That(File.ReadAllLines(report), Does.Contain("\"32JON.indd\",\"\",\"ship.jpg\",\"col\",\" \",\"\",\"A ship at sea (1:3)\",\" 1:3\",\"1\",\"10\""));
+			Assert.That(File.ReadAllLines(report), Does.Contain("\"32JON.indd\",\"\",\"ship.jpg\",\"col\",\" \",\"\",\"A ship at sea (1:3)\",\" 1:3\",\"3\",\"30\""));
 		}
 
 		[Test]
@@ -165,7 +165,7 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 
 			// The user's own long name for Ruth, given in the form's Edit Data (TableOfContentsDataForm; the menu shows the form outside the program's test mode).
-			var story = ((InDesign.Page)doc.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label == "intro1").ParentStory;
+			var story = ((InDesign.Page)doc.Pages.FirstItem()).TextFrames.Cast<InDesign.TextFrame>().First(frame => frame.Label.StartsWith("intro")).ParentStory;
 			doc.Select(story.InsertionPoints.LastItem());
 			ActiveCacheUtilities.ValidateAndGetActiveDocumentLocation(out PADocument document, out PABook book);
 			using (var form = new TableOfContentsForm(IDUtilities.GetSelectedInsertionPoint(doc), document, book))
@@ -180,11 +180,12 @@ namespace PublishingAssistant.Tests
 				Field<Button>(form, "uiEditDataButton").PerformClick();
 			}
 
-			// Inserted where the user clicked (the end of the introduction), one line per book of the job (the columns chosen in the form).
+			// Inserted where the user clicked (the end of the introduction), one line per book of the job (the columns chosen in the form),
+			// with the page where the book starts in the job's book (Jonah after Ruth's two pages).
 			UI.InputBoxResponses = new[] { "Long Name", "Abbreviation", "None" };
 			Click(mainForm, "uiInsertReplaceTableOfContentsToolStripMenuItem");
 			ThrowIfFailed();
-			Assert.That(story.Contents, Does.Contain("Ruth, a story\tRu\t1\r").And.Contain("The Book of Jonah\tJon\t1\r"));
+			Assert.That(story.Contents, Does.Contain("Ruth, a story\tRu\t1\r").And.Contain("The Book of Jonah\tJon\t3\r"));
 
 			// Replaced with other columns.
 			Expect("y", "already a table of contents in this document");
@@ -197,7 +198,7 @@ namespace PublishingAssistant.Tests
 			var jonah = story.Paragraphs.Cast<InDesign.Paragraph>().Last(paragraph => paragraph.Contents.ToString().Contains("Jonah\t"));
 			((InDesign.Character)jonah.Characters[-2]).Contents = "9";
 			Click(mainForm, "uiUpdateTableOfContentsToolStripMenuItem");
-			Assert.That(story.Contents, Does.Contain("Jonah\t1\r").And.Not.Contain("Jonah\t9"));
+			Assert.That(story.Contents, Does.Contain("Jonah\t3\r").And.Not.Contain("Jonah\t9"));
 		}
 
 		[Test]

@@ -4,7 +4,6 @@ namespace InDesign
 	[System.Serializable]
 	public partial class Book : ModelObject
 	{
-		public bool AutomaticPagination { get => Get<bool>(); set => Set(value); }
 		public BookContents BookContents => Get<BookContents>();
 		public dynamic StyleSourceDocument { get => Get<object>(); set => Set((object)value); }
 	}

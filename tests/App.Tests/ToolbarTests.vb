@@ -195,9 +195,9 @@ Public Class ToolbarTests
     <Test>
     Public Sub ValidateTellsOfTheProblemsOnThePages()
         CreateJobDocuments()
-        ' The headers are not made yet, nor the illustration placed.
+        ' The headers are not made yet (a book's first page has none), nor the illustration placed.
         Press("ToolStripButtonValidatePage", Page(2), "oo", "columns are not balanced on page ""2""", "Header and/or footer information")
-        Press("ToolStripButtonValidateAll", Page(1), "oo", "missing the illustration ""naomi.jpg""", "Header and/or footer information or location on page 1")
+        Press("ToolStripButtonValidateAll", Page(1), "o", "missing the illustration ""naomi.jpg""")
         Press("ToolStripButtonValidateAll", MasterPage, "o", "is a master page")
     End Sub
 

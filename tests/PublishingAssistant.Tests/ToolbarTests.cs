@@ -69,7 +69,8 @@ namespace PublishingAssistant.Tests
 		[Test, Order(2)]
 		public void HeadersShowTheVersesOfTheirPage()
 		{
-			// A book's first page has no header; a left page shows its number and the verses on it, in its one line.
+			// A book's first page has no header (none from Create Documents on); a left page shows its number and the verses on it, in its one line.
+			Assert.That(Text(1, "header"), Is.Empty);
 			Press("uiUpdateAllHeadersButton", Page(1));
 			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:31\u200b-\u200b62\b" }));
 			Assert.That(Frame(2, "header").Overflows, Is.False);

@@ -176,7 +176,7 @@ namespace PublishingAssistant.Documents
 				IDUtilities.MapAndPlaceHeaderFooter(Job, footerFrame, footerString, false, page, left ? "foot LeftPg" : "foot RightPg");
 		}
 
-		/// <summary>Makes the frame of the running header ("headerRef") above the top margin of a page.</summary>
+		/// <summary>Makes the empty frame of the running header ("headerRef") above the top margin of a page (Update Header writes the page's header in it).</summary>
 		public static IDTextFrame CreateHeaderFrame(Page pg, InDesign.Document idDoc, PADocPreferences docPrefs, bool useTextVariables, string headerFileName = "")
 		{
 			var existing = IDUtilities.GetFrameByLabel("headerRef", pg, true);
@@ -189,8 +189,6 @@ namespace PublishingAssistant.Documents
 			var frame = NewFrame(pg, docPrefs, "headerRef", Geometry.Bounds.FromCoords(margins.Top - 2 * height, margins.Left, margins.Top - height, margins.Right));
 			frame.ParentStory.Contents = "";
 			frame.ParentStory.AppliedParagraphStyle = idDoc.ParagraphStyles.IDItem(styleName);
-			if (!string.IsNullOrEmpty(headerFileName) && File.Exists(headerFileName))
-				IDUtilities.MyTextFramePlace(frame, headerFileName);
 			return frame;
 		}
 

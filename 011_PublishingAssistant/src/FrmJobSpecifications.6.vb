@@ -450,6 +450,8 @@ Partial Public Class FrmJobSpecifications
 			End If
 
 			ppTypesettingJob.Items.Insert(ppTypesettingJob.Items.IndexOf(PA6XJobs) + 1, jobName)
+			' The heading first (its change event does nothing): a ComboBox that keeps its selected index on Insert (Mono's) would see no change below.
+			ppTypesettingJob.SelectedIndex = ppTypesettingJob.Items.IndexOf(PA6XJobs)
 			ppTypesettingJob.SelectedIndex = ppTypesettingJob.Items.IndexOf(jobName)
 			' ppTypesettingJob.Text should be changed at this point.
 			If isPOD Then

@@ -31,13 +31,21 @@ Public Class JobSpecificationsTests
                 Dim project As ScrText = ScrTextCollection.Get("SMP")
                 Dim specsPath As String = Path.Combine(project.Directory, "InDesign", "Ruth", "JobSpecs.ini")
                 Assert.That(New JobSpecs("Ruth", project, False, specsPath).GetValue("ppPageWidth"), [Is].EqualTo("148 mm"))
+
+                ' A second new job in the same form is opened: the values changed for it (not saved in the first job) are saved in it.
+                Find(Of TextBox)(form, "ppPageWidth").Text = "150 mm"
+                UI.InputBoxResponse = "Jonah"
+                UI.MoreDialogResults("ynn", New List(Of String) From {"use existing settings", "is POD", "save your Job Specification changes"})
+                Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()
+                Assert.That(New JobSpecs("Jonah", project, False, specsPath.Replace("Ruth", "Jonah")).GetValue("ppPageWidth"), [Is].EqualTo("150 mm"))
+                Assert.That(New JobSpecs("Ruth", project, False, specsPath).GetValue("ppPageWidth"), [Is].EqualTo("148 mm"))
             End Sub)
 
         ' The next time, the form opens the job last saved, with its specifications.
         WithJobSpecifications(
             Sub(form)
-                Assert.That(Find(Of ComboBox)(form, "ppTypesettingJob").Text, [Is].EqualTo("Ruth"))
-                Assert.That(Find(Of TextBox)(form, "ppPageWidth").Text, [Is].EqualTo("148 mm"))
+                Assert.That(Find(Of ComboBox)(form, "ppTypesettingJob").Text, [Is].EqualTo("Jonah"))
+                Assert.That(Find(Of TextBox)(form, "ppPageWidth").Text, [Is].EqualTo("150 mm"))
             End Sub)
     End Sub
 

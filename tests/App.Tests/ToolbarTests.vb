@@ -223,10 +223,15 @@ Public Class ToolbarTests
     <Test>
     Public Sub TheNextBooksDocumentIsMadeUntilTheLastBook()
         CreateJobDocuments()
-        InDesignApp().ActiveDocument = InDesignApp().Documents("32JON.indd")
-        UI.MoreDialogResults("oo", New List(Of String) From {"problem with the font", "has no defaults"})
-        Click("ToolStripButtonNextBook")
-        Assert.That(InDesignApp().ActiveDocument.Name, [Is].EqualTo("57PHM.indd"))
+        ' On Ruth, Jonah's document (open) is made again in its place; on Jonah, Philemon's is made.
+        Dim jonahPages = InDesignApp().Documents("32JON.indd").Pages.Count
+        InDesignApp().ActiveDocument = Ruth
+        For Each book In {"32JON", "57PHM"}
+            UI.MoreDialogResults("oo", New List(Of String) From {"problem with the font", "has no defaults"})
+            Click("ToolStripButtonNextBook")
+            Assert.That(InDesignApp().ActiveDocument.Name, [Is].EqualTo(book & ".indd"))
+        Next
+        Assert.That(InDesignApp().Documents("32JON.indd").Pages.Count, [Is].EqualTo(jonahPages))
         Assert.That(MessageOf(Sub() Click("ToolStripButtonNextBook")), Does.Contain("The last book in this project is already open"))
 
         ' With no document open a page is not added.

@@ -1495,10 +1495,12 @@ namespace PublishingAssistant.Documents
             try
             {
                 // Before the first save of an unsaved document, any other open, saved document
-                // already at the current name's path is closed without saving.
+                // already at the path it is saved to is closed without saving (not through ?.,
+                // which under Mono does not pass the call through the host object's proxy).
                 if (!IDDoc.Saved)
                 {
-                    GetOpenDoc(Path.Combine(DocDirectory, DocFileName + ".indd"))?.Close(idSaveOptions.idNo);
+                    var openDoc = GetOpenDoc(filePath);
+                    if (openDoc != null) openDoc.Close(idSaveOptions.idNo);
                 }
 
                 IDDoc.SaveDocument(filePath);

@@ -566,17 +566,17 @@ Namespace PublishingAssistant
             Next
             'Catch hanger-on's: images that are not connected to in-line figure tags.
             For Each fig In m_FigImages
-                If Not m_InlineFigs.ContainsKey(fig.label) Then 'could have one of two states
+                If Not m_InlineFigs.ContainsKey(IDO.Label(fig)) Then 'could have one of two states
                     'whose label is already set to ok because it has already been found on another page.
-                    Dim parentOfLabelInFrame As Object = fig.Parent
+                    Dim parentOfLabelInFrame As Object = IDO.Parent(fig)
                     ' The "ok" label sits on the image's frame, the same marker the first loop
                     ' writes, so a figure the user accepted once is not asked about again on later
                     ' pages.
-                    If parentOfLabelInFrame.Label = "ok" Then
+                    If IDO.Label(parentOfLabelInFrame) = "ok" Then
                         isValid = True 'already taken care of
                     Else
                         'state 2 
-                        Dim labelInIllustratorAsG As InDesign.Group = parentOfLabelInFrame.Parent
+                        Dim labelInIllustratorAsG As InDesign.Group = IDO.Parent(parentOfLabelInFrame)
                         ' Stray images are questioned only when showStatus is set. Otherwise, and
                         ' when problems are ignored, isValid keeps its previous value, which is
                         ' True by this point, so they never fail validation.
@@ -596,7 +596,7 @@ Namespace PublishingAssistant
                                 Dim title As String = Localizer.Str("Illustration may be wrongly placed!", "", "", "")
                                 isValid = AskUserAboutFigure(msg, theMsg, title, fOk, False)
                                 If isValid AndAlso fOk Then
-                                    parentOfLabelInFrame.Label = "ok"
+                                    IDO.SetLabel(parentOfLabelInFrame, "ok")
                                 End If
                             End If
                         End If

@@ -135,12 +135,14 @@ namespace PublishingAssistant
 				else
 					vrs["ppScrBaseText"] = ChangesTables.MapText(UsfmToken.NormalizeUsfm(ScrText, bookNum,
 						ScrText.GetText(new VerseRef(bookNum, 1, 1) { Versification = ScrText.Settings.Versification }, false, true)), "Changes", this, "Text");
-				// The book's names (the project's BookNames.xml) and running header (\h), which the document's preferences and headers read
+				// The book's names (the project's BookNames.xml) and running header (\h), which the document's preferences, headers and
+				// table of contents entry (toc1, toc2, toc3: long, short, abbreviation) read
 				vrs["ppDefaultHeader"] = System.Text.RegularExpressions.Regex.Match(vrs["ppScrBaseText"], @"\\h ([^\r\n\\]+)").Groups[1].Value.Trim();
 				var bookNames = BookNames.Get(ScrText).GetBookNames().FirstOrDefault(names => names.BookCode == vrs["Books"]);
 				var bookNameInfo = bookNames != null ? new DocBookNameInfo(bookNames) : new DocBookNameInfo(vrs["Books"]);
 				bookNameInfo.DefaultHeader = vrs["ppDefaultHeader"];
 				vrs["ppBookNameInfos"] = bookNameInfo.PackForBookMetaData();
+				(vrs["toc1"], vrs["toc2"], vrs["toc3"]) = (bookNameInfo.LongName, bookNameInfo.ShortName, bookNameInfo.Abbreviation);
 				var taggedText = new CreateInDesignTaggedText(ScrText, ScrText.ScrStylesheet(bookNum), vrs);
 				var (createdBooks, textVariables) = taggedText.GenerateDocumentImportFiles();
 				if (justCreateTaggedText || PAGlobal.JustCreateTaggedTextFiles || string.IsNullOrEmpty(createdBooks))

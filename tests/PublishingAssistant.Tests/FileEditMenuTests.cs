@@ -176,14 +176,14 @@ namespace PublishingAssistant.Tests
 			});
 
 			// The books go into a new project of the given short and full name. The job's documents
-			// have no \toc1 (their creation takes the table of contents' texts from elsewhere), so none
-			// is written back; Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3).
+			// hold the book's names (the project's BookNames.xml: long, short, abbreviation), which
+			// come back as \toc1, \toc2, \toc3; Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3).
 			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
 			Expect("o", "have been exported to the \"SMP2\" project");
 			Click(mainForm, "ExportToUSFMToolStripMenuItem");
-			foreach (var book in new[] { "08RUTSMP.SFM", "32JONSMP.SFM" })
+			foreach (var (book, shortName, abbreviation) in new[] { ("08RUTSMP.SFM", "Ruth", "Ru"), ("32JONSMP.SFM", "Jonah", "Jon") })
 			{
-				var original = Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "")
+				var original = Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "$0\\toc2 " + shortName + "\r\n\\toc3 " + abbreviation + "\r\n")
 					.Replace("\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"", "\\fig |naomi.jpg|col|||Naomi|1:2");
 				Assert.That(File.ReadAllText(Path.Combine(ScrTextCollection.Find("SMP2").Directory, book)).TrimEnd(), Is.EqualTo(original.TrimEnd()), book);
 			}

@@ -71,10 +71,10 @@ namespace PublishingAssistant.Tests
 		{
 			// A book's first page has no header; a left page shows its number and the verses on it.
 			Press("uiUpdateAllHeadersButton", Page(1));
-			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:31\u200b-\u200b62\b" }));
+			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:30\u200b-\u200b62\b" }));
 			Frame(2, "header").ParentStory.Contents = "";
 			Press("uiUpdateHeaderButton", Page(2));
-			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:31\u200b-\u200b62\b"));
+			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:30\u200b-\u200b62\b"));
 		}
 
 		[Test, Order(3)]
@@ -90,7 +90,7 @@ namespace PublishingAssistant.Tests
 
 			Press("uiRebuildAllMarginalVersesButton", Page(1));
 			var verses = Page(2).AllPageItems.Cast<object>().OfType<InDesign.TextFrame>().Where(f => f.Label.StartsWith("AnchoredVerse"));
-			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(32, 31)));
+			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(31, 32)));
 		}
 
 		[Test, Order(4)]

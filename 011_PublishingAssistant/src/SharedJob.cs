@@ -794,7 +794,7 @@ namespace PublishingAssistant {
 
         if (!saveThisFile) continue;
         var fileName = Path.GetFileName(path);
-        var backups = Directory.GetFiles(backupPath, fileName + ".*");
+        var backups = Directory.GetFiles(backupPath, fileName + ".*").OrderBy(backup => backup, StringComparer.Ordinal).ToArray();
         if (!backups.Any())
           File.Copy(path, Path.Combine(backupPath, fileName + "." + "0".PadLeft(6, '0')));
         else {
@@ -804,8 +804,8 @@ namespace PublishingAssistant {
           var newBackupName = bookCore + backupNumber.ToString().PadLeft(6, '0');
           if (!Paratext.Data.FileUtils.CompareFiles(path, lastBackup)) {
             File.Copy(path, newBackupName);
-            // Once the limit is passed, the first names listed are deleted until 10 remain.
-            while ((backups = Directory.GetFiles(backupPath, fileName + ".*")).Length > 10) {
+            // Once the limit is passed, the lowest numbers are deleted until 10 remain.
+            while ((backups = Directory.GetFiles(backupPath, fileName + ".*").OrderBy(backup => backup, StringComparer.Ordinal).ToArray()).Length > 10) {
               var fileForDeletion = backups.First();
               new FileInfo(fileForDeletion).IsReadOnly = false;
               File.Delete(fileForDeletion);

@@ -54,11 +54,18 @@ namespace PublishingAssistant.Tests
 		protected void UseNewProjectsFolder()
 		{
 			UI.TestSetup("", new List<string>());
-			projectsFolder = Path.Combine(Path.GetTempPath(), "PATests-" + Guid.NewGuid().ToString("N"));
-			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), Path.Combine(projectsFolder, ProjectName));
+			var folder = Path.Combine(Path.GetTempPath(), "PATests-" + Guid.NewGuid().ToString("N"));
+			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), Path.Combine(folder, ProjectName));
 			string program = Path.Combine(RepoFolder(), "011_PublishingAssistant");
-			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"));
-			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
+			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(folder, "_PA_DefaultFiles", "PublishingAssistant70"));
+			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(folder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
+			UseProjectsFolder(folder);
+		}
+
+		/// <summary>The program uses that projects folder from now on, as if started on it.</summary>
+		protected void UseProjectsFolder(string path)
+		{
+			projectsFolder = path;
 			ScrTextCollection.Initialize(projectsFolder, false);
 			PAGlobal.SettingsDirectory = projectsFolder;
 			// The program takes its projects folder (and its default files' folder there) once a run; the tests change it.

@@ -78,7 +78,8 @@ namespace PublishingAssistant.Tests
 
 	/// <summary>
 	/// Job NT sent to the cloud (a folder of bare git repositories) from the Send/Receive menu, brought
-	/// back from it, and received by a second user into a second projects folder.
+	/// back from it, and received by a second user into a second projects folder; then its specifications
+	/// changed and sent by the first and received by the second, round after round.
 	/// </summary>
 	[TestFixture]
 	public class SendReceiveTests : ProgramFixture
@@ -183,6 +184,36 @@ namespace PublishingAssistant.Tests
 			});
 			Click(mainForm, "sendReceiveJobsToolStripMenuItem");
 			Assert.That(changed, Is.Zero);
+
+			// Four rounds in a row the administrator changes the job's top margin and sends it, and the second user receives it
+			// (both choose Select All in Send/Receive Job); each Send/Receive first backs up the job's files under the next number.
+			var users = new[] { ("Test User", firstProjectsFolder), ("Second User", projectsFolder) };
+			for (int round = 1; round <= 4; round++)
+			{
+				var margin = (10 + round) + " mm";
+				foreach (var (user, folder) in users)
+				{
+					PAGlobal.IDApp = null;
+					UseProjectsFolder(folder);
+					UseDataFolder(user);
+					RegistrationInfo.SetRegistration(new ParatextUser(user, "TEST-CODE", licenses: UserLicenseFlags.PublishingAssistant));
+					WithJobSpecificationsForm(form =>
+					{
+						if (user == "Test User")
+						{
+							Field<PAForms.Controls.MeasurementTextBox>(form, "ppMarginTop").SetValue(margin);
+							Click(form, "saveToolStripMenuItem");
+						}
+						WhenShown<SharingJobForm>(sharing =>
+						{
+							Field<Button>(sharing, "buttonSelectAll").PerformClick();
+							Field<Button>(sharing, "buttonSendReceiveBooks").PerformClick();
+						});
+						Click(form, "uiSendReceiveThisJobToolStripMenuItem");
+					});
+				}
+				Assert.That(new JobSpecs("NT", Project).GetValue("ppMarginTop"), Is.EqualTo(margin), "round " + round);
+			}
 		}
 	}
 }

@@ -166,6 +166,37 @@ namespace PublishingAssistant.Tests
 			}
 		}
 
+		[Test]
+		public void TheChosenInterfaceLanguageReachesTheMainMenu()
+		{
+			using (var form = ARegisteredUsersMainForm())
+			{
+				typeof(PublishingAssistantForm).GetProperty("m_Localizer", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, ParatextLocalizer.DefaultInternal);
+				// A French language file in the localization folder, chosen in View › Change User Interface Language.
+				string prefix = typeof(PublishingAssistantForm).FullName + ".";
+				var french = Path.Combine(ParatextLocalizer.DefaultInternal.LocDataPath, "fr.xml");
+				File.WriteAllText(french, $"<LocLanguage Id=\"fr\" Name=\"français\"><Entry Path=\"{prefix}FileToolStripMenuItem\">Fichier</Entry>" +
+					$"<Entry Path=\"{prefix}ChangeUserInterfaceToolStripMenuItem\">Changer la langue de l'interface...</Entry></LocLanguage>");
+				try
+				{
+					WhenShown<ChangeUserInterfaceLanguageForm>(dialog =>
+					{
+						var languages = Field<ListBox>(dialog, "uiLanguagesListBox");
+						languages.SelectedItem = languages.Items.Cast<LocLanguage>().Single(language => language.Id == "fr");
+						Field<Button>(dialog, "OkButton").PerformClick();
+					});
+					Field<ToolStripMenuItem>(form, "ChangeUserInterfaceToolStripMenuItem").PerformClick();
+					Assert.That(new[] { "FileToolStripMenuItem", "ChangeUserInterfaceToolStripMenuItem" }.Select(item => Field<ToolStripMenuItem>(form, item).Text),
+						Is.EqualTo(new[] { "Fichier", "Changer la langue de l'interface..." }));
+				}
+				finally
+				{
+					Localizer.Default.LanguageId = "en";
+					File.Delete(french);
+				}
+			}
+		}
+
 		/// <summary>The main form opened behind the registration check, the registration set by the test (the program's test mode).</summary>
 		private static PublishingAssistantForm ARegisteredUsersMainForm()
 		{

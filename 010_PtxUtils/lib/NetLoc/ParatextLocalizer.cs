@@ -4,6 +4,7 @@ using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 
@@ -128,7 +129,7 @@ namespace NetLoc
 		}
 
 		/// <summary>
-		/// Localizes a form or control and its children with the current default localizer, and
+		/// Localizes a form or control, its children and its context menus with the current default localizer, and
 		/// again whenever the language changes while it lives.
 		/// </summary>
 		public static void Ctrl(Control control)
@@ -220,6 +221,10 @@ namespace NetLoc
 					Localize(item, prefix);
 			foreach (Control child in control.Controls)
 				Localize(child, child is UserControl ? child.GetType().FullName : prefix);
+			// The context menus the form holds (none of its controls; Mono's ContextMenuStrip(IContainer) leaves them out of the designer's components)
+			foreach (var menu in control.GetType().GetFields(BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance)
+				.Where(field => typeof(ContextMenuStrip).IsAssignableFrom(field.FieldType)).Select(field => field.GetValue(control)).OfType<ContextMenuStrip>())
+				Localize(menu, prefix);
 			ControlLocalized?.Invoke(this, new ControlLocalizedEventArgs(control));
 		}
 

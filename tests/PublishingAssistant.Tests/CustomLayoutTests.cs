@@ -81,8 +81,11 @@ namespace PublishingAssistant.Tests
 		public void ANoteIsMovedItsFramesThreadedAndItsPageAdjusted()
 		{
 			// Clicked in Ruth's footnote and then (at the program's question) in the body on page 2, the note goes to page 2's notes frame.
-			UI.suppliedActions = new List<System.Action> { () => Ruth.Select(Frame(2, "body").InsertionPoints[20]) };
+			// Adjust Page on page 1 then fills its body from page 2 without the note's old copy (a place at the top of page 2 would come
+			// to page 1 with its text, and the note with it).
+			UI.suppliedActions = new List<System.Action> { () => Ruth.Select(Frame(2, "body").InsertionPoints[1000]) };
 			Press("uiMoveNoteButton", Frame(1, "notes").InsertionPoints[3], "o", "Click with the InDesign text cursor in the body frame");
+			Press("uiAdjustPageButton", Page(1));
 			Assert.That(Frame(1, "notes").Contents, Is.Empty);
 			Assert.That(Frame(2, "notes").Contents, Does.Contain("A man of standing in the town."));
 

@@ -27,13 +27,15 @@ Public Class MenuTests
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Contain("[DefineParaStyle:s1]" & vbCrLf & vbTab & "cSize:" & vbTab & "current=14" & vbTab))
 
         ' The books go into a new project of the given name (the program's test mode takes it for
-        ' both its names), as they were before they were laid out: the documents have no \toc1, and
-        ' Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3).
+        ' both its names), as they were before they were laid out: the documents hold the book's names
+        ' (long, short, abbreviation), which come back as \toc1, \toc2, \toc3, and Ruth's illustration
+        ' comes back in USFM 2 form (the book names no \usfm 3).
         UI.InputBoxResponses = {"SMP2", "SMP2"}
         UI.MoreDialogResults("o", New List(Of String) From {"have been exported to the ""SMP2"" project"})
         ClickMenu("ExportToUSFMToolStripMenuItem")
-        For Each book In {"08RUTSMP.SFM", "32JONSMP.SFM"}
-            Dim original = Regex.Replace(File.ReadAllText(Path.Combine(projectsFolder, "SMP", book)), "\\toc1 .*\n", "").Replace("\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""", "\fig |naomi.jpg|col|||Naomi|1:2")
+        For Each names In {({"08RUTSMP.SFM", "Ruth", "Ru"}), ({"32JONSMP.SFM", "Jonah", "Jon"})}
+            Dim book = names(0)
+            Dim original = Regex.Replace(File.ReadAllText(Path.Combine(projectsFolder, "SMP", book)), "\\toc1 .*\n", "$0\toc2 " & names(1) & vbCrLf & "\toc3 " & names(2) & vbCrLf).Replace("\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""", "\fig |naomi.jpg|col|||Naomi|1:2")
             Assert.That(File.ReadAllText(Path.Combine(projectsFolder, "SMP2", book)).TrimEnd(), [Is].EqualTo(original.TrimEnd()), book)
         Next
     End Sub

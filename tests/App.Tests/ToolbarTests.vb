@@ -181,21 +181,19 @@ Public Class ToolbarTests
         ' The illustration goes onto the baseline grid, by the page, or by all pages after the user moved it off.
         ' Page 1's columns balance, so the page is validated: the program asks about the illustration, whose place
         ' in the text it looks for in the fig character style these documents lack (README), and the user lets it
-        ' stand for good; the running header it then updates is told overset (the stand-in's one-line frames, issue 29).
+        ' stand for good.
         Press("ToolStripButtonImportPic", Page(1), "")
         Press("ToolStripButtonPlaceNotes", Page(1), "")
         Dim group = Function() Page(1).Groups.Cast(Of InDesign.Group)().Single()
         Dim top = Function() CDbl(CType(group().GeometricBounds, Object())(0))
         Dim placed = top()
-        Dim header As String = Nothing
         OnForm(Of PAForms.WarningForm)(
-            Sub() header = MessageOf(Sub() Press("ToolStripButtonAdjustPage", Page(1), "y", "moved a little to help align text to the baseline grid"), DialogResult.OK),
+            Sub() Press("ToolStripButtonAdjustPage", Page(1), "y", "moved a little to help align text to the baseline grid"),
             Sub(warning)
                 Assert.That(String.Join(" ", warning.Controls.Cast(Of Control)().Select(Function(c) c.Text)), Does.Contain("is not referenced in the text on this page"))
                 warning.Controls.OfType(Of CheckBox)().Single().Checked = True
                 warning.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of Button)()).Single(Function(b) b.DialogResult = DialogResult.Yes).PerformClick()
             End Sub)
-        Assert.That(header, Does.Contain("overset text! - headerRef"))
         Assert.That(top(), [Is].Not.EqualTo(placed))
         group().Move(Type.Missing, New Object() {0, placed - top()})
         Press("ToolStripButtonAdjustAll", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""2""")

@@ -81,9 +81,10 @@ namespace PublishingAssistant.Tests
 	}
 
 	/// <summary>
-	/// Job NT sent to the cloud (a folder of bare git repositories) from the Send/Receive menu, brought
-	/// back from it, and received by a second user into a second projects folder; then its specifications
-	/// changed and sent by the first and received by the second, round after round.
+	/// Job NT sent to the cloud (a folder of bare git repositories) from the Send/Receive menu, sent again
+	/// with its unsaved documents saved first, brought back from it, and received by a second user into a
+	/// second projects folder; then its specifications changed and sent by the first and received by the
+	/// second, round after round.
 	/// </summary>
 	[TestFixture]
 	public class SendReceiveTests : ProgramFixture
@@ -143,6 +144,16 @@ namespace PublishingAssistant.Tests
 			stray.Delete();
 			Click(mainForm, "sendReceiveThisJobToolStripMenuItem");
 			ThrowIfFailed();
+
+			// The job now in the cloud, Send/Receive Job first asks to save Ruth and Jonah (laid out by Create Documents, not saved
+			// since; the first send took Ruth's empty first save) and sends them as saved.
+			WhenShown<SharingJobForm>(form => Field<Button>(form, "buttonSendReceiveBooks").PerformClick());
+			Expect("y", "You have 2 unsaved documents");
+			Click(mainForm, "sendReceiveThisJobToolStripMenuItem");
+			ThrowIfFailed();
+			var sentRuth = (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(job, ".SendReceive", "Remote", "Documents", "08RUT.indd"));
+			Assert.That(sentRuth.TextFrames.Cast<InDesign.TextFrame>().Select(f => (string)f.ParentStory.Contents), Has.Some.Contains("Elimelech"));
+			sentRuth.Close();
 
 			// Overwrite from cloud brings back a changed file.
 			string text = Path.Combine(job, "Import", "08RUT.txt");

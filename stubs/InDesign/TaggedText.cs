@@ -12,14 +12,16 @@ namespace InDesign
 	/// <summary>
 	/// Reads a tagged-text file (or a plain text file) for Place: its text, the paragraph and
 	/// character styles that its ParaStyle and CharStyle tags name, and the conditions that its
-	/// cConditionalText tags name, and the styles that its DefineParaStyle and DefineCharStyle
-	/// tags define (with the style each is based on, its size and leading). Other tags are passed
+	/// cConditionalText tags name, the styles that its DefineParaStyle and DefineCharStyle
+	/// tags define (with the style each is based on, its size and leading), and the conditions that
+	/// its DefineCondition tags define (made as the file is placed, as the host does). Other tags are passed
 	/// over. A line that yields no text and names no paragraph style (a header line) is no paragraph.
 	/// </summary>
 	internal class TaggedText
 	{
 		private readonly List<Tuple<string, string, string, string>> runs = new List<Tuple<string, string, string, string>>();
 		private readonly List<Tuple<bool, string, string, string>> definitions = new List<Tuple<bool, string, string, string>>();
+		private readonly List<string> conditions = new List<string>();
 
 		/// <summary>A text file (tagged or plain, or any file that begins as tagged text) is placed as text; any other file is a graphic.</summary>
 		internal static bool IsText(string fileName) =>
@@ -78,6 +80,8 @@ namespace InDesign
 					}
 					else if (Regex.Match(tag, @"^Define(Para|Char)Style:([^=]*)=(?:.*?<BasedOn:([^>]*)>)?") is var define && define.Success)
 						definitions.Add(Tuple.Create(define.Groups[1].Value == "Para", define.Groups[2].Value, define.Groups[3].Success ? define.Groups[3].Value : null, tag));
+					else if (tag.StartsWith("DefineCondition:"))
+						conditions.Add(tag.Substring(16).Split('=')[0]);
 					else if (Regex.IsMatch(tag, @"^0x[0-9A-Fa-f]+$"))
 						text.Append(char.ConvertFromUtf32(Convert.ToInt32(tag.Substring(2), 16)));
 				}
@@ -174,6 +178,8 @@ namespace InDesign
 		{
 			story.Replace(at, count, Text);
 			var document = story.OwnerDocument;
+			foreach (var condition in conditions)
+				document?.ConditionNamed(condition);
 			if (document != null)
 				foreach (var definition in definitions)
 				{

@@ -72,11 +72,11 @@ namespace PublishingAssistant.Tests
 			// A book's first page has no header (none from Create Documents on); a left page shows its number and the verses on it, in its one line.
 			Assert.That(Text(1, "header"), Is.Empty);
 			Press("uiUpdateAllHeadersButton", Page(1));
-			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:30\u200b-\u200b62\b" }));
+			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:32\u200b-\u200b62\b" }));
 			Assert.That(Frame(2, "header").Overflows, Is.False);
 			Frame(2, "header").ParentStory.Contents = "";
 			Press("uiUpdateHeaderButton", Page(2));
-			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:30\u200b-\u200b62\b"));
+			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:32\u200b-\u200b62\b"));
 		}
 
 		[Test, Order(3)]
@@ -92,7 +92,7 @@ namespace PublishingAssistant.Tests
 
 			Press("uiRebuildAllMarginalVersesButton", Page(1));
 			var verses = Page(2).AllPageItems.Cast<object>().OfType<InDesign.TextFrame>().Where(f => f.Label.StartsWith("AnchoredVerse"));
-			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(31, 32)));
+			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(33, 30)));
 		}
 
 		[Test, Order(4)]

@@ -306,12 +306,17 @@ namespace InDesign
 		private static double[] Point(object value) =>
 			value is Array a && a.Length == 2 ? a.Cast<object>().Select(v => System.Convert.ToDouble(v)).ToArray() : null;
 
-		/// <summary>Applies an object style; the item's own settings stay unless overrides are cleared.</summary>
+		/// <summary>
+		/// Applies an object style; the item's own settings stay unless overrides are cleared. A style
+		/// that turns its paragraph style on gives a text frame's text that paragraph style.
+		/// </summary>
 		public void ApplyObjectStyle(ObjectStyle Using, bool ClearingOverrides = true, bool ClearingOverridesThroughRootObjectStyle = false)
 		{
 			AppliedObjectStyle = Using;
 			if (ClearingOverrides)
 				ClearObjectStyleOverrides();
+			if (this is TextFrame frame && Using.EnableParagraphStyle && Using.AppliedParagraphStyle is ParagraphStyle style)
+				frame.ParentStory.ApplyParagraphStyle(style, false);
 		}
 
 		/// <summary>The item's settings that override its object style are dropped: its fill and stroke.</summary>

@@ -16,7 +16,10 @@ namespace InDesign
 		}
 	}
 
-	/// <summary>A book: the list of its documents' files. Saving writes the list; opening reads it back.</summary>
+	/// <summary>
+	/// A book: the list of its documents' files. Saving writes the list; opening reads it back. It is
+	/// modified while its list (or a setting) has changed since it was saved or opened.
+	/// </summary>
 	public partial class Book
 	{
 		public string FullName { get => Get<string>(); internal set => Set(value); }
@@ -110,6 +113,7 @@ namespace InDesign
 		{
 			var content = new BookContent { FullName = Path.GetFullPath(FullName) };
 			Insert(At < 0 || At > Count ? Count : At, content);
+			(Owner as Book)?.Changed();
 			(Owner as Book)?.UpdateAllNumbers();
 			return content;
 		}
@@ -130,6 +134,7 @@ namespace InDesign
 				: Reference != null && list.Contains(Reference) ? list.IndexOf(Reference) + (To == idLocationOptions.idAfter ? 1 : 0)
 				: list.Count;
 			list.Insert(at, this);
+			Changed();
 			(Owner as Book)?.UpdateAllNumbers();
 		}
 	}

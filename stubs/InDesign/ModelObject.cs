@@ -169,7 +169,7 @@ namespace InDesign
 		internal static int ModelChanges;
 
 		/// <summary>
-		/// Every change to the model comes here: it is counted, and the document it belongs to is
+		/// Every change to the model comes here: it is counted, and the document (or the book) it belongs to is
 		/// modified until it is saved (what its window shows is no change to the document).
 		/// </summary>
 		internal void Changed()
@@ -177,6 +177,8 @@ namespace InDesign
 			ModelChanges++;
 			if (!(this is LayoutWindow) && OwnerDocument is Document document)
 				document.Modified = true;
+			else if ((this as Book ?? Owner as Book) is Book book)
+				book.Modified = true;
 		}
 
 		/// <summary>Forgets a property's value: it reads as unset again.</summary>

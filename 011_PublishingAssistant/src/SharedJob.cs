@@ -794,7 +794,9 @@ namespace PublishingAssistant {
 
         if (!saveThisFile) continue;
         var fileName = Path.GetFileName(path);
-        var backups = Directory.GetFiles(backupPath, fileName + ".*").OrderBy(backup => backup, StringComparer.Ordinal).ToArray();
+        // The file's backups, lowest number first (their names in order: not every system lists a folder sorted)
+        string[] Backups() => Directory.GetFiles(backupPath, fileName + ".*").OrderBy(backup => backup, StringComparer.Ordinal).ToArray();
+        var backups = Backups();
         if (!backups.Any())
           File.Copy(path, Path.Combine(backupPath, fileName + "." + "0".PadLeft(6, '0')));
         else {
@@ -805,7 +807,7 @@ namespace PublishingAssistant {
           if (!Paratext.Data.FileUtils.CompareFiles(path, lastBackup)) {
             File.Copy(path, newBackupName);
             // Once the limit is passed, the lowest numbers are deleted until 10 remain.
-            while ((backups = Directory.GetFiles(backupPath, fileName + ".*").OrderBy(backup => backup, StringComparer.Ordinal).ToArray()).Length > 10) {
+            while ((backups = Backups()).Length > 10) {
               var fileForDeletion = backups.First();
               new FileInfo(fileForDeletion).IsReadOnly = false;
               File.Delete(fileForDeletion);

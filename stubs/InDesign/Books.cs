@@ -1,5 +1,6 @@
 // Stand-in for the page-layout host program's COM API: a plain in-memory model, no layout engine.
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Runtime.Serialization.Formatters.Binary;
@@ -93,7 +94,21 @@ namespace InDesign
 		{
 			var documents = (Owner as Application)?.Documents.Items;
 			return 1 + (OwnerBook?.BookContents.Items.Select(c => c.FullName).TakeWhile(name => name != FullName).Sum(name =>
-				documents.FirstOrDefault(d => d.FullName == name)?.Pages.Count ?? (File.Exists(name) ? Load(name).Pages.Count : 0)) ?? 0);
+				documents.FirstOrDefault(d => d.FullName == name)?.Pages.Count ?? SavedPageCount(name)) ?? 0);
+		}
+
+		/// <summary>The page counts of the saved documents read so far, by file, with the time it was written.</summary>
+		private static readonly Dictionary<string, Tuple<DateTime, int>> savedPageCounts = new Dictionary<string, Tuple<DateTime, int>>();
+
+		/// <summary>A closed document's page count, read from its file once until the file is written again; 0 where there is no file.</summary>
+		private static int SavedPageCount(string path)
+		{
+			if (!File.Exists(path))
+				return 0;
+			var written = File.GetLastWriteTimeUtc(path);
+			if (!savedPageCounts.TryGetValue(path, out var saved) || saved.Item1 != written)
+				savedPageCounts[path] = saved = Tuple.Create(written, Load(path).Pages.Count);
+			return saved.Item2;
 		}
 
 		/// <summary>Its pages added or taken away, the document is numbered again; in a book whose automatic pagination is on, so are the book's documents.</summary>

@@ -156,8 +156,11 @@ namespace InDesign
 			return false;
 		}
 
+		/// <summary>Sets a property; setting the value it has already (an array: the same items) is no change.</summary>
 		protected internal virtual void Set(object value, [CallerMemberName] string name = null)
 		{
+			if (values.TryGetValue(name, out var old) && System.Collections.StructuralComparisons.StructuralEqualityComparer.Equals(old, value))
+				return;
 			values[name] = ByValue(value);
 			Changed();
 		}

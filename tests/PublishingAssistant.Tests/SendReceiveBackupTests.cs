@@ -82,7 +82,7 @@ namespace PublishingAssistant.Tests
 
 	/// <summary>
 	/// Job NT sent to the cloud (a folder of bare git repositories) from the Send/Receive menu, sent again
-	/// with its unsaved documents saved first, brought back from it, and received by a second user into a
+	/// with its unsaved documents saved first, sent once more with them opened again (only the changed one saved), brought back from it, and received by a second user into a
 	/// second projects folder; then its specifications changed and sent by the first and received by the
 	/// second, round after round.
 	/// </summary>
@@ -154,6 +154,25 @@ namespace PublishingAssistant.Tests
 			var sentRuth = (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(job, ".SendReceive", "Remote", "Documents", "08RUT.indd"));
 			Assert.That(sentRuth.TextFrames.Cast<InDesign.TextFrame>().Select(f => (string)f.ParentStory.Contents), Has.Some.Contains("Elimelech"));
 			sentRuth.Close();
+
+			// Open Job (the book closed), then its documents: Send/Receive Job asks to save only Ruth, changed since (a label on a frame).
+			PAGlobal.IDApp.ActiveBook.Close();
+			WhenShown<OpenJobForm>(dialog =>
+			{
+				var projects = Field<ComboBox>(dialog, "ProjectComboBox");
+				projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName));
+				Field<ComboBox>(dialog, "JobComboBox").Text = "NT";
+				Field<Button>(dialog, "OpenButton").PerformClick();
+			});
+			Click(mainForm, "OpenJobToolStripMenuItem");
+			ThrowIfFailed();
+			var opened = new[] { "32JON.indd", "08RUT.indd" }.Select(name => (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(job, name))).ToList();
+			Assert.That(opened.Select(document => document.Modified), Has.All.False);
+			((InDesign.TextFrame)opened[1].TextFrames.FirstItem()).Label = "looked at";
+			WhenShown<SharingJobForm>(form => Field<Button>(form, "buttonSendReceiveBooks").PerformClick());
+			Expect("y", "You have 1 unsaved documents, listed below. Would you like Publishing Assistant to save them?\r\n\r\n08RUT.indd");
+			Click(mainForm, "sendReceiveThisJobToolStripMenuItem");
+			ThrowIfFailed();
 
 			// Overwrite from cloud brings back a changed file.
 			string text = Path.Combine(job, "Import", "08RUT.txt");

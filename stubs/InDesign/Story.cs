@@ -233,7 +233,8 @@ namespace InDesign
 	/// <summary>
 	/// Where a story's lines stand: the stretch of text each frame shows, and each line's depth in
 	/// its frame. A frame's columns (inside its insets) each take the lines that fit one under the
-	/// other, below the wraps of the items on its page; a line too deep for any column is overset.
+	/// other, below the wraps of the items on its page (unless the frame ignores text wrap); a line
+	/// too deep for any column is overset.
 	/// </summary>
 	internal class Composition
 	{
@@ -257,7 +258,7 @@ namespace InDesign
 				double column = vertical ? b[3] - b[1] - inset[1] - inset[3] : b[2] - b[0] - inset[0] - inset[2];
 				int columns = Math.Max(1, preferences.TextColumnCount), current = 0;
 				double used = 0, width = preferences.ColumnWidth(frame), top = b[0] + inset[0];
-				var wraps = vertical ? new List<double[]>() : Wraps(frame);
+				var wraps = vertical || preferences.IgnoreWrap ? new List<double[]>() : Wraps(frame);
 				int start = next < lines.Count ? lines[next].TextStart : story.TextLength;
 				while (next < lines.Count)
 				{

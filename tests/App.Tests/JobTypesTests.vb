@@ -57,6 +57,10 @@ Public Class JobTypesTests
             End Sub)
         Dim ruth = InDesignApp().Documents("08RUT.indd")
         Assert.That(BodyStory(ruth, "08RUT").Contents.ToString(), Does.Contain("Naomi"))
+        ' Page 1's hidden toc frame holds Ruth's table of contents entry (long and short name), no copy of its text.
+        Dim toc = CType(ruth.Pages(1), InDesign.Page).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label = "toc1")
+        Assert.That(toc.Contents, [Is].EqualTo("The Book of Ruth" & vbTab & "Ruth"))
+        Assert.That(toc.Overflows, [Is].False)
 
         ' Tools › Library Manager opens on the study Bible's document (a job of no custom layout is refused).
         InDesignApp().ActiveDocument = ruth

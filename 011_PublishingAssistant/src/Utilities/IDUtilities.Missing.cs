@@ -382,10 +382,12 @@ namespace PublishingAssistant.Utilities
 		}
 
 		/// <summary>
-		/// The hidden intro frame: a frame of the given bounds on the page, on the hidden layer, with
-		/// the intro file placed in it, its story running in the job's direction. It is labelled and
-		/// named as the migration's hidden frames (toc + page name, HiddenIntroFrame), so the page's
-		/// intro frame stays the only one labelled intro.
+		/// The hidden intro frame: a frame of the given bounds on the page, on the hidden layer, its
+		/// story running in the job's direction. It is labelled, named, styled and filled as the
+		/// migration's hidden frames (toc + page name, HiddenIntroFrame, the TocFrame style that ignores
+		/// text wrap, the first two columns of the intro file's toc1 entry in the toc style), so the
+		/// page's intro frame stays the only one labelled intro and no copy of the text is placed (a
+		/// study Bible gives its whole book as the intro file).
 		/// </summary>
 		public static IDTextFrame SetupHiddenIntroFrame(Page page, string introFileName, PADocPreferences docPrefs, double[] bounds)
 		{
@@ -395,9 +397,15 @@ namespace PublishingAssistant.Utilities
 			frame.Label = "toc" + page.Name;
 			frame.Name = "HiddenIntroFrame";
 			frame.GetAsTextFrame().ItemLayer = EnsureLayerExists(idDoc, "PAHidden");
+			ApplyObjectStyleToObject(idDoc, frame, HIDDEN_TOC_TEXT_FRAME_STYLE);
 			SetStoryDirection(frame, docPrefs);
-			if (!string.IsNullOrEmpty(introFileName) && File.Exists(introFileName))
-				MyTextFramePlace(frame, introFileName);
+			var tocEntry = !string.IsNullOrEmpty(introFileName) && File.Exists(introFileName) ?
+				System.Text.RegularExpressions.Regex.Match(File.ReadAllText(introFileName), "Field:toc1:([^\t\r\n]*\t[^\t\r\n]*)") : null;
+			if (tocEntry?.Success == true)
+			{
+				frame.Contents = tocEntry.Groups[1].Value;
+				frame.Paragraphs.IDFirst().AppliedParagraphStyle = EnsureParagraphStyleExists("toc", idDoc, "default");
+			}
 			frame.Visible = false;
 			return frame;
 		}

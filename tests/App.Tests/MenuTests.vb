@@ -29,7 +29,10 @@ Public Class MenuTests
         ' The books go into a new project of the given name (the program's test mode takes it for
         ' both its names), as they were before they were laid out: the documents hold the book's names
         ' (long, short, abbreviation), which come back as \toc1, \toc2, \toc3, and Ruth's illustration
-        ' comes back in USFM 2 form (the book names no \usfm 3).
+        ' comes back in USFM 2 form (the book names no \usfm 3). Ruth's note, placed on its page (the toolbar's
+        ' Place Notes), whose edits the export saves first, comes back with its caller and its \fr and \ft markers.
+        InDesignApp().ActiveDocument = InDesignApp().Documents("08RUT.indd")
+        main.Controls.Find("ToolStripPlaceNotes", True).OfType(Of ToolStrip)().Single().Items("ToolStripButtonPlaceNotes").PerformClick()
         UI.InputBoxResponses = {"SMP2", "SMP2"}
         UI.MoreDialogResults("o", New List(Of String) From {"have been exported to the ""SMP2"" project"})
         ClickMenu("ExportToUSFMToolStripMenuItem")

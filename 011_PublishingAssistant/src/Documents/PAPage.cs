@@ -464,7 +464,10 @@ namespace PublishingAssistant.Documents
 				var id = paragraph.ExtractTextMetadata("HiddenNote", breakingChanges).FirstOrDefault()?.Data;
 				if (id == null || !notes.ContainsKey(id))
 					continue;
-				var edited = Regex.Replace(paragraph.IDContents(), @"\r$", "");
+				// The note's text as the notes file keeps it: its character styles as escaped tags
+				var none = Document.CharacterStyles.IDFirst().Name;
+				var edited = string.Concat(paragraph.TextStyleRanges.IDToEnumerable().Select(r => r.IDAppliedCharacterStyle().Name == none ? r.IDContents().TrimEnd('\r')
+					: @"\<CharStyle:" + r.IDAppliedCharacterStyle().Name + @"\>" + r.IDContents().TrimEnd('\r') + @"\<CharStyle:\>"));
 				notes[id] = notes[id].Substring(0, notes[id].IndexOf('|') + 1) + edited;
 			}
 			File.WriteAllText(Path.Combine(Job.ImportDirectory, docName + "_notes.txt"),

@@ -55,6 +55,15 @@ namespace InDesign
 		}
 	}
 
+	public abstract partial class ModelObject
+	{
+		/// <summary>A number after every id given so far: a place in front of all items (negated, behind them).</summary>
+		internal static int NewPlace() => nextId++;
+
+		/// <summary>The places of an opened document's items stay before the numbers given after it.</summary>
+		internal static void PlaceLoaded(int place) => nextId = Math.Max(nextId, Math.Abs(place) + 1);
+	}
+
 	/// <summary>The page items of all kinds, front to back (newest first).</summary>
 	public partial class PageItems
 	{
@@ -82,7 +91,7 @@ namespace InDesign
 		private static IEnumerable<ModelObject> OwnItems(ModelObject holder) =>
 			Stores(holder).Cast<IItemStore>().SelectMany(s => s.Own);
 
-		/// <summary>The items directly in a holder (not those within them), newest first.</summary>
+		/// <summary>The items directly in a holder (not those within them), front to back.</summary>
 		internal static IEnumerable<ModelObject> Direct(ModelObject holder)
 		{
 			IEnumerable<ModelObject> items;
@@ -116,7 +125,7 @@ namespace InDesign
 					items = OwnItems(holder);
 					break;
 			}
-			return items.Where(i => !i.Deleted).OrderByDescending(i => i.Id);
+			return items.Where(i => !i.Deleted).OrderByDescending(i => (i as PageItem)?.Stacking ?? i.Id);
 		}
 
 		/// <summary>The frame that shows the place in the story where an item is anchored (none for overset text).</summary>
@@ -402,8 +411,26 @@ namespace InDesign
 		private bool Is(idFlip part) => TryGetValue(nameof(Flip), out var flip) && ((idFlip)flip == part || (idFlip)flip == idFlip.idBoth);
 
 		public void Select(object ExistingSelection = null) => Selections.Select(OwnerDocument?.Selected, this, ExistingSelection);
-		public void BringToFront(object Reference = null) => Record(nameof(BringToFront));
-		public void SendToBack(object Reference = null) => Record(nameof(SendToBack));
+
+		/// <summary>Where the item stands front to back: as made (its id, newest in front) until it is brought to the front or sent to the back.</summary>
+		[System.Runtime.Serialization.OptionalField]
+		private int? stacking;
+		internal int Stacking => stacking ?? Id;
+
+		/// <summary>The item goes in front of (or behind) all items, those moved there before it too.</summary>
+		public void BringToFront(object Reference = null) => Restack(NewPlace());
+		public void SendToBack(object Reference = null) => Restack(-NewPlace());
+
+		private void Restack(int place)
+		{
+			stacking = place;
+			Container?.Remove(this);
+			Container?.Insert(place > 0 ? 0 : Container.Count, this);
+			Changed();
+		}
+
+		[System.Runtime.Serialization.OnDeserialized]
+		private void StackingLoaded(System.Runtime.Serialization.StreamingContext context) => PlaceLoaded(stacking ?? 0);
 
 		/// <summary>
 		/// Places a file in the frame: a graphic (an image, a PDF or an EPS, by the file's kind)

@@ -14,9 +14,13 @@ Public Class JobTypesTests
 
     <Test>
     Public Sub ADiglotJobsDocumentsAndWhiteSpaceReport()
-        ' The diglot's project: a copy of the sample under another name; its secondary text: job NT of the sample.
+        ' The diglot's project: a copy of the sample under another name, each verse's words said five times (Ruth runs
+        ' onto a second page, its checks not run); its secondary text: job NT of the sample.
         Dim second = Path.Combine(projectsFolder, "SMP2")
         CopyFolder(Path.Combine(projectsFolder, "SMP"), second)
+        For Each book In Directory.GetFiles(second, "*.SFM")
+            File.WriteAllText(book, Text.RegularExpressions.Regex.Replace(File.ReadAllText(book), "(\\v \d+ )([^\\\r\n]*)", "$1$2 $2 $2 $2 $2"))
+        Next
         File.WriteAllText(Path.Combine(second, "Settings.xml"), File.ReadAllText(Path.Combine(second, "Settings.xml")).Replace("<Name>SMP</Name>", "<Name>SMP2</Name>").Replace("0000a</Guid>", "0000b</Guid>"))
         ScrTextCollection.Initialize(projectsFolder, False)
         CreateJobWithDocuments()
@@ -24,7 +28,7 @@ Public Class JobTypesTests
             Sub(form)
                 Find(Of ComboBox)(form, "ppPtwProject").SelectedItem = ScrTextCollection.Get("SMP2")
                 UI.InputBoxResponse = "DG"
-                UI.MoreDialogResults("yn", New List(Of String) From {"use existing settings", "is POD"})
+                UI.MoreDialogResults("yyn", New List(Of String) From {"proceed with typesetting", "use existing settings", "is POD"})
                 Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()
                 Find(Of ComboBox)(form, "ppDiglot").Text = "Yes"
                 Find(Of ComboBox)(form, "ppDiglotSecondaryProject").SelectedItem = ScrTextCollection.Get("SMP")
@@ -35,16 +39,23 @@ Public Class JobTypesTests
         Assert.That(UI.ExpectedMessages, [Is].Empty)
         Dim ruth = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(d) d.FullName = Path.Combine(second, "InDesign", "DG", "08RUT.indd"))
         Assert.That(ruth.Stories.Cast(Of InDesign.Story)().Single(Function(story) story.Label = "08RUT_body_secondary").Contents.ToString(), Does.Contain("Naomi"))
-        ' The primary text's column stands beside the secondary one (its right edge before the other's left).
-        Dim bounds = Function(label As String) CType(CType(ruth.Pages(1), InDesign.Page).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(frame) frame.Label = label).GeometricBounds, Object())
-        Assert.That(bounds("body")(3), [Is].LessThan(bounds("body_DiglotSecondaryText")(1)))
+        ' On each page the primary body and note frames stand in the primary column, left of the secondary column where the
+        ' secondary ones stand; the hidden fields are hidden.
+        For Each document In InDesignApp().Documents.Cast(Of InDesign.Document)().Where(Function(d) Path.GetDirectoryName(d.FullName) = Path.GetDirectoryName(ruth.FullName))
+            For Each page As InDesign.Page In document.Pages
+                Dim left = page.TextFrames.Cast(Of InDesign.TextFrame)().ToDictionary(Function(frame) frame.Label.TrimEnd(page.Name.ToCharArray()), Function(frame) CDbl(CType(frame.GeometricBounds, Object())(1)))
+                Assert.That({left("noteDGPrimary"), left("noteDGSecondary")}, [Is].EqualTo({left("body"), left("body_DiglotSecondaryText")}), page.Name)
+                Assert.That(left("body"), [Is].LessThan(left("body_DiglotSecondaryText")), page.Name)
+            Next
+            Assert.That(document.Stories.Cast(Of InDesign.Story)().Select(Function(story) story.Contents.ToString()), Has.None.Contains(":Field:"))
+        Next
 
         ' Tools › Create Diglot White Space Report on Ruth (the program's test mode takes it as the answer).
         InDesignApp().ActiveDocument = ruth
         UI.InputBoxResponse = ruth.FullName
         UI.MoreDialogResults("n", New List(Of String) From {"backup pictures"})
         OnForm(Of FrmDiglotWhiteSpaceReport)(Sub() ClickMenu("CreateDiglotWhiteSpaceReportToolStripMenuItem"),
-            Sub(report) Assert.That(report.txtStats.Text, Does.Contain("Total analyzed InDesign pages = 1")))
+            Sub(report) Assert.That(report.txtStats.Text, Does.Contain("Total analyzed InDesign pages = 2")))
     End Sub
 
     <Test>

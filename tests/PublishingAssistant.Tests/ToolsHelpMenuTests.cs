@@ -361,13 +361,17 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void WhiteSpaceOfADiglotJobIsReported()
 		{
-			// A second project (the sample's books under another name) with its job NT, and a diglot job DG of the sample
-			// project on it: its secondary text made (Diglot > Create Secondary), then its documents.
+			// A second project (the sample's books under another name, each verse's words said five times: Ruth's runs onto
+			// a second page) with its job NT, and a diglot job DG of the sample project on it: its secondary text made
+			// (Diglot > Create Secondary), then its documents.
 			UseNewProjectsFolder();
 			var second = Path.Combine(projectsFolder, "SM2");
 			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), second);
 			foreach (var book in Directory.GetFiles(second, "*SMP.SFM"))
-				File.Move(book, book.Replace("SMP.SFM", "SM2.SFM"));
+			{
+				File.WriteAllText(book.Replace("SMP.SFM", "SM2.SFM"), Regex.Replace(File.ReadAllText(book), @"(\\v \d+ )([^\\\r\n]*)", "$1$2 $2 $2 $2 $2"));
+				File.Delete(book);
+			}
 			var settings = Path.Combine(second, "Settings.xml");
 			File.WriteAllText(settings, File.ReadAllText(settings).Replace("SMP", "SM2").Replace("a</Guid>", "b</Guid>"));
 			Paratext.Data.ScrTextCollection.Initialize(projectsFolder, false);
@@ -389,6 +393,18 @@ namespace PublishingAssistant.Tests
 				PAGlobal.JustCreateTaggedTextFiles = false;
 				CreateDocuments(form, "RUT JON");
 			});
+			// On each page the primary body and note frames stand in the primary column, left of the secondary column where the
+			// secondary ones stand; the hidden fields are hidden.
+			foreach (var document in ((InDesign.Application)PAGlobal.IDApp).Documents.Cast<InDesign.Document>())
+			{
+				foreach (InDesign.Page page in document.Pages)
+				{
+					var left = page.TextFrames.Cast<InDesign.TextFrame>().ToDictionary(frame => frame.Label.TrimEnd(page.Name.ToCharArray()), frame => (double)((object[])frame.GeometricBounds)[1]);
+					Assert.That(new[] { left["noteDGPrimary"], left["noteDGSecondary"] }, Is.EqualTo(new[] { left["body"], left["body_DiglotSecondaryText"] }), page.Name);
+					Assert.That(left["body"], Is.LessThan(left["body_DiglotSecondaryText"]), page.Name);
+				}
+				Assert.That(document.Stories.Cast<InDesign.Story>().Select(story => story.Contents.ToString()), Has.None.Contains(":Field:"));
+			}
 
 			// Ruth chosen (the program's test mode takes the answer; the illustrations' question answered too), the report compares the two texts' share of the column on its pages.
 			UI.InputBoxResponse = Path.Combine(projectsFolder, ProjectName, "PA7", "DG", "08RUT.indd");
@@ -400,7 +416,7 @@ namespace PublishingAssistant.Tests
 			});
 			Expect("n", "backup illustrations");
 			Click(mainForm, "CreateDiglotWhiteSpaceReportToolStripMenuItem");
-			Assert.That(report, Does.Contain("Total analyzed InDesign pages = 1").And.Contain("Secondary Text Statistics:"));
+			Assert.That(report, Does.Contain("Total analyzed InDesign pages = 2").And.Contain("Secondary Text Statistics:"));
 		}
 	}
 }

@@ -367,6 +367,9 @@ namespace PublishingAssistant.Documents
 
             // now place all the files that make up the document
             PlaceFiles(importFileName + "_intro.txt", importFileName + ".txt", diglotImportFileName + "_intro.txt", diglotImportFileName + ".txt");
+            // The conditions of the placed texts hide their text (as the document keeps them) before pages are added,
+            // so that pages are added for the text shown only.
+            IDDoc.SetConditionalTextVisibility(BreakingChanges);
 
 			// Unless the running header comes from the primary text, the diglot header style
 			// takes the justification of the default header style
@@ -1203,7 +1206,7 @@ namespace PublishingAssistant.Documents
 
 				// The body frame must already exist on the page; otherwise this lookup yields null
 				// and reading its bounds fails.
-				IDTextFrame tfPrimaryBody = IDUtilities.GetFrameByLabel("body", pg);
+				IDTextFrame tfPrimaryBody = IDUtilities.GetFrameByLabel("body", pg, false);
 
 				boundaries[1] = priBoundLeft + tfPrimaryBody.IDGeometricBound(InDesign.IdBounds.IdLeft);
 
@@ -1673,7 +1676,7 @@ namespace PublishingAssistant.Documents
 
 					// The primary reference is refreshed from the last page before AddPage, so the
 					// new page links to the frame that actually holds the overflow.
-					tf_DiglotPrimary = IDUtilities.GetFrameByLabel("body", pg);
+					tf_DiglotPrimary = IDUtilities.GetFrameByLabel("body", pg, false);
 
 					AddPage(options, ref tf_DiglotPrimary, ref tf_DiglotSecondary);
 

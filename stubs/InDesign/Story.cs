@@ -78,6 +78,16 @@ namespace InDesign
 			return lines;
 		}
 
+		/// <summary>How wide a stretch of the text is, the white space at its end left out (see LineBreaks).</summary>
+		internal double Width(int start, int length)
+		{
+			var widths = new Dictionary<Dictionary<string, object>, double[]>();
+			int end = start + length;
+			while (end > start && char.IsWhiteSpace(text[end - 1]))
+				end--;
+			return Enumerable.Range(start, end - start).Sum(i => CharacterWidth(i, widths, text[i] == '\t' ? 2 : char.IsWhiteSpace(text[i]) ? 1 : 0));
+		}
+
 		/// <summary>How far across its frame a place in the text is (see LineBreaks).</summary>
 		internal double Offset(int at)
 		{
@@ -262,8 +272,10 @@ namespace InDesign
 				while (next < lines.Count)
 				{
 					double depth = used == 0 ? preferences.FirstBaseline(lines[next]) : lines[next].LineDepth(), left = b[1] + inset[1] + current * (width + preferences.TextColumnGutter);
-					// A line that would run into an item's wrap goes below it, where the wrap takes half the column's width or more (else it passes beside it).
+					// A line that would run into an item's wrap goes below it, where the wrap takes half the column's width or more
+					// and its text has no room beside it (else it passes beside it, as the host sets text on the sides of a wrap).
 					double[] Blocking() => wraps.FirstOrDefault(w => Math.Min(w[3], left + width) - Math.Max(w[1], left) >= width / 2
+						&& Math.Max(w[1] - left, left + width - w[3]) < story.Width(lines[next].TextStart, lines[next].TextLength)
 						&& w[0] < top + used + depth - 1e-6 && w[2] > top + used + 1e-6);
 					for (var wrap = Blocking(); wrap != null; wrap = Blocking())
 						used = wrap[2] - top;

@@ -113,7 +113,7 @@ Public Class ToolbarTests
     Public Sub HeadersShowTheVersesOfTheirPage()
         CreateJobDocuments()
         ' A book's first page has no header; a left page shows its chapter and the verses on it.
-        Dim header = "Ruth" & ChrW(&H2007) & "2" & vbTab & "Ruth" & ChrW(&H2007) & "2.34" & ChrW(&H200B) & "-" & ChrW(&H200B) & "62" & vbBack
+        Dim header = "Ruth" & ChrW(&H2007) & "2" & vbTab & "Ruth" & ChrW(&H2007) & "2.35" & ChrW(&H200B) & "-" & ChrW(&H200B) & "62" & vbBack
         Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
         Assert.That({Text(1, "header"), Text(2, "header")}, [Is].EqualTo({"", header}))
         Page(2).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label.StartsWith("header", StringComparison.Ordinal)).ParentStory.Contents = ""
@@ -196,7 +196,7 @@ Public Class ToolbarTests
             End Sub)
         Assert.That(top(), [Is].Not.EqualTo(placed))
         group().Move(Type.Missing, New Object() {0, placed - top()})
-        Press("ToolStripButtonAdjustAll", Page(1), "y", "moved a little to help align text to the baseline grid")
+        Press("ToolStripButtonAdjustAll", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""2""")
         Assert.That(top(), [Is].Not.EqualTo(placed))
         Press("ToolStripButtonAdjustPage", MasterPage, "o", "is a master page")
     End Sub

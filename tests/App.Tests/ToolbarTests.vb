@@ -198,6 +198,11 @@ Public Class ToolbarTests
         group().Move(Type.Missing, New Object() {0, placed - top()})
         Press("ToolStripButtonAdjustAll", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""2""")
         Assert.That(top(), [Is].Not.EqualTo(placed))
+        ' The caption stays in the caption paragraph style, its frame fitted to it.
+        Press("ToolStripButtonPlaceNotes", Page(1), "")
+        Dim caption = group().TextFrames.Cast(Of InDesign.TextFrame)().Single()
+        Assert.That({caption.Contents, CType(CType(caption.ParentStory.Paragraphs(1), InDesign.Paragraph).AppliedParagraphStyle, InDesign.ParagraphStyle).Name, caption.Overflows}, [Is].EqualTo({"Naomi", "caption", False}))
+        Press("ToolStripButtonValidatePage", Page(1), "")
         Press("ToolStripButtonAdjustPage", MasterPage, "o", "is a master page")
     End Sub
 

@@ -12,7 +12,7 @@ namespace PublishingAssistant.Tests
 	/// <summary>
 	/// The page tools of the main form's toolbar on an open job document: job NT of the sample project in
 	/// two columns, with gutter rules and verse numbers in the margin; Ruth (with its illustration at 1:2 from
-	/// the project's figures folder, given a poem that runs onto a second page; a footnote at 2:1) made into a
+	/// the project's figures folder, its caption shown, given a poem that runs onto a second page; a footnote at 2:1) made into a
 	/// document by Create Documents, open in the InDesign stand-in. The tests follow a user's order of work on the document.
 	/// </summary>
 	[TestFixture]
@@ -27,6 +27,7 @@ namespace PublishingAssistant.Tests
 			Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
 			Field<CheckBox>(form, "ppColumnGutterRule").Checked = true;
 			Field<CheckBox>(form, "ppMarginalVerses").Checked = true;
+			Field<CheckBox>(form, "ppHideCaptions").Checked = false;
 		});
 
 		[OneTimeTearDown]
@@ -43,6 +44,14 @@ namespace PublishingAssistant.Tests
 		private static InDesign.TextFrame Frame(int page, string label) => Page(page).TextFrames.Cast<InDesign.TextFrame>().Single(f => f.Label.StartsWith(label));
 		private static string Text(int page, string label) =>
 			Frame(page, label).ParentStory.Paragraphs.Cast<InDesign.Paragraph>().Aggregate("", (text, p) => text + p.Contents);
+
+		/// <summary>The illustration's caption is set in the caption paragraph style, its frame fitted to it.</summary>
+		private static void AssertCaption()
+		{
+			var caption = Page(1).Groups.Cast<InDesign.Group>().Single().TextFrames.Cast<InDesign.TextFrame>().Single();
+			Assert.That(new object[] { caption.Contents, ((InDesign.ParagraphStyle)((InDesign.Paragraph)caption.ParentStory.Paragraphs[1]).AppliedParagraphStyle).Name, caption.Overflows },
+				Is.EqualTo(new object[] { "Naomi (1:2)", "caption", false }));
+		}
 
 		/// <summary>Clicks a toolbar button in Ruth, on the page or in the text selected, answering the messages (by part of their text) expected.</summary>
 		private void Press(string button, object selected, string answers = "", params string[] messages)
@@ -61,6 +70,7 @@ namespace PublishingAssistant.Tests
 		{
 			Press("uiImportIllustrationsButton", Page(1));
 			Assert.That(Page(1).AllGraphics.Cast<InDesign.Graphic>().Single().ItemLink.Name, Is.EqualTo("naomi.jpg"));
+			AssertCaption();
 
 			Press("uiPlaceNotesButton", Page(1));
 			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
@@ -141,6 +151,8 @@ namespace PublishingAssistant.Tests
 			var lastBaseline = LastBaseline("body1");
 			Press("uiAdjustAllPagesButton", Page(1));
 			Assert.That(LastBaseline("body1"), Is.LessThan(lastBaseline).And.EqualTo(LastBaseline("body2")).Within(12));
+			Press("uiPlaceNotesButton", Page(1));
+			AssertCaption();
 		}
 
 		[Test, Order(6)]

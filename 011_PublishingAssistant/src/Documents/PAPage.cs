@@ -535,14 +535,23 @@ namespace PublishingAssistant.Documents
 			return rectangle;
 		}
 
-		/// <summary>Places an illustration's caption in a frame under its image, as wide as the image.</summary>
+		/// <summary>
+		/// Places an illustration's caption in a frame under its image, as wide as the image: its caption file in the
+		/// caption paragraph style, the frame styled and fitted as the job shows or hides captions (IllustrationCaption).
+		/// </summary>
 		internal virtual IDTextFrame PlaceCaption(IllustrationInfo illustrationInfo, object image, Rectangle rectangle)
 		{
 			var caption = page.TextFrames.IDAdd();
 			IDUtilities.SetStoryDirection(caption, DocumentPreferences);
 			var rect = rectangle.GetBounds();
 			caption.Bounds = Geometry.Bounds.FromCoords(rect.Bottom, rect.Left, rect.Bottom + DocumentPreferences.BodyLeading, rect.Right);
-			caption.Contents = illustrationInfo.CalculateCaptionText(DocumentPreferences);
+			// The ImageCaption object style gives the caption paragraph style (as BBVPage.PlaceCaption).
+			if (Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle == null)
+			{
+				Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle = Document.ParagraphStyles.IDItem("caption");
+				Document.ObjectStyles.IDItem("ImageCaption").EnableParagraphStyle = true;
+			}
+			new IllustrationCaption(caption).CreateAndPlaceCaptionFile(illustrationInfo, page, Document, Job, DocumentPreferences);
 			caption.Label = illustrationInfo.FullLinkID;
 			return caption;
 		}

@@ -35,15 +35,7 @@ namespace PublishingAssistant.Tests
 
 			// Open Job, the book closed in InDesign: it opens (the active book) and the form shows the buttons of its job.
 			PAGlobal.IDApp.ActiveBook.Close();
-			WhenShown<OpenJobForm>(dialog =>
-			{
-				var projects = Field<ComboBox>(dialog, "ProjectComboBox");
-				projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName));
-				Field<ComboBox>(dialog, "JobComboBox").Text = "NT";
-				Field<Button>(dialog, "OpenButton").PerformClick();
-			});
-			Click(mainForm, "OpenJobToolStripMenuItem");
-			ThrowIfFailed();
+			OpenJob();
 			Assert.That(PAGlobal.IDApp.ActiveBook.Name, Is.EqualTo("NT.indb"));
 
 			// A toolbar button reaches its work on the active document's job (what the page tool tells then is the toolbar's).

@@ -134,6 +134,20 @@ namespace PublishingAssistant.Tests
 			});
 		}
 
+		/// <summary>Opens job NT of the sample project through the main form's Open Job.</summary>
+		protected void OpenJob()
+		{
+			WhenShown<OpenJobForm>(dialog =>
+			{
+				var projects = Field<ComboBox>(dialog, "ProjectComboBox");
+				projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName));
+				Field<ComboBox>(dialog, "JobComboBox").Text = "NT";
+				Field<Button>(dialog, "OpenButton").PerformClick();
+			});
+			Click(mainForm, "OpenJobToolStripMenuItem");
+			ThrowIfFailed();
+		}
+
 		/// <summary>
 		/// Opens the job specifications form from the main form's File menu, runs the steps on it
 		/// and closes it.

@@ -157,15 +157,7 @@ namespace PublishingAssistant.Tests
 
 			// Open Job (the book closed), then its documents: Send/Receive Job asks to save only Ruth, changed since (a label on a frame).
 			PAGlobal.IDApp.ActiveBook.Close();
-			WhenShown<OpenJobForm>(dialog =>
-			{
-				var projects = Field<ComboBox>(dialog, "ProjectComboBox");
-				projects.SelectedItem = projects.Items.Cast<object>().First(p => p.ToString().StartsWith(ProjectName));
-				Field<ComboBox>(dialog, "JobComboBox").Text = "NT";
-				Field<Button>(dialog, "OpenButton").PerformClick();
-			});
-			Click(mainForm, "OpenJobToolStripMenuItem");
-			ThrowIfFailed();
+			OpenJob();
 			var opened = new[] { "32JON.indd", "08RUT.indd" }.Select(name => (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(job, name))).ToList();
 			Assert.That(opened.Select(document => document.Modified), Has.All.False);
 			((InDesign.TextFrame)opened[1].TextFrames.FirstItem()).Label = "looked at";

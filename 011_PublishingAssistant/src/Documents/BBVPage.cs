@@ -2045,12 +2045,7 @@ namespace PublishingAssistant.Documents
 			gb[1] = gb[3] - DocumentPreferences.BodyLeading;
 			tf.GeometricBounds = gb;
 
-			// PA-588. The paragraph style could have been deleted by the user.
-			if (Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle == null)
-			{
-				Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle = Document.ParagraphStyles.IDItem("caption");
-				Document.ObjectStyles.IDItem("ImageCaption").EnableParagraphStyle = true;
-			}
+			EnsureImageCaptionParagraphStyle();
 			CreateAndPlaceCaptionFile(tf, illustrationInfo);
             tf.Fit(idFitOptions.idFrameToContent);
             gb = tf.IDGeometricBounds();

@@ -538,6 +538,17 @@ namespace PublishingAssistant.Documents
 			return rectangle;
 		}
 
+		/// <summary>The ImageCaption object style gives the caption paragraph style again, where it gives none.</summary>
+		protected void EnsureImageCaptionParagraphStyle()
+		{
+			// PA-588. The paragraph style could have been deleted by the user.
+			if (Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle == null)
+			{
+				Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle = Document.ParagraphStyles.IDItem("caption");
+				Document.ObjectStyles.IDItem("ImageCaption").EnableParagraphStyle = true;
+			}
+		}
+
 		/// <summary>
 		/// Places an illustration's caption in a frame under its image, as wide as the image: its caption file in the
 		/// caption paragraph style, the frame styled and fitted as the job shows or hides captions (IllustrationCaption).
@@ -548,12 +559,7 @@ namespace PublishingAssistant.Documents
 			IDUtilities.SetStoryDirection(caption, DocumentPreferences);
 			var rect = rectangle.GetBounds();
 			caption.Bounds = Geometry.Bounds.FromCoords(rect.Bottom, rect.Left, rect.Bottom + DocumentPreferences.BodyLeading, rect.Right);
-			// The ImageCaption object style gives the caption paragraph style (as BBVPage.PlaceCaption).
-			if (Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle == null)
-			{
-				Document.ObjectStyles.IDItem("ImageCaption").AppliedParagraphStyle = Document.ParagraphStyles.IDItem("caption");
-				Document.ObjectStyles.IDItem("ImageCaption").EnableParagraphStyle = true;
-			}
+			EnsureImageCaptionParagraphStyle();
 			new IllustrationCaption(caption).CreateAndPlaceCaptionFile(illustrationInfo, page, Document, Job, DocumentPreferences);
 			caption.Label = illustrationInfo.FullLinkID;
 			return caption;

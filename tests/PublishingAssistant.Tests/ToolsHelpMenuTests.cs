@@ -362,8 +362,8 @@ namespace PublishingAssistant.Tests
 		public void WhiteSpaceOfADiglotJobIsReported()
 		{
 			// A second project (the sample's books under another name, each verse's words said five times: Ruth's runs onto
-			// a second page) with its job NT, and a diglot job DG of the sample project on it: its secondary text made
-			// (Diglot > Create Secondary), then its documents.
+			// a second page) with its job NT (no optical margin alignment), and a diglot job DG of the sample project on it: its
+			// secondary text made (Diglot > Create Secondary), then its documents.
 			UseNewProjectsFolder();
 			var second = Path.Combine(projectsFolder, "SM2");
 			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), second);
@@ -378,6 +378,7 @@ namespace PublishingAssistant.Tests
 			WithJobSpecificationsForm(form =>
 			{
 				CreateJob(form, "NT", "SM2");
+				Field<CheckBox>(form, "ppOMA").Checked = false;
 				Expect("y", "save your Job Specification changes");
 				CreateJob(form, "DG");
 				Field<CheckBox>(form, "ppDiglot").Checked = true;
@@ -394,9 +395,13 @@ namespace PublishingAssistant.Tests
 				CreateDocuments(form, "RUT JON");
 			});
 			// On each page the primary body and note frames stand in the primary column, left of the secondary column where the
-			// secondary ones stand; the hidden fields are hidden.
+			// secondary ones stand; the hidden fields are hidden. The primary text has the optical margin alignment DG asks for,
+			// the secondary text none, as its job NT asks.
 			foreach (var document in ((InDesign.Application)PAGlobal.IDApp).Documents.Cast<InDesign.Document>())
 			{
+				var firstPage = document.Pages.Cast<InDesign.Page>().First().TextFrames.Cast<InDesign.TextFrame>().ToList();
+				Assert.That(new[] { "body", "body_DiglotSecondaryText" }.Select(label => firstPage.First(frame => frame.Label == label).ParentStory.StoryPreferences.OpticalMarginAlignment),
+					Is.EqualTo(new[] { true, false }), document.Name);
 				foreach (InDesign.Page page in document.Pages)
 				{
 					var left = page.TextFrames.Cast<InDesign.TextFrame>().ToDictionary(frame => frame.Label.TrimEnd(page.Name.ToCharArray()), frame => (double)((object[])frame.GeometricBounds)[1]);

@@ -393,7 +393,7 @@ namespace PublishingAssistant.Documents
 			InDesign.Page pgFirst = IDDoc.Pages.IDFirst();
 			// OMA settings are applied only to the first-page body frames; a missing frame is
 			// skipped.
-			IDTextFrame tfThePrimaryBodyFrame = IDUtilities.GetFrameByLabel("body", pgFirst);
+			IDTextFrame tfThePrimaryBodyFrame = IDUtilities.GetFrameByLabel("body", pgFirst, false);
 			if (tfThePrimaryBodyFrame != null)
 				IDUtilities.SetupOMA(tfThePrimaryBodyFrame, m_DocPrefsDGPrimary, IDDoc);
 
@@ -495,7 +495,7 @@ namespace PublishingAssistant.Documents
 			{
 				//We need to save the size of the previous page's body and note frames.
 				tfPrevPrimaryBodyFrame = IDUtilities.GetFrameByLabel("header", IDDoc.Pages.IDLast(), true);
-				tfPrevSecondaryDigFrame = IDUtilities.GetFrameByLabel("body", IDDoc.Pages.IDLast());
+				tfPrevSecondaryDigFrame = IDUtilities.GetFrameByLabel("body", IDDoc.Pages.IDLast(), false);
 
                 if (tfPrevPrimaryBodyFrame == null || tfPrevSecondaryDigFrame == null)
                 {
@@ -600,7 +600,7 @@ namespace PublishingAssistant.Documents
 			// unlinked page is left behind.
 			if (previousBodyFrame == null)
 			{
-				previousBodyFrame = IDUtilities.GetFrameByLabel("body", IDDoc.Pages.IDPrevious(newPage));
+				previousBodyFrame = IDUtilities.GetFrameByLabel("body", IDDoc.Pages.IDPrevious(newPage), false);
 				if (previousBodyFrame == null)
 				{
 					string prevPageName = IDDoc.Pages.IDPrevious(newPage).Name;
@@ -1030,7 +1030,7 @@ namespace PublishingAssistant.Documents
 		/// <param name="pg">The page it should exist on.</param>
 		private IDTextFrame CreateDiglotPrimaryFrame(InDesign.Page pg, IDTextFrame previousDiglotPrimaryFrame = null)
 		{
-			IDTextFrame tf = IDUtilities.GetFrameByLabel("body", pg);
+			IDTextFrame tf = IDUtilities.GetFrameByLabel("body", pg, false);
 
 			// if we don't have a primary diglot frame, we need to overright one
 			if (tf == null)
@@ -1039,7 +1039,7 @@ namespace PublishingAssistant.Documents
 				if (previousDiglotPrimaryFrame != null && previousDiglotPrimaryFrame.NextTextFrame != null)
 				{
 					previousDiglotPrimaryFrame.IDNextTextFrame().Move(pg);
-					tf = IDUtilities.GetFrameByLabel("body", pg);
+					tf = IDUtilities.GetFrameByLabel("body", pg, false);
 
 					// The new frame would be at the previous page's geometry's coordinates, on the new page. So Override it with the 
 					// overflow into the frame, then adjust it's geometric bounds to the new page's master default.
@@ -1601,7 +1601,7 @@ namespace PublishingAssistant.Documents
             // running header/footer markers
             InDesign.Page pg = IDDoc.Pages.IDFirst();
 			IDTextFrame tf_DiglotSecondary = IDUtilities.GetFrameByLabel("body_DiglotSecondaryText", pg, true);
-			IDTextFrame tf_DiglotPrimary = IDUtilities.GetFrameByLabel("body", pg);
+			IDTextFrame tf_DiglotPrimary = IDUtilities.GetFrameByLabel("body", pg, false);
 
 			if (m_DocPrefsDGPrimary.DiglotColumnLayout == DiglotColumnLayouts.PrimaryTextInOutsideColumn)
 			{
@@ -1662,7 +1662,7 @@ namespace PublishingAssistant.Documents
 
 				// might have to get rid of some empty pages at the end if the frames really overflow
 				// because it is impossible to do that now
-				HandlePotentialInfiniteOverFlow(IDUtilities.GetFrameByLabel("body", pg), pg, options);
+				HandlePotentialInfiniteOverFlow(IDUtilities.GetFrameByLabel("body", pg, false), pg, options);
 				HandlePotentialInfiniteOverFlow(tf_DiglotSecondary, pg, options);
 
 				// is this the last page? -- check by id
@@ -1703,7 +1703,7 @@ namespace PublishingAssistant.Documents
 
 		private void UpdateProgressBar_ErrorMasked(InDesign.Page pg, IDTextFrame tfPreviousDiglotSecondaryFrame, long stryPriLen, long strySecLen)
 		{
-			IDTextFrame tfPrimaryFrame = IDUtilities.GetFrameByLabel("body", pg);
+			IDTextFrame tfPrimaryFrame = IDUtilities.GetFrameByLabel("body", pg, false);
 			double percPriStory = 1000;
 			// An empty frame counts as fully done (1000). For example, if the last character is at
 			// index 250 of 1000 in the primary story and at index 400 in the secondary story,
@@ -2072,13 +2072,13 @@ namespace PublishingAssistant.Documents
 				// primary body on the left; otherwise the secondary body is on the left.
 				if (pg.Side == InDesign.idPageSideOptions.idLeftHand || docPrefs.DiglotColumnLayout == DiglotColumnLayouts.PrimaryTextInLeftColumn)
 				{
-					leftEdge = IDUtilities.GetFrameByLabel("body", pg).IDGeometricBound(InDesign.IdBounds.IdRight);
+					leftEdge = IDUtilities.GetFrameByLabel("body", pg, false).IDGeometricBound(InDesign.IdBounds.IdRight);
 					rightEdge = IDUtilities.GetFrameByLabel("body_DiglotSecondaryText", pg, true).IDGeometricBound(InDesign.IdBounds.IdLeft);
 				}
 				else
 				{
 					leftEdge = IDUtilities.GetFrameByLabel("body_DiglotSecondaryText", pg, true).IDGeometricBound(InDesign.IdBounds.IdRight);
-					rightEdge = IDUtilities.GetFrameByLabel("body", pg).IDGeometricBound(InDesign.IdBounds.IdLeft);
+					rightEdge = IDUtilities.GetFrameByLabel("body", pg, false).IDGeometricBound(InDesign.IdBounds.IdLeft);
 				}
 
 				// the rule sits in the middle of the gutter

@@ -160,9 +160,9 @@ namespace PublishingAssistant
 
 		private static string ReinsertChapterOne(string text)
 		{
-			// Chapter 1 is inserted only when there are no hidden chapter tags and no chapter 1
-			// number, but a verse 1 does appear.
-			if (Regex.Split(text, @"(<CharStyle:hiddenChapter>\d+\|1\|)").Length == 1 &&
+			// Chapter 1 is inserted only when no hidden chapter tag names another chapter's verse 1 (a book
+			// of one chapter carries its own 1|1|) and there is no chapter 1 number, but a verse 1 does appear.
+			if (Regex.Split(text, @"(<CharStyle:hiddenChapter>(?!1\|)\d+\|1\|)").Length == 1 &&
 				!Regex.IsMatch(text, @"(<CharStyle:cnum>1<CharStyle:>)") &&
 				Regex.IsMatch(text, @"<CharStyle:v>1<CharStyle:>"))
 			{
@@ -292,6 +292,7 @@ namespace PublishingAssistant
 
 			// Remove Character attributes
 			PALog.Progress("ConvertText", "text 11", text);
+			text = ConvertHiddenTextToAttributes(text, "w");
 			text = ConvertHiddenTextToAttributes(text, "jmp");
 			text = ConvertHiddenTextToAttributes(text, "xt");
 			text = ConvertHiddenTextToAttributes(text, "rb");
@@ -435,10 +436,12 @@ namespace PublishingAssistant
 
 		private static string ConvertHiddenTextToAttributes(string text, string marker)
 		{
+			// The attribute's hidden text starts with its two keys (numbered in the documents, still
+			// placeholders in the notes file).
 			const string hiddenAttribs = "HiddenAttribute";
 			text = Regex.Replace(text,
 				string.Format(
-					@"(<CharStyle:{0}>[^<]*)<CharStyle:><cConditionalText:{1}>Attribute:{0}:([^<]*)<cConditionalText:>",
+					@"(<CharStyle:{0}>[^<]*)<CharStyle:><cConditionalText:{1}>\w+:\w+:Attribute:{0}:([^<]*)<cConditionalText:>",
 					marker, hiddenAttribs), @"$1|$2<CharStyle:>");
 			return text;
 		}
@@ -518,9 +521,10 @@ namespace PublishingAssistant
 			foreach (var s in TaggedTextUtilities.XT_MARKERS)
 				body = Regex.Replace(body, string.Format(@"\\{0}\*( ?)\\{1} ", s, s), @"$1");
 
-			// Remove empty/unnecessary markers (Must be before any markers are converted)
+			// Remove empty/unnecessary markers (Must be before any markers are converted), but not
+			// a closing marker after an attribute, which needs it
 			PALog.Progress("ConvertNote", "body 5", body);
-			body = Regex.Replace(body, @"\\\S+\*( ?)\\", @"$1\");
+			body = Regex.Replace(body, @"(?<!\|[^\\]*)\\\S+\*( ?)\\", @"$1\");
 			PALog.Progress("ConvertNote", "body 6", body);
 			body = Regex.Replace(body, @"\\\S+\*\s*$", "");
 			PALog.Progress("ConvertNote", "body 8", body);

@@ -17,7 +17,7 @@ Public Class MenuTests
 
     <Test>
     Public Sub StylesAndBooksAreExported()
-        CreateJobWithDocuments({"RUT", "JON"})
+        CreateJobWithDocuments({"RUT", "JON", "PHM"})
         WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("ExportStylesToCurrentStylesheetToolStripMenuItem")), Does.Contain("You must have a document open")))
 
         ' A style changed in the layout is written as it differs from the job's stylesheet.
@@ -31,12 +31,14 @@ Public Class MenuTests
         ' (long, short, abbreviation), which come back as \toc1, \toc2, \toc3, and Ruth's illustration
         ' comes back in USFM 2 form (the book names no \usfm 3). Ruth's note, placed on its page (the toolbar's
         ' Place Notes), whose edits the export saves first, comes back with its caller and its \fr and \ft markers.
+        ' Philemon (one chapter, its number not shown) comes back with its \c 1, the attribute of its word at 1:2 and
+        ' that of its cross reference's \xt.
         InDesignApp().ActiveDocument = InDesignApp().Documents("08RUT.indd")
         main.Controls.Find("ToolStripPlaceNotes", True).OfType(Of ToolStrip)().Single().Items("ToolStripButtonPlaceNotes").PerformClick()
         UI.InputBoxResponses = {"SMP2", "SMP2"}
         UI.MoreDialogResults("o", New List(Of String) From {"have been exported to the ""SMP2"" project"})
         ClickMenu("ExportToUSFMToolStripMenuItem")
-        For Each names In {({"08RUTSMP.SFM", "Ruth", "Ru"}), ({"32JONSMP.SFM", "Jonah", "Jon"})}
+        For Each names In {({"08RUTSMP.SFM", "Ruth", "Ru"}), ({"32JONSMP.SFM", "Jonah", "Jon"}), ({"58PHMSMP.SFM", "Philemon", "Phm"})}
             Dim book = names(0)
             Dim original = Regex.Replace(File.ReadAllText(Path.Combine(projectsFolder, "SMP", book)), "\\toc1 .*\n", "$0\toc2 " & names(1) & vbCrLf & "\toc3 " & names(2) & vbCrLf).Replace("\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""", "\fig |naomi.jpg|col|||Naomi|1:2")
             Assert.That(File.ReadAllText(Path.Combine(projectsFolder, "SMP2", book)).TrimEnd(), [Is].EqualTo(original.TrimEnd()), book)

@@ -19,7 +19,7 @@ namespace PublishingAssistant.Tests
 {
 	/// <summary>
 	/// The main form's File, Edit and Go To menu items on an open job document: job NT of the sample
-	/// project, its books Ruth and Jonah made into documents by Create Documents, open in the InDesign
+	/// project, its books Ruth, Jonah and Philemon made into documents by Create Documents, open in the InDesign
 	/// stand-in.
 	/// </summary>
 	[TestFixture]
@@ -30,7 +30,7 @@ namespace PublishingAssistant.Tests
 		[OneTimeSetUp]
 		public void CreateJobDocuments()
 		{
-			CreateJobWithDocuments();
+			CreateJobWithDocuments("RUT JON PHM");
 			jobFolder = PathUtilities.GetJobDirectory(Project, "NT");
 		}
 
@@ -178,13 +178,14 @@ namespace PublishingAssistant.Tests
 			// The books go into a new project of the given short and full name, Ruth with a word added in
 			// InDesign and not saved (Jonah in front). The job's documents hold the book's names (the
 			// project's BookNames.xml: long, short, abbreviation), which come back as \toc1, \toc2, \toc3;
-			// Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3).
+			// Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3). Philemon (one chapter, its
+			// number not shown) comes back with its \c 1, the attribute of its word at 1:2 and that of its cross reference's \xt.
 			Activate("08RUT.indd").Stories.Cast<InDesign.Story>().SelectMany(s => s.Words.Cast<InDesign.Word>()).First(w => ((string)w.Contents).StartsWith("hunger")).InsertionPoints[1].Contents = "great ";
 			Activate("32JON.indd");
 			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
 			Expect("o", "have been exported to the \"SMP2\" project");
 			Click(mainForm, "ExportToUSFMToolStripMenuItem");
-			foreach (var (book, shortName, abbreviation) in new[] { ("08RUTSMP.SFM", "Ruth", "Ru"), ("32JONSMP.SFM", "Jonah", "Jon") })
+			foreach (var (book, shortName, abbreviation) in new[] { ("08RUTSMP.SFM", "Ruth", "Ru"), ("32JONSMP.SFM", "Jonah", "Jon"), ("58PHMSMP.SFM", "Philemon", "Phm") })
 			{
 				var original = Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "$0\\toc2 " + shortName + "\r\n\\toc3 " + abbreviation + "\r\n")
 					.Replace("\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"", "\\fig |naomi.jpg|col|||Naomi|1:2").Replace("a hunger", "a great hunger");

@@ -813,18 +813,17 @@ Friend Class ClsDGDocument
     Private Function GetExternalNotes(docName As String, appendToCollection As Boolean, activeCol As ClsDGPage.DGCols) As Dictionary(Of String, String)
         Dim filename As String, contents As String, NoteStrings() As String
 
-        ' The primary notes file is found under ImportPath.
+        ' The primary notes file is found under ImportPath, named as Create Documents writes it (docName_notes.txt).
         If activeCol = ClsDGPage.DGCols.DGPrimary Then
-            filename = IO.Path.Combine(m_JobPrimary.ImportPath, m_ScrDGPrimary.Name & "_" & docName & "_notes.txt")
+            filename = IO.Path.Combine(m_JobPrimary.ImportPath, docName & "_notes.txt")
             If Not m_ExternalNotesDGPrimary Is Nothing AndAlso Not appendToCollection Then
                 If m_ExternalNotesDGPrimary.Any() Then
                     Return m_ExternalNotesDGPrimary
                 End If
             End If
         Else
-            ' The secondary notes file is found under ImportPathDiglot with the secondary project
-            ' name.
-            filename = IO.Path.Combine(m_JobPrimary.ImportPathDiglot, m_DocPrefsDGPrimary.DiglotSecondaryProjectName & "_" & docName & "_notes.txt")
+            ' The secondary notes file is found under ImportPathDiglot, of the same name.
+            filename = IO.Path.Combine(m_JobPrimary.ImportPathDiglot, docName & "_notes.txt")
             If Not m_ExternalNotesDGSecondary Is Nothing AndAlso Not appendToCollection Then
                 If m_ExternalNotesDGSecondary.Any() Then
                     Return m_ExternalNotesDGSecondary

@@ -282,7 +282,7 @@ Partial Public Class ClsDGPage
 
         ' The file is overwritten on each call. The Unicode encoding is UTF-16 little-endian,
         ' which matches the <UNICODE-WIN> header written first.
-        m_NotesPlaceFile = PAGlobal.IDApp.ActiveDocument.FilePath & "\temp.txt"
+        m_NotesPlaceFile = IO.Path.Combine(PAGlobal.IDApp.ActiveDocument.FilePath, "temp.txt")
         Using sw As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(m_NotesPlaceFile, False, System.Text.Encoding.Unicode)
 
             Dim NotePrefix As String

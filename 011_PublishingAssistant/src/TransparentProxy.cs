@@ -334,10 +334,16 @@ namespace PublishingAssistant
 			return default(T);
 		}
 
+		/// <summary>
+		/// A host object that can be proxied as its own type (a MarshalByRefObject, not a COM
+		/// object) is, not as ProxyInterface: a late-bound call (VB) looks the member up on the
+		/// proxy's type, which only a cast (CanCastTo) would widen, and a value typed Object (a
+		/// FillColor) is never cast.
+		/// </summary>
 		private static object CreateProxy(object instance, Type type)
 		{
 			if (instance != null)
-				return new TransparentProxy(instance, type).GetTransparentProxy();
+				return new TransparentProxy(instance, instance is MarshalByRefObject && !instance.GetType().IsCOMObject ? instance.GetType() : type).GetTransparentProxy();
 
 			return null;
 		}

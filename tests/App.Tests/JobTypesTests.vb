@@ -1,6 +1,7 @@
 Imports System.Collections.Generic
 Imports System.IO
 Imports Paratext.Data
+Imports Paratext.Data.ProblemReporter
 Imports PublishingAssistant
 Imports PublishingAssistant.Utilities
 
@@ -56,6 +57,28 @@ Public Class JobTypesTests
         UI.MoreDialogResults("n", New List(Of String) From {"backup pictures"})
         OnForm(Of FrmDiglotWhiteSpaceReport)(Sub() ClickMenu("CreateDiglotWhiteSpaceReportToolStripMenuItem"),
             Sub(report) Assert.That(report.txtStats.Text, Does.Contain("Total analyzed InDesign pages = 2")))
+
+        ' The toolbar's Validate Page on Ruth's page 1, before and after Place Notes on each page, which puts Ruth's note
+        ' (2:1; the primary's stands on page 2) of each text, its id, caller, reference and text (joined by no-break spaces),
+        ' in the note frame of its column. A message or an exception the program reports fails.
+        Dim press = Sub(button As String, page As InDesign.Page)
+                        ruth.Select(Nothing)
+                        page.Select()
+                        UI.TestSetup()
+                        ErrorReporter.Default = New FailingReporter()
+                        Try
+                            main.Controls.OfType(Of ToolStrip)().Select(Function(strip) MenuItem(strip.Items, button)).Single(Function(item) item IsNot Nothing).PerformClick()
+                        Finally
+                            ErrorReporter.Default = New ErrorReporter()
+                        End Try
+                        Assert.That(UI.DisplayedMessage, [Is].Empty, button & " " & page.Name)
+                    End Sub
+        Dim pages = ruth.Pages.Cast(Of InDesign.Page)().ToList()
+        press("ToolStripButtonValidatePage", pages(0))
+        pages.ForEach(Sub(page) press("ToolStripButtonPlaceNotes", page))
+        Dim notes = Function(column As String) String.Concat(pages.SelectMany(Function(page) page.TextFrames.Cast(Of InDesign.TextFrame)()).Where(Function(frame) frame.Label.StartsWith(column, StringComparison.Ordinal)).Select(Function(frame) frame.Contents.ToString()))
+        Assert.That({notes("noteDGPrimary"), notes("noteDGSecondary")}, [Is].All.Contains("f0001a" & ChrW(160) & "2:1" & ChrW(160) & "A man of standing in the town."))
+        press("ToolStripButtonValidatePage", pages(0))
     End Sub
 
     <Test>

@@ -3,6 +3,7 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Threading
 Imports Paratext.Data
+Imports Paratext.Data.ProblemReporter
 Imports Paratext.Data.Users
 Imports PublishingAssistant
 Imports PublishingAssistant.Utilities
@@ -16,6 +17,14 @@ Imports PublishingAssistant.Utilities
 Public MustInherit Class ProgramFixture
     Protected projectsFolder As String
     Protected main As FrmPublishingAssistant
+
+    ''' <summary>An exception the program reports (instead of telling the user) fails the test.</summary>
+    Protected Class FailingReporter
+        Inherits ErrorReporter
+        Public Overrides Sub ReportException(exception As Exception)
+            Assert.Fail(exception.ToString())
+        End Sub
+    End Class
 
     <OneTimeSetUp>
     Public Sub StartProgram()

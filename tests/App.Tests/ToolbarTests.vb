@@ -14,14 +14,6 @@ Imports PublishingAssistant
 Public Class ToolbarTests
     Inherits ProgramFixture
 
-    ''' <summary>An exception the program reports (instead of telling the user) fails the test.</summary>
-    Private Class FailingReporter
-        Inherits ErrorReporter
-        Public Overrides Sub ReportException(exception As Exception)
-            Assert.Fail(exception.ToString())
-        End Sub
-    End Class
-
     <SetUp>
     Public Sub ReportToTheTest()
         ErrorReporter.Default = New FailingReporter()

@@ -13,7 +13,8 @@ namespace InDesign
 	/// Reads a tagged-text file (or a plain text file) for Place: its text, the paragraph and
 	/// character styles that its ParaStyle and CharStyle tags name, and the conditions that its
 	/// cConditionalText tags name, the styles that its DefineParaStyle and DefineCharStyle
-	/// tags define (with the style each is based on, its size and leading), and the conditions that
+	/// tags define (with the style each is based on, its size and leading; a paragraph style based on none
+	/// takes the size and leading it does not set from the document's text defaults), and the conditions that
 	/// its DefineCondition tags define (made as the file is placed, as the host does). Other tags are passed
 	/// over. A line that yields no text and names no paragraph style (a header line) is no paragraph.
 	/// </summary>
@@ -189,6 +190,10 @@ namespace InDesign
 						style.Set(definition.Item1 ? (object)document.ParagraphStyleNamed(definition.Item3) : document.CharacterStyleNamed(definition.Item3), nameof(ParagraphStyle.BasedOn));
 					foreach (Match value in Regex.Matches(definition.Item4, @"<c(Size|Leading):(\d+(?:\.\d+)?)"))
 						style.Set(double.Parse(value.Groups[2].Value, CultureInfo.InvariantCulture), value.Groups[1].Value == "Size" ? nameof(ParagraphStyle.PointSize) : nameof(ParagraphStyle.Leading));
+					// A paragraph style based on none is made with the document's text defaults where it sets none, as the host makes a new style.
+					foreach (var value in new[] { nameof(ParagraphStyle.PointSize), nameof(ParagraphStyle.Leading) })
+						if (definition.Item1 && definition.Item3 == null && !style.TryGetValue(value, out _))
+							style.Set(document.TextDefaults.Get<object>(value), value);
 				}
 			int position = at;
 			foreach (var run in runs)

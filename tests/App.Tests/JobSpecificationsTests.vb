@@ -92,6 +92,12 @@ Public Class JobSpecificationsTests
             Assert.That(body.Contents.ToString(), Does.Contain(book(1)), book(0))
             Assert.That(body.Overflows, [Is].False, book(0))
         Next
+        ' The body text has the job's 9 pt on 10 pt (the default style's and so the styles based on it), its lines a leading apart.
+        Dim ruth = app.Documents("08RUT.indd")
+        Dim style = CType(ruth.ParagraphStyles("default"), InDesign.ParagraphStyle)
+        Assert.That({CDbl(style.PointSize), CDbl(style.Leading)}, [Is].EqualTo({9.0, 10.0}))
+        Dim baselines = CType(BodyStory(ruth, "08RUT").Paragraphs(3), InDesign.Paragraph).Lines.Cast(Of InDesign.Line)().Select(Function(l) l.Baseline).ToList()
+        Assert.That(baselines.Zip(baselines.Skip(1), Function(above, below) below - above), [Is].Not.Empty.And.All.EqualTo(10).Within(0.001))
     End Sub
 
     <Test>

@@ -113,7 +113,7 @@ Public Class ToolbarTests
     Public Sub HeadersShowTheVersesOfTheirPage()
         CreateJobDocuments()
         ' A book's first page has no header; a left page shows its chapter and the verses on it.
-        Dim header = "Ruth" & ChrW(&H2007) & "2" & vbTab & "Ruth" & ChrW(&H2007) & "2.35" & ChrW(&H200B) & "-" & ChrW(&H200B) & "62" & vbBack
+        Dim header = "Ruth" & ChrW(&H2007) & "2" & vbTab & "Ruth" & ChrW(&H2007) & "2.43" & ChrW(&H200B) & "-" & ChrW(&H200B) & "62" & vbBack
         Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
         Assert.That({Text(1, "header"), Text(2, "header")}, [Is].EqualTo({"", header}))
         Page(2).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(f) f.Label.StartsWith("header", StringComparison.Ordinal)).ParentStory.Contents = ""
@@ -128,17 +128,17 @@ Public Class ToolbarTests
         CreateJobDocuments()
         ' A rule between the columns; a number in the margin beside each verse.
         Press("ToolStripButtonRebuildRuleAll", Page(1), "")
-        Assert.That(Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single(Function(l) l.Label = "gutter").GeometricBounds, [Is].EqualTo({46.7, 191.3, 570.1, 191.3}).Within(0.1))
+        Assert.That(Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single(Function(l) l.Label = "gutter").GeometricBounds, [Is].EqualTo({46.7, 191.3, 575.4, 191.3}).Within(0.1))
         Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single().Delete()
         Press("ToolStripButtonRebuildRulePg", Page(2), "")
         Assert.That(Page(2).GraphicLines.Count, [Is].EqualTo(1))
 
         Dim verses = Function(p As Integer) Page(p).AllPageItems.Cast(Of Object)().OfType(Of InDesign.TextFrame)().Where(Function(f) f.Label.StartsWith("AnchoredVerse", StringComparison.Ordinal)).Select(Function(f) CInt(f.Contents.ToString()))
         Press("ToolStripButtonExMarginalVerses", Page(2), "")
-        Assert.That(verses(2), [Is].EquivalentTo(Enumerable.Range(35, 28)))
+        Assert.That(verses(2), [Is].EquivalentTo(Enumerable.Range(44, 19)))
         Assert.That(verses(1), [Is].Empty)
         Press("ToolStripButtonExMarginalVersesAll", Page(1), "")
-        Assert.That(verses(1), [Is].EquivalentTo({1, 2, 3}.Concat(Enumerable.Range(1, 34))))
+        Assert.That(verses(1), [Is].EquivalentTo({1, 2, 3}.Concat(Enumerable.Range(1, 43))))
         Press("ToolStripButtonExMarginalVersesAll", MasterPage, "o", "is a master page")
     End Sub
 
@@ -149,26 +149,26 @@ Public Class ToolbarTests
         Press("ToolStripButtonUpdateHeaderAll", Page(1), "")
         Const unplaced As String = "missing the illustration"
         Press("ToolStripButtonParaShrink", Nothing, "o", "click in a paragraph")
-        Dim lines = Paragraph(4).Lines.Count
-        Press("ToolStripButtonParaExpand", Paragraph(4), "o", unplaced)
-        Assert.That({Paragraph(4).Lines.Count, Paragraph(4).Tracking}, [Is].EqualTo({lines + 1.0, 10}))
-        Press("ToolStripButtonParaShrink", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Lines.Count, [Is].EqualTo(lines))
-        Press("ToolStripButtonParaReset", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Tracking, [Is].EqualTo(0))
+        Dim lines = Paragraph(3).Lines.Count
+        Press("ToolStripButtonParaShrink", Paragraph(3), "o", unplaced)
+        Assert.That({Paragraph(3).Lines.Count, Paragraph(3).Tracking}, [Is].EqualTo({lines - 1.0, -30}))
+        Press("ToolStripButtonParaExpand", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Lines.Count, [Is].EqualTo(lines))
+        Press("ToolStripButtonParaReset", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Tracking, [Is].EqualTo(0))
 
         ' The paragraphs of the column, then of the page, where the text is clicked.
         Press("ToolStripButtonColShrink", Nothing, "o", "click in a column")
-        Press("ToolStripButtonColExpand", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Tracking, [Is].GreaterThan(0))
-        Press("ToolStripButtonColReset", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Tracking, [Is].EqualTo(0))
-        Press("ToolStripButtonPageExpand", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Tracking, [Is].GreaterThan(0))
-        Press("ToolStripButtonPageShrink", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Lines.Count, [Is].EqualTo(lines))
-        Press("ToolStripButtonPageReset", Paragraph(4), "o", unplaced)
-        Assert.That(Paragraph(4).Tracking, [Is].EqualTo(0))
+        Press("ToolStripButtonColShrink", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Tracking, [Is].LessThan(0))
+        Press("ToolStripButtonColReset", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Tracking, [Is].EqualTo(0))
+        Press("ToolStripButtonPageShrink", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Tracking, [Is].LessThan(0))
+        Press("ToolStripButtonPageExpand", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Lines.Count, [Is].EqualTo(lines))
+        Press("ToolStripButtonPageReset", Paragraph(3), "o", unplaced)
+        Assert.That(Paragraph(3).Tracking, [Is].EqualTo(0))
     End Sub
 
     <Test>
@@ -196,7 +196,7 @@ Public Class ToolbarTests
             End Sub)
         Assert.That(top(), [Is].Not.EqualTo(placed))
         group().Move(Type.Missing, New Object() {0, placed - top()})
-        Press("ToolStripButtonAdjustAll", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""2""")
+        Press("ToolStripButtonAdjustAll", Page(1), "y", "moved a little to help align text to the baseline grid")
         Assert.That(top(), [Is].Not.EqualTo(placed))
         ' The caption stays in the caption paragraph style, its frame fitted to it.
         Press("ToolStripButtonPlaceNotes", Page(1), "")

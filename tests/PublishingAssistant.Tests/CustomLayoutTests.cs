@@ -26,7 +26,7 @@ namespace PublishingAssistant.Tests
 			CreateJobWithDocuments("RUT JON", form =>
 			{
 				var ruth = Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM");
-				File.AppendAllText(ruth, string.Concat(Enumerable.Range(3, 60).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
+				File.AppendAllText(ruth, string.Concat(Enumerable.Range(3, 70).Select(v => "\n\\q1 \\v " + v + " A line of the poem that runs on and on.")));
 				var jonah = Path.Combine(projectsFolder, ProjectName, "32JONSMP.SFM");
 				File.WriteAllText(jonah, File.ReadAllText(jonah).Replace("son of Amittai:", "son of Amittai:\\fig Jonah|src=\"naomi.jpg\" size=\"col\" ref=\"1:1\"\\fig*"));
 				var jobTypes = Field<ComboBox>(form, "ppJobType");

@@ -206,15 +206,17 @@ namespace PublishingAssistant.Tests
 				Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
 				CreateDocuments(form, "RUT JON");
 			});
-			// Each book's text runs from its first paragraph, in its style's size and leading, through
-			// the threaded columns of as many pages as it needs.
+			// Each book's text runs from its first paragraph, in the job's size and leading (its style's, based on
+			// the default style), its lines a leading apart, through the threaded columns of as many pages as it needs.
 			foreach (var book in new[] { "08RUT", "32JON" })
 			{
 				var document = ((InDesign.Application)PAGlobal.IDApp).Documents.Cast<InDesign.Document>().Single(d => d.Name == book + ".indd");
 				var story = document.Stories.Cast<InDesign.Story>().Single(s => s.Label == book + "_body");
 				var first = (InDesign.Paragraph)story.Paragraphs.FirstItem();
 				Assert.That(((InDesign.ParagraphStyle)first.AppliedParagraphStyle).Name, Is.EqualTo("s1"));
-				Assert.That(new double[] { first.PointSize, first.Leading }, Is.EqualTo(new[] { 10.0, 12.0 }));
+				Assert.That(new double[] { first.PointSize, first.Leading }, Is.EqualTo(new[] { 9.0, 11.0 }));
+				var baselines = ((InDesign.Paragraph)story.Paragraphs[2]).Lines.Cast<InDesign.Line>().Select(l => l.Baseline).ToList();
+				Assert.That(baselines.Zip(baselines.Skip(1), (above, below) => below - above), Is.Not.Empty.And.All.EqualTo(11).Within(0.001));
 				Assert.That(story.Overflows, Is.False);
 			}
 		}

@@ -82,11 +82,11 @@ namespace PublishingAssistant.Tests
 			// A book's first page has no header (none from Create Documents on); a left page shows its number and the verses on it, in its one line.
 			Assert.That(Text(1, "header"), Is.Empty);
 			Press("uiUpdateAllHeadersButton", Page(1));
-			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:32\u200b-\u200b62\b" }));
+			Assert.That(new[] { Text(1, "header"), Text(2, "header") }, Is.EqualTo(new[] { "", "2\tRuth\u20072:35\u200b-\u200b62\b" }));
 			Assert.That(Frame(2, "header").Overflows, Is.False);
 			Frame(2, "header").ParentStory.Contents = "";
 			Press("uiUpdateHeaderButton", Page(2));
-			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:32\u200b-\u200b62\b"));
+			Assert.That(Text(2, "header"), Is.EqualTo("2\tRuth\u20072:35\u200b-\u200b62\b"));
 		}
 
 		[Test, Order(3)]
@@ -102,54 +102,55 @@ namespace PublishingAssistant.Tests
 
 			Press("uiRebuildAllMarginalVersesButton", Page(1));
 			var verses = Page(2).AllPageItems.Cast<object>().OfType<InDesign.TextFrame>().Where(f => f.Label.StartsWith("AnchoredVerse"));
-			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(33, 30)));
+			Assert.That(verses.Select(f => int.Parse(f.Contents.ToString())), Is.EquivalentTo(Enumerable.Range(36, 27)));
 		}
 
 		[Test, Order(4)]
 		public void FittingChangesTheTrackingAndLinesOfTheText()
 		{
 			Press("uiShrinkParagraphButton", null, "o", "click in a paragraph");
-			var lines = Paragraph(3).Lines.Count;
-			Press("uiExpandParagraphButton", Paragraph(3));
-			Assert.That(new[] { Paragraph(3).Lines.Count, Paragraph(3).Tracking }, Is.EqualTo(new[] { lines + 1.0, 15 }));
-			Press("uiShrinkParagraphButton", Paragraph(3));
-			Assert.That(Paragraph(3).Lines.Count, Is.EqualTo(lines));
-			Press("uiResetParagraphButton", Paragraph(3));
-			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
+			var lines = Paragraph(2).Lines.Count;
+			Press("uiShrinkParagraphButton", Paragraph(2));
+			Assert.That(new[] { Paragraph(2).Lines.Count, Paragraph(2).Tracking }, Is.EqualTo(new[] { lines - 1.0, -25 }));
+			Press("uiExpandParagraphButton", Paragraph(2));
+			Assert.That(Paragraph(2).Lines.Count, Is.EqualTo(lines));
+			Press("uiResetParagraphButton", Paragraph(2));
+			Assert.That(Paragraph(2).Tracking, Is.EqualTo(0));
 
 			// The paragraphs of the column, then of the page, where the text is clicked.
-			Press("uiExpandColumnButton", Paragraph(3));
-			Assert.That(Paragraph(3).Tracking, Is.GreaterThan(0));
-			Press("uiResetColumnButton", Paragraph(3));
-			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
-			Press("uiExpandPageButton", Paragraph(3));
-			Assert.That(Paragraph(3).Tracking, Is.GreaterThan(0));
-			Press("uiShrinkPageButton", Paragraph(3));
-			Assert.That(Paragraph(3).Lines.Count, Is.EqualTo(lines));
-			Press("uiResetPageButton", Paragraph(3));
-			Assert.That(Paragraph(3).Tracking, Is.EqualTo(0));
+			Press("uiShrinkColumnButton", Paragraph(2));
+			Assert.That(Paragraph(2).Tracking, Is.LessThan(0));
+			Press("uiResetColumnButton", Paragraph(2));
+			Assert.That(Paragraph(2).Tracking, Is.EqualTo(0));
+			Press("uiShrinkPageButton", Paragraph(2));
+			Assert.That(Paragraph(2).Tracking, Is.LessThan(0));
+			Press("uiExpandPageButton", Paragraph(2));
+			Assert.That(Paragraph(2).Lines.Count, Is.EqualTo(lines));
+			Press("uiResetPageButton", Paragraph(2));
+			Assert.That(Paragraph(2).Tracking, Is.EqualTo(0));
 		}
 
 		[Test, Order(5)]
 		public void PagesAreAddedAndAdjusted()
 		{
 			// Create Documents left no empty page at the end; Adjust Page puts the illustration onto the baseline grid,
-			// places the notes again (with no message that they do not match) and takes off the page added.
+			// places the notes again (with no message that they do not match) and takes off the page added. Page 1 is full,
+			// yet reported not balanced: its last line (on the 11 pt grid) stands more than a leading above the one-line note frame.
 			var pages = Ruth.Pages.Count;
 			Assert.That(pages, Is.EqualTo(2));
 			Press("uiAddPageButton", Page(2));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages + 1));
 			var top = ((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0];
 			Frame(1, "note").ParentStory.Contents = "";
-			Press("uiAdjustPageButton", Page(1), "y", "moved a little to help align text to the baseline grid");
+			Press("uiAdjustPageButton", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page \"1\"");
 			Assert.That(((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0], Is.Not.EqualTo(top));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages));
 			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
 
-			// Adjust All moves lines of the last page's first column into its second.
+			// Adjust All from page 2 moves lines of the last page's first column into its second.
 			double LastBaseline(string column) => Frame(2, column).Lines.Cast<InDesign.Line>().Last().Baseline;
 			var lastBaseline = LastBaseline("body1");
-			Press("uiAdjustAllPagesButton", Page(1));
+			Press("uiAdjustAllPagesButton", Page(2));
 			Assert.That(LastBaseline("body1"), Is.LessThan(lastBaseline).And.EqualTo(LastBaseline("body2")).Within(12));
 			Press("uiPlaceNotesButton", Page(1));
 			AssertCaption();
@@ -158,8 +159,8 @@ namespace PublishingAssistant.Tests
 		[Test, Order(6)]
 		public void ValidateTellsOfTheProblemsOnThePages()
 		{
-			Press("uiValidatePageButton", Page(2), "o", "columns are not balanced on page \"2\"");
-			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"2\"");
+			Press("uiValidatePageButton", Page(2));
+			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"1\"");
 		}
 
 		[Test, Order(7)]

@@ -67,7 +67,7 @@ Public Class JobTypesTests
                         UI.TestSetup()
                         ErrorReporter.Default = New FailingReporter()
                         Try
-                            main.Controls.OfType(Of ToolStrip)().Select(Function(strip) MenuItem(strip.Items, button)).Single(Function(item) item IsNot Nothing).PerformClick()
+                            ClickToolbarButton(button)
                         Finally
                             ErrorReporter.Default = New ErrorReporter()
                         End Try

@@ -212,6 +212,11 @@ Public MustInherit Class ProgramFixture
         MenuItem(main.Controls.Find("MenuStrip1", True).OfType(Of ToolStrip)().Single().Items, name).PerformClick()
     End Sub
 
+    ''' <summary>Clicks a button of the main form's toolbars.</summary>
+    Protected Sub ClickToolbarButton(button As String)
+        main.Controls.OfType(Of ToolStrip)().Select(Function(strip) MenuItem(strip.Items, button)).Single(Function(item) item IsNot Nothing).PerformClick()
+    End Sub
+
     ''' <summary>The item of that name among the items and their drop-downs (Mono's Find looks at one level).</summary>
     Protected Shared Function MenuItem(items As ToolStripItemCollection, name As String) As ToolStripItem
         For Each item As ToolStripItem In items

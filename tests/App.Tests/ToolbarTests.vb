@@ -71,16 +71,12 @@ Public Class ToolbarTests
         TryCast(selected, InDesign.Page)?.Select()
         UI.TestSetup(answers, messages.ToList())
         Try
-            Click(button)
+            ClickToolbarButton(button)
         Catch ex As Exception
             Assert.Fail(ex.Message & " " & UI.DisplayedMessage)
         End Try
         Assert.That(UI.ExpectedMessages, [Is].Empty, "a message did not come: " & UI.DisplayedMessage)
         Assert.That(main.Visible, [Is].True)
-    End Sub
-
-    Private Sub Click(button As String)
-        main.Controls.OfType(Of ToolStrip)().Select(Function(strip) MenuItem(strip.Items, button)).Single(Function(item) item IsNot Nothing).PerformClick()
     End Sub
 
     ''' <summary>The first page of Ruth's master, where a page tool does not work.</summary>
@@ -217,8 +213,8 @@ Public Class ToolbarTests
 
         ' The notes frame is split, or a note moved, where the user clicks in a note, not in the text.
         Ruth.Select(Paragraph(4))
-        Assert.That(MessageOf(Sub() Click("ToolStripButtonSBSplitNotesFrame")), Does.Contain("click in a note frame"))
-        Assert.That(MessageOf(Sub() Click("ToolStripButtonSBMoveNote")), Does.Contain("click on the note in a note frame"))
+        Assert.That(MessageOf(Sub() ClickToolbarButton("ToolStripButtonSBSplitNotesFrame")), Does.Contain("click in a note frame"))
+        Assert.That(MessageOf(Sub() ClickToolbarButton("ToolStripButtonSBMoveNote")), Does.Contain("click on the note in a note frame"))
 
         ' Ruth's footnote is placed in page 1's notes frame; clicked in, that frame is split: threaded on to the notes frame of a page added as its partner.
         Press("ToolStripButtonPlaceNotes", Page(1), "")
@@ -235,18 +231,18 @@ Public Class ToolbarTests
         InDesignApp().ActiveDocument = Ruth
         For Each book In {"32JON", "57PHM"}
             UI.MoreDialogResults("oo", New List(Of String) From {"problem with the font", "has no defaults"})
-            Click("ToolStripButtonNextBook")
+            ClickToolbarButton("ToolStripButtonNextBook")
             Assert.That(InDesignApp().ActiveDocument.Name, [Is].EqualTo(book & ".indd"))
         Next
         Assert.That(InDesignApp().Documents("32JON.indd").Pages.Count, [Is].EqualTo(jonahPages))
-        Assert.That(MessageOf(Sub() Click("ToolStripButtonNextBook")), Does.Contain("The last book in this project is already open"))
+        Assert.That(MessageOf(Sub() ClickToolbarButton("ToolStripButtonNextBook")), Does.Contain("The last book in this project is already open"))
 
         ' With no document open a page is not added.
         Do While InDesignApp().Documents.Count > 0
             InDesignApp().Documents(1).Close(InDesign.idSaveOptions.idNo)
         Loop
         UI.MoreDialogResults("o", New List(Of String) From {"must have an InDesign document open"})
-        Click("ToolStripButtonAddPage")
+        ClickToolbarButton("ToolStripButtonAddPage")
         Assert.That(UI.ExpectedMessages, [Is].Empty)
     End Sub
 End Class

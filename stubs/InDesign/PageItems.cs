@@ -337,7 +337,7 @@ namespace InDesign
 
 		/// <summary>
 		/// Fits the frame to what it holds: around its graphic, or (a text frame) down to the
-		/// depth of its text's lines (the last frame of a story takes in the overset text too).
+		/// depth of its text's lines and the last line's descent (the last frame of a story takes in the overset text too).
 		/// </summary>
 		public void Fit(idFitOptions FitOptions)
 		{
@@ -351,7 +351,7 @@ namespace InDesign
 				var shown = frame.Shown;
 				var text = frame.Overflows ? TextRange.Make<Text>(story, shown.TextStart, story.TextLength - shown.TextStart) : shown;
 				var inset = Composition.Insets(frame.TextFramePreferences.Get<object>(nameof(TextFramePreference.InsetSpacing)));
-				ItemBounds = new[] { b[0], b[1], b[0] + inset[0] + text.Depth() + inset[2], b[3] };
+				ItemBounds = new[] { b[0], b[1], b[0] + inset[0] + text.Depth() + System.Convert.ToDouble((object)text.Lines.Items.Last().Descent) + inset[2], b[3] };
 			}
 		}
 

@@ -243,8 +243,8 @@ namespace InDesign
 	/// <summary>
 	/// Where a story's lines stand: the stretch of text each frame shows, and each line's depth in
 	/// its frame. A frame's columns (inside its insets) each take the lines that fit one under the
-	/// other, below the wraps of the items on its page (unless the frame ignores text wrap); a line
-	/// too deep for any column is overset.
+	/// other (with their descent below the last baseline), below the wraps of the items on its page
+	/// (unless the frame ignores text wrap); a line too deep for any column is overset.
 	/// </summary>
 	internal class Composition
 	{
@@ -280,7 +280,7 @@ namespace InDesign
 						&& w[0] < top + used + depth - 1e-6 && w[2] > top + used + 1e-6);
 					for (var wrap = Blocking(); wrap != null; wrap = Blocking())
 						used = wrap[2] - top;
-					if (used + depth > column + 1e-6)
+					if (used + depth + System.Convert.ToDouble((object)lines[next].Descent) > column + 1e-6)
 					{
 						if (++current >= columns)
 							break;

@@ -184,7 +184,9 @@ Public Class ToolbarTests
             End Sub)
         Assert.That(top(), [Is].Not.EqualTo(placed))
         group().Move(Type.Missing, New Object() {0, placed - top()})
-        Press("ToolStripButtonAdjustAll", Page(1), "y", "moved a little to help align text to the baseline grid")
+        ' Page 2, the last, holds an odd number of lines, all of the poem's verses of two lines whose second
+        ' line is short: no paragraph can take one more line, so its columns cannot be balanced.
+        Press("ToolStripButtonAdjustAll", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page ""2""")
         Assert.That(top(), [Is].Not.EqualTo(placed))
         ' The caption stays in the caption paragraph style, its frame fitted to it.
         Press("ToolStripButtonPlaceNotes", Page(1), "")

@@ -95,7 +95,7 @@ namespace PublishingAssistant.Tests
 			// A rule between the columns (on the first page below the book's title); a number in the margin beside each verse.
 			Press("uiRebuildAllGuttersButton", Page(1));
 			Assert.That(Page(2).GraphicLines.Cast<InDesign.GraphicLine>().Single(l => l.Label == "gutter").GeometricBounds,
-				Is.EqualTo(new[] { 51.95, 191.34, 576.35, 191.34 }).Within(0.01));
+				Is.EqualTo(new[] { 51.95, 191.34, 565.35, 191.34 }).Within(0.01));
 			Page(2).GraphicLines.Cast<InDesign.GraphicLine>().Single().Delete();
 			Press("uiRebuildGutterButton", Page(2));
 			Assert.That(Page(2).GraphicLines.Count, Is.EqualTo(1));
@@ -134,15 +134,14 @@ namespace PublishingAssistant.Tests
 		public void PagesAreAddedAndAdjusted()
 		{
 			// Create Documents left no empty page at the end; Adjust Page puts the illustration onto the baseline grid,
-			// places the notes again (with no message that they do not match) and takes off the page added. Page 1 is full,
-			// yet reported not balanced: its last line (on the 11 pt grid) stands more than a leading above the one-line note frame.
+			// places the notes again (with no message that they do not match) and takes off the page added; full page 1 is balanced.
 			var pages = Ruth.Pages.Count;
 			Assert.That(pages, Is.EqualTo(2));
 			Press("uiAddPageButton", Page(2));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages + 1));
 			var top = ((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0];
 			Frame(1, "note").ParentStory.Contents = "";
-			Press("uiAdjustPageButton", Page(1), "yo", "moved a little to help align text to the baseline grid", "columns are not balanced on page \"1\"");
+			Press("uiAdjustPageButton", Page(1), "y", "moved a little to help align text to the baseline grid");
 			Assert.That(((object[])Page(1).Groups.Cast<InDesign.Group>().Single().GeometricBounds)[0], Is.Not.EqualTo(top));
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages));
 			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
@@ -160,7 +159,7 @@ namespace PublishingAssistant.Tests
 		public void ValidateTellsOfTheProblemsOnThePages()
 		{
 			Press("uiValidatePageButton", Page(2));
-			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"1\"");
+			Press("uiValidateAllPagesButton", Page(1));
 		}
 
 		[Test, Order(7)]

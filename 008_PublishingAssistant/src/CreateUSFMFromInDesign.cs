@@ -526,7 +526,7 @@ namespace PublishingAssistant
 			PALog.Progress("ConvertNote", "body 5", body);
 			body = Regex.Replace(body, @"(?<!\|[^\\]*)\\\S+\*( ?)\\", @"$1\");
 			PALog.Progress("ConvertNote", "body 6", body);
-			body = Regex.Replace(body, @"\\\S+\*\s*$", "");
+			body = Regex.Replace(body, @"(?<!\|[^\\]*)\\\S+\*\s*$", "");
 			PALog.Progress("ConvertNote", "body 8", body);
 			body = Regex.Replace(body, @"\\noteEndSpace\s*\*?", "");
 			PALog.Progress("ConvertNote", "body 9", body);
@@ -705,7 +705,6 @@ namespace PublishingAssistant
 
 		private static string FinalCleanup(string text)
 		{
-			text = Regex.Replace(text, @"\\w+\*\\", @"\");
 			text = Regex.Replace(text, @"(\\v \d+? )" + '⁠', "$1");
 			text = Regex.Replace(text, @"(\\[xf] .*?\\[xf]\*)\s(\\[xf] .*?\\[xf]\*)", "$1$2");
 			text = Regex.Replace(text, @"(\s)" + '⁠', "$1");

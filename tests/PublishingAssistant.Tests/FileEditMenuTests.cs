@@ -30,7 +30,12 @@ namespace PublishingAssistant.Tests
 		[OneTimeSetUp]
 		public void CreateJobDocuments()
 		{
-			CreateJobWithDocuments("RUT JON PHM");
+			// Philemon's word with an attribute at 1:2 is followed by a footnote that ends with an \xt attribute.
+			CreateJobWithDocuments("RUT JON PHM", form =>
+			{
+				var philemon = Path.Combine(projectsFolder, ProjectName, "58PHMSMP.SFM");
+				File.WriteAllText(philemon, File.ReadAllText(philemon).Replace("\\w* ", "\\w*\\f + \\fr 1:2 \\ft See \\xt Ruth 1:1|link-href=\"RUT 1:1\"\\xt*\\f* "));
+			});
 			jobFolder = PathUtilities.GetJobDirectory(Project, "NT");
 		}
 
@@ -179,7 +184,8 @@ namespace PublishingAssistant.Tests
 			// InDesign and not saved (Jonah in front). The job's documents hold the book's names (the
 			// project's BookNames.xml: long, short, abbreviation), which come back as \toc1, \toc2, \toc3;
 			// Ruth's illustration comes back in USFM 2 form (the book names no \usfm 3). Philemon (one chapter, its
-			// number not shown) comes back with its \c 1, the attribute of its word at 1:2 and that of its cross reference's \xt.
+			// number not shown) comes back with its \c 1, the attribute of its word at 1:2 (its \w* before the footnote there) and
+			// those of the \xt in its cross reference and at the footnote's end (the footnote, on a new line, ends with no space).
 			Activate("08RUT.indd").Stories.Cast<InDesign.Story>().SelectMany(s => s.Words.Cast<InDesign.Word>()).First(w => ((string)w.Contents).StartsWith("hunger")).InsertionPoints[1].Contents = "great ";
 			Activate("32JON.indd");
 			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };

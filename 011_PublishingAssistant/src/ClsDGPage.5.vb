@@ -207,9 +207,10 @@ Partial Public Class ClsDGPage
     Public Overrides Sub SetMaxNoteFrameHeight(Optional ByVal noteframe As IDTextFrame = Nothing)
         If noteframe Is Nothing Then Exit Sub
         IDUtilities.MySetTextWrapType (noteframe, "idNone")
-        ' Wrap is off and the top is raised to the margin so the frame can grow to its full
-        ' content height. Wrap is restored at the end.
-        noteframe.GeometricBounds = (New Object() {m_DocPrefs_Primary.TopMargin, noteframe.GeometricBounds(1), noteframe.GeometricBounds(2), noteframe.GeometricBounds(3)})
+        ' Wrap is off, the top is raised to the margin and the bottom set on the bottom margin (a note
+        ' frame Create Documents made ends below it, past LimitFrameToPage's tolerance) so the frame
+        ' can grow to its full content height. Wrap is restored at the end.
+        noteframe.GeometricBounds = (New Object() {m_DocPrefs_Primary.TopMargin, noteframe.GeometricBounds(1), m_Pg.Bounds(2) - m_Pg.MarginPreferences.Bottom, noteframe.GeometricBounds(3)})
         FixPotentialNoBreakProblemInActiveNoteframe()
         
         If String.IsNullOrWhiteSpace (noteframe.ParentStory.IDContents) Then

@@ -88,14 +88,15 @@ namespace InDesign
 		/// A frame has one column (12 pt gutters), no inset and no auto-sizing until set; its columns'
 		/// fixed width is what its width inside the insets and gutters leaves each. Its first baseline
 		/// is its object style's (where the style sets baseline options), else the ascent's; it ignores
-		/// text wrap as its object style does (where the style sets general options), else not.
+		/// text wrap and justifies its text vertically as its object style does (where the style sets
+		/// general options), else not.
 		/// </summary>
 		protected internal override bool TryInherited(string name, out object value)
 		{
 			if (name.Contains(nameof(FirstBaselineOffset)) && Owner is TextFrame styled && styled.AppliedObjectStyle is ObjectStyle style
 				&& style.EnableTextFrameBaselineOptions && style.TextFramePreferences.TryGetValue(name, out value))
 				return true;
-			if (name == nameof(IgnoreWrap) && Owner is TextFrame general && general.AppliedObjectStyle is ObjectStyle generalStyle
+			if ((name == nameof(IgnoreWrap) || name == nameof(VerticalJustification)) && Owner is TextFrame general && general.AppliedObjectStyle is ObjectStyle generalStyle
 				&& generalStyle.EnableTextFrameGeneralOptions && generalStyle.TextFramePreferences.TryGetValue(name, out value))
 				return true;
 			value = name == nameof(TextColumnCount) ? 1 : name == nameof(TextColumnGutter) ? 12.0 : name == nameof(InsetSpacing) ? 0.0

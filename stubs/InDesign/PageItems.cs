@@ -337,7 +337,8 @@ namespace InDesign
 
 		/// <summary>
 		/// Fits the frame to what it holds: around its graphic, or (a text frame) down to the
-		/// depth of its text's lines (the last frame of a story takes in the overset text too).
+		/// depth of its text's lines (the last frame of a story takes in the overset text too), keeping
+		/// its bottom where its text is bottom-justified.
 		/// </summary>
 		public void Fit(idFitOptions FitOptions)
 		{
@@ -352,6 +353,8 @@ namespace InDesign
 				var text = frame.Overflows ? TextRange.Make<Text>(story, shown.TextStart, story.TextLength - shown.TextStart) : shown;
 				var inset = Composition.Insets(frame.TextFramePreferences.Get<object>(nameof(TextFramePreference.InsetSpacing)));
 				ItemBounds = new[] { b[0], b[1], b[0] + inset[0] + text.Depth() + inset[2], b[3] };
+				if (frame.TextFramePreferences.VerticalJustification == idVerticalJustification.idBottomAlign)
+					Shift(0, b[2] - ItemBounds[2]);
 			}
 		}
 

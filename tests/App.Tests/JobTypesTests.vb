@@ -79,6 +79,10 @@ Public Class JobTypesTests
         Dim notes = Function(column As String) String.Concat(pages.SelectMany(Function(page) page.TextFrames.Cast(Of InDesign.TextFrame)()).Where(Function(frame) frame.Label.StartsWith(column, StringComparison.Ordinal)).Select(Function(frame) frame.Contents.ToString()))
         Assert.That({notes("noteDGPrimary"), notes("noteDGSecondary")}, [Is].All.Contains("f0001a" & ChrW(160) & "2:1" & ChrW(160) & "A man of standing in the town."))
         press("ToolStripButtonValidatePage", pages(0))
+        ' Page 2 (its header made) validates with no message: the note frames stand at the pages' bottom, sized to their
+        ' notes, so no body text is pushed off its page.
+        press("ToolStripButtonUpdateHeaderPage", pages(1))
+        Assert.That(MessageOf(Sub() press("ToolStripButtonValidatePage", pages(1))), [Is].Null)
     End Sub
 
     <Test>

@@ -462,7 +462,7 @@ namespace PublishingAssistant
 		{
 			string numberMarkup = m.Groups[1].Value.Trim();
 			string chapterNumber = m.Groups[2].Value.Trim();
-			string chapterHeading = chapterTitles[Convert.ToInt32(chapterNumber)];
+			string chapterHeading = ChapterTitle(chapterNumber);
 			string body = numberMarkup + this.FormatConditionalText("HiddenNumber", "Number::" + chapterNumber, false) + chapterHeading;
 			return body;
 		}
@@ -471,7 +471,7 @@ namespace PublishingAssistant
 		{
 			string paraMarker = m.Groups[3].Value;
 			string number = m.Groups[1].Value.Trim();
-			string chapterTitle = chapterTitles[Convert.ToInt32(number)];
+			string chapterTitle = ChapterTitle(number);
 			string text = m.Groups[2].Value;
 			string result;
 			if (paraMarker == "p" || paraMarker == "q" || paraMarker== "q1")
@@ -482,6 +482,15 @@ namespace PublishingAssistant
 			result += "<CharStyle:cnumEndSpace> <CharStyle:>";
 			result += text;
 			return result;
+		}
+
+		/// <summary>The chapter's title (index = chapter number) of ChapterTitles.txt or the \cl labels; where they give none, the job's
+		/// chapter label (Psalms': ppPsalmString, a \cl label in the book overriding) and the number, as CustomStringInterpreter makes it</summary>
+		private string ChapterTitle(string number)
+		{
+			int n = Convert.ToInt32(number);
+			return n < chapterTitles.Length ? chapterTitles[n] : Headers.CustomStringInterpreter.ChapterTitle(null, vrs, vrs["Books"], number,
+				new Job(vrs["ppJobName"], vrs["ppJobFolder"], scrText, null)).Trim();
 		}
 
 		private string HeadingChapterNumber(string body)
@@ -2417,11 +2426,12 @@ namespace PublishingAssistant
 			WriteIniFile(fileout);
 		}
 
-		///<summary>Use the chapter labels from \cl lines as chapter titles and strip trailing character styles from those lines</summary>
+		///<summary>Use the chapter labels from \cl lines (each after its \c) as chapter titles, where ChapterTitles.txt gives as many
+		/// or none, and strip trailing character styles from those lines</summary>
 		private string HandleCLFootnotes(string text)
 		{
 			string[] labels = TaggedTextUtilities.GetChapterLabels(text, false);
-			if (labels.Length == chapterTitles.Length)
+			if (labels.Length == chapterTitles.Length || chapterTitles.Length == 0 && labels.Length > 0)
 			{
 				chapterTitles = labels;
 				var arr = Regex.Split(text, @"(\\cl[^\r]*\r\n)");

@@ -220,6 +220,30 @@ namespace PublishingAssistant.Tests
 				Assert.That(story.Overflows, Is.False);
 			}
 		}
+
+		[Test]
+		public void CreateDocumentsSetsChapterNumbersAsHeadingsOrInline()
+		{
+			// Heading, label "Chapter", Philemon's one chapter shown: each chapter a heading paragraph; Inline (one-chapter
+			// books hidden, the default): the chapter's first paragraph starts with it.
+			foreach (var (format, oneChapterHidden) in new[] { ("Heading", false), ("Inline", true) })
+			{
+				WithJobSpecificationsForm(form =>
+				{
+					CreateJob(form, "NT");
+					Field<ComboBox>(form, "ppChapterNumber").SelectedItem = format;
+					Field<TextBox>(form, "ppChapterString").Text = "Chapter";
+					Field<CheckBox>(form, "ppSingleChapterBookHideChapterNum").Checked = oneChapterHidden;
+					CreateDocuments(form, "RUT JON PHM");
+				});
+				var paragraphs = ((InDesign.Application)PAGlobal.IDApp).Documents.Cast<InDesign.Document>().ToDictionary(d => d.Name,
+					d => d.Stories.Cast<InDesign.Story>().SelectMany(s => s.Paragraphs.Cast<InDesign.Paragraph>()).Select(p => (string)p.Contents).ToList());
+				foreach (var (book, chapter) in new[] { ("08RUT", 1), ("08RUT", 2), ("32JON", 1), ("32JON", 2), ("57PHM", oneChapterHidden ? 0 : 1) })
+					Assert.That(paragraphs[book + ".indd"], chapter == 0 ? Has.None.Contains("Chapter") : Has.Some.Match(format == "Heading" ? $"^Chapter {chapter}\\s*$" : $"^Chapter {chapter} \\S"), format + " " + book);
+				RemoveProjectsFolder();
+				UseNewProjectsFolder();
+			}
+		}
 		#endregion
 
 		#region Rules the jobs rest on

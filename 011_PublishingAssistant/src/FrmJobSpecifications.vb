@@ -264,7 +264,7 @@ Partial Public Class FrmJobSpecifications
         For Each name As String In {"ppColumnGutterRule", "ppConcordance", "ppDiglot", "ppMarginalVerses", "ppMarginalVersesHideInBody",
                 "ppMergeFnotesAndXrefs", "ppPOD", "ppStudyBible", "ppNoteGutterRule", "ppSpaceBetweenFtAndXt", "ppNoteOnNewline",
                 "ppHyphenateCapitalizedWords", "ppDisable1stParaIndent", "ppDiglotFnFrameAtBottom", "ppPsalmsVerseFirstInChapterDisplay",
-                "ppVerticalJustify", "ppHideFnoteCallee", "ppHideXrefCallee", "ppVerseFormatBold", "ppSingleChapterBookHideChapterNum",
+                "ppVerticalJustify", "ppHideFnoteCallee", "ppHideXrefCallee", "ppVerseFormatBold",
                 "ppConcContinueKeyword", "ppKashidas", "ppShowFigReference"}
             DirectCast(m_AllPPcontrols(name), ComboBox).Items.AddRange({"No", "Yes"})
         Next
@@ -280,6 +280,7 @@ Partial Public Class FrmJobSpecifications
         ppNumberOfColumns.Items.AddRange({"1", "2"})
         ppConcNumberOfColumns.Items.AddRange({"1", "2", "3", "4", "5"})
         ppChapterNumber.Items.AddRange({"Drop Cap", "Centered", "Inline"})
+        ppSingleChapterBookHideChapterNum.Items.AddRange({"Hide Chapter Number", "Show Chapter Number"})
         ppPsalmsChapterNumber.Items.AddRange({"Centered", "Drop Cap", "Inline"})
         ppPageBinding.Items.AddRange({"Right to Left", "Left to Right"})
         ppCJKNoteStyle.Items.AddRange({"Inline", "Bottom"})

@@ -92,6 +92,8 @@ Public Class JobSpecificationsTests
             Assert.That(body.Contents.ToString(), Does.Contain(book(1)), book(0))
             Assert.That(body.Overflows, [Is].False, book(0))
         Next
+        ' Philemon, of one chapter, shows no chapter number: the form's first choice hides it.
+        Assert.That(BodyStory(app.Documents("57PHM.indd"), "57PHM").Contents.ToString(), Does.Match("^1\s+From Paul"))
         ' The body text has the job's 9 pt on 10 pt (the default style's and so the styles based on it), its lines a leading apart.
         Dim ruth = app.Documents("08RUT.indd")
         Dim style = CType(ruth.ParagraphStyles("default"), InDesign.ParagraphStyle)

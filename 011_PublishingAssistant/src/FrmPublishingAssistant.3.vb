@@ -498,8 +498,9 @@ Partial Public Class FrmPublishingAssistant
     ''' If styles and templates exist in the previous settings folder and not yet in "_PA_StylesAndTemplates", copy them there.
     ''' </summary>
     Private Shared Sub SetupStylesAndTemplates()
-        ' Setup where InDesign styles and templates files will be stored
-        StylesAndTemplatesFolder = Path.Combine(SettingsFolder, "_PA_StylesAndTemplates")
+        ' Setup where InDesign styles and templates files will be stored: where the program's stylesheets and template
+        ' lists are read from (PathUtilities: _PA_StylesAndTemplates\PublishingAssistant70), so a template made is found.
+        StylesAndTemplatesFolder = PathUtilities.StylesAndTemplatesDirectory
         If Not Directory.Exists(StylesAndTemplatesFolder) Then PathUtilities.CreateFolder(StylesAndTemplatesFolder)
         ' Enable active Paratext projects to access InDesign styles files and templates files from compatible previous version of Paratext.
         Dim oldStylesAndTemplatesFolder = RegistryWOW6432.GetP7SettingsFolder()

@@ -22,16 +22,37 @@ namespace PublishingAssistant
 		}
 
 		/// <summary>
-		/// Reads the stylesheet the job names (ppUseSavedStylesheet: "Current" for the job's
-		/// Current.txt, a template "x.isty" or "x.tb" (tb_x.isty) in the styles and templates
-		/// folder, else the default stylesheet) and marks the styles used by the text.
+		/// Reads the default stylesheet, its default style given the job's size and leading where it
+		/// sets none (as the document's text defaults give it), takes on it the styles the job names
+		/// (ppUseSavedStylesheet: "Current" for the job's Current.txt, a template "x.isty" or "x.tb"
+		/// (tb_x.isty) in the styles and templates folder) and marks the styles used by the text.
 		/// </summary>
 		public static PrimaryInDesignStylesheet CreateInDesignStylesheet(Dictionary<string, string> vrs, string text, string section,
 			bool suppressCurrentTxtError, string bookName)
 		{
 			var jobName = vrs.TryGetValue("ppJobName", out var name) ? name : "";
 			var stylesheet = new PrimaryInDesignStylesheet(vrs, bookName, jobName);
-			stylesheet.ParseStyleSheet(File.ReadAllText(StylesheetPath(vrs, suppressCurrentTxtError, jobName)));
+			var path = StylesheetPath(vrs, suppressCurrentTxtError, jobName);
+			stylesheet.ParseStyleSheet(File.ReadAllText(PathUtilities.DefaultStyleSheetPath));
+			// The default style takes the job's size and leading where it sets none, as the document's text defaults give
+			// them (the saved specifications may hold a measurement "ppX" empty, its value in "ssX").
+			foreach (var feature in new Dictionary<string, string> { { "cSize", "FontSize" }, { "cLeading", "SpacingInterline" } })
+				if (stylesheet.ParaStyles.TryGetValue("default", out var style) && !style.HasFeature(feature.Key))
+					style.MergeFeature(feature.Key, UnitUtilities.ConvertStringValueToUnits(vrs["pp" + feature.Value] != "" ? vrs["pp" + feature.Value] : vrs["ss" + feature.Value],
+						MeasuringUnits.MuPoints, MeasuringUnits.MuPoints).ToString(System.Globalization.CultureInfo.InvariantCulture));
+			// A saved style file (current.txt, a template) holds only each style's changed settings
+			// ("[DefineParaStyle:name]", a line "\ttag:\tcurrent=...\toriginal=..." each): their
+			// current values go on the stylesheet's styles, a style it lacks added.
+			if (path != PathUtilities.DefaultStyleSheetPath)
+				foreach (var saved in Template.ParseTemplateStyles(File.ReadAllText(path)))
+				{
+					var styles = saved.Key.StartsWith("[DefinePara", System.StringComparison.Ordinal) ? stylesheet.ParaStyles : stylesheet.CharStyles;
+					var styleName = saved.Key.Substring(saved.Key.IndexOf(':') + 1).TrimEnd(']');
+					if (!styles.ContainsKey(styleName))
+						styles[styleName] = TaggedTextStyle.Create("<" + saved.Key.Substring(1, saved.Key.IndexOf(':') - 1) + ":" + styleName + ">");
+					foreach (var feature in saved.Value.Features.Values)
+						styles[styleName].MergeFeature(feature.Name, feature.Current);
+				}
 			stylesheet.MarkUsedMarkers(text ?? "");
 			return stylesheet;
 		}

@@ -43,6 +43,29 @@ Public Class MenuTests
             Dim original = Regex.Replace(File.ReadAllText(Path.Combine(projectsFolder, "SMP", book)), "\\toc1 .*\n", "$0\toc2 " & names(1) & vbCrLf & "\toc3 " & names(2) & vbCrLf).Replace("\fig Naomi|src=""naomi.jpg"" size=""col"" ref=""1:2""", "\fig |naomi.jpg|col|||Naomi|1:2")
             Assert.That(File.ReadAllText(Path.Combine(projectsFolder, "SMP2", book)).TrimEnd(), [Is].EqualTo(original.TrimEnd()), book)
         Next
+
+        ' The unchanged default style is no change. The job set to apply Current.txt, then to a template made by Create
+        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading.
+        Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
+        For Each stylesheet In {"Current", "NT layout.isty"}
+            WithJobSpecifications(
+                Sub(form)
+                    If stylesheet <> "Current" Then
+                        UI.MoreDialogResults("no", New List(Of String) From {"style changes found", "Successfully created template"})
+                        OnForm(Of FrmCreateTemplate)(Sub() MenuItem(Find(Of MenuStrip)(form, "MenuStrip1").Items, "CreateTemplateFromCurrentConfigurationToolStripMenuItem").PerformClick(),
+                            Sub(create)
+                                Find(Of TextBox)(create, "TextBoxTemplateName").Text = "NT layout"
+                                Find(Of RadioButton)(create, "RadioButtonTemplate").Checked = True
+                                Find(Of Button)(create, "ButtonContinue").PerformClick()
+                            End Sub)
+                    End If
+                    Find(Of ComboBox)(form, "ppUseSavedStylesheet").SelectedItem = stylesheet
+                    UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
+                    Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
+                End Sub)
+            Dim styles = InDesignApp().Documents("32JON.indd").ParagraphStyles
+            Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
+        Next
     End Sub
 
     <Test>

@@ -64,6 +64,8 @@ Public MustInherit Class ProgramFixture
         For Each folder In {"paratextSettingsDirectoryWithSlash", "defaultFilesFolder"}
             GetType(PathUtilities).GetField(folder, BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         Next
+        ' The styles and templates folder, which the program's start sets up in its projects folder.
+        GetType(FrmPublishingAssistant).GetMethod("SetupStylesAndTemplates", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
         UI.TestSetup()
     End Sub
 

@@ -169,6 +169,18 @@ namespace PublishingAssistant.Tests
 			for (int wait = 0; wait < 50 && (!File.Exists(editor + ".log") || File.ReadAllLines(editor + ".log").Length < 4); wait++)
 				Thread.Sleep(100);
 			Assert.That(File.ReadAllLines(editor + ".log"), Is.EquivalentTo(new[] { current, child, current, child }));
+
+			// The unchanged default style is no change; set to apply Current.txt, the job makes its documents again with the
+			// change and its own size and leading.
+			Assert.That(File.ReadAllText(current), Does.Not.Contain("[DefineParaStyle:default]"));
+			WithJobSpecificationsForm(form =>
+			{
+				Field<RadioButton>(form, "radioButtonCurrentTxt").Checked = true;
+				CreateDocuments(form, "RUT JON PHM");
+			});
+			var styles = Activate("32JON.indd").ParagraphStyles;
+			InDesign.ParagraphStyle Style(string name) => (InDesign.ParagraphStyle)styles[name];
+			Assert.That(new[] { Style("s1").PointSize, Style("default").PointSize, Style("default").Leading }, Is.EqualTo(new object[] { 14.0, 9.0, 11.0 }));
 		}
 
 		[Test]

@@ -106,18 +106,32 @@ namespace PublishingAssistant.Tests
 		[Test]
 		public void ATemplateIsCreatedFromTheJobsConfiguration()
 		{
-			// Continue waits for a name; the new template holds the job's specifications.
-			Expect("no", "style changes found in the open InDesign document", "Successfully created template");
+			// Continue waits for a name; the new template holds the job's specifications and Jonah's s1 made larger, the style
+			// changes (Yes) exported to the job's current.txt.
+			var jonah = PAGlobal.IDApp.ActiveDocument = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			((InDesign.ParagraphStyle)jonah.ParagraphStyles["s1"]).PointSize = 14;
+			Expect("yo", "style changes found in the open InDesign document", "Successfully created template");
 			WhenShown<CreateTemplateForm>(form =>
 			{
 				Assert.That(Field<Button>(form, "ButtonContinue").Enabled, Is.False);
 				Field<TextBox>(form, "TextBoxTemplateName").Text = "NT layout";
+				Field<CheckBox>(form, "CheckBoxUseCurrent").Checked = true;
 				Field<Button>(form, "ButtonContinue").PerformClick();
 			});
 			Click(mainForm, "uiCreateTemplateToolStripMenuItem");
 			ThrowIfFailed();
 			var template = Path.Combine(PathUtilities.StylesAndTemplatesDirectory, "NT layout.isty");
 			Assert.That(File.ReadAllText(template), Does.Contain("ppNumberOfColumns=2"));
+
+			// The job set to the template makes its documents with the template's styles.
+			WithJobSpecificationsForm(form =>
+			{
+				Field<ListBox>(form, "uiTemplatesListBox").Text = "NT layout.isty";
+				Field<Button>(form, "uiApplyTemplateButton").PerformClick();
+				CreateDocuments(form, "RUT JON");
+			});
+			jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
+			Assert.That(((InDesign.ParagraphStyle)jonah.ParagraphStyles["s1"]).PointSize, Is.EqualTo(14));
 		}
 
 		[Test]

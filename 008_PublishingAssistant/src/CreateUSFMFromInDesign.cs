@@ -161,9 +161,9 @@ namespace PublishingAssistant
 		private static string ReinsertChapterOne(string text)
 		{
 			// Chapter 1 is inserted only when no hidden chapter tag names another chapter's verse 1 (a book
-			// of one chapter carries its own 1|1|) and there is no chapter 1 number, but a verse 1 does appear.
+			// of one chapter carries its own 1|1|) and there is no chapter 1 number (a drop cap's or a heading's), but a verse 1 does appear.
 			if (Regex.Split(text, @"(<CharStyle:hiddenChapter>(?!1\|)\d+\|1\|)").Length == 1 &&
-				!Regex.IsMatch(text, @"(<CharStyle:cnum>1<CharStyle:>)") &&
+				!Regex.IsMatch(text, @"(<CharStyle:(cnum|hiddenNumber)>1<CharStyle:>)") &&
 				Regex.IsMatch(text, @"<CharStyle:v>1<CharStyle:>"))
 			{
 				var chaps = Regex.Split(text, @"<ParaStyle:p><CharStyle:v>1<CharStyle:>");
@@ -236,9 +236,11 @@ namespace PublishingAssistant
 		private string ConvertText(string text, bool isUsfm3)
 		{
 			// Documents keep their hidden entries as conditional text: a chapter's becomes the
-			// hiddenChapter style read below, a note's the noteText style, an illustration's the fig style, a field's its
-			// paragraph's text (the empty paragraph that keeps the space above the titles is no \id of its own).
+			// hiddenChapter style read below, a chapter heading's number the hiddenNumber style AdjustBody reads, a note's
+			// the noteText style, an illustration's the fig style, a field's its paragraph's text (the empty paragraph that
+			// keeps the space above the titles is no \id of its own).
 			text = Regex.Replace(text, @"<cConditionalText:HiddenChapter>\d+:\d+:Chapter:\w*:([^<]*)<cConditionalText:>", "<CharStyle:hiddenChapter>$1<CharStyle:>");
+			text = Regex.Replace(text, @"<cConditionalText:HiddenNumber>\d+:\d+:Number::([^<]*)<cConditionalText:>", "<CharStyle:hiddenNumber>$1<CharStyle:>");
 			text = Regex.Replace(text, @"<cConditionalText:HiddenNote>\d+:\d+:Note:\w*:([^<]*)<cConditionalText:>", "<CharStyle:noteText>$1<CharStyle:>");
 			text = Regex.Replace(text, @"<cConditionalText:HiddenIllustration>\d+:\d+:Illustration::([^<]*)<cConditionalText:>", "<CharStyle:fig>$1<CharStyle:>");
 			text = Regex.Replace(text, @"<cConditionalText:HiddenField>\d+:\d+:Field:[^:]*:([^<]*)<cConditionalText:>", "$1");
@@ -262,6 +264,8 @@ namespace PublishingAssistant
 			text = Regex.Replace(text, @"([^" + "\r]" + @")" + "\n", "$1 ");
 
 			PALog.Progress("ConvertText", "text 3", text);
+			// An inline chapter's title stands where a drop cap's number does, and takes the number as it does.
+			text = Regex.Replace(text, @"<CharStyle:InlineChapter>[^<]*(<CharStyle:><CharStyle:cnumEndSpace>)", "<CharStyle:cnum>$1");
 			text = Regex.Replace(text, @"<CharStyle:cnum>.*?(<CharStyle:>.*?<CharStyle:hiddenChapter>(.+?)\|)",
 				@"<CharStyle:cnum>$2$1");
 

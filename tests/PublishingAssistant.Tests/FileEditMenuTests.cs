@@ -191,16 +191,25 @@ namespace PublishingAssistant.Tests
 			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
 			Expect("o", "have been exported to the \"SMP2\" project");
 			Click(mainForm, "ExportToUSFMToolStripMenuItem");
-			foreach (var (book, shortName, abbreviation) in new[] { ("08RUTSMP.SFM", "Ruth", "Ru"), ("32JONSMP.SFM", "Jonah", "Jon"), ("58PHMSMP.SFM", "Philemon", "Phm") })
-			{
-				var original = Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "$0\\toc2 " + shortName + "\r\n\\toc3 " + abbreviation + "\r\n")
-					.Replace("\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"", "\\fig |naomi.jpg|col|||Naomi|1:2").Replace("a hunger", "a great hunger");
-				Assert.That(File.ReadAllText(Path.Combine(ScrTextCollection.Find("SMP2").Directory, book)).TrimEnd(), Is.EqualTo(original.TrimEnd()), book);
-			}
+			AssertExportedAsTheProjectHasThem("SMP2", original => original.Replace("a hunger", "a great hunger"));
 
 			// Ruth's file, opened again, holds its frames with the text as exported.
 			Activate("08RUT.indd").Close(InDesign.idSaveOptions.idNo);
 			Assert.That(Activate("08RUT.indd").TextFrames.Cast<InDesign.TextFrame>().Select(f => (string)f.ParentStory.Contents), Has.Some.Contains("a great hunger came"));
+		}
+
+		/// <summary>
+		/// Ruth, Jonah and Philemon exported into that project are as the sample project has them (with the edits), the book's
+		/// names added as \toc2, \toc3 and Ruth's illustration in USFM 2 form.
+		/// </summary>
+		internal static void AssertExportedAsTheProjectHasThem(string project, Func<string, string> edits)
+		{
+			foreach (var (book, shortName, abbreviation) in new[] { ("08RUTSMP.SFM", "Ruth", "Ru"), ("32JONSMP.SFM", "Jonah", "Jon"), ("58PHMSMP.SFM", "Philemon", "Phm") })
+			{
+				var original = edits(Regex.Replace(File.ReadAllText(Path.Combine(Project.Directory, book)), @"\\toc1 .*\n", "$0\\toc2 " + shortName + "\r\n\\toc3 " + abbreviation + "\r\n")
+					.Replace("\\fig Naomi|src=\"naomi.jpg\" size=\"col\" ref=\"1:2\"", "\\fig |naomi.jpg|col|||Naomi|1:2"));
+				Assert.That(File.ReadAllText(Path.Combine(ScrTextCollection.Find(project).Directory, book)).TrimEnd(), Is.EqualTo(original.TrimEnd()), book);
+			}
 		}
 
 		[Test]
@@ -256,6 +265,45 @@ namespace PublishingAssistant.Tests
 			note.Words.Cast<InDesign.Word>().First(w => ((string)w.Contents).StartsWith("town")).Contents = "city.";
 			Click(mainForm, "SaveNoteFrameEditsSelectedPageToolStripMenuItem");
 			Assert.That(File.ReadAllText(notes), Does.Contain("A man of standing in the city."));
+		}
+	}
+
+	/// <summary>
+	/// File > Export to USFM of a job whose chapter numbers are headings or inline with the text (Philemon's one
+	/// chapter number shown too): the books come back as the sample project has them, each \c with its paragraph.
+	/// </summary>
+	[TestFixture]
+	public class ChapterNumberExportTests : ProgramFixture
+	{
+		[TearDown]
+		public void RemoveJob()
+		{
+			RemoveProjectsFolder();
+			ThrowIfFailed();
+		}
+
+		[TestCase("Heading"), TestCase("Inline")]
+		public void ExportToUSFMGivesTheChaptersBack(string chapterNumber)
+		{
+			// until chapter titles come from the job: a hand-made ChapterTitles.txt in the temp folder (line n is chapter n's title)
+			var titles = Path.Combine(Path.GetTempPath(), "ChapterTitles.txt");
+			File.WriteAllLines(titles, new[] { "", "Chapter 1", "Chapter 2" });
+			try
+			{
+				CreateJobWithDocuments("RUT JON PHM", form =>
+				{
+					Field<ComboBox>(form, "ppChapterNumber").SelectedItem = chapterNumber;
+					Field<CheckBox>(form, "ppSingleChapterBookHideChapterNum").Checked = false;
+				});
+			}
+			finally
+			{
+				File.Delete(titles);
+			}
+			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
+			Expect("o", "have been exported to the \"SMP2\" project");
+			Click(mainForm, "ExportToUSFMToolStripMenuItem");
+			FileEditMenuTests.AssertExportedAsTheProjectHasThem("SMP2", original => original);
 		}
 	}
 }

@@ -297,21 +297,11 @@ namespace PublishingAssistant.Tests
 		[TestCase("Heading"), TestCase("Inline")]
 		public void ExportToUSFMGivesTheChaptersBack(string chapterNumber)
 		{
-			// until chapter titles come from the job: a hand-made ChapterTitles.txt in the temp folder (line n is chapter n's title)
-			var titles = Path.Combine(Path.GetTempPath(), "ChapterTitles.txt");
-			File.WriteAllLines(titles, new[] { "", "Chapter 1", "Chapter 2" });
-			try
+			CreateJobWithDocuments("RUT JON PHM", form =>
 			{
-				CreateJobWithDocuments("RUT JON PHM", form =>
-				{
-					Field<ComboBox>(form, "ppChapterNumber").SelectedItem = chapterNumber;
-					Field<CheckBox>(form, "ppSingleChapterBookHideChapterNum").Checked = false;
-				});
-			}
-			finally
-			{
-				File.Delete(titles);
-			}
+				Field<ComboBox>(form, "ppChapterNumber").SelectedItem = chapterNumber;
+				Field<CheckBox>(form, "ppSingleChapterBookHideChapterNum").Checked = false;
+			});
 			UI.InputBoxResponses = new[] { "SMP2", "Sample Project 2" };
 			Expect("o", "have been exported to the \"SMP2\" project");
 			Click(mainForm, "ExportToUSFMToolStripMenuItem");

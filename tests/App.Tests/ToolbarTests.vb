@@ -19,8 +19,8 @@ Public Class ToolbarTests
         ErrorReporter.Default = New FailingReporter()
     End Sub
 
-    ''' <summary>The job's documents; a study Bible's with the program's default page layout.</summary>
-    Private Sub CreateJobDocuments(Optional studyBible As Boolean = False)
+    ''' <summary>The job's documents; a study Bible's with the program's default page layout; in the body text's size and leading given.</summary>
+    Private Sub CreateJobDocuments(Optional studyBible As Boolean = False, Optional sizeAndLeading As String() = Nothing)
         CreateJobWithDocuments({"RUT", "JON"},
             Sub(form)
                 File.AppendAllText(Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM"),
@@ -28,6 +28,10 @@ Public Class ToolbarTests
                 Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
                 Find(Of ComboBox)(form, "ppColumnGutterRule").Text = "Yes"
                 Find(Of ComboBox)(form, "ppMarginalVerses").Text = "Yes"
+                If sizeAndLeading IsNot Nothing Then
+                    Find(Of TextBox)(form, "ppFontSize").Text = sizeAndLeading(0)
+                    Find(Of TextBox)(form, "ppSpacingInterline").Text = sizeAndLeading(1)
+                End If
                 If studyBible Then MakeStudyBible(form, Sub(layout) Find(Of Button)(layout, "cmdOK").PerformClick())
             End Sub)
     End Sub
@@ -86,15 +90,33 @@ Public Class ToolbarTests
         End Get
     End Property
 
+    ''' <summary>Adjust Page on page 1, whose illustration the user lets stand for good where it is not referenced.</summary>
+    Private Sub AdjustPageOne()
+        OnForm(Of PAForms.WarningForm)(
+            Sub() Press("ToolStripButtonAdjustPage", Page(1), "y", "moved a little to help align text to the baseline grid"),
+            Sub(warning)
+                Assert.That(String.Join(" ", warning.Controls.Cast(Of Control)().Select(Function(c) c.Text)), Does.Contain("is not referenced in the text on this page"))
+                warning.Controls.OfType(Of CheckBox)().Single().Checked = True
+                warning.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of Button)()).Single(Function(b) b.DialogResult = DialogResult.Yes).PerformClick()
+            End Sub)
+    End Sub
+
     <Test>
     Public Sub IllustrationsAndNotesArePlacedOnTheirPage()
-        CreateJobDocuments()
+        CreateJobDocuments(sizeAndLeading:={"10.5", "12.5"})
         Press("ToolStripButtonImportPic", MasterPage, "o", "is a master page")
         Press("ToolStripButtonImportPic", Page(1), "")
         Assert.That(Page(1).AllGraphics.Cast(Of InDesign.Graphic)().Single().ItemLink.Name, [Is].EqualTo("naomi.jpg"))
 
         Press("ToolStripButtonPlaceNotes", Page(1), "")
         Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."))
+
+        ' Adjust Page moves the illustration (placed at the top margin) down onto the baseline grid, not up above the
+        ' margin, where its caption would run into Ruth's title and be overset; the page is then valid.
+        AdjustPageOne()
+        Dim caption = Page(1).Groups.Cast(Of InDesign.Group)().Single().TextFrames.Cast(Of InDesign.TextFrame)().Single()
+        Assert.That({caption.Contents, caption.Overflows}, [Is].EqualTo({"Naomi", False}))
+        Press("ToolStripButtonValidatePage", Page(1), "")
     End Sub
 
     <Test>
@@ -175,13 +197,7 @@ Public Class ToolbarTests
         Dim group = Function() Page(1).Groups.Cast(Of InDesign.Group)().Single()
         Dim top = Function() CDbl(CType(group().GeometricBounds, Object())(0))
         Dim placed = top()
-        OnForm(Of PAForms.WarningForm)(
-            Sub() Press("ToolStripButtonAdjustPage", Page(1), "y", "moved a little to help align text to the baseline grid"),
-            Sub(warning)
-                Assert.That(String.Join(" ", warning.Controls.Cast(Of Control)().Select(Function(c) c.Text)), Does.Contain("is not referenced in the text on this page"))
-                warning.Controls.OfType(Of CheckBox)().Single().Checked = True
-                warning.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.OfType(Of Button)()).Single(Function(b) b.DialogResult = DialogResult.Yes).PerformClick()
-            End Sub)
+        AdjustPageOne()
         Assert.That(top(), [Is].Not.EqualTo(placed))
         group().Move(Type.Missing, New Object() {0, placed - top()})
         ' Page 2, the last, holds an odd number of lines, all of the poem's verses of two lines whose second

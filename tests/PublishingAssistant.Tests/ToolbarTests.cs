@@ -146,10 +146,12 @@ namespace PublishingAssistant.Tests
 			Assert.That(Ruth.Pages.Count, Is.EqualTo(pages));
 			Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."));
 
-			// Adjust All from page 2 moves lines of the last page's first column into its second.
+			// Adjust All from page 2 moves lines of the last page's first column into its second; page 2 holds an odd
+			// number of lines (page 1's illustration went down onto the grid, not up above the top margin), so its
+			// columns are not balanced, and Adjust All and Validate say so.
 			double LastBaseline(string column) => Frame(2, column).Lines.Cast<InDesign.Line>().Last().Baseline;
 			var lastBaseline = LastBaseline("body1");
-			Press("uiAdjustAllPagesButton", Page(2));
+			Press("uiAdjustAllPagesButton", Page(2), "o", "columns are not balanced on page \"2\"");
 			Assert.That(LastBaseline("body1"), Is.LessThan(lastBaseline).And.EqualTo(LastBaseline("body2")).Within(12));
 			Press("uiPlaceNotesButton", Page(1));
 			AssertCaption();
@@ -158,8 +160,8 @@ namespace PublishingAssistant.Tests
 		[Test, Order(6)]
 		public void ValidateTellsOfTheProblemsOnThePages()
 		{
-			Press("uiValidatePageButton", Page(2));
-			Press("uiValidateAllPagesButton", Page(1));
+			Press("uiValidatePageButton", Page(2), "o", "columns are not balanced on page \"2\"");
+			Press("uiValidateAllPagesButton", Page(1), "o", "columns are not balanced on page \"2\"");
 		}
 
 		[Test, Order(7)]

@@ -314,12 +314,15 @@ namespace PublishingAssistant.Utilities
 
 		/// <summary>
 		/// Moves the frame's bottom onto the nearest baseline-grid line (only down, or only up, when
-		/// asked); an image frame keeps its height and moves as a whole. True when it moved.
+		/// asked); an image frame keeps its height and moves as a whole, down a line rather than up
+		/// above the page's top margin (where it is placed, above the page's text). True when it moved.
 		/// </summary>
 		public static bool SetFrameBottomToClosestBaselineGrid(object frame, Page page, bool mustMoveDown, bool mustMoveUp, bool isImage, IDocPreferences docPrefs)
 		{
 			double[] gb = FrameBounds(frame);
 			double target = ClosestBaselineGridLine(page, gb[PAGlobal.GB_BOTTOM], mustMoveDown, mustMoveUp);
+			if (isImage && !mustMoveUp && gb[PAGlobal.GB_TOP] + target - gb[PAGlobal.GB_BOTTOM] < page.IDBounds()[PAGlobal.GB_TOP] + page.MarginPreferences.IDTop() - 0.01)
+				target = ClosestBaselineGridLine(page, gb[PAGlobal.GB_BOTTOM], true, false);
 			if (MathUtilities.PrettyDarnClose(target, gb[PAGlobal.GB_BOTTOM]))
 				return false;
 			double delta = target - gb[PAGlobal.GB_BOTTOM];

@@ -490,8 +490,11 @@ namespace PublishingAssistant
 		{
 			int n = Convert.ToInt32(number);
 			return n < chapterTitles.Length ? chapterTitles[n] : Headers.CustomStringInterpreter.ChapterTitle(null, vrs, vrs["Books"], number,
-				new Job(vrs["ppJobName"], vrs["ppJobFolder"], scrText, null)).Trim();
+				chapterTitleJob ??= new Job(vrs["ppJobName"], vrs["ppJobFolder"], scrText, null)).Trim();
 		}
+
+		/// <summary>The job that CustomStringInterpreter makes chapter titles for, read once a book.</summary>
+		private Job chapterTitleJob;
 
 		private string HeadingChapterNumber(string body)
 		{

@@ -84,9 +84,8 @@ namespace PublishingAssistant
 			return PathUtilities.DefaultStyleSheetPath;
 		}
 
-		/// <summary>The leading of the default paragraph style, as the tagged text writes it (the job's body leading where the style sets none).</summary>
-		public string Leading => GetAbsoluteMarkerValue("default", "cLeading") is var leading && leading != "" ? leading
-			: UnitUtilities.ConvertStringValueToUnits(vrs["ppSpacingInterline"], MeasuringUnits.MuPoints, MeasuringUnits.MuPoints).ToString(System.Globalization.CultureInfo.InvariantCulture);
+		/// <summary>The leading of the default paragraph style, as the tagged text writes it.</summary>
+		public string Leading => GetAbsoluteMarkerValue("default", "cLeading");
 
 		/// <summary>The value of a feature of a paragraph style, taken from the styles it is based on where it has none.</summary>
 		public string GetAbsoluteMarkerValue(string marker, string feature) =>

@@ -492,6 +492,10 @@ Partial Public Class FrmJobSpecifications
 	Private Function GatherUserChoices(useID As Boolean) As NameValueCollection
 		Dim vrs As New NameValueCollection
 		GetControlValues(vrs, useID)
+		' The newer renderings: all of them for a new job (CreateNewJob), the saved ones for an opened job
+		For Each key In BreakingChanges.Keys
+			vrs.Set("ppNew" & key.ToString(), If(breakingChanges(key), "Yes", "No"))
+		Next
 		vrs.Set("Books", m_SelectedBooks.Books)
 		vrs.Set("ppProjectName", m_ScrText.Name)
 		vrs.Set("ppProjectGuid", m_ScrText.Guid.Id)

@@ -246,6 +246,7 @@ Partial Public Class FrmJobSpecifications
 			m_Job = New Job(jobName, Path.Combine(m_ScrText.Directory, "InDesign", jobName), m_ScrText, Nothing)
 			If Not m_CreatingNewJob Then
 				Dim specs = New JobSpecs(jobName, m_ScrText, False, m_Job.JobSpecsPath).GetSavedSpecs()
+				breakingChanges.LoadValues(specs)
 				' The fonts of a job made where InDesign knows other fonts are listed as well.
 				For Each fontSpec In specs.Where(Function(s) s.Key.EndsWith("FontName", StringComparison.Ordinal) AndAlso s.Value <> "")
 					UpdateNoIDFontCatalog(fontSpec.Value)

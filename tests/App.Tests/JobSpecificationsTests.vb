@@ -103,6 +103,19 @@ Public Class JobSpecificationsTests
     End Sub
 
     <Test>
+    Public Sub CreateDocumentsStartsTheChapterWithItsInlineLabelAndNumber()
+        ' A new job takes the newer renderings: the label, a space and the number, then the chapter's text.
+        CreateJobWithDocuments({"RUT", "JON"}, Sub(form)
+                                                   Find(Of ComboBox)(form, "ppChapterNumber").SelectedItem = "Inline"
+                                                   Find(Of TextBox)(form, "ppChapterString").Text = "Chapter"
+                                               End Sub)
+        For Each book In {"08RUT", "32JON"}
+            Dim paragraphs = BodyStory(InDesignApp().Documents(book & ".indd"), book).Paragraphs.Cast(Of InDesign.Paragraph)().Select(Function(p) p.Contents.ToString())
+            Assert.That(paragraphs, Has.Some.Match("^Chapter 1 \S").And.Some.Match("^Chapter 2 \S"), book)
+        Next
+    End Sub
+
+    <Test>
     Public Sub OpenJobOpensTheJobsBook()
         CreateJobWithDocuments()
         ' InDesign is started again, without the job's book open.

@@ -91,9 +91,9 @@ Public Class ToolbarTests
     End Property
 
     ''' <summary>Adjust Page on page 1, whose illustration the user lets stand for good where it is not referenced.</summary>
-    Private Sub AdjustPageOne()
+    Private Sub AdjustPageOne(ParamArray moreMessages As String())
         OnForm(Of PAForms.WarningForm)(
-            Sub() Press("ToolStripButtonAdjustPage", Page(1), "y", "moved a little to help align text to the baseline grid"),
+            Sub() Press("ToolStripButtonAdjustPage", Page(1), "y" & New String("o"c, moreMessages.Length), {"moved a little to help align text to the baseline grid"}.Concat(moreMessages).ToArray()),
             Sub(warning)
                 Assert.That(String.Join(" ", warning.Controls.Cast(Of Control)().Select(Function(c) c.Text)), Does.Contain("is not referenced in the text on this page"))
                 warning.Controls.OfType(Of CheckBox)().Single().Checked = True
@@ -112,11 +112,14 @@ Public Class ToolbarTests
         Assert.That(Text(1, "note"), Does.Contain("A man of standing in the town."))
 
         ' Adjust Page moves the illustration (placed at the top margin) down onto the baseline grid, not up above the
-        ' margin, where its caption would run into Ruth's title and be overset; the page is then valid.
-        AdjustPageOne()
+        ' margin, where its caption would run into Ruth's title and be overset. The page is full, but its body frames end
+        ' above the first page's footer, so its last line stands more than a leading above the note: the balance rule
+        ' reports it.
+        Const unbalanced As String = "columns are not balanced on page ""1"""
+        AdjustPageOne(unbalanced)
         Dim caption = Page(1).Groups.Cast(Of InDesign.Group)().Single().TextFrames.Cast(Of InDesign.TextFrame)().Single()
         Assert.That({caption.Contents, caption.Overflows}, [Is].EqualTo({"Naomi", False}))
-        Press("ToolStripButtonValidatePage", Page(1), "")
+        Press("ToolStripButtonValidatePage", Page(1), "o", unbalanced)
     End Sub
 
     <Test>
@@ -138,7 +141,8 @@ Public Class ToolbarTests
         CreateJobDocuments()
         ' A rule between the columns; a number in the margin beside each verse.
         Press("ToolStripButtonRebuildRuleAll", Page(1), "")
-        Assert.That(Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single(Function(l) l.Label = "gutter").GeometricBounds, [Is].EqualTo({46.7, 191.3, 575.4, 191.3}).Within(0.1))
+        ' Page 2, the book's last, is not full: its rule ends below its last line.
+        Assert.That(Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single(Function(l) l.Label = "gutter").GeometricBounds, [Is].EqualTo({44.0, 191.3, 426.7, 191.3}).Within(0.1))
         Page(2).GraphicLines.Cast(Of InDesign.GraphicLine)().Single().Delete()
         Press("ToolStripButtonRebuildRulePg", Page(2), "")
         Assert.That(Page(2).GraphicLines.Count, [Is].EqualTo(1))

@@ -493,8 +493,10 @@ Partial Public Class FrmJobSpecifications
 		Dim vrs As New NameValueCollection
 		GetControlValues(vrs, useID)
 		' The newer renderings: all of them for a new job (CreateNewJob), the saved ones for an opened job
-		For Each key In BreakingChanges.Keys
-			vrs.Set("ppNew" & key.ToString(), If(breakingChanges(key), "Yes", "No"))
+		Dim changes As New Dictionary(Of String, String)
+		breakingChanges.AddValues(changes)
+		For Each change In changes
+			vrs.Set(change.Key, change.Value)
 		Next
 		vrs.Set("Books", m_SelectedBooks.Books)
 		vrs.Set("ppProjectName", m_ScrText.Name)

@@ -195,7 +195,8 @@ namespace PtxUtils
 					Trace.WriteLine("Time ran out: " + reason);
 					return default(T);
 				}
-				Thread.Sleep(secondsPause * 1000);
+				// Mono's Sleep counts in whole milliseconds and may end up to one early
+				Thread.Sleep(secondsPause * 1000 + 1);
 			}
 		}
 

@@ -102,7 +102,7 @@ Public Class ClsTemplate
             ' Any older bundle is removed before writing. File.Delete does not throw when the file
             ' is absent.
             File.Delete(enSaveTbName)
-            Dim tb As New TemplateBundle(enSaveTbName, True)
+            Dim tb As New TemplateBundle(enSaveTbName, False)
             tb.WriteFilesToZip(job, templateName)
             ' Only the .tb remains in the folder, because the loose copies were bundled.
             For Each addedFile As String In hLs  ' Delete the just added files

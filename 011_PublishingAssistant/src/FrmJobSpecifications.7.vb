@@ -439,12 +439,12 @@ Partial Public Class FrmJobSpecifications
     End Sub
 
     Private Function LoadTemplateBundle(tbName As String) As String
-        Dim tb = New TemplateBundle(Path.Combine(PAGlobal.StylesAndTemplatesFolder, tbName), False)
+        Dim tb = New TemplateBundle(Path.Combine(PAGlobal.StylesAndTemplatesFolder, tbName), True)
         Return tb.ExtractFilesInTemplateBundle(m_Job)
     End Function
 
     Private Function CompareTemplateBundle(tbName As String) As String
-        Dim tb = New TemplateBundle(Path.Combine(PAGlobal.StylesAndTemplatesFolder, tbName), False)
+        Dim tb = New TemplateBundle(Path.Combine(PAGlobal.StylesAndTemplatesFolder, tbName), True)
         Return tb.CompareFilesInTemplateBundle(m_Job)
     End Function
 

@@ -87,7 +87,7 @@ namespace PublishingAssistant
 			{
 				var bundlePath = Path.Combine(stylesAndTemplates, templateName + ".tb");
 				File.Delete(bundlePath);
-				new TemplateBundle(bundlePath, true).WriteFilesToZip(job, templateName);
+				new TemplateBundle(bundlePath, false).WriteFilesToZip(job, templateName);
 				added.ForEach(File.Delete);
 				istyPath = bundlePath;
 			}

@@ -255,29 +255,30 @@ namespace PublishingAssistant
 		/// </summary>
 		private static string SetBaseFolder(string fullname)
 			{
+			string separator = Path.DirectorySeparatorChar.ToString();
 			if (fullname.StartsWith(PAGlobal.SettingsDirectory, StringComparison.InvariantCultureIgnoreCase))
 				{
 				string tembase;
-				if(fullname.Contains(@"\figures"))
+				if(fullname.Contains(separator + "figures"))
 					{
-					tembase = fullname.Replace(StringUtilities.EnsureEndsWith(PAGlobal.SettingsDirectory, "\\"), "");
-					tembase = tembase.Substring(tembase.IndexOf(@"\figures", StringComparison.OrdinalIgnoreCase) + 1);
+					tembase = fullname.Replace(StringUtilities.EnsureEndsWith(PAGlobal.SettingsDirectory, separator), "");
+					tembase = tembase.Substring(tembase.IndexOf(separator + "figures", StringComparison.OrdinalIgnoreCase) + 1);
 					return tembase;
 					}
 				if(fullname.StartsWith(PathUtilities.StylesAndTemplatesDirectory, StringComparison.InvariantCultureIgnoreCase))
-					return fullname.Replace(StringUtilities.EnsureEndsWith(PathUtilities.StylesAndTemplatesDirectory, "\\"), "");
+					return fullname.Replace(StringUtilities.EnsureEndsWith(PathUtilities.StylesAndTemplatesDirectory, separator), "");
 
-				tembase = fullname.Replace(StringUtilities.EnsureEndsWith(PAGlobal.SettingsDirectory, "\\"), "");
+				tembase = fullname.Replace(StringUtilities.EnsureEndsWith(PAGlobal.SettingsDirectory, separator), "");
 
 				// The first and last separator differ only when there are at least two folder
 				// levels.
-				if (tembase.IndexOf("\\", StringComparison.Ordinal) != tembase.LastIndexOf("\\", StringComparison.Ordinal))
-					return "job" + tembase.Substring(tembase.LastIndexOf("\\", StringComparison.Ordinal));
+				if (tembase.IndexOf(separator, StringComparison.Ordinal) != tembase.LastIndexOf(separator, StringComparison.Ordinal))
+					return "job" + tembase.Substring(tembase.LastIndexOf(separator, StringComparison.Ordinal));
 
 				return tembase;
 				}
 
-			return fullname.Substring(fullname.LastIndexOf("\\", StringComparison.Ordinal));
+			return fullname.Substring(fullname.LastIndexOf(separator, StringComparison.Ordinal));
 			}
 		}
 	}

@@ -45,25 +45,31 @@ Public Class MenuTests
         Next
 
         ' The unchanged default style is no change. The job set to apply Current.txt, then to a template made by Create
-        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading.
+        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading;
+        ' so does a second job set to a bundle made so (only the .tb stays in the folder).
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
-        For Each stylesheet In {"Current", "NT layout.isty"}
+        For Each stylesheet In {"Current", "NT layout.isty", "NT bundle.tb"}
             WithJobSpecifications(
                 Sub(form)
                     If stylesheet <> "Current" Then
                         UI.MoreDialogResults("no", New List(Of String) From {"style changes found", "Successfully created template"})
                         OnForm(Of FrmCreateTemplate)(Sub() MenuItem(Find(Of MenuStrip)(form, "MenuStrip1").Items, "CreateTemplateFromCurrentConfigurationToolStripMenuItem").PerformClick(),
                             Sub(create)
-                                Find(Of TextBox)(create, "TextBoxTemplateName").Text = "NT layout"
-                                Find(Of RadioButton)(create, "RadioButtonTemplate").Checked = True
+                                Find(Of TextBox)(create, "TextBoxTemplateName").Text = Path.GetFileNameWithoutExtension(stylesheet)
+                                Find(Of RadioButton)(create, If(stylesheet.EndsWith(".tb"), "RadioButtonTemplateBundle", "RadioButtonTemplate")).Checked = True
                                 Find(Of Button)(create, "ButtonContinue").PerformClick()
                             End Sub)
+                    End If
+                    If stylesheet.EndsWith(".tb") Then
+                        Assert.That(Directory.GetFiles(PAGlobal.StylesAndTemplatesFolder, "NT bundle*").Select(AddressOf Path.GetFileName), [Is].EqualTo({stylesheet}))
+                        CreateJob(form, "OT")
                     End If
                     Find(Of ComboBox)(form, "ppUseSavedStylesheet").SelectedItem = stylesheet
                     UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
                     Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
                 End Sub)
-            Dim styles = InDesignApp().Documents("32JON.indd").ParagraphStyles
+            Dim jonah = Path.Combine(projectsFolder, "SMP", "InDesign", If(stylesheet.EndsWith(".tb"), "OT", "NT"), "32JON.indd")
+            Dim styles = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(document) document.FullName = jonah).ParagraphStyles
             Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
         Next
     End Sub

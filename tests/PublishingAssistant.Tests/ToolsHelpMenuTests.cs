@@ -132,6 +132,29 @@ namespace PublishingAssistant.Tests
 			});
 			jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.Name == "32JON.indd");
 			Assert.That(((InDesign.ParagraphStyle)jonah.ParagraphStyles["s1"]).PointSize, Is.EqualTo(14));
+
+			// Made as a bundle, only the .tb stays in the folder; a second job set to it makes its documents with its styles.
+			Expect("yo", "style changes found in the open InDesign document", "Successfully created template");
+			WhenShown<CreateTemplateForm>(form =>
+			{
+				Field<TextBox>(form, "TextBoxTemplateName").Text = "NT bundle";
+				Field<RadioButton>(form, "RadioButtonTemplateBundle").Checked = true;
+				Field<CheckBox>(form, "CheckBoxUseCurrent").Checked = true;
+				Field<Button>(form, "ButtonContinue").PerformClick();
+			});
+			Click(mainForm, "uiCreateTemplateToolStripMenuItem");
+			ThrowIfFailed();
+			Assert.That(Directory.GetFiles(PathUtilities.StylesAndTemplatesDirectory, "NT bundle*").Select(Path.GetFileName), Is.EqualTo(new[] { "NT bundle.tb" }));
+			WithJobSpecificationsForm(form =>
+			{
+				Expect("n", "use the existing settings");
+				CreateJob(form, "OT");
+				Field<ListBox>(form, "uiTemplatesListBox").Text = "NT bundle.tb";
+				Field<Button>(form, "uiApplyTemplateButton").PerformClick();
+				CreateDocuments(form, "RUT JON");
+			});
+			jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.FullName.EndsWith(Path.Combine("OT", "32JON.indd")));
+			Assert.That(((InDesign.ParagraphStyle)jonah.ParagraphStyles["s1"]).PointSize, Is.EqualTo(14));
 		}
 
 		[Test]

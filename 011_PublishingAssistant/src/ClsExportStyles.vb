@@ -302,6 +302,7 @@ Public Class ClsExportStyles
         '--------------------------------------------------
         'now save the doc
         irtlDoc.Save()
+        IDO.Export(irtlDoc, InDesign.idExportFormat.idInDesignMarkup, PathUtilities.GetObjectStylesPath(m_Job.JobPath))
         irtlDoc.Close(InDesign.idSaveOptions.idYes)
         '--------------------------------------------------
         Return blnResult

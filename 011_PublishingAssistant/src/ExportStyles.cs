@@ -133,7 +133,8 @@ namespace PublishingAssistant
 		/// <summary>
 		/// Exports every style of the layout: a copy of the document (ObjectStylesMasterDoc.indd)
 		/// is cut down to one page with one frame holding a paragraph in each paragraph style and a
-		/// word in each character style, whose story is exported as tagged text.
+		/// word in each character style, whose story is exported as tagged text; the copy, with the
+		/// layout's object styles, is exported as the job's ObjectStylesMasterDoc.idml.
 		/// </summary>
 		private bool ExportLayoutStyles(string exportFilespec, string objectStylesMasterDoc, PADocument paDocument)
 		{
@@ -177,6 +178,7 @@ namespace PublishingAssistant
 			foreach (var style in copy.CharacterStyles.IDToList().Where(s => !s.Name.StartsWith("[", StringComparison.Ordinal)).Reverse())
 				style.Delete();
 			copy.Save();
+			IDO.Export(copy, idExportFormat.idInDesignMarkup, PathUtilities.GetObjectStylesPath(job.JobDirectory));
 			copy.Close(idSaveOptions.idYes);
 			return exported;
 		}

@@ -17,14 +17,25 @@ namespace InDesign
 		{
 			var copy = (ModelObject)Activator.CreateInstance(GetType());
 			copy.Owner = owner;
-			foreach (var pair in labels)
-				copy.labels[pair.Key] = pair.Value;
-			foreach (var pair in values)
-				copy.values[pair.Key] = pair.Value is ModelObject part && ReferenceEquals(part.Owner, this)
-					? part.CopyFor(copy, target)
-					: Translate(pair.Value, target);
+			copy.TakeSettingsOf(this, target);
 			CopyContents(copy, target);
 			return copy;
+		}
+
+		/// <summary>
+		/// Takes another object's properties and labels in place of its own, as they read in the target document; its
+		/// preferences and collections become its own (a duplicate's may still be its original's).
+		/// </summary>
+		internal void TakeSettingsOf(ModelObject source, Document target)
+		{
+			values.Clear();
+			labels.Clear();
+			foreach (var pair in source.labels)
+				labels[pair.Key] = pair.Value;
+			foreach (var pair in source.values)
+				values[pair.Key] = pair.Value is ModelObject part && (ReferenceEquals(part.Owner, source) || IsOwnedPart(part.GetType()))
+					? part.CopyFor(this, target)
+					: Translate(pair.Value, target);
 		}
 
 		/// <summary>What an object holds beside its properties (a collection's items, a frame's text).</summary>

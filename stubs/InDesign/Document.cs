@@ -64,6 +64,28 @@ namespace InDesign
 				Record(nameof(Export) + " " + Format);
 		}
 
+		/// <summary>
+		/// Loads the object styles of a saved document (or of its markup form, which is the same):
+		/// a style of the same name takes the file's settings (the host's overwrite), the others are
+		/// added. This document has no table or cell styles, so loading those is recorded.
+		/// </summary>
+		public void ImportStyles(idImportFormat Format, string From, idGlobalClashResolutionStrategy GlobalStrategy)
+		{
+			if (Format != idImportFormat.idObjectStylesFormat)
+			{
+				Record(nameof(ImportStyles));
+				return;
+			}
+			foreach (var style in Load(Path.GetFullPath(From)).ObjectStyles.Items)
+			{
+				var same = ObjectStyles.Items.FirstOrDefault(s => s.Name == style.Name);
+				if (same == null)
+					ObjectStyles.Adopt(style.CopyFor(this, this));
+				else
+					same.TakeSettingsOf(style, this);
+			}
+		}
+
 		public void Close(idSaveOptions Saving = idSaveOptions.idAsk, object SavingIn = null, object VersionComments = null, bool ForceSave = false)
 		{
 			if (Saving == idSaveOptions.idYes || SavingIn is string)

@@ -20,9 +20,13 @@ Public Class MenuTests
         CreateJobWithDocuments({"RUT", "JON", "PHM"})
         WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("ExportStylesToCurrentStylesheetToolStripMenuItem")), Does.Contain("You must have a document open")))
 
-        ' A style changed in the layout is written as it differs from the job's stylesheet.
+        ' A style changed in the layout is written as it differs from the job's stylesheet; an object style added there
+        ' goes into ObjectStylesMasterDoc.idml.
         InDesignApp().ActiveDocument = InDesignApp().Documents("32JON.indd")
         CType(InDesignApp().ActiveDocument.ParagraphStyles("s1"), InDesign.ParagraphStyle).PointSize = 14
+        Dim boxed = InDesignApp().ActiveDocument.ObjectStyles.Add()
+        boxed.Name = "Boxed"
+        boxed.StrokeWeight = 2
         Assert.That(MessageOf(Sub() ClickMenu("ExportStylesToCurrentStylesheetToolStripMenuItem")), Does.Contain("Finished exporting stylesheet"))
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Contain("[DefineParaStyle:s1]" & vbCrLf & vbTab & "cSize:" & vbTab & "current=14" & vbTab))
 
@@ -45,7 +49,8 @@ Public Class MenuTests
         Next
 
         ' The unchanged default style is no change. The job set to apply Current.txt, then to a template made by Create
-        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading.
+        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading;
+        ' with Current.txt also with the object style.
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
         For Each stylesheet In {"Current", "NT layout.isty"}
             WithJobSpecifications(
@@ -65,6 +70,7 @@ Public Class MenuTests
                 End Sub)
             Dim styles = InDesignApp().Documents("32JON.indd").ParagraphStyles
             Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
+            If stylesheet = "Current" Then Assert.That(CType(InDesignApp().Documents("32JON.indd").ObjectStyles("Boxed"), InDesign.ObjectStyle).StrokeWeight, [Is].EqualTo(2.0))
         Next
     End Sub
 

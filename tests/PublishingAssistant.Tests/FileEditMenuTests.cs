@@ -147,13 +147,17 @@ namespace PublishingAssistant.Tests
 			OpenMenu("EditToolStripMenuItem");
 			Assert.That(Field<ToolStripMenuItem>(mainForm, "uiEditCurrentTxtToolStripMenuItem").Enabled, Is.False);
 
-			// A style changed in the layout is written as it differs from the job's stylesheet.
+			// A style changed in the layout is written as it differs from the job's stylesheet; an object style added there
+			// goes into ObjectStylesMasterDoc.idml.
 			((InDesign.ParagraphStyle)Activate("32JON.indd").ParagraphStyles["s1"]).PointSize = 14;
+			var boxed = Activate("32JON.indd").ObjectStyles.Add();
+			boxed.Name = "Boxed";
+			boxed.StrokeWeight = 2;
 			Expect("o", "Finished exporting stylesheet");
 			Click(mainForm, "ExportStylesToCurrentStylesheetToolStripMenuItem");
 			var current = Path.Combine(jobFolder, "current.txt");
 			Assert.That(File.ReadAllText(current), Does.Contain("[DefineParaStyle:s1]\r\n\tcSize:\tcurrent=14\t"));
-			Assert.That(Path.Combine(jobFolder, "ObjectStylesMasterDoc.indd"), Does.Exist);
+			Assert.That(Path.Combine(jobFolder, "ObjectStylesMasterDoc.idml"), Does.Exist);
 
 			// Current.txt, its children (current*.txt) and both are handed to the text editor of the
 			// program's options: here a script that notes the files it is given.
@@ -171,7 +175,7 @@ namespace PublishingAssistant.Tests
 			Assert.That(File.ReadAllLines(editor + ".log"), Is.EquivalentTo(new[] { current, child, current, child }));
 
 			// The unchanged default style is no change; set to apply Current.txt, the job makes its documents again with the
-			// change and its own size and leading.
+			// change, its own size and leading, and the object style.
 			Assert.That(File.ReadAllText(current), Does.Not.Contain("[DefineParaStyle:default]"));
 			WithJobSpecificationsForm(form =>
 			{
@@ -181,6 +185,7 @@ namespace PublishingAssistant.Tests
 			var styles = Activate("32JON.indd").ParagraphStyles;
 			InDesign.ParagraphStyle Style(string name) => (InDesign.ParagraphStyle)styles[name];
 			Assert.That(new[] { Style("s1").PointSize, Style("default").PointSize, Style("default").Leading }, Is.EqualTo(new object[] { 14.0, 9.0, 11.0 }));
+			Assert.That(((InDesign.ObjectStyle)Activate("32JON.indd").ObjectStyles["Boxed"]).StrokeWeight, Is.EqualTo(2.0));
 		}
 
 		[Test]

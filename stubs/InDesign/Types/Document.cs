@@ -17,7 +17,6 @@ namespace InDesign
 		public Fonts Fonts => Get<Fonts>();
 		public GridPreference GridPreferences => Get<GridPreference>();
 		public Groups Groups => Get<Groups>();
-		public void ImportStyles(idImportFormat arg1, string arg2, idGlobalClashResolutionStrategy arg3) => Record(nameof(ImportStyles));
 		public dynamic Indexes { get => Get<object>(); set => Set((object)value); }
 		public dynamic Languages { get => Get<object>(); set => Set((object)value); }
 		public Layers Layers => Get<Layers>();

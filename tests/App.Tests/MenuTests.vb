@@ -20,9 +20,13 @@ Public Class MenuTests
         CreateJobWithDocuments({"RUT", "JON", "PHM"})
         WithoutDocuments(Sub() Assert.That(MessageOf(Sub() ClickMenu("ExportStylesToCurrentStylesheetToolStripMenuItem")), Does.Contain("You must have a document open")))
 
-        ' A style changed in the layout is written as it differs from the job's stylesheet.
+        ' A style changed in the layout is written as it differs from the job's stylesheet; an object style added there
+        ' goes into ObjectStylesMasterDoc.idml.
         InDesignApp().ActiveDocument = InDesignApp().Documents("32JON.indd")
         CType(InDesignApp().ActiveDocument.ParagraphStyles("s1"), InDesign.ParagraphStyle).PointSize = 14
+        Dim boxed = InDesignApp().ActiveDocument.ObjectStyles.Add()
+        boxed.Name = "Boxed"
+        boxed.StrokeWeight = 2
         Assert.That(MessageOf(Sub() ClickMenu("ExportStylesToCurrentStylesheetToolStripMenuItem")), Does.Contain("Finished exporting stylesheet"))
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Contain("[DefineParaStyle:s1]" & vbCrLf & vbTab & "cSize:" & vbTab & "current=14" & vbTab))
 
@@ -46,7 +50,8 @@ Public Class MenuTests
 
         ' The unchanged default style is no change. The job set to apply Current.txt, then to a template made by Create
         ' Template (which takes current.txt), makes its documents again with the change and its own size and leading;
-        ' so does a second job set to a bundle made so (only the .tb stays in the folder).
+        ' so does a second job set to a bundle made so (only the .tb stays in the folder). With Current.txt and the bundle
+        ' they also have the object style.
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
         For Each stylesheet In {"Current", "NT layout.isty", "NT bundle.tb"}
             WithJobSpecifications(
@@ -69,8 +74,10 @@ Public Class MenuTests
                     Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
                 End Sub)
             Dim jonah = Path.Combine(projectsFolder, "SMP", "InDesign", If(stylesheet.EndsWith(".tb"), "OT", "NT"), "32JON.indd")
-            Dim styles = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(document) document.FullName = jonah).ParagraphStyles
+            Dim made = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(document) document.FullName = jonah)
+            Dim styles = made.ParagraphStyles
             Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
+            If Not stylesheet.EndsWith(".isty") Then Assert.That(CType(made.ObjectStyles("Boxed"), InDesign.ObjectStyle).StrokeWeight, [Is].EqualTo(2.0))
         Next
     End Sub
 

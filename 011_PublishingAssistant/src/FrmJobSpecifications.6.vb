@@ -244,6 +244,7 @@ Partial Public Class FrmJobSpecifications
 		m_Loading = True
 		Try
 			m_Job = New Job(jobName, Path.Combine(m_ScrText.Directory, "InDesign", jobName), m_ScrText, Nothing)
+			PopulateStylesheets(True)
 			If Not m_CreatingNewJob Then
 				Dim specs = New JobSpecs(jobName, m_ScrText, False, m_Job.JobSpecsPath).GetSavedSpecs()
 				breakingChanges.LoadValues(specs)
@@ -261,7 +262,6 @@ Partial Public Class FrmJobSpecifications
 				If specs.ContainsKey("Books") Then m_SelectedBooks.Books = specs("Books")
 			End If
 			HandleHeaderLocationCtlLabels(m_Job.JobCreationPaVersion)
-			PopulateStylesheets(True)
 			For Each ctl As Control In m_AllPPcontrols.Values
 				ctl.Tag = ctl.Text
 			Next

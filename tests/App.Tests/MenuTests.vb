@@ -45,12 +45,14 @@ Public Class MenuTests
         Next
 
         ' The unchanged default style is no change. The job set to apply Current.txt, then to a template made by Create
-        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading.
+        ' Template (which takes current.txt), makes its documents again with the change and its own size and leading;
+        ' each time it is opened again, the job shows the choice it saved, and ("") keeps it.
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
-        For Each stylesheet In {"Current", "NT layout.isty"}
+        Dim saved = "None"
+        For Each stylesheet In {"Current", "NT layout.isty", ""}
             WithJobSpecifications(
                 Sub(form)
-                    If stylesheet <> "Current" Then
+                    If stylesheet = "NT layout.isty" Then
                         UI.MoreDialogResults("no", New List(Of String) From {"style changes found", "Successfully created template"})
                         OnForm(Of FrmCreateTemplate)(Sub() MenuItem(Find(Of MenuStrip)(form, "MenuStrip1").Items, "CreateTemplateFromCurrentConfigurationToolStripMenuItem").PerformClick(),
                             Sub(create)
@@ -59,12 +61,14 @@ Public Class MenuTests
                                 Find(Of Button)(create, "ButtonContinue").PerformClick()
                             End Sub)
                     End If
-                    Find(Of ComboBox)(form, "ppUseSavedStylesheet").SelectedItem = stylesheet
+                    Dim choice = Find(Of ComboBox)(form, "ppUseSavedStylesheet")
+                    Assert.That(choice.Text, [Is].EqualTo(saved))
+                    If stylesheet <> "" Then choice.SelectedItem = stylesheet : saved = stylesheet
                     UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
                     Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
                 End Sub)
             Dim styles = InDesignApp().Documents("32JON.indd").ParagraphStyles
-            Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
+            Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), saved)
         Next
     End Sub
 

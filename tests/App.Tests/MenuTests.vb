@@ -50,13 +50,16 @@ Public Class MenuTests
 
         ' The unchanged default style is no change. The job set to apply Current.txt, then to a template made by Create
         ' Template (which takes current.txt), makes its documents again with the change and its own size and leading;
-        ' so does a second job set to a bundle made so (only the .tb stays in the folder). With Current.txt and the bundle
-        ' they also have the object style.
+        ' each time it is opened again, the job shows the choice it saved, and ("") keeps it. So does a second job set to
+        ' a bundle made so (only the .tb stays in the folder). With Current.txt and the bundle they also have the object style.
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
-        For Each stylesheet In {"Current", "NT layout.isty", "NT bundle.tb"}
+        Dim saved = "None"
+        For Each stylesheet In {"Current", "NT layout.isty", "", "NT bundle.tb"}
             WithJobSpecifications(
                 Sub(form)
-                    If stylesheet <> "Current" Then
+                    Dim choice = Find(Of ComboBox)(form, "ppUseSavedStylesheet")
+                    Assert.That(choice.Text, [Is].EqualTo(saved))
+                    If stylesheet.Contains(".") Then
                         UI.MoreDialogResults("no", New List(Of String) From {"style changes found", "Successfully created template"})
                         OnForm(Of FrmCreateTemplate)(Sub() MenuItem(Find(Of MenuStrip)(form, "MenuStrip1").Items, "CreateTemplateFromCurrentConfigurationToolStripMenuItem").PerformClick(),
                             Sub(create)
@@ -69,15 +72,15 @@ Public Class MenuTests
                         Assert.That(Directory.GetFiles(PAGlobal.StylesAndTemplatesFolder, "NT bundle*").Select(AddressOf Path.GetFileName), [Is].EqualTo({stylesheet}))
                         CreateJob(form, "OT")
                     End If
-                    Find(Of ComboBox)(form, "ppUseSavedStylesheet").SelectedItem = stylesheet
+                    If stylesheet <> "" Then choice.SelectedItem = stylesheet : saved = stylesheet
                     UI.MoreDialogResults("ynyoooo", New List(Of String) From {"no hyphenation", "not again", "do not contain page numbers", "problem with the font", "problem with the font", "problem with the font", "has no defaults"})
                     Find(Of Button)(form, "ButtonCreateIDDocs").PerformClick()
                 End Sub)
-            Dim jonah = Path.Combine(projectsFolder, "SMP", "InDesign", If(stylesheet.EndsWith(".tb"), "OT", "NT"), "32JON.indd")
+            Dim jonah = Path.Combine(projectsFolder, "SMP", "InDesign", If(saved.EndsWith(".tb"), "OT", "NT"), "32JON.indd")
             Dim made = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(document) document.FullName = jonah)
             Dim styles = made.ParagraphStyles
-            Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
-            If Not stylesheet.EndsWith(".isty") Then Assert.That(CType(made.ObjectStyles("Boxed"), InDesign.ObjectStyle).StrokeWeight, [Is].EqualTo(2.0))
+            Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), saved)
+            If Not saved.EndsWith(".isty") Then Assert.That(CType(made.ObjectStyles("Boxed"), InDesign.ObjectStyle).StrokeWeight, [Is].EqualTo(2.0))
         Next
     End Sub
 

@@ -670,7 +670,25 @@ Partial Public Class FrmJobSpecifications
         If templateName.StartsWith("==============", StringComparison.Ordinal) OrElse templateName.Trim() = "" Then Return
         DebugUtilities.CatchEventExceptions(
             Sub()
-                If templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase) Then templateName = LoadTemplateBundle(templateName)
+                If templateName.EndsWith(".tb", StringComparison.OrdinalIgnoreCase) Then
+                    ' A bundle changed since this job last took it overwrites the job's files only if the user agrees
+                    ' (No applies the stylesheet the job took from it before); the job keeps the bundle's name and time.
+                    Dim timeStamp = FileUtils.GetModificationDate(Path.Combine(PAGlobal.StylesAndTemplatesFolder, templateName)).ToString("O")
+                    Dim changedFiles = If(templateName = m_Job.JobSettings.TemplateName AndAlso timeStamp <> m_Job.JobSettings.TemplateTime, CompareTemplateBundle(templateName), "")
+                    Dim msg = "It appears that the template bundle has been modified since the last time you used it for this job. " &
+                              "The changed files are: {0}. Do you wish to use the template bundle files and overwrite the job's existing files?"
+                    Dim answer = If(changedFiles = "", DialogResult.Yes, PAForms.WarningForm.ShowWarning(String.Format(msg, changedFiles), String.Format(NetLoc.Localizer.Str(msg), changedFiles),
+                        NetLoc.Localizer.Str("Overwrite From Template"), MessageBoxButtons.YesNoCancel, m_Job, PAForms.WarningForm.WarningKey.OverwriteTemplateBundleFiles))
+                    If answer = DialogResult.Cancel Then Return
+                    If answer = DialogResult.No Then
+                        templateName = "tb_" & Path.GetFileNameWithoutExtension(templateName) & ".isty"
+                    Else
+                        m_Job.JobSettings.TemplateName = templateName
+                        m_Job.JobSettings.TemplateTime = timeStamp
+                        m_Job.JobSettings.Save()
+                        templateName = LoadTemplateBundle(templateName)
+                    End If
+                End If
                 LoadTemplate(templateName)
             End Sub)
     End Sub

@@ -72,6 +72,27 @@ Public Class MenuTests
             Dim styles = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(document) document.FullName = jonah).ParagraphStyles
             Assert.That({CDbl(CType(styles("s1"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).PointSize), CDbl(CType(styles("default"), InDesign.ParagraphStyle).Leading)}, [Is].EqualTo({14.0, 9.0, 10.0}), stylesheet)
         Next
+
+        ' The bundle made again from the first job, its s1 changed again: the second job, set to it again, is asked
+        ' (chosen afresh) before the bundle's files overwrite its own.
+        InDesignApp().ActiveDocument = InDesignApp().Documents.Cast(Of InDesign.Document)().Single(Function(document) document.FullName = JobFile("32JON.indd"))
+        CType(InDesignApp().ActiveDocument.ParagraphStyles("s1"), InDesign.ParagraphStyle).PointSize = 16
+        WithJobSpecifications(
+            Sub(form)
+                Find(Of ComboBox)(form, "ppTypesettingJob").SelectedItem = "NT"
+                UI.MoreDialogResults("yo", New List(Of String) From {"style changes found", "Successfully created template"})
+                MessageOf(Sub() OnForm(Of FrmCreateTemplate)(Sub() MenuItem(Find(Of MenuStrip)(form, "MenuStrip1").Items, "CreateTemplateFromCurrentConfigurationToolStripMenuItem").PerformClick(),
+                    Sub(create)
+                        Find(Of TextBox)(create, "TextBoxTemplateName").Text = "NT bundle"
+                        Find(Of RadioButton)(create, "RadioButtonTemplateBundle").Checked = True
+                        Find(Of Button)(create, "ButtonContinue").PerformClick()
+                    End Sub), DialogResult.OK, "already exists")
+                Find(Of ComboBox)(form, "ppTypesettingJob").SelectedItem = "OT"
+                UI.MoreDialogResults("yn", New List(Of String) From {"modified since the last time you used it", "not again"})
+                Find(Of ComboBox)(form, "ppUseSavedStylesheet").SelectedIndex = -1
+                Find(Of ComboBox)(form, "ppUseSavedStylesheet").SelectedItem = "NT bundle.tb"
+                Assert.That(UI.ExpectedMessages, [Is].Empty)
+            End Sub)
     End Sub
 
     <Test>

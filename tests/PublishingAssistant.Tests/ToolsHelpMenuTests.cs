@@ -135,15 +135,19 @@ namespace PublishingAssistant.Tests
 
 			// Made as a bundle, only the .tb stays in the folder; a second job set to it makes its documents with its styles.
 			Expect("yo", "style changes found in the open InDesign document", "Successfully created template");
-			WhenShown<CreateTemplateForm>(form =>
+			Action makeBundle = () =>
 			{
-				Field<TextBox>(form, "TextBoxTemplateName").Text = "NT bundle";
-				Field<RadioButton>(form, "RadioButtonTemplateBundle").Checked = true;
-				Field<CheckBox>(form, "CheckBoxUseCurrent").Checked = true;
-				Field<Button>(form, "ButtonContinue").PerformClick();
-			});
-			Click(mainForm, "uiCreateTemplateToolStripMenuItem");
-			ThrowIfFailed();
+				WhenShown<CreateTemplateForm>(form =>
+				{
+					Field<TextBox>(form, "TextBoxTemplateName").Text = "NT bundle";
+					Field<RadioButton>(form, "RadioButtonTemplateBundle").Checked = true;
+					Field<CheckBox>(form, "CheckBoxUseCurrent").Checked = true;
+					Field<Button>(form, "ButtonContinue").PerformClick();
+				});
+				Click(mainForm, "uiCreateTemplateToolStripMenuItem");
+				ThrowIfFailed();
+			};
+			makeBundle();
 			Assert.That(Directory.GetFiles(PathUtilities.StylesAndTemplatesDirectory, "NT bundle*").Select(Path.GetFileName), Is.EqualTo(new[] { "NT bundle.tb" }));
 			WithJobSpecificationsForm(form =>
 			{
@@ -155,6 +159,20 @@ namespace PublishingAssistant.Tests
 			});
 			jonah = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.FullName.EndsWith(Path.Combine("OT", "32JON.indd")));
 			Assert.That(((InDesign.ParagraphStyle)jonah.ParagraphStyles["s1"]).PointSize, Is.EqualTo(14));
+
+			// Made again from NT with s1 at 16, the bundle applied to OT again asks before overwriting OT's files.
+			jonah = PAGlobal.IDApp.ActiveDocument = PAGlobal.IDApp.Documents.Cast<InDesign.Document>().First(document => document.FullName.EndsWith(Path.Combine("NT", "32JON.indd")));
+			((InDesign.ParagraphStyle)jonah.ParagraphStyles["s1"]).PointSize = 16;
+			Expect("yoo", "style changes found in the open InDesign document", "already exists", "Successfully created template");
+			makeBundle();
+			WithJobSpecificationsForm(form =>
+			{
+				Field<ComboBox>(form, "ppJobName").SelectedItem = "OT";
+				Field<ListBox>(form, "uiTemplatesListBox").Text = "NT bundle.tb";
+				Expect("nnn", "It appears that the template bundle has been modified since the last time you used it", "not again", "save your Job Specification changes");
+				Field<Button>(form, "uiApplyTemplateButton").PerformClick();
+				Assert.That(UI.DisplayedMessage, Does.Contain("It appears that the template bundle has been modified"));
+			});
 		}
 
 		[Test]

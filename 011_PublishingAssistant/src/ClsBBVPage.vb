@@ -93,15 +93,9 @@ Public Class ClsBBVPage
         m_PAPage.ResetPageToDefaults()
     End Sub
 
-    ''' <summary>The paragraphs of the body frames (and the intro frame, with includeIntro) lose their adjustments.</summary>
-    Public Sub ResetPageParasToDefaults(includeIntro As Boolean)
-        Dim frames As IEnumerable(Of IDTextFrame) = BodyFrames
-        If includeIntro AndAlso M_IntroFrame IsNot Nothing Then frames = frames.Concat({M_IntroFrame})
-        For Each frame As IDTextFrame In frames.Where(Function(f) f IsNot Nothing)
-            For i As Integer = 1 To frame.Paragraphs.Count
-                frame.Paragraphs.IDItem(i).ClearOverrides(InDesign.idOverrideType.idParagraphOnly)
-            Next
-        Next
+    ''' <summary>The paragraphs of the body frames lose their adjustments; skip1StIfSpans leaves a first paragraph that spans columns or pages as it is.</summary>
+    Public Sub ResetPageParasToDefaults(skip1StIfSpans As Boolean)
+        m_PAPage.ResetPageParasToDefaults(skip1StIfSpans)
     End Sub
 
     Public Overrides Sub UpdateHeaderFooter()

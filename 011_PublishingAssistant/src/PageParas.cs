@@ -262,47 +262,12 @@ namespace PublishingAssistant
 		{
 			for (int i = 0; i <= ParasOnPage.Count - 1; i++)
 			{
-				Tuple<int, string> originalSpanningInfo = null;
+				// A first paragraph that spans columns or pages is left as it is: its reset would move the text of the column or page before.
 				if (i == 0 && beCarefulWithFirstParagraph && StartOfParaInDifferentColumn(ParasOnPage[0].Par))
-				{
-					originalSpanningInfo = GetSpanningInfo(ParasOnPage[0]);
-				}
+					continue;
 				ParasOnPage[i].ResetToDefaultValues();
-				if (originalSpanningInfo != null)
-                {
-					var newSpanningInfo = GetSpanningInfo(ParasOnPage[0]);
-					// If resetting to defaults changed where the spanning first paragraph starts
-					// or its first note data, it is put back to its initial values.
-					if (originalSpanningInfo.Item1 != newSpanningInfo.Item1 || originalSpanningInfo.Item2 != newSpanningInfo.Item2)
-						// We don't want to screw up the location of a spanning paragraph, so just reset it to its initial values instead
-						// of defaults.
-						ParasOnPage[0].ResetToInitialValues();
-				}
 			}
 			return true;
-		}
-
-		/// <summary>
-		/// Returns a tuple of two elements describing the start of the paragraph on this page: an index to the location of the paragraph in the text
-		/// frame, and the data of the *first* metadata marker found in that paragraph (i.e., on the first line of this paragraph, extracting data for every
-		/// marker would take a lot of time).
-		/// </summary>
-		private Tuple<int, string> GetSpanningInfo(PAParagraph paParagraph)
-		{
-			var index = 0;
-			// below seems like a really odd way to get stuff, but it is just based on original code
-			var lineText = FirstWorkingTextFrame.Lines.IDFirst().IDContents();
-			foreach (var myLine in paParagraph.Par.Lines.IDToList())
-			{
-				// Counts lines until the one matching the frame's first line, giving a 1-based
-				// position; if none matches, this is the total line count.
-				index++;
-				if (myLine.IDContents() == lineText)
-					break;
-			}
-			var extractedTextMetadata = FirstWorkingTextFrame.ExtractTextMetadata("HiddenNote", breakingChanges);
-			var noteData = extractedTextMetadata.Any() ? extractedTextMetadata.First().Data : null;
-			return new Tuple<int, string>(index, noteData);
 		}
 
         public bool LastParaIsDiff()

@@ -217,6 +217,29 @@ Public Class ToolbarTests
     End Sub
 
     <Test>
+    Public Sub AdjustAllLeavesAParagraphShrunkFromThePageBeforeAsItIs()
+        ' Ruth's chapter 2 is one paragraph, begun on page 1. Shrink Paragraph on page 2, three times, takes all but one of its
+        ' lines there back to page 1. Adjust All cannot balance that line, and leaves the paragraph as the user shrank it (put
+        ' back at its style's settings it would run into the balance frame made for it shrunk, overset) and says so.
+        CreateJobWithDocuments({"RUT"},
+            Sub(form)
+                File.AppendAllText(Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM"),
+                    String.Concat(Enumerable.Range(3, 78).Select(Function(v) vbLf & "\v " & v & " A line of the poem that runs on and on.")))
+                Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
+            End Sub)
+        Press("ToolStripButtonImportPic", Page(1), "")
+        Press("ToolStripButtonPlaceNotes", Page(1), "")
+        AdjustPageOne()
+        Dim paragraph = CType(Frame(2, "body1_2").Paragraphs(1), InDesign.Paragraph)
+        For i = 1 To 3
+            Press("ToolStripButtonParaShrink", paragraph, "")
+        Next
+        Dim lines = paragraph.Lines.Count
+        Press("ToolStripButtonAdjustAll", Page(2), "o", "columns are not balanced on page ""2""")
+        Assert.That({paragraph.Lines.Count, paragraph.ParentStory.Overflows}, [Is].EqualTo({lines, False}))
+    End Sub
+
+    <Test>
     Public Sub ValidateTellsOfTheProblemsOnThePages()
         CreateJobDocuments()
         ' The headers are not made yet (a book's first page has none), nor the illustration placed.

@@ -694,13 +694,10 @@ namespace PublishingAssistant.Documents
 			return false;
 		}
 
-		/// <summary>Puts the paragraphs of the page's body frames back to their styles' settings (tracking, spacing), undoing adjustments.</summary>
-		public void ResetPageParasToDefaults(bool includeIntro = false)
+		/// <summary>Puts the paragraphs of the page's body frames back to their styles' settings (tracking, spacing), undoing adjustments; skip1StIfSpans leaves a first paragraph that spans columns or pages as it is.</summary>
+		public void ResetPageParasToDefaults(bool skip1StIfSpans = false)
 		{
-			var frames = includeIntro && IntroFrame != null ? BodyFrames.Concat(new[] { IntroFrame }) : BodyFrames;
-			foreach (var frame in frames.Where(f => f != null))
-				foreach (var paragraph in frame.Paragraphs.IDToEnumerable())
-					paragraph.ClearOverrides(idOverrideType.idParagraphOnly);
+			new PageParas(page, AdjustmentProps, false, DocumentPreferences, breakingChanges).ResetToDefaultValues(skip1StIfSpans);
 			needToRecalculateGutterRule = true;
 		}
 

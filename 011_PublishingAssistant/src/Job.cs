@@ -70,7 +70,7 @@ namespace PublishingAssistant
 		}
 
 		/// <summary>The job's settings (JobSettings.xml), read when first needed.</summary>
-		public JobSettings JobSettings => jobSettings ?? (jobSettings = JobSettings.Load(Path.Combine(JobDirectory, PathUtilities.JOB_SETTINGS_FILE), false));
+		public JobSettings JobSettings => jobSettings ?? (jobSettings = JobSettings.Load(this));
 
 		public string PADataVersion => JobSpecs.GetValue("ppPADataVersion");
 		public string PAProgramVersion => JobSpecs.GetValue("ppPAProgramVersion");

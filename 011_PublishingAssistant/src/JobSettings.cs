@@ -51,10 +51,10 @@ namespace PublishingAssistant
             Memento.SetXml(this, savePath);
         }
 
-        // Load the default location
+        // Load from the job's folder
         public static JobSettings Load(Job j)
         {
-            return Load(PathUtilities.GetJobSettingsPath(j.ScrText, j.JobName), false);
+            return Load(Path.Combine(j.JobDirectory, PathUtilities.JOB_SETTINGS_FILE), false);
         }
 
         // Load from specified location

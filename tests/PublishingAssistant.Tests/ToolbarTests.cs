@@ -178,17 +178,20 @@ namespace PublishingAssistant.Tests
 			Assert.That(UI.ExpectedMessages, Is.Empty);
 		}
 
-		[Test, Order(8)]
-		public void AdjustAllLeavesAParagraphShrunkFromThePageBeforeAsItIs()
+		[Order(8)]
+		[TestCase(66, 2, "columns are not balanced on page \"2\"")]
+		[TestCase(72, 3, "The text on page \"2\" does not fit in its frames")]
+		public void AdjustAllLeavesAParagraphShrunkFromThePageBeforeAsItIs(int verses, int clicks, string message)
 		{
-			// A new job: Ruth's chapter 2 is one paragraph, begun on page 1. Shrink Paragraph on page 2, twice, takes all but one
-			// of its lines there back to page 1. Adjust All cannot balance that line, and leaves the paragraph as the user shrank it
-			// (back at its style's settings it would run into the balance frame made for it shrunk, overset) and says so.
+			// A new job: Ruth's chapter 2 is one paragraph, begun on page 1. Shrink Paragraph on page 2 takes lines of it back to
+			// page 1. Of 66 verses, two clicks leave one line there: Adjust All cannot balance that line, and leaves the paragraph
+			// as the user shrank it (back at its style's settings it would run into the balance frame made for it shrunk,
+			// overset) and says so. Of 72, balancing widens the paragraph past the balance frame, and Adjust All says so.
 			RemoveProjectsFolder();
 			CreateJobWithDocuments("RUT", form =>
 			{
 				File.AppendAllText(Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM"),
-					string.Concat(Enumerable.Range(3, 66).Select(v => "\n\\v " + v + " A line of the poem that runs on and on.")));
+					string.Concat(Enumerable.Range(3, verses).Select(v => "\n\\v " + v + " A line of the poem that runs on and on.")));
 				Field<ComboBox>(form, "ppNumberOfColumns").SelectedItem = "2";
 				Field<CheckBox>(form, "ppHideCaptions").Checked = false;
 			});
@@ -196,11 +199,11 @@ namespace PublishingAssistant.Tests
 			Press("uiPlaceNotesButton", Page(1));
 			Press("uiAdjustPageButton", Page(1), "y", "moved a little to help align text to the baseline grid");
 			var paragraph = (InDesign.Paragraph)Frame(2, "body1").Paragraphs[1];
-			Press("uiShrinkParagraphButton", paragraph);
-			Press("uiShrinkParagraphButton", paragraph);
+			for (var click = 0; click < clicks; click++)
+				Press("uiShrinkParagraphButton", paragraph);
 			var lines = paragraph.Lines.Count;
-			Press("uiAdjustAllPagesButton", Page(2), "o", "columns are not balanced on page \"2\"");
-			Assert.That(new object[] { paragraph.Lines.Count, paragraph.ParentStory.Overflows }, Is.EqualTo(new object[] { lines, false }));
+			Press("uiAdjustAllPagesButton", Page(2), "o", message);
+			Assert.That(new object[] { paragraph.Lines.Count == lines, paragraph.ParentStory.Overflows }, Is.EqualTo(new object[] { clicks == 2, clicks == 3 }));
 		}
 	}
 }

@@ -356,9 +356,10 @@ namespace PublishingAssistant.Documents
                             Preferences, ScrText.Settings, PageTypeClass.BasicBible, pg, null);
 
                 // If the columns are successfully balanced, we still need to validate that illustrations, etc.
-                // were not changed in the course of the balance operations.
+                // were not changed in the course of the balance operations. Nothing follows the last page
+                // now, so body text that balancing pushed past its frames is reported, not allowed.
                 if (colBalanceSuccessForCurrentPage)
-                       retVal = bbPage.ValidateNotes(true, true, options);
+                       retVal = bbPage.ValidateNotes(false, true, options);
     
                 bbPage.AdjustGutterRule(false);
             }

@@ -358,6 +358,11 @@ errExit:
       ClsMarginAnchoredObjects.AnchorMarginalVerses(m_BBPage.BodyFrames, m_CommonDoc.IdDoc, m_CommonDoc.DocPrefs, m_CommonDoc.ScrText.Settings, ClsCommonDocumentProcedures.PageTypeClass.BasicBible, Nothing)
       If colBalanceSuccess Then
         success = m_BBPage.ValidateNotes(True, doNotValidatePics).Item1
+        ' Nothing follows the last page, so text overset there would be lost.
+        If success AndAlso m_BBPage.OverflowsWithoutNextLink() Then
+          MsgBox(String.Format(NetLoc.Localizer.Str("The text on page ""{0}"" does not fit in its frames.", "", "", ""), pg.Name), vbOKOnly Or (If(PAGlobal.UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0)) Or vbExclamation)
+          success = False
+        End If
       End If
       m_BBPage.AdjustGutterRule(False)
     End If

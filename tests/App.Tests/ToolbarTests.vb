@@ -216,15 +216,12 @@ Public Class ToolbarTests
         Press("ToolStripButtonAdjustPage", MasterPage, "o", "is a master page")
     End Sub
 
-    <Test>
-    Public Sub AdjustAllLeavesAParagraphShrunkFromThePageBeforeAsItIs()
-        ' Ruth's chapter 2 is one paragraph, begun on page 1. Shrink Paragraph on page 2, three times, takes all but one of its
-        ' lines there back to page 1. Adjust All cannot balance that line, and leaves the paragraph as the user shrank it (put
-        ' back at its style's settings it would run into the balance frame made for it shrunk, overset) and says so.
+    ''' <summary>Ruth's chapter 2, given verses 3 on, is one paragraph, begun on page 1; Shrink Paragraph on page 2, three times; the paragraph.</summary>
+    Private Function ShrinkTheParagraphBegunOnPageOne(verses As Integer) As InDesign.Paragraph
         CreateJobWithDocuments({"RUT"},
             Sub(form)
                 File.AppendAllText(Path.Combine(projectsFolder, "SMP", "08RUTSMP.SFM"),
-                    String.Concat(Enumerable.Range(3, 78).Select(Function(v) vbLf & "\v " & v & " A line of the poem that runs on and on.")))
+                    String.Concat(Enumerable.Range(3, verses).Select(Function(v) vbLf & "\v " & v & " A line of the poem that runs on and on.")))
                 Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
             End Sub)
         Press("ToolStripButtonImportPic", Page(1), "")
@@ -234,9 +231,25 @@ Public Class ToolbarTests
         For i = 1 To 3
             Press("ToolStripButtonParaShrink", paragraph, "")
         Next
+        Return paragraph
+    End Function
+
+    <Test>
+    Public Sub AdjustAllLeavesAParagraphShrunkFromThePageBeforeAsItIs()
+        ' Shrink Paragraph takes all but one of the paragraph's lines on page 2 back to page 1. Adjust All cannot balance that
+        ' line, and leaves the paragraph as the user shrank it (put back at its style's settings it would run into the balance
+        ' frame made for it shrunk, overset) and says so.
+        Dim paragraph = ShrinkTheParagraphBegunOnPageOne(78)
         Dim lines = paragraph.Lines.Count
         Press("ToolStripButtonAdjustAll", Page(2), "o", "columns are not balanced on page ""2""")
         Assert.That({paragraph.Lines.Count, paragraph.ParentStory.Overflows}, [Is].EqualTo({lines, False}))
+    End Sub
+
+    <Test>
+    Public Sub AdjustAllSaysTextIsOversetOnTheLastPage()
+        ' Balancing page 2 gives the shrunk paragraph begun on page 1 its lines back, and they do not fit there.
+        ShrinkTheParagraphBegunOnPageOne(80)
+        Assert.That(MessageOf(Sub() Press("ToolStripButtonAdjustAll", Page(2), "")), Does.Contain("The text on page ""2"" does not fit in its frames."))
     End Sub
 
     <Test>

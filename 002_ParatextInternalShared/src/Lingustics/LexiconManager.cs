@@ -12,7 +12,7 @@ namespace Paratext.InternalShared.Lingustics
     public static class LexiconManager
     {
         /// <summary>
-        /// Cached validation results, keyed by application type and project id.
+        /// Cached validation results, keyed by application type, project id and language id.
         /// </summary>
         private static Dictionary<string, LexicalProjectValidationResult> cachedResults = new Dictionary<string, LexicalProjectValidationResult>();
 
@@ -57,9 +57,9 @@ namespace Paratext.InternalShared.Lingustics
             if (!alp.IsValid || !LexiconPluginManager.Default.TryGetLexiconPlugin(alp.ApplicationType, out lexiconPlugin))
                 return result;
 
-            // The language id is not in the key, so a result cached for one language is returned
-            // for another on the same project.
-            string key = $"{alp.ApplicationType}:{alp.ProjectId}";
+            // The language id is part of the key, so each language on the same project is
+            // validated separately.
+            string key = $"{alp.ApplicationType}:{alp.ProjectId}:{langID}";
             // The cache is static and shared, so every read and write goes through this lock.
             lock (cachedResults)
             {

@@ -26,7 +26,7 @@ namespace Paratext.InternalShared.Lingustics
 				return ret ?? WordAnalysesFile.Get(scrText, LexiconManager.Get(scrText));
 			}
 
-			return Paratext.Data.Linguistics.XmlLexicon.Get(scrText);
+			return GetInternal(scrText);
 		}
 
 		public static WordAnalyses GetInternal(ScrText scrText)

@@ -635,7 +635,7 @@ namespace HelpSystem
             var uniqueList = new Dictionary<string, string>();
             foreach (string author in authorList)
             {
-                if (!uniqueList.ContainsKey(author)) { uniqueList[author] = author; }
+                if (!uniqueList.ContainsKey(author)) { uniqueList[author] = author; Trace.TraceInformation(author); }
             }
             Alert.Show(Localizer.Str("Author list traced. See Trace Log"), Localizer.Str("Paratext"));
         }

@@ -1872,6 +1872,7 @@ namespace Adaptor
 			// doubled first. A lone "\" would otherwise escape the closing quote and break the
 			// script.
 			key = key.Replace(@"\", @"\\");
+			key = key.Replace("'", @"\'");
 
 			var jse = Xpcom.CreateInstance<nsITextInputProcessor>("@mozilla.org/text-input-processor;1");
 			using (var jsapi = new AutoJSContext(Window, false))
@@ -2077,11 +2078,12 @@ namespace Adaptor
 					continue;
 				}
 
-				// A null value is stored as null but does not end the step. The type checks below
-				// still run on it.
+				// A null value is stored as null and ends the step. The type checks below do not
+				// run on it.
 				if (jsval.IsNull)
 				{
 					jsObject[key] = null;
+					continue;
 				}
 
 				// Types are matched by short Name, not by Type identity. Any type sharing the name

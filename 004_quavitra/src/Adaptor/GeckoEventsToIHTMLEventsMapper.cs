@@ -391,11 +391,11 @@ namespace Adaptor
 			}
 			else
 			{
-				// Looks at offset + 1, not offset; for example, in "ab" with the caret at 0 it
-				// checks 'b', and near the end of the text it does nothing.
-				if (offset + 1 >= textLen)
+				// Looks at the character just after the caret; for example, in "ab" with the caret
+				// at 0 it checks 'a', and at the end of the text it does nothing.
+				if (offset >= textLen)
 					return;
-				char c = text[offset + 1];
+				char c = text[offset];
 				if (AdjustOffsetForHiddenChars(c, selection, node, offset + 1))
 					e.PreventDefault();
 			}

@@ -100,9 +100,8 @@ namespace Adaptor
 		{
 			if (OnBeforeCut())
 				return true;
-			// Assumes Window.Selection is not null here, unlike Paste, which checks for null
-			// first.
-			if (!IsSelectionEditable(_browser.Window.Selection))
+			// A missing selection is refused, as in Paste.
+			if (_browser.Window.Selection == null || !IsSelectionEditable(_browser.Window.Selection))
 				return false;
 			// Deletes only after the copy succeeded, so a failed clipboard write never loses the
 			// selected text.
@@ -264,8 +263,8 @@ namespace Adaptor
 			int selectionSize = (endOfSelection - beginningOfSelection);
 			if (selectionSize == 0) return false;
 
-			// Copies range.text, the whole input range, not only the selected part measured above.
-			return ClipboardEx.SetText(range.text, TextDataFormat.UnicodeText);
+			// Copies only the selected part of range.text measured above.
+			return ClipboardEx.SetText(PtxUtils.StringUtils.SafeSubstring(range.text, beginningOfSelection, selectionSize), TextDataFormat.UnicodeText);
 		}
 
 		public bool Paste()

@@ -1,4 +1,5 @@
 using System;
+using System.Runtime.Serialization;
 
 namespace quavitra
 {
@@ -9,5 +10,7 @@ namespace quavitra
     public class HtmlEditorException : ApplicationException
     {
         public HtmlEditorException(string message) : base(message) { }
+
+        protected HtmlEditorException(SerializationInfo info, StreamingContext context) : base(info, context) { }
     }
 }

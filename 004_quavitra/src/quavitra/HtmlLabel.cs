@@ -193,7 +193,7 @@ namespace quavitra
 			{
 				if (IsLabelReady)
 				{
-					GetTextContainerElement().innerTextLegacy = value;
+					GetTextContainerElement().innerHTML = value;
 					// The tooltip is refreshed so that clipped text stays fully visible on hover.
 					GetTextContainerElement().SetAttribute("title", Text);
 					AutoSizeControl();

@@ -321,9 +321,15 @@ namespace Paratext.Base.Archiving
 			var allAtoms = manifestResourcesWithAtomsClaimed.SelectMany(mr => mr.Atoms).ToList();
 			var ownedAtoms = allAtoms.Where(a => a.Status == AtomStatus.Owned).ToList();
 
-			// If nothing is owned after claiming, there is nothing to send. The job is then not
-			// marked completed here.
-			if (ownedAtoms.Count <= 0) return;
+			// If nothing is owned after claiming, there is nothing to send. The job is then
+			// marked completed here only when every atom is already complete.
+			if (ownedAtoms.Count <= 0)
+			{
+				if (allAtoms.All(a => a.Status == AtomStatus.Complete))
+					using (Progress.Mgr.StartIndefiniteTask(Localizer.Str("Requesting to process files")))
+						PostJobCompletedAndWaitUntilCompleted(authHeaders, jobId, clientId);
+				return;
+			}
 
 			var manifestResourcesWithAtomsOwned = manifestResourcesWithAtomsClaimed
 				.Where(mr => mr.Atoms.Any(a => a.Status == AtomStatus.Owned)).ToList();

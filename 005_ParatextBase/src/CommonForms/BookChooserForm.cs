@@ -163,7 +163,7 @@ namespace Paratext.Base.CommonForms
 			// On the priorities tab, OK needs at least one defined priority. That branch is
 			// reached only when the tab exists, so scrText is set.
 			if ((bookChooserCtrl.Visible && enableControls && (bookChooserCtrl.SelectedBooks.Count > 0 || !RequireSelectedBook)) ||
-				!btnPriorities.Visible ||
+				(!btnPriorities.Visible && (bookChooserCtrl.SelectedBooks.Count > 0 || !RequireSelectedBook)) ||
 				(btnPriorities.Visible && TranslationPriorities.Get(scrText).DefinedPriorities.Any()))
 			{
 				cmdOK.Enabled = true;

@@ -504,7 +504,7 @@ namespace Paratext.Base.Filters
 			var filterManager = filterAdapter.locationFilterManagers[0];
 			using var locationFilterForm = new LocationFilterForm(projectSet, filterManager,
 				filterAdapter.AllowVerseRangeFilters ? filterAdapter.CurrentVerseRef : default(SIL.Scripture.VerseRef),
-				currentLocationFilter.FilterState, filterAdapter.AllowPriorityFilters, filterAdapter.AvailableBooks)
+				currentLocationFilter?.FilterState, filterAdapter.AllowPriorityFilters, filterAdapter.AvailableBooks)
 			{
 				HelpText = filterAdapter.HelpText,
 			};

@@ -1519,7 +1519,6 @@ namespace Paratext.Base.ParatextWindows
 			this.projectToolStripMenuItem.Size = new System.Drawing.Size(56, 20);
 			this.projectToolStripMenuItem.Text = "Pro&ject";
 			this.theme.SetThemeForeColor(this.projectToolStripMenuItem, "text_normal");
-			this.projectToolStripMenuItem.Click += new System.EventHandler(this.assignmentsAndProgressToolStripMenuItem_Click);
 			// 
 			// sendReceiveThisProjectToolStripMenuItem
 			// 

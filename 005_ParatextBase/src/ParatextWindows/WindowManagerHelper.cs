@@ -283,7 +283,7 @@ namespace Paratext.Base.ParatextWindows
         {
             var activeScrText =
                 selectedScrText ??
-                (projectComboBox.SelectedIndex > 0 ? (ScrText) projectComboBox.Items[projectComboBox.SelectedIndex] : null);
+                (projectComboBox.SelectedIndex >= 0 ? (ScrText) projectComboBox.Items[projectComboBox.SelectedIndex] : null);
 
             projectComboBox.BeginUpdate();
             projectComboBox.Items.Clear();

@@ -53,7 +53,7 @@ namespace Paratext.Base.ProjectComments
 			// The offsets count UTF-8 bytes, so the text is encoded to UTF-8 and read back one
 			// character per byte before IndexOf is used. A non-ASCII character earlier in the text
 			// therefore moves later offsets by its extra bytes.
-			string utf8 = Encoding.Default.GetString(Encoding.UTF8.GetBytes(dataHeader.ToString()));
+			string utf8 = Encoding.GetEncoding("ISO-8859-1").GetString(Encoding.UTF8.GetBytes(dataHeader.ToString()));
 			dataHeader.Replace("00000000A", (utf8.IndexOf("<html>") + "<html>".Length).ToString("D9"));
 			dataHeader.Replace("00000000B", utf8.IndexOf("</html>").ToString("D9"));
 			dataHeader.Replace("00000000C", (utf8.IndexOf("<!--StartFragment-->") + "<!--StartFragment-->".Length).ToString("D9"));

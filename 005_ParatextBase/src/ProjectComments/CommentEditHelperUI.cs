@@ -226,7 +226,8 @@ namespace Paratext.Base.ProjectComments
 					// save takes place.
 					if (!CommentUtilsUI.Resolve(commentThread, owner))
 					{
-						mgr.RemoveComment(comment);
+						if (isNewThread || state.ThreadIsNew)
+							mgr.RemoveComment(comment);
 						return false;
 					}
 				}

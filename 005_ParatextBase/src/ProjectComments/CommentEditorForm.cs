@@ -1621,9 +1621,8 @@ namespace Paratext.Base.ProjectComments
 			// cache project type to avoid overly frequent calls to scrText.Settings.TranslationInfo.Type
 			// in methods like thread.CanCurrentUserResolve
 			var projType = scrText.Settings.TranslationInfo.Type;
-			// This is true when the user is more than an observer or the view is editable, so an
-			// observer can still use an editable view.
-			bool globalAddOk = scrText.Permissions.HaveRoleNotObserver || !this.viewReadOnly;
+			// This is true only when the user is more than an observer and the view is editable.
+			bool globalAddOk = scrText.Permissions.HaveRoleNotObserver && !this.viewReadOnly;
 			bool canResolveThread = this.thread.CanCurrentUserResolve(CurrentTag);
 			bool tagIsDravilixlTerm = CurrentTag.Id == dravilixlTermTagId;
 			bool resolved = this.thread.Status == NoteStatus.Resolved && !threadUnresolved;

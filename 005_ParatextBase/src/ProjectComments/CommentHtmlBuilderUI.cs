@@ -928,7 +928,7 @@ namespace Paratext.Base.ProjectComments
                     skipWhiteSpace = true;
                 }
 
-                HandleContentNode(strBldr, filterAdapter, item, comment, childNode, settings, true, skipWhiteSpace, ignoreURLLinks);
+                HandleContentNode(strBldr, filterAdapter, item, comment, childNode, settings, true, true, ignoreURLLinks, skipWhiteSpace);
             }
         }
 

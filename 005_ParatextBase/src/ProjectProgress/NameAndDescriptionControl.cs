@@ -153,7 +153,7 @@ namespace Paratext.Base.ProjectProgress {
 		private void previewTimer_Tick(object sender, EventArgs e) {
 			// stop timer and render the markdown text
 			previewTimer.Stop();
-			descriptionWindow.UpdateContents(txtDescription.Text);
+			descriptionWindow?.UpdateContents(txtDescription.Text);
 			// When the window is updated, focus can get lost temporarily.
 			// Start an attempt to restore it from the TextBox when it is done.  They don't want to start
 			// typing again just because they're watching the live preview.

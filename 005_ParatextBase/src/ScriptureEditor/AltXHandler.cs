@@ -431,7 +431,7 @@ namespace Paratext.Base.ScriptureEditor
 				if (String.IsNullOrEmpty(newText))
 					return;
 				Text = newText;
-				SetIpLocation(selStart - ENCODING_UTF32 + newText.Length);
+				SetIpLocation(selStart + newText.Length - text.Length);
 				return;
 			}
 			if (selStart >= ENCODING_UTF16 && (newText = ReplaceHexCharsWithCharacter(ENCODING_UTF16, text, selStart)) != null)

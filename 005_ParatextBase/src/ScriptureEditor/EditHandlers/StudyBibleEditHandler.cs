@@ -807,9 +807,9 @@ namespace Paratext.Base.ScriptureEditor.EditHandlers
 			if (addition == null)
 				return false;
 
-			// An empty addition suppresses Delete but lets Backspace through.
+			// An empty addition suppresses both Delete and Backspace.
 			if (string.IsNullOrEmpty(addition.UsfmContent))
-				return keyCode == 46;
+				return true;
 
 			if (addition.Type != ModificationType.AddParagraph
 				&& addition.Type != ModificationType.ReplaceParagraph)

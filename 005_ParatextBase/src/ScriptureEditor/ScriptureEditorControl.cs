@@ -531,7 +531,7 @@ namespace Paratext.Base.ScriptureEditor
 
 			// The selection is ignored until its verse is loaded, but listeners are still
 			// notified.
-			if ( !textLoader.EnsureLoaded( scrSel.VerseRef, byChapter ) )
+			if ( !EnsureLoaded( scrSel.VerseRef ) )
 			{
 				if ( SelectionChanged != null ) SelectionChanged( this, EventArgs.Empty );
 				return;

@@ -169,12 +169,13 @@ namespace Paratext.Base.ScriptureEditor
                             // length 3, and 3 + 5 <= 8, so "abc" is kept.
                             if (pTextAfter.TrimEnd(new char[] {' ', noBreakSpace[0]}).Length + 5 <= pTextAfter.Length)
                             {
-                                if (maxUsfmLength == -1)
+                                bool clipped = maxUsfmLength != -1 && maxUsfmLength - usfm.Length < pTextAfter.Length - 5;
+                                if (!clipped)
                                     charsLeft = 1024;
                                 else
                                     charsLeft = maxUsfmLength - usfm.Length;
                                 HtmlUtilities.IMarkupPointer_Right(startAt, true, ref contextType, ref elem, ref charsLeft, ref pTextAfter);
-                                usfm.Append(UsfmHtmlUtilities.PostprocessUsfm(pTextAfter.Substring(0, pTextAfter.Length - 5)));
+                                usfm.Append(UsfmHtmlUtilities.PostprocessUsfm(clipped ? pTextAfter : pTextAfter.Substring(0, pTextAfter.Length - 5)));
                             }
                         }
                     }

@@ -511,9 +511,9 @@ public class UsfmSelection
         if (!match.Success)
             return false;
 
-        // For a single marker "\p " the tag is "p". With several leading markers the value holds
-        // all of them.
-        var tag = match.Value.Substring(1).Trim();
+        // For a single marker "\p " the tag is "p". With several leading markers only the first
+        // one gives the tag.
+        var tag = match.Groups[1].Captures[0].Value.Substring(1).Trim();
         var index = stylesheet.GetTagIndex(tag);
 
         // A tag missing from the stylesheet gives -1, which counts as not a paragraph.

@@ -733,6 +733,18 @@ public class ParatextDockingTheme : ThemeBase
             {
             }
 
+            private void OnTargetDockPaneChanged(DockPane pane)
+            {
+                _target = pane;
+            }
+
+            protected override void Dispose(bool disposing)
+            {
+                if (disposing)
+                    WindowListener.TargetDockPaneChanged -= OnTargetDockPaneChanged;
+                base.Dispose(disposing);
+            }
+
             /// <summary>
             /// The reentrance flag stops this method from calling itself through the DockPane
             /// setter. When no pane is under the pointer, the last pane, or one chosen later by
@@ -760,7 +772,8 @@ public class ParatextDockingTheme : ThemeBase
                         // thing presenting the user without any options, so a new target must be selected. WindowListener
                         // detects when the main frame loses focus to set a new target pane, but we still have to set a new
                         // one now.
-                        WindowListener.TargetDockPaneChanged += (obj) => { _target = obj; };
+                        WindowListener.TargetDockPaneChanged -= OnTargetDockPaneChanged;
+                        WindowListener.TargetDockPaneChanged += OnTargetDockPaneChanged;
                     }
                 }
 

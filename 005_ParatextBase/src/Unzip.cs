@@ -175,7 +175,7 @@ namespace Paratext.Base
 		public static void WriteMember(ZipMember zipMember, string fileName)
 		{
 			string dirName = Path.GetDirectoryName(fileName);
-			if (!Directory.Exists(dirName))
+			if (!string.IsNullOrEmpty(dirName) && !Directory.Exists(dirName))
 				Directory.CreateDirectory(dirName);
 			// FileMode.Create replaces any existing file with the member's data.
 			using (var fileStrm = new FileStream(fileName, FileMode.Create))

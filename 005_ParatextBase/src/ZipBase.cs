@@ -53,9 +53,9 @@ namespace Paratext.Base
 		public void Load(string zipFileName, Encoding encoding)
 		{
 			m_zipFileName = zipFileName;
-			// The encoding applies only to new archives; existing files are read without it.
+			// The encoding applies to both new archives and existing files.
 			if (File.Exists(zipFileName))
-				zip = ZipFile.Read(zipFileName);
+				zip = ZipFile.Read(zipFileName, new ReadOptions { Encoding = encoding });
 			else
 				zip = new ZipFile(encoding);
 		}

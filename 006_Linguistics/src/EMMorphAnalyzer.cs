@@ -48,7 +48,7 @@ namespace Linguistics
 			double suffixRatio = (double) analyses.Count /
 				analyses.Select(a => a.Stem + a.Suffix).Distinct().Count() - 1;
 			double prefixRatio = (double) analyses.Count /
-				analyses.Select(a => a.Prefix ?? a.Stem ?? "").Distinct().Count() - 1;
+				analyses.Select(a => a.Prefix + a.Stem).Distinct().Count() - 1;
 
 			// The suffix-based ratio maps to Prefix and the prefix-based one to Suffix, so
 			// swapping these branches changes the result callers see.

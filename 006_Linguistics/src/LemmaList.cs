@@ -32,8 +32,8 @@ namespace Linguistics
 		/// ------------------------------------------------------------------------------------
 		public LemmaList(TextReader sr)
 		{
-			// Maps each inflected form to its lemma; a lemma with no forms on its line gets no
-			// entry, so looking up the lemma itself returns null.
+			// Maps each lemma and each inflected form on its line to that lemma, so looking up
+			// the lemma itself returns the lemma.
 			wordToLemma = new Dictionary<string, string>();
 
 			string line;
@@ -42,7 +42,7 @@ namespace Linguistics
 				// Consecutive separators yield empty strings, so "go,  went" also maps an empty
 				// form to "go"; a form listed under two lemmas keeps the last one read.
 				string[] inflections = line.Split(" ,.:".ToCharArray());
-				for (int i = 1; i < inflections.Length; i++)
+				for (int i = 0; i < inflections.Length; i++)
 					wordToLemma[inflections[i].Normalize()] = inflections[0].Normalize();
 			}
 		}

@@ -17,10 +17,10 @@ namespace Linguistics.Tests
 
 			Assert.That(list["gone"], Is.EqualTo("go"));
 			Assert.That(list["saw"], Is.EqualTo("see"));
-			// A form listed twice keeps the lemma read last; a lemma itself has no entry.
+			// A form listed twice keeps the lemma read last; a lemma maps to itself.
 			Assert.That(list["wend"], Is.EqualTo("went"));
-			Assert.That(list["went"], Is.EqualTo("go"));
-			Assert.That(list["see"], Is.Null);
+			Assert.That(list["went"], Is.EqualTo("went"));
+			Assert.That(list["see"], Is.EqualTo("see"));
 		}
 
 		[Test]
@@ -32,11 +32,11 @@ namespace Linguistics.Tests
 
 			Catalog lemmas = set[typeof(LemmaItem)];
 			Assert.That(lemmas.Entries.Select(e => e.Item), Is.EqualTo(new[] { new LemmaItem("go") }));
-			Assert.That(lemmas.Reverse.LookupItemVerseSeqIds(new LemmaItem("go")), Is.EqualTo(new[] { 0, 1 }));
+			Assert.That(lemmas.Reverse.LookupItemVerseSeqIds(new LemmaItem("go")), Is.EqualTo(new[] { 0, 1, 2 }));
 			var instance = (LemmaInstance)lemmas.GetVerseInstances(1).Single();
 			Assert.That(instance.OriginInstance.Entry.Item, Is.EqualTo(new WordItem("went")));
 			Assert.That(lemmas.Reverse.LookupItemOriginEntries(lemmas.Entries[0]).Select(e => e.Item),
-				Is.EquivalentTo(new[] { new WordItem("goes"), new WordItem("went") }));
+				Is.EquivalentTo(new[] { new WordItem("goes"), new WordItem("went"), new WordItem("go") }));
 		}
 
 		[Test]

@@ -66,7 +66,7 @@ namespace Linguistics.Tests
 
 			Assert.That(morphology, Is.EqualTo(MorphTypes.None), "a lemma list replaces the morphology");
 			Assert.That(set.Catalogs.Select(c => c.ItemType.Name), Is.EquivalentTo(new[] { "WordItem", "LemmaItem", "PhraseItem" }));
-			Assert.That(set[typeof(LemmaItem)].Entries.Select(e => e.Item.ToSimpleString()), Is.EquivalentTo(new[] { "go", "come" }));
+			Assert.That(set[typeof(LemmaItem)].Entries.Select(e => e.Item.ToSimpleString()), Is.EquivalentTo(new[] { "go", "day", "come" }));
 			Assert.That(set[typeof(PhraseItem)].Entries.Select(e => e.Item.ToSimpleString()), Has.Member("good shepherd"));
 		}
 

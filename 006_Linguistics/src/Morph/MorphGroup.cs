@@ -86,14 +86,14 @@ namespace Linguistics.Morph
             if (morphGroupInfls.ContainsKey(morphGroupInfl.InflSet))
             {
                 MorphGroupInfl existingMgi = this[morphGroupInfl.InflSet];
-                // The merged array built here is not stored in the group, so the existing entry
-                // keeps its old surface forms.
+                // The merged array built here replaces the surface forms of the existing entry.
                 var surfForms = new string[morphGroupInfl.SurfForms.Length + existingMgi.SurfForms.Length];
                 existingMgi.SurfForms.CopyTo(surfForms, 0);
                 morphGroupInfl.SurfForms.CopyTo(surfForms, existingMgi.SurfForms.Length);
                 var mgi = new MorphGroupInfl();
                 mgi.InflSet = morphGroupInfl.InflSet;
                 mgi.SurfForms = surfForms;
+                existingMgi.SurfForms = surfForms;
             }
             else
             {

@@ -38,7 +38,7 @@ namespace Linguistics.Morph
                     result = (SemanticDB)serializer.Deserialize(gz);
                     gz.Close();
                 }
-                catch (InvalidDataException)
+                catch (Exception ex) when (ex is IOException || ex is InvalidDataException || ex.InnerException is InvalidDataException)
                 {
                     // Reopens the file, since the gzip stream has already read from the first one.
                     fs.Close();

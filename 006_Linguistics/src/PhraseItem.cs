@@ -82,7 +82,7 @@ namespace Linguistics
 		{
 			string str = Items[0].ToSimpleString();
 			for (int i = 1; i < Items.Length; i++)
-				str += " " + Items[i];
+				str += " " + Items[i].ToSimpleString();
 			return str;
 		}
 

@@ -37,8 +37,8 @@ namespace Linguistics
 
 		private static Juncture ReverseJuncture(Juncture junc)
 		{
-			// The catalogs are passed in their original order while items and counts are swapped.
-			return new Juncture(junc.SrcCatalog, junc.TrgtCatalog, junc.TrgtItem, junc.SrcItem, junc.VerseCount,
+			// The catalogs, items and counts are all swapped.
+			return new Juncture(junc.TrgtCatalog, junc.SrcCatalog, junc.TrgtItem, junc.SrcItem, junc.VerseCount,
 				junc.TrgtCount, junc.SrcCount, junc.MatchCount);
 		}
 	}

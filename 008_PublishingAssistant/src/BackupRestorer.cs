@@ -312,7 +312,7 @@ namespace PublishingAssistant
 						PAGlobal.AppSettings.SaveSetting("General", "email", email);
 						string ptwProjectNameAndProgress = PAGlobal.AppSettings.GetSetting("Current", "LastPtwProject", "");
 						int index = ptwProjectNameAndProgress.IndexOf("-  ", StringComparison.Ordinal);
-						if (!ptwProjectNameAndProgress.Substring(index + 3).StartsWith("Restored: ", StringComparison.Ordinal))
+						if (index >= 0 && !ptwProjectNameAndProgress.Substring(index + 3).StartsWith("Restored: ", StringComparison.Ordinal))
 						{
 							ptwProjectNameAndProgress = ptwProjectNameAndProgress.Substring(0, index + 3) + "Restored: " + ptwProjectNameAndProgress.Substring(index + 3);
 							PAGlobal.AppSettings.SaveSetting("Current", "LastPtwProject", ptwProjectNameAndProgress);
@@ -535,6 +535,8 @@ namespace PublishingAssistant
 			{
 				primaryJobSpecs = jobSpecsList.First().Value;
 				primaryJobFolder = Path.Combine(ScrTextCollection.SettingsDirectory, jobSpecsList.First().Key);
+				secondaryJobFolder = null;
+				secondaryJobSpecs = null;
 				return;
 			}
 
@@ -666,7 +668,7 @@ namespace PublishingAssistant
 						}
 					}
 
-					fontKey = localIDVersion.FontCatalogKey;
+					fontKey = localIDVersion?.FontCatalogKey ?? "";
 					if (restoredFullFontCatalog.Any(x => x.Key == fontKey))
 					{
 						restoredFontCatalog = restoredFullFontCatalog.FirstOrDefault(x => x.Key == fontKey).Value;
@@ -679,7 +681,7 @@ namespace PublishingAssistant
 					{
 						bool areTheDifferent = false;
 						bool versionIsCurrent = false;
-						fontKey = localIDVersion.FontCatalogKey;
+						fontKey = localIDVersion?.FontCatalogKey ?? "";
 						if (fontKey.Length > 0)
 						{
 							ourFontCatalog = FontCatalog.GetFontCatalog(fontKey, out areTheDifferent, out versionIsCurrent);
@@ -873,7 +875,8 @@ namespace PublishingAssistant
 				try
 				{
 					ExtractAndWriteFile(outputFilename, zipFontEntry);
-					if (!outputFilename.EndsWith(".pfb", StringComparison.CurrentCultureIgnoreCase))
+					string fontExtension = Path.GetExtension(outputFilename).ToLowerInvariant();
+					if (new[] { ".ttf", ".otf", ".ttc", ".pfm" }.Contains(fontExtension))
 						Process.Start(outputFilename);
 				}
 				catch (Exception exception)
@@ -1124,6 +1127,10 @@ namespace PublishingAssistant
 				{
 					ThrowInvalidMemberName(ptwFilename);
 				}
+			}
+			else if (Path.IsPathRooted(newPAFilename))
+			{
+				ThrowInvalidMemberName(ptwFilename);
 			}
 			return newPAFilename;
 		}

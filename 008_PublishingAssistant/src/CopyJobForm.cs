@@ -127,10 +127,6 @@ namespace PublishingAssistant
 			// cleared, and the Copy button state is still refreshed.
 			try
 			{
-				// If the user has already set a new name do not overwrite it with the selection of a
-				// different job. Otherwise, when they are done with selection, they try to do the migration
-				// and it fails complaining about the already existent target directory.
-				if (NewJobTextBox.Text.Length == 0)
 				{
 					string oldJob = JobComboBox.Text;
 					if (string.IsNullOrEmpty(oldJob))
@@ -188,9 +184,15 @@ namespace PublishingAssistant
 						comboBoxIDVersion.Enabled = false;
 					}
 
-					// Suggests a name that does not already exist, so the copy does not collide
-					// with an existing job directory.
-					NewJobTextBox.Text = GetUniqueNameForJob(oldJob);
+					// If the user has already set a new name do not overwrite it with the selection of a
+					// different job. Otherwise, when they are done with selection, they try to do the migration
+					// and it fails complaining about the already existent target directory.
+					if (NewJobTextBox.Text.Length == 0)
+					{
+						// Suggests a name that does not already exist, so the copy does not collide
+						// with an existing job directory.
+						NewJobTextBox.Text = GetUniqueNameForJob(oldJob);
+					}
 				}
 			}
 			catch (PAException ex)

@@ -282,7 +282,7 @@ namespace PublishingAssistant
 			// Remove Style Modifiers
 			text = Regex.Replace(text, @"(<ParaStyle:[^>]+) after \w+>", "$1>");
 			PALog.Progress("ConvertText", "text 7", text);
-			text = Regex.Replace(text, @"(<ParaStyle:[^>]+) last", "$1>");
+			text = Regex.Replace(text, @"(<ParaStyle:[^>]+) last>", "$1>");
 			PALog.Progress("ConvertText", "text 8", text);
 			text = Regex.Replace(text, @"(<ParaStyle:[^>]+) before \w+>", "$1>");
 
@@ -417,7 +417,7 @@ namespace PublishingAssistant
 			text = Regex.Replace(text, '⁠' + @"\\x ", @"\x ");
 			text = Regex.Replace(text, @"\\xtSpace\s+?\\xt", "");
 			text = Regex.Replace(text, @"\\xtSpace\s+?\\", @"\");
-			text = Regex.Replace(text, @"\\p \\hidden\\_nb  \\hidden\\_nb\*", @"\nb");
+			text = Regex.Replace(text, @"\\p \\hidden_nb  \\hidden_nb\*", @"\nb");
 
 
 			PALog.Progress("ConvertText", "text 41", text);
@@ -909,7 +909,7 @@ namespace PublishingAssistant
 			text = Regex.Replace(text, @"(?<!\\)<\w+:[^>]*>", "");
 
 			PALog.Progress("CreateUSFMForBook", "text 2", text);
-			text = Regex.Replace(text, @"\\hidden_nb\s+\\hidden_nb*", "");
+			text = Regex.Replace(text, @"\\hidden_nb\s+\\hidden_nb\*", "");
 
 			PALog.Progress("CreateUSFMForBook", "text 3", text);
 			text = Regex.Replace(text, @"\\<", "<");

@@ -166,7 +166,7 @@ namespace PublishingAssistant
 			if (attemptedName.EndsWith(".jpg", StringComparison.InvariantCultureIgnoreCase))
 			{
 				var baseName = attemptedName.Substring(0, attemptedName.Length - ".jpg".Length);
-				nameCandidates.AddRange(new[] { ".pdf", ".indd", ".ia", ".idml", ".tiff", ".tif"}.Select(suffix => baseName + suffix));
+				nameCandidates.AddRange(new[] { ".pdf", ".indd", ".ai", ".idml", ".tiff", ".tif"}.Select(suffix => baseName + suffix));
 			}
 			// Use a dictionary of key+resolution to check for duplicate files across the search paths
 			// which may have different cases but are the same file in Windows.

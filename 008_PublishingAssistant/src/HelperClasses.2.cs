@@ -366,6 +366,7 @@ namespace PublishingAssistant
 						// last paragraph.
 						n = nextParaNum;
 						nextParaNum = -1;
+						completed = false;
 					}
 					PAGlobal.CheckCancel();
 

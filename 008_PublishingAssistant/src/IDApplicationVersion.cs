@@ -33,11 +33,11 @@ namespace PublishingAssistant
 
 		/// <summary>
 		/// A dotted release such as "20.0.2" is kept as given, so the terminology number keeps its
-		/// patch level. A release name like "CS5.5" also contains a dot and is kept as well.
+		/// patch level. A release name like "CS5.5" also contains a dot but is not kept.
 		/// </summary>
 		public IDApplicationVersion(string idRelease, idFeatureSetOptions featureSet) : this(ParseRelease(idRelease), ParseRegion(featureSet))
 		{
-			if (idRelease.Contains("."))
+			if (idRelease.Contains(".") && Regex.IsMatch(idRelease, "^[0-9.]*$"))
 				fullReleaseNumber = idRelease;
 		}
 
@@ -47,7 +47,7 @@ namespace PublishingAssistant
 			LanguageWithVendors appliedLanguage = idApplication.TextDefaults.IDAppliedLanguage();
 			// The scripting version can differ from the application version. Its empty region
 			// parses to None, which is fine here because only its release is read.
-			IDApplicationVersion version = new IDApplicationVersion(idApplication.ScriptPreferences.Version.ToString(),"");
+			IDApplicationVersion version = new IDApplicationVersion(Convert.ToDouble(idApplication.ScriptPreferences.Version, System.Globalization.CultureInfo.InvariantCulture).ToString("F1", System.Globalization.CultureInfo.InvariantCulture),"");
 			// The applied language's ICU name is only trusted after CS4. For CS4 and older,
 			// "(unknown)" is logged instead.
 			string uiICULanguage = version.IDRelease > IDReleases.CS4 ? appliedLanguage.IcuLocaleName : "(unknown)";

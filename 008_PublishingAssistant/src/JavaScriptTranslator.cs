@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Linq;
 using System.IO;
 using System.Reflection;
@@ -641,7 +642,7 @@ namespace PublishingAssistant
 			{
 				// Lower-casing turns True and False into JavaScript's true and false. The numbers
 				// are unchanged by it.
-				convertedArgument = string.Format("{0}", argument).ToLowerInvariant();
+				convertedArgument = string.Format(CultureInfo.InvariantCulture, "{0}", argument).ToLowerInvariant();
 			}
 			else if (argument is string)
 			{

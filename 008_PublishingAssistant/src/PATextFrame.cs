@@ -568,13 +568,17 @@ namespace PublishingAssistant
             InDesign.Line lastIdLine = LastIdLine;
             ignoreRefresh = true;
             // Paragraphs are shrunk from last to first. The loop stops at the first change that
-            // moves the frame's last line. On that early return ignoreRefresh stays true and no
-            // refresh runs, so later RefreshTextColumns calls do nothing until it is cleared.
+            // moves the frame's last line. On that early return ignoreRefresh is cleared and the
+            // columns are refreshed before returning.
             for (int i = paragraphs.Count - 1; i >= 0; i--)
             {
                 PAGlobal.CheckCancel();
                 if (paragraphs[i].ShrinkOnce().SpacingChanged && lastIdLine.Index != LastIdLine.Index)
+                {
+                    ignoreRefresh = false;
+                    RefreshTextColumns();
                     return true;
+                }
             }
             ignoreRefresh = false;
             RefreshTextColumns();
@@ -591,7 +595,11 @@ namespace PublishingAssistant
                 // Same last-to-first order and early exit as ShrinkAllParas, with the same effect
                 // on ignoreRefresh on early return.
                 if (paragraphs[i].ExpandOneIncrement().SpacingChanged && lastIdLine.Index != LastIdLine.Index)
+                {
+                    ignoreRefresh = false;
+                    RefreshTextColumns();
                     return true;
+                }
             }
             ignoreRefresh = false;
             RefreshTextColumns();
@@ -743,9 +751,9 @@ namespace PublishingAssistant
                 TextStyleRange tsrNow = ranges[i];
                 string charStyle = tsrNow.IDAppliedCharacterStyle().Name.ToLowerInvariant();
                 // Scan forward to the next "noteid" or "notesend" range and end the note on the
-                // range just before it. If the scan stops on such a range at i 0, ranges[i - 1] is
-                // out of range.
-                while (i < numRanges - 1 && charStyle != "noteid" && charStyle != "notesend")
+                // range just before it. A "noteid" range at i 0 starts the note, so the scan moves
+                // past it.
+                while (i < numRanges - 1 && ((i == 0 && charStyle == "noteid") || (charStyle != "noteid" && charStyle != "notesend")))
                 {
                     PAGlobal.ProgressForm.ProgressSetValue(i);
                     PAGlobal.CheckCancel();
@@ -753,7 +761,7 @@ namespace PublishingAssistant
                     tsrNow = ranges[i];
                     charStyle = tsrNow.IDAppliedCharacterStyle().Name.ToLowerInvariant();
                 }
-                if (charStyle == "noteid" || charStyle == "notesend")
+                if ((charStyle == "noteid" || charStyle == "notesend") && i > 0)
                     tsrNow = ranges[i - 1];
 
                 return story.Texts.IDItemByRange(tsrNoteBegin, tsrNow).First();

@@ -753,6 +753,7 @@ namespace PublishingAssistant.StudyBible
 		{
 			var growDirection = frameProperties.GrowDirection;
 			var currDef = frameProperties;
+			var visited = new HashSet<string>();
 			// Walks the glue chain while frames grow the same way. The first glue-to-existing
 			// target found is returned, so that a frame blocking the growth can be ignored when it
 			// is this target.
@@ -774,10 +775,10 @@ namespace PublishingAssistant.StudyBible
 
 				// A glue name that points to no defined frame ends the walk instead of throwing on
 				// the dictionary lookup.
-				if (!FrameDefs.ContainsKey(currDef.GlueToFrame))
+				if (!FrameDefs.ContainsKey(currDef.GlueToFrame) || !visited.Add(currDef.GlueToFrame))
 					return null;
 
-				// A loop of frames glued to each other, all growing the same way, never ends here;
+				// A loop of frames glued to each other ends the walk once a frame is seen again;
 				// the validator only reports mutual glue for frames glued to the frame above.
 				currDef = FrameDefs[currDef.GlueToFrame];
 			}

@@ -114,7 +114,8 @@ namespace PublishingAssistant
 			{
 				// The first range on the page decides the result. A changed Index means the text
 				// before it has reflowed.
-				if (tsr.MyParentPage().Name == currentPage.Name)
+				Page pg = tsr.MyParentPage();
+				if (pg != null && pg.Name == currentPage.Name)
 					return firstHiddenChapterOnPage.Index != tsr.Index;
 			}
 			return false;

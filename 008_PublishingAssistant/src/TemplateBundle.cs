@@ -307,7 +307,7 @@ namespace PublishingAssistant
 
 			}
 			// Something went wrong, so send back the filename by itself.
-			return fullname.Substring(fullname.LastIndexOf(@"\"));
+			return fullname.Substring(fullname.LastIndexOf(@"\") + 1);
 		}
 	}
 }

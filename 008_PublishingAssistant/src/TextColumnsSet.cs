@@ -32,10 +32,12 @@ namespace PublishingAssistant
 			SpanColumnType = spanColType;
 			this.owningTextFrame = owningTextFrame;
 			balancedAttempted = false;
-			// A random value identifies this set, so IsLastTextColSetInBodyTextFrame can tell
-			// whether LastColSet is this very set. Two sets could draw the same value.
-			Hash = new Random().Next();
+			// A unique value identifies this set, so IsLastTextColSetInBodyTextFrame can tell
+			// whether LastColSet is this very set.
+			Hash = System.Threading.Interlocked.Increment(ref nextHash);
 		}
+
+		private static int nextHash;
 
 		private int Hash { get; }
 
@@ -230,7 +232,7 @@ namespace PublishingAssistant
 						if (notShortestCol.ShrinkOrExpandOneLine(
 							PATextColumn.ShrinkOrExpandAction.DoExpand,
 							true,
-							frameIsBody & skipFirstPara && notShortestCol.IdTextColumn.Index == paTextColumns[0].IdTextColumn.Index,
+							!frameIsBody & skipFirstPara && notShortestCol.IdTextColumn.Index == paTextColumns[0].IdTextColumn.Index,
 							frameIsBody, false, false))
 						{
 							if (TextColsAreBalanced())
@@ -295,6 +297,7 @@ namespace PublishingAssistant
 					{
 						blnBlankFixedTried = true;
 						i++;
+						tColumn = paTextColumns[i];
 						continue;
 					}
 

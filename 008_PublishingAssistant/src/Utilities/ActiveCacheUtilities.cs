@@ -59,7 +59,7 @@ namespace PublishingAssistant.Utilities
             }
             // The document path uses jobName even when that is empty, giving a document directly
             // under InDesign.
-            var doc = !String.IsNullOrEmpty(documentName) ? Path.Combine(scrTextPath, "InDesign", jobName, documentName + ".indd") : null;
+            var doc = !String.IsNullOrEmpty(documentName) ? Path.Combine(scrTextPath, "InDesign", jobName ?? "", documentName + ".indd") : null;
             if (LastActiveDocFullName != doc)
             {
                 LastActiveDocFullName = doc;

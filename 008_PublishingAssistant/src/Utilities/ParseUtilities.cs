@@ -102,7 +102,7 @@ namespace PublishingAssistant.Utilities
 				integral += m.Value;
 			}
 
-			if (integral == "")
+			if (integral == "" || integral == "-")
 				return 0;
 			try
 			{
@@ -119,7 +119,7 @@ namespace PublishingAssistant.Utilities
 		{
 			// "3-5" gives 3; a plain "7" has no non-digit part, is left as is, and still converts
 			// to 7.
-			return Convert.ToInt32(Regex.Replace(verseString, @"(\d+)(\D+)(\d*)(\D*)", "$1"));
+			return Convert.ToInt32(Regex.Replace(verseString, @"(\d+)(\D+).*$", "$1", RegexOptions.Singleline));
 		}
 
 		public static int ParseLastVerse(string verseString)
@@ -298,7 +298,7 @@ namespace PublishingAssistant.Utilities
 					if (value.Contains(s))
 						return value;
 				}
-				else if (value.EndsWith(s, false, System.Globalization.CultureInfo.InvariantCulture))
+				else if (value.Trim().EndsWith(s, false, System.Globalization.CultureInfo.InvariantCulture))
 					return value; // Case-sensitive check!
 			}
 			// Trims only when appending a unit; values that already have a unit are returned

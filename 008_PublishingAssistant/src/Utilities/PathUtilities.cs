@@ -55,8 +55,7 @@ namespace PublishingAssistant.Utilities
 		{
 			get
 			{
-				// The folder is resolved once per process and cached in writableDataPath; other
-				// members that read the field directly rely on this getter having run first.
+				// The folder is resolved once per process and cached in writableDataPath.
 				if (writableDataPath == null)
 				{
 					writableDataPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), APP_NAME_FOLDER);
@@ -219,23 +218,22 @@ namespace PublishingAssistant.Utilities
 
 #if false // repeat: in 011's PathUtilities
 		/// <summary>
-		/// This reads the cached field, not WritableDataPath, so it is null unless the property has
-		/// already been read once.
+		/// This reads WritableDataPath, so the folder is resolved if it has not been read yet.
 		/// </summary>
 		public static string GetTempInDesignDocumentPath()
 		{
-			return Path.Combine(writableDataPath, "tempDoc.indd");
+			return Path.Combine(WritableDataPath, "tempDoc.indd");
 		}
 #endif
 
 #if false // repeat: in 011's PathUtilities
 		/// <summary>
-		/// This also reads the cached field directly. Only ".indd" is replaced; any other name
+		/// This also reads WritableDataPath. Only ".indd" is replaced; any other name
 		/// keeps its extension, e.g. "Job.indd" becomes "Job.idml".
 		/// </summary>
 		public static string GetTempIdmlPath(string fileName)
 		{
-			var tempIdmlFolder = Path.Combine(writableDataPath, "tempIdml");
+			var tempIdmlFolder = Path.Combine(WritableDataPath, "tempIdml");
 			Directory.CreateDirectory(tempIdmlFolder);
 			var idmlFileName = fileName.Replace(".indd", ".idml");
 			return Path.Combine(tempIdmlFolder, idmlFileName);

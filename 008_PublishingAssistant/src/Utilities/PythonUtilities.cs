@@ -82,7 +82,7 @@ namespace PublishingAssistant.Utilities
 				}
 
 				// Each return variable is first set to "". After the call, its final value is read
-				// back with ToString(). A global set to None makes ToString() fail on null.
+				// back with Convert.ToString(). A global set to None is read back as "".
 				foreach (var kvp in returnVariables)
 				{
 					code.Globals.Add(kvp.Key, "");
@@ -108,7 +108,7 @@ namespace PublishingAssistant.Utilities
 			foreach (var kvp in returnVariables)
 			{
 				object o = code.Globals[kvp.Key];
-				newVariables.Add(kvp.Key, o.ToString());
+				newVariables.Add(kvp.Key, Convert.ToString(o));
 			}
 			returnVariables = newVariables;
 			return true;

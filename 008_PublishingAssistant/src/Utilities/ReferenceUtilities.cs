@@ -59,7 +59,7 @@ namespace PublishingAssistant.Utilities
 			}
 
 			// Since we potentially changed hiddenChapter, put the pubVerseMarker backslash code back onto the string.
-			if (callerSeparatedByBackslash != null)
+			if (callerSeparatedByBackslash != null && !hiddenChapter.Contains("\\"))
 			{
 				hiddenChapter = hiddenChapter + "\\" + callerSeparatedByBackslash[1];
 			}

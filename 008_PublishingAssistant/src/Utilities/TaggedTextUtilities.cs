@@ -121,9 +121,10 @@ namespace PublishingAssistant.Utilities
             string text2 = File.ReadAllText(input2, Encoding.Unicode);
 
             string line;
-            // Stops at the first empty line, so anything after a blank line in input2 is dropped.
-            while ((line = StringUtilities.NextDelimiter(ref text2, "\r\n")) != "")
+            // Reads every line of input2, blank lines included, until the text is used up.
+            while (text2.Length > 0)
             {
+                line = StringUtilities.NextDelimiter(ref text2, "\r\n");
                 // Header lines from the second file are skipped so the output keeps only the first
                 // file's header.
                 if (!line.Trim().StartsWith(TAGGED_TEXT_UNICODE_DEF, StringComparison.Ordinal) &&

@@ -50,9 +50,9 @@ namespace PublishingAssistant.Utilities
 				if (value.Contains("pt") || value.Contains("po"))
 					return ConvertUnits(dVar1, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters);
 				if (value.Contains("picas"))
-					return (dVar1 * 12 + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("picas", StringComparison.Ordinal))) + 6) / MM_TO_POINTS;
+					return (dVar1 * 12 + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("picas", StringComparison.Ordinal) + "picas".Length))) / MM_TO_POINTS;
 				if (value.Contains("pica"))
-					return (dVar1 * 12 + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("pica", StringComparison.Ordinal))) + 5) / MM_TO_POINTS;
+					return (dVar1 * 12 + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("pica", StringComparison.Ordinal) + "pica".Length))) / MM_TO_POINTS;
 				if (value.Contains("p"))
 					return (dVar1 * 12 + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("p", StringComparison.Ordinal) + 1))) / MM_TO_POINTS;
 				if (value.Contains("in"))
@@ -220,7 +220,8 @@ namespace PublishingAssistant.Utilities
 
 		public static string ConvertStringValueToMeasurementSystemAsFormattedString(string input, MeasuringUnits defaultUnits, MeasuringUnits targetUnits)
 		{
-			return FormatNumberWithUnits(ConvertStringValueToUnits(input, defaultUnits, targetUnits), targetUnits);
+			return FormatNumberWithUnits(ConvertStringValueToUnits(input, defaultUnits,
+				targetUnits == MeasuringUnits.MuPicas ? MeasuringUnits.MuPoints : targetUnits), targetUnits);
 		}
 		public static bool ValidMeasurementUnits(idMeasurementUnits measurementUnits)
 		{

@@ -17,6 +17,7 @@ namespace PublishingAssistant.Archiving
 		private readonly SubmissionContentTypeEnum[] multipleContentTypes =
 		{
 			SubmissionContentTypeEnum.InvalidPDF,
+			SubmissionContentTypeEnum.Inside,
 		};
 
 		private bool isCompliant = true;

@@ -52,9 +52,11 @@ namespace PublishingAssistant
 			if (!IDUtilities.IsIDAppRunning())
 				return;
 
-			// Suppresses InDesign dialogs during the run; the setting is restored at the end only
-			// if no exception escapes.
+			// Suppresses InDesign dialogs during the run; the setting is restored at the end even
+			// if an exception escapes.
 			PAGlobal.IDApp.ScriptPreferences.UserInteractionLevel = idUserInteractionLevels.idNeverInteract;
+			try
+			{
 
 			if (PAGlobal.IDApp.Documents.Count > 0)
 			{
@@ -73,6 +75,8 @@ namespace PublishingAssistant
 					{
 						// Cancellation is checked before and after each document so a cancel stops
 						// between documents.
+						try
+						{
 						do
 						{
 							docPreferences = doc.Preferences;
@@ -82,12 +86,20 @@ namespace PublishingAssistant
 							ProduceAugmentedRealityJSONOneDocument(doc.IDDoc, new BreakingChanges(doc.Preferences));
 							CancelUtilities.CheckCancel();
 						} while (IDUtilities.CloseCurrentAndOpenNextDocInBook(ref doc, ref book));
-						PAGlobal.ProgressForm.Close();
+						}
+						finally
+						{
+							PAGlobal.ProgressForm.Close();
+						}
 					}
 				}
 			}
 
-			PAGlobal.IDApp.ScriptPreferences.UserInteractionLevel = idUserInteractionLevels.idInteractWithAll;
+			}
+			finally
+			{
+				PAGlobal.IDApp.ScriptPreferences.UserInteractionLevel = idUserInteractionLevels.idInteractWithAll;
+			}
 		}
 
 		void ProduceAugmentedRealityJSONOneDocument(InDesign.Document doc, BreakingChanges breakingChanges)
@@ -142,7 +154,8 @@ namespace PublishingAssistant
 		{
 			// The first column is marked first, so it shows an anchor and advances the anchor
 			// index when saved.
-			firstRectangle = new AugmentedRealityRectangle(rectangleLeft, rectangleRight, rectangleTop, rectangleBottom, rectangleFontSize, true, bookCode);
+			if (rectangleHasData)
+				firstRectangle = new AugmentedRealityRectangle(rectangleLeft, rectangleRight, rectangleTop, rectangleBottom, rectangleFontSize, true, bookCode);
 		}
 
 		private void EndDocument(InDesign.Document doc)

@@ -57,7 +57,7 @@ namespace PublishingAssistant
 			if (first)
 			{
 				++anchorIndex;
-				++colorIndex;
+				colorIndex = (colorIndex + 1) % colors.Length;
 			}
 
 			var root = new JObject();
@@ -72,8 +72,8 @@ namespace PublishingAssistant
 			// half a font size.
 			root["width"] = Math.Round((right - left) * 4 + halfFontSize*2, 1);
 			root["height"] = Math.Round((bottom - top) * 4 + halfFontSize*2, 1);
-			// After NewPage the index starts at 0, so a page with more than thirteen first
-			// rectangles would run past the array.
+			// After NewPage the index starts at 0, and it wraps back to the start at the end
+			// of the array.
 			root["color"] = colors[colorIndex];
 			root["offset"] = jRect;
 			return root;

@@ -507,7 +507,7 @@ namespace PublishingAssistant
                 }
             }
 
-            PAGlobal.CurrentProjectGuid = HexId.FromStr(newPrimaryProjectGuid);
+            PAGlobal.CurrentProjectGuid = HexId.FromStr(newPrimaryProjectGuid ?? oldPrimaryProjectGuid);
         }
 
         /// <summary>
@@ -715,6 +715,9 @@ namespace PublishingAssistant
             secondaryJobSpecs = null;
             secondaryJobDirectory = null;
             oldSecondaryProjectGuid = null;
+            primaryJobSpecs = null;
+            primaryJobDirectory = null;
+            primaryProjectName = null;
             if (jobSpecsList.Count == 1)
             {
                 primaryJobSpecs = jobSpecsList.First().Value;
@@ -882,14 +885,14 @@ namespace PublishingAssistant
                             localIDVersion = IDUtilities.GetAllInstalledIDVersions().Where(v => (v.RegionName == primaryIDRegion)).Max();
                         }
                     }
-                    var restoredFontCatalogIndex = localIDVersion.FontCatalogKey;
+                    var restoredFontCatalogIndex = localIDVersion?.FontCatalogKey ?? "";
                     var fontCatalogRegionItem = restoredFullFontCatalog.FirstOrDefault(item => item.Key == restoredFontCatalogIndex);
                     restoredFontCatalog = fontCatalogRegionItem != null ? fontCatalogRegionItem.Value : FontCatalog.GetLargestFontCatalog(restoredFullFontCatalog);
                     if (!UI.TestMode)
                     {
                         var wasUpToDate = false;
                         var fullDatabaseWasUpToDate = false;
-                        var ourFontCatalogIndex = localIDVersion.FontCatalogKey;
+                        var ourFontCatalogIndex = localIDVersion?.FontCatalogKey ?? "";
                         if (ourFontCatalogIndex.Length > 0)
                         {
                             ourFontCatalog = FontCatalog.GetFontCatalog(ourFontCatalogIndex, out wasUpToDate, out fullDatabaseWasUpToDate);
@@ -1149,7 +1152,8 @@ namespace PublishingAssistant
                 try
                 {
                     ExtractAndWriteFile(fileName, fontEntry);
-                    if (!fileName.EndsWith(".pfb", StringComparison.OrdinalIgnoreCase))
+                    if (!fileName.EndsWith(".pfb", StringComparison.OrdinalIgnoreCase) &&
+                        new[] { ".ttf", ".otf", ".ttc", ".otc", ".pfm", ".fon" }.Contains(Path.GetExtension(fileName), StringComparer.OrdinalIgnoreCase))
                     {
                         Process.Start(fileName);
                     }
@@ -1369,11 +1373,11 @@ namespace PublishingAssistant
                     if (projectFilePath.EndsWith("JobSpecs.ini", StringComparison.Ordinal))
                     {
                         var jobSpecsText = File.ReadAllText(projectFilePath);
-                        if (!string.IsNullOrEmpty(oldPrimaryProjectGuid) && (oldPrimaryProjectGuid != newPrimaryProjectGuid))
+                        if (!string.IsNullOrEmpty(oldPrimaryProjectGuid) && !string.IsNullOrEmpty(newPrimaryProjectGuid) && (oldPrimaryProjectGuid != newPrimaryProjectGuid))
                         {
                             jobSpecsText = jobSpecsText.Replace(oldPrimaryProjectGuid, newPrimaryProjectGuid);
                         }
-                        if (oldSecondaryProjectGuid != newSecondaryProjectGuid)
+                        if (!string.IsNullOrEmpty(newSecondaryProjectGuid) && (oldSecondaryProjectGuid != newSecondaryProjectGuid))
                         {
                             jobSpecsText = jobSpecsText.Replace(oldSecondaryProjectGuid, newSecondaryProjectGuid);
                         }

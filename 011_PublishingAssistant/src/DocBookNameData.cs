@@ -103,7 +103,7 @@ namespace PublishingAssistant
             // If the group didn't get past the first delimiter, or if it didn't end 
             // with a delimiter, the whole thing is suspect. If we could figure it out,
             // we'd note the error and keep going, but for now we just punt.
-            return Regex.IsMatch(docBookNamesMetaData, @"^(<[^|<>]+(\|[^|<>]*){4}>)+$");
+            return Regex.IsMatch(docBookNamesMetaData, @"^<[^|<>]+(\|[^|<>]*){4}>([^<>]*<[^|<>]+(\|[^|<>]*){4}>)*$");
         }
 
         public string PackForDocBookNamesMetaData()

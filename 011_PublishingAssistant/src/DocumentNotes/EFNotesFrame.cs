@@ -442,7 +442,7 @@ namespace PublishingAssistant.DocumentNotes
 			}
 
 			// Group is to be anchored after parent character (text insertion point)
-			return group.ParentCharacterIndex ?? 0;
+			return group.ParentCharacterIndex - this.IDTextFrame.Characters.IDFirst().Index ?? 0;
 		}
 
 
@@ -632,7 +632,7 @@ namespace PublishingAssistant.DocumentNotes
 			{
 				var overlappingWithA = illustrations.Where(groupB => groupB.OverlapsWith(groupA)).ToArray();
 				if (overlappingWithA.Length == 0) continue;
-				var hold = overlappingWithA.Append(groupA).ToArray();
+				var hold = new[] { groupA }.Concat(overlappingWithA).ToArray();
 				list.Add(hold);
 			}
 

@@ -80,7 +80,9 @@ namespace PublishingAssistant.DocumentNotes
                 else return null;
             var noteID = elements[0];
             var noteType = NoteTypeFromNoteID(noteID);
-            if (noteType == null) throw InvalidNoteIDException(noteID);
+            if (noteType == null)
+                if (throwOnFail) throw InvalidNoteIDException(noteID);
+                else return null;
             ValidateNoteType(noteType);
 
             // The text may itself contain '|', so the parts after the ID are rejoined.

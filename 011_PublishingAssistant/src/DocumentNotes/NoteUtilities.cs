@@ -99,6 +99,7 @@ namespace PublishingAssistant.Utilities
 							System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Hand);
 						// An unparsable id is reported and skipped; the other matches still get
 						// processed.
+						notesInInDesign.Add(null);
 						continue;
 					}
 
@@ -152,7 +153,7 @@ namespace PublishingAssistant.Utilities
 					else
 					{
 						// Filtered notes still add a null slot, so the list keeps one entry per
-						// hidden note in order; the prefix cache relies on that alignment.
+						// id match in order; the prefix cache relies on that alignment.
 						notesInInDesign.Add(null);
 					}
 				}
@@ -193,11 +194,12 @@ namespace PublishingAssistant.Utilities
 			if (isTextFrameAndDoesNotHaveTables)
 			{
 				// A cached entry whose contents begin with this frame's contents covers its first
-				// notes, e.g. a cache of 5 entries and 3 hidden notes here reuses the first 3.
+				// notes, e.g. a cache of 5 entries and 3 note ids here reuses the first 3.
 				var cachedNotesLocal = cachedNotes.FirstOrDefault(n => n.Item1 == noteTypeKey && n.Item2.StartsWith(thisContents, StringComparison.Ordinal));
 				if (cachedNotesLocal != null)
 				{
-					var result = cachedNotesLocal.Item3.Take(notesInObject.Count).ToList();
+					var idCount = notesInObject.Sum(n => System.Text.RegularExpressions.Regex.Matches(n.Contents, @":([a-z]+[0-9]+)").Count);
+					var result = cachedNotesLocal.Item3.Take(idCount).ToList();
 					cachedNotes.Add(new Tuple<string, string, List<NoteInfo>>(noteTypeKey, thisContents, result));
 					return result.Where(n => n != null).ToList();
 				}

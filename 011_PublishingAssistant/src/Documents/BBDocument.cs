@@ -295,7 +295,7 @@ namespace PublishingAssistant.Documents
                     CancelUtilities.CheckCancel();
 
                     ProgressFormSetValue(PageValue(pg) - PageValue(IDDoc.Pages.IDFirst()), false);
-                } while (!options.ContinueAfterErrors || bbPage != null);
+                } while (bbPage != null);
 
                 // Only reached without a break when the next page could not be set up
                 if (bbPage == null)

@@ -495,7 +495,7 @@ namespace PublishingAssistant.Documents
 						{
 							CreateColBalanceFrame(options);
 						}
-						if (page.Id == Document.Pages.IDLast().Id && m_ColumnBalanceFrame.IDGeometricBound(0) < m_NoteFrame.IDGeometricBound(0))
+						if (page.Id == Document.Pages.IDLast().Id && m_ColumnBalanceFrame != null && m_ColumnBalanceFrame.IDGeometricBound(0) < m_NoteFrame.IDGeometricBound(0))
 						{
 							result = BalanceColsWithoutChangingNotes(ref tryShrinkFirst, options);
 						}
@@ -584,8 +584,7 @@ namespace PublishingAssistant.Documents
 
 		/// <summary>
 		/// When illustration checks fail, the method returns early only if errors are not being
-		/// logged. The result is then overwritten by DoValidateNotes, so an image failure that was
-		/// logged does not reach the caller.
+		/// logged. Otherwise the failure is kept and combined with the result of the later checks.
 		/// </summary>
 		public override bool ValidateNotes(bool allowLastPageBodyOverflows, bool showStatus, OperationOptions options)
 		{
@@ -604,7 +603,7 @@ namespace PublishingAssistant.Documents
 					return false;
 			}
 
-			result = DoValidateNotes(showStatus, options);
+			result &= DoValidateNotes(showStatus, options);
 
 			if (result || options.ContinueAfterErrors)
 				result &= ValidateOverflows(allowLastPageBodyOverflows, showStatus, options);
@@ -884,6 +883,8 @@ namespace PublishingAssistant.Documents
 			{
 				InDesign.Page curPage = Document.Pages.IDItem(absOffset);
 				BBPage bbPage = BBPage.Create(parentBBDocument, curPage, options);
+				if (bbPage == null)
+					return (null, 0);
 				var pageFigFields = bbPage.GatherFigFieldsInIntroAndBodyFrames();
 				if (pageFigFields.ContainsKey(IDO.Label(image)))
 					return (bbPage.IDPage.Name, bbPage.IDPage.DocumentOffset);
@@ -2115,8 +2116,12 @@ namespace PublishingAssistant.Documents
 				if (successFlag)
 					break;
 
-				// There is only one column, so it is passed as both columns.
-				ReinitColsIfNecessary(ref col1, ref col1);
+				// For the first body frame the column is passed as both columns. Any other frame
+				// is rebuilt from its own frame.
+				if (idCol.Id == bodyFrames.First().Id)
+					ReinitColsIfNecessary(ref col1, ref col1);
+				else
+					ReinitColIfNecessary(ref col1, idCol);
 				DetermineColDepth(idCol, ref colBottom);
 			}
 
@@ -2162,6 +2167,21 @@ namespace PublishingAssistant.Documents
 			}
 
 			return successFlag;
+		}
+
+		private void ReinitColIfNecessary(ref PAColumn col, IDTextFrame idCol)
+		{
+			if (col.FirstParagraphStillInColumn() && col.LastParagraphStillInColumn())
+				return;
+
+			PAColumn colSave = col;
+			col = new PAColumn(idCol, AdjustmentProps, DocumentPreferences.IsCJKJob);
+			for (int i = 0; i <= col.ParagraphCount() - 1; i++)
+			{
+				int k = colSave.ParagraphExistsInColumn(col.ParasInColumn()[i]);
+				if (k >= 0)
+					col.ReplaceParagraph(colSave.ParasInColumn()[k]);
+			}
 		}
 
 		/// <summary>

@@ -338,7 +338,7 @@ namespace PublishingAssistant.Documents
                 end = pg.MarginPreferences.ColumnCount - 1;
                 inc = 1;
             }
-            for (int i = start; i <= end; i += inc)
+            for (int i = start; inc > 0 ? i <= end : i >= end; i += inc)
             {
                 bodyFrame = pg.TextFrames.IDAdd();
                 IDUtilities.SetStoryDirection(bodyFrame, Preferences);

@@ -526,12 +526,11 @@ namespace PublishingAssistant.Documents
                 {   // Couldn't find a satisfactory page arrangement
                     if (!options.DoNotShrink && PAGlobal.AppSettings.PreferShrinkFirst)
                     {   // Restore the state we were in before we started trying to adjust this page.
-                        // The page is restored and adjusted again. This recursion passes the same
-                        // options, so it depends on the second pass reaching validation or the
-                        // non-shrink branch.
+                        // The page is restored and adjusted again, this time without shrinking, so
+                        // the second pass takes the non-shrink branch here.
                         ResetPageToDefaults();
                         // Invoke Adjustpage one last time
-                        AdjustPage(appendedParas, ref noteWasPushed, options);
+                        AdjustPage(appendedParas, ref noteWasPushed, options.SetDoNotShrink(true));
                     }
                     else
                     {
@@ -947,7 +946,7 @@ namespace PublishingAssistant.Documents
                 {
                     gutterRules.Remove(rule);
                 }
-                ruleCopy[1] = IDO.GeometricBounds(illustration)[1] - IDUtilities.MyTextWrapOffset(IDO.TextWrapPreferences(illustration).TextWrapOffset)[1];
+                ruleCopy[3] = IDO.GeometricBounds(illustration)[1] - IDUtilities.MyTextWrapOffset(IDO.TextWrapPreferences(illustration).TextWrapOffset)[1];
                 if (ruleCopy[3] - ruleCopy[1] > DocumentPreferences.BodyLeading)
                 {
                     gutterRules.Add(ruleCopy);
@@ -1465,11 +1464,11 @@ namespace PublishingAssistant.Documents
             double[] gb = m_NoteFrame.IDGeometricBounds();
             // The frame is shrunk until it overflows, then grown by note leadings until it fits,
             // then trimmed one point at a time and given back the last point. This lands on the
-            // smallest height that does not overflow. gb[0]-gb[2] is negative here, so the first
-            // loop's step grows the bottom value.
+            // smallest height that does not overflow. The first loop halves the height on each
+            // step.
             while (!m_NoteFrame.Overflows)
             {
-                gb[3] = gb[3] - (gb[0] - gb[2]) / 2;
+                gb[3] = gb[3] - (gb[3] - gb[1]) / 2;
                 m_NoteFrame.GeometricBounds = gb;
                 WaitForPageToSettle();
             }

@@ -251,10 +251,10 @@ namespace PublishingAssistant.Documents
                 // Makes everything come out on Right to Left.
                 IDUtilities.SetStoryDirection(tfNew, Preferences);
                 if (Preferences.RTL) {
-                    // For right-to-left text each added column moves further left of the existing
-                    // frame by kCol column widths plus kCol gutters, so the columns read from
+                    // For right-to-left text each added column sits one column width plus one
+                    // gutter left of the previous left edge, so the columns read from
                     // right to left.
-                    boundsExisting[1] = leftBoundPrevious - columnWidth * kCol - Convert.ToDouble(lastPg.MarginPreferences.ColumnGutter) * kCol;
+                    boundsExisting[1] = leftBoundPrevious - columnWidth - Convert.ToDouble(lastPg.MarginPreferences.ColumnGutter);
                     boundsExisting[3] = boundsExisting[1] + columnWidth;
                 }
                 else { 
@@ -366,7 +366,7 @@ namespace PublishingAssistant.Documents
                     // At the end of the document a page is added to hold the rest of the intro.
                     // Otherwise the next existing page is used.
                     if (IDDoc.Pages.IDLast().Id == pg.Id) {
-                        AddPage(options, null);
+                        pg = AddPage(options, null);
                     }
                     else {
                         pg = IDDoc.Pages.IDNext(pg);

@@ -763,9 +763,8 @@ namespace PublishingAssistant.Documents
 
 		public bool PageIsEmpty()
 		{
-			// Assumes the page has an intro frame; IntroFrame is dereferenced here without a null
-			// check.
-			if (!IntroFrame.TextFrameIsEmpty()) return false;
+			// A page without an intro frame is judged by its body frames alone.
+			if (IntroFrame != null && !IntroFrame.TextFrameIsEmpty()) return false;
 			return bodyFrames.All(tf => tf.TextFrameIsEmpty());
 		}
 

@@ -371,9 +371,16 @@ namespace PublishingAssistant.Documents
 
 		public bool SpecialValidatePage(int numPages, Size pageSize)
 		{
-			// The body2 frame is not checked for null here. A cover without a spine frame will
-			// fail on its bounds before any message is shown.
+			// A cover without a spine frame is reported to the user before its bounds are read.
 			var body2Frame = IDUtilities.GetFrameByLabel("body2", IDDoc.Pages.IDFirst());
+			if (body2Frame == null)
+			{
+				var fileName = DocFileName + ".indd";
+				var msg = fileName + " is missing one or more frames. You should create it again.";
+				var msg2 = string.Format("{0} is missing one or more frames. You should create it again.".Localize(), fileName);
+				UI.TestableMessageBox(msg, msg2, "Validate POD Cover".Localize(), MessageBoxButtons.OK, MessageBoxIcon.Error);
+				return false;
+			}
 			var testSpineSize = SpineSize(numPages);
 			var actualSpineSize = ConvertUnits(
 				(double)body2Frame.IDGeometricBound((int)IDBounds.Right) -

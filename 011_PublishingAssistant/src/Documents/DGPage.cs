@@ -2492,7 +2492,8 @@ namespace PublishingAssistant.Documents
 						tempParagraph.Leading = localLeading + newAmount.ToPoints(Document);
 					}
 				}
-				result.Add(tempParagraph);
+				if (tempParagraph != null)
+					result.Add(tempParagraph);
 			}
 			return result;
 		}

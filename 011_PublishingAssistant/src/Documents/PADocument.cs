@@ -1414,8 +1414,10 @@ namespace PublishingAssistant.Documents
         private bool ResetSelectedPageColsHeight()
         {
             Page pmThePage = IDUtilities.GetSelectedPage(IDDoc);
-            // Every body-labelled frame on the page is reset. This method always returns true,
-            // whatever the individual resets return.
+            if (pmThePage == null)
+                return false;
+            // Every body-labelled frame on the page is reset. Once a page is selected, this
+            // method returns true, whatever the individual resets return.
             foreach (IDTextFrame frameFrame in pmThePage.TextFrames.IDToEnumerable())
                 if (frameFrame.Label.StartsWith("body", StringComparison.Ordinal))
                     IDUtilities.ResetColHeight(IDDoc, frameFrame, Preferences.IsCJKJob);

@@ -55,8 +55,7 @@ namespace PublishingAssistant
 			if (ActiveCacheUtilities.ValidateAndGetActiveDocumentLocation(out doc, out book, out job) &&
 				job.CreateUSFMFromTaggedText(allPreferences, job.ScrText) == true)
 			{
-				// If the project already exists, srcScrText stays null and is still passed to
-				// CreatePtwProjectFromUsfmFiles.
+				// If the project already exists, the export stops before CreatePtwProjectFromUsfmFiles.
 				if (!ScrTextCollection.IsPresent(newName, false))
 				{
 					// The clone inherits the job project's content; the settings below turn it
@@ -82,6 +81,10 @@ namespace PublishingAssistant
 				else
 				{
 					ErrorUtils.FirstTimeTraceFail("Project " + newName + " already exists.");
+					UI.TestableMessageBox($"Project {newName} already exists.",
+						string.Format(Localizer.Str("Project {0} already exists."), newName), null,
+						MessageBoxButtons.OK, MessageBoxIcon.Hand);
+					return;
 				}
 
 				CreatePtwProjectFromUsfmFiles(job, srcScrText);

@@ -48,7 +48,7 @@ namespace PublishingAssistant.Headers
 			var books = new BookSet(new[] { vrs["Books"] });
 
 			// Book number 19 is Psalms, so Psalms use their own chapter label.
-			var chapterString = vrs[books.SelectedBookNumbers.Contains(19) ? "ppPsalmString" : "ppChapterString"];
+			var chapterString = vrs[books.SelectedBookNumbers.Contains(19) && string.Equals(bookCode, "PSA", StringComparison.OrdinalIgnoreCase) ? "ppPsalmString" : "ppChapterString"];
 			// A \cl marker in the base text overrides the configured label. The check for length >
 			// 4 skips the "\cl " prefix and a failed match, whose Value is empty.
 			var clMatch = Regex.Match(vrs["ppScrBaseText"], @"\\cl [^\r\n\\]+");

@@ -338,7 +338,7 @@ namespace PublishingAssistant.Headers
 			GatherHiddenChaptersInFrames(frames, out var hiddenChapters, getPartialFirstVers, docPreferences);
 
 			GetRefDataFromHiddenChapters(hiddenChapters, out firstChapter, out lastChapter,
-				out firstVerse, out lastVerse, out firstBookHeader, out lastBookHeader, frames[0].MyParentPage().SloppyPageIndex(), paDocument.Preferences);
+				out firstVerse, out lastVerse, out firstBookHeader, out lastBookHeader, frames[0].MyParentPage().SloppyPageIndex(), docPreferences);
 		}
 
 		private string GetIdDataForFrame(IDTextFrame introFrame)
@@ -816,7 +816,7 @@ namespace PublishingAssistant.Headers
 			// page's "intro" frame, then earlier threaded frames, then the last body frame of each
 			// previous page. It stops at the first match, at the first page, or on a page with no
 			// body frames.
-			if (userDataStrings.Count == 0)
+			if (userDataStrings.Count == 0 && frames.Count > 0)
 			{
 				var tf = frames.Last();
 				var pg = tf.MyParentPage();

@@ -40,10 +40,14 @@ namespace PublishingAssistant
 		/// </returns>
 		public static bool AddToCache(object idObject, string methodName, object[] args, object result)
 		{
-			// While caching is turned off, a call counts as handled and nothing is stored or
-			// flushed.
+			// While caching is turned off, a call counts as handled and nothing is stored, but a
+			// state-changing call still flushes the cache.
 			if (IDObjectCacheContext.IgnoreCachePeek())
+			{
+				if (IsMethodDangerous(methodName))
+					ClearCache();
 				return true;
+			}
 
 			// The check runs before any storing, so a state-changing call never leaves stale
 			// results behind.

@@ -117,6 +117,12 @@ namespace PublishingAssistant
             if (IDObjectCacheContext.IgnoreCachePeek())
                 return true;
 
+            if (safeContextStack.Count == 0)
+            {
+                Trace.TraceInformation("SafeContextPeek called with no safe context pushed");
+                return false;
+            }
+
             return safeContextStack.Peek();
         }
 

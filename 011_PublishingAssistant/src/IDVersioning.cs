@@ -64,7 +64,7 @@ namespace PublishingAssistant
 		{
 			// A full number is kept only when dotted, e.g. "15.0.1". A name such as "ID 2020"
 			// leaves the field blank, and FullReleaseNumber then derives it.
-			if (idRelease.Contains("."))
+			if (idRelease.Contains(".") && Regex.IsMatch(idRelease, @"^[0-9.]*$"))
 				fullReleaseNumber = idRelease;
       
 		}
@@ -162,7 +162,7 @@ namespace PublishingAssistant
 			// The regex above admits only digits and dots, so the switch below classifies by major
 			// number alone: "13.0.1" maps to CC2018 and "7.5.2" to CS55. A minor of 5 under major
 			// 7 is the only case where the minor matters.
-			var version = new Version(idRelease);
+			var version = new Version(idRelease.Contains(".") ? idRelease : idRelease + ".0");
 
 			switch (version.Major)
 			{

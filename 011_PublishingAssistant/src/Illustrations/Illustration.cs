@@ -216,8 +216,11 @@ namespace PublishingAssistant.Illustrations
 			// The reference is added only with ShowFigReference, and when there is no caption text
 			// only if the reference-only-with-caption breaking change is off.
 			if (Reference.Length > 0 && preferences.ShowFigReference && (captionText.Trim().Length > 0 ||
-				!BreakingChanges.GetValue(job.JobSpecs.GetSavedSpecs(),
-					BreakingChangesEnum.IllustrationReferenceOnlyWithCaption)))
+				!(job != null
+					? BreakingChanges.GetValue(job.JobSpecs.GetSavedSpecs(),
+						BreakingChangesEnum.IllustrationReferenceOnlyWithCaption)
+					: breakingChanges != null &&
+						breakingChanges[BreakingChangesEnum.IllustrationReferenceOnlyWithCaption])))
 			{
 				captionText += " (" + ReferenceUtilities.LocalizeReference(Reference, preferences) + ")";
 			}

@@ -92,8 +92,8 @@ namespace PublishingAssistant.Illustrations
 				var newMii = ManualInsertionItem.FromIllustrationInfo(item.Value, story);
 				// Putting the verse number first makes the sorted dictionary order items by
 				// reference. The link ID keeps two figures on one verse from colliding. The number
-				// has no zero padding, so books with differing digit counts compare as strings.
-				var combKey = newMii.BBBCCCVVV.ToString() + item.Key;
+				// is zero padded so that books with differing digit counts compare in order.
+				var combKey = newMii.BBBCCCVVV.ToString().PadLeft(9, '0') + item.Key;
 				result.Add(combKey, newMii);
 			}
 			return new ManualInsertionItemCollection(result);

@@ -104,7 +104,7 @@ namespace PublishingAssistant.Illustrations
 				DocPrefs.StudyBible);
 			// Moves the group onto the target page before moving it to the snap point, so the
 			// coordinates refer to that page.
-			Group.MoveToPage(page, DocPrefs.RTL);
+			Group.MoveToPage(Page, DocPrefs.RTL);
 			Group.Move(snapPoint.ToArray(), Type.Missing);
 			string objectStyleName = CalculateObjectStyleName(position.Item2, Group.AppliedObjectStyle.Name);
 			SetAppliedObjectStyle(objectStyleName);

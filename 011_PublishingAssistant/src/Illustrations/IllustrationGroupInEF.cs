@@ -122,7 +122,9 @@ namespace PublishingAssistant.Illustrations
 
 			// The library asset is replaced after every adjustment so it matches the new size and
 			// position.
-			this.ReplaceExistingLibraryAsset(GetParentEFNotesFrame(options).ParentSBDocument);
+			EFNotesFrame parentFrame = GetParentEFNotesFrame(options);
+			if (parentFrame != null)
+				this.ReplaceExistingLibraryAsset(parentFrame.ParentSBDocument);
 		}
 		
 		

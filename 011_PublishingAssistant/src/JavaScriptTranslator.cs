@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -610,9 +611,9 @@ namespace PublishingAssistant
             }
             else if (argument is bool || argument is double || argument is int || argument is short)
             {
-                // Lower-cased so a bool becomes true or false. Numbers use the default ToString
+                // Lower-cased so a bool becomes true or false. Numbers use invariant-culture
                 // formatting.
-                arg = $"{argument}".ToLowerInvariant();
+                arg = Convert.ToString(argument, CultureInfo.InvariantCulture).ToLowerInvariant();
             }
             else if (argument is string argumentString)
             {

@@ -188,10 +188,11 @@ namespace PublishingAssistant
                 jobSettings.FileVersion = 7;
             }
 
-            // This step does not set FileVersion to 8, so a file saved at a lower version runs it
-            // again on every load. It only copies values that exist, so repeats add nothing new.
+            // This step sets FileVersion to 8, so a file saved at a lower version runs it
+            // once. It only copies values that exist, so repeats add nothing new.
             if (jobSettings.FileVersion < 8)
             {
+                jobSettings.FileVersion = 8;
                 if (jobSettings.Development == null)
                     jobSettings.Development = new SerializableDictionary<string, string>();
 

@@ -68,9 +68,9 @@ namespace PublishingAssistant
 					jobName, "JobSpecs.ini");
 				throw new InvalidPADataException(msgEnglish, msgLoc);
 			}
-			// Indexing throws KeyNotFoundException if "ppConcordance" is absent; the count check
+			// An absent "ppConcordance" key is treated as no concordance; the count check
 			// above does not guarantee this key exists.
-			if (vrs["ppConcordance"] == "Yes")
+			if (vrs.TryGetValue("ppConcordance", out var concordance) && concordance == "Yes")
 			{
 				AddConcNISpecsFromSSF(vrs);
 			}
@@ -130,7 +130,7 @@ namespace PublishingAssistant
 		{
 
             // A numbering value other than Book, Chapter or Page (including a missing key) falls
-            // back to Original; note it always writes the footnote key, whatever key was checked.
+            // back to Original; it writes the same key that was checked.
             void ProcessOverrideCallerChanges(string key)
             {
 				if (!vrs.TryGetValue(key, out var callerNumbering))
@@ -139,7 +139,7 @@ namespace PublishingAssistant
 				}
 				if (callerNumbering != "Book" && callerNumbering != "Chapter" && callerNumbering != "Page")
 				{
-					vrs["ppFNoteNumbering"] = "Original";
+					vrs[key] = "Original";
 				}
 			}
 				

@@ -104,10 +104,10 @@ namespace PublishingAssistant
                     {
                         Vstyle1Diglot.BasedOn = VStyleBasedOnDiglot;
                         if (Vstyle1Diglot.PointSize.Equals(idNothingEnum.idNothing))
-                        { Vstyle1Diglot.PointSize = VStyle.PointSize; }
+                        { Vstyle1Diglot.PointSize = VStyleDiglot.PointSize; }
 
                         if (Vstyle1Diglot.BaselineShift.Equals(idNothingEnum.idNothing))
-                        { Vstyle1Diglot.BaselineShift = VStyle.BaselineShift; }
+                        { Vstyle1Diglot.BaselineShift = VStyleDiglot.BaselineShift; }
 
                     }
                 }
@@ -194,8 +194,7 @@ namespace PublishingAssistant
                                     else
                                     {
                                         // With several columns, columns 0 and 2 go left and all
-                                        // others go right. This holds for both "outside" and
-                                        // "inside".
+                                        // others go right. "inside" below is the mirror of this.
                                         switch (column)
                                         {
                                             case 0:
@@ -220,10 +219,10 @@ namespace PublishingAssistant
                                         {
                                             case 0:
                                             case 2:
-                                                pos = "Left";
+                                                pos = "Right";
                                                 break;
                                             default:
-                                                pos = "Right";
+                                                pos = "Left";
                                                 break;
                                         }
                                     }
@@ -618,9 +617,10 @@ namespace PublishingAssistant
             findChangeOptions.IncludeLockedStoriesForFind = false;
             findChangeOptions.IncludeMasterPages = false;
 
-            // Glyph preferences are cleared so a glyph search left over from before cannot narrow
+            // Glyph and GREP preferences are cleared so a search left over from before cannot narrow
             // this search.
             PAGlobal.IDApp.FindGlyphPreferences = idNothingEnum.idNothing;
+            PAGlobal.IDApp.FindGrepPreferences = idNothingEnum.idNothing;
             ((FindGrepPreference)PAGlobal.IDApp.FindGrepPreferences).AppliedCharacterStyle = style;
 
             List<object> combined = new List<object>();

@@ -25,6 +25,9 @@ namespace PublishingAssistant.PAForms.Controls
         {
             InitializeComponent();
             NetLoc.ParatextLocalizer.Ctrl(this);
+            AutoCheck = false;
+            // With AutoCheck off, the space key toggles the box here, as on a plain check box.
+            KeyPress += (sender, args) => { if (args.KeyChar == ' ') Checked = !Checked; };
             MouseClick += HelpCheckBox_MouseClick;
             MouseMove += HelpCheckBox_MouseMove;
             MouseLeave += HelpCheckBox_MouseLeave;

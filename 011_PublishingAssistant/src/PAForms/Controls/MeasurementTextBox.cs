@@ -359,7 +359,8 @@ namespace PublishingAssistant.PAForms.Controls
                     {
                         toPageUnitValue = RelativeReferenceBox.GetStandardizedValue(MeasuringUnits.MuMillimeters);
                     }
-                    return UnitUtilities.ConvertStringValueToUnits(textForCalculation, units, toPageUnitValue,
+                    return UnitUtilities.ConvertStringValueToUnits(textForCalculation,
+                        JobSpecificationsFormConfiguration.GetDefaultUnit(Name), toPageUnitValue,
                         MeasuringUnits.MuMillimeters, units);
                 }
                 switch (units)

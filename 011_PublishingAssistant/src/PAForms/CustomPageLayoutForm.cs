@@ -1032,6 +1032,7 @@ namespace PublishingAssistant.PAForms
 			m_DeletedFrameDefs = undoPoint.DeletedFrameDefinitions;
 			m_UndoStack.RemoveAt(m_UndoStack.Count - 1);
 			DrawFrames();
+			UpdateFrameList(m_SBPageDef.FrameDefs);
 		}
 
 		private void Redo()
@@ -1045,6 +1046,7 @@ namespace PublishingAssistant.PAForms
 			m_DeletedFrameDefs = undoPoint.DeletedFrameDefinitions;
 			m_RedoStack.RemoveAt(m_RedoStack.Count - 1);
 			DrawFrames();
+			UpdateFrameList(m_SBPageDef.FrameDefs);
 		}
 
 		private void AddUndoPoint()
@@ -1825,6 +1827,7 @@ namespace PublishingAssistant.PAForms
 			this.Text = "Custom Page Layout";
 
 			this.Load += new EventHandler(this.CustomPageLayoutForm_Load);
+			this.KeyPreview = true;
 			this.KeyDown += new KeyEventHandler(this.CustomPageLayoutForm_KeyDown);
 			this.FlowLayoutPanel2.ResumeLayout(false);
 			this.GroupBoxPageSize.ResumeLayout(false);

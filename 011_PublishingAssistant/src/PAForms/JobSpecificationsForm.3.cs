@@ -159,9 +159,9 @@ namespace PublishingAssistant.PAForms
             else
             {
                 // Without keepSelection, a saved choice other than "None" or "Current" that is
-                // still in the list is reset to "None".
+                // no longer in the list is reset to "None".
                 if (ppSavedSelectedTemplate != "None" && ppSavedSelectedTemplate != "Current" &&
-                    uiTemplatesListBox.Items.Contains(ppSavedSelectedTemplate))
+                    !uiTemplatesListBox.Items.Contains(ppSavedSelectedTemplate))
                     ppUseSavedStylesheet = "None";
             }
         }

@@ -697,9 +697,8 @@ namespace PublishingAssistant.PAForms
 
 			PAGlobal.ProgressForm.Close();
 
-			// This assumes validation succeeded and assigned returnBook. If it failed, returnBook
-			// stays null and this line throws.
-			return returnBook.IdBook;
+			// If validation failed, returnBook stays null and nothing is returned.
+			return returnBook?.IdBook;
 		}
 
 		public static object ClickSaveNoteFrameEdits_AllPages(bool shiftKey, bool controlKey, bool altKey, OperationOptions options)
@@ -886,8 +885,8 @@ namespace PublishingAssistant.PAForms
 					Localizer.Str("You must have an InDesign document open in order to thread note frames."));
 			}
 			// This is reached with doc still null when validation fails, and in that case it
-			// throws.
-			return doc.IDDoc;
+			// returns null.
+			return doc?.IDDoc;
 		}
 		#endregion	// Click PA commands
 	}

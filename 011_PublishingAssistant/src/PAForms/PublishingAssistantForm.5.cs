@@ -109,11 +109,11 @@ namespace PublishingAssistant.PAForms
 				throw new InvalidPADataException("You must have an InDesign document open in order to move note frames.",
 					Localizer.Str("You must have an InDesign document open in order to move note frames."));
 			}
-				// The InDesign document is returned even when no move happened. The validation
-				// above must succeed, or doc is still null here.
-				return doc.IDDoc;
+				// The InDesign document is returned even when no move happened. If the validation
+				// above fails, doc is still null here and null is returned.
+				return doc?.IDDoc;
 			}
-			// Null is returned only when InDesign is not running.
+			// Null is also returned when InDesign is not running.
 			return null;
 		}
 		/// ------------------------------------------------------------------------------------
@@ -511,8 +511,8 @@ namespace PublishingAssistant.PAForms
 			// When a single document was processed, its InDesign document is returned; when
 			// looping through the book, the book is returned.
 			if (!options.ContinueToNextBook)
-				return doc.IDDoc;
-			return book.IdBook;
+				return doc?.IDDoc;
+			return book?.IdBook;
 		}
 	
 		private static object CreateIllustrationReport()
@@ -660,7 +660,7 @@ namespace PublishingAssistant.PAForms
 			else
 				throw new InvalidPADataException("You must have an InDesign document open in order to add pages.",
 					Localizer.Str("You must have an InDesign document open in order to add pages."));
-			return doc.IDDoc;
+			return doc?.IDDoc;
 		}
 		/// ------------------------------------------------------------------------------------
 		protected static object ClickAddPage(bool shiftKey, bool controlKey, bool altKey, OperationOptions options)
@@ -693,7 +693,7 @@ namespace PublishingAssistant.PAForms
 
 			// The last page is returned, which is where the new page lands. If validation failed,
 			// doc is null here.
-			return doc.IDDoc.Pages.IDLast();
+			return doc?.IDDoc.Pages.IDLast();
 		}
 		
 		/// ------------------------------------------------------------------------------------

@@ -248,14 +248,19 @@ namespace PublishingAssistant.PAForms
                 SharingUtilities.CheckInternet();
 
                 // The main window is hidden for as long as the modal sharing dialog is open, and
-                // shown again afterwards. If the dialog throws, Show is skipped.
+                // shown again afterwards, even if the dialog throws.
                 Hide();
-                using (var srform = new SharingForm())
+                try
                 {
-                    FormUtilities.PAShowDialog(srform);
+                    using (var srform = new SharingForm())
+                    {
+                        FormUtilities.PAShowDialog(srform);
+                    }
                 }
-
-                Show();
+                finally
+                {
+                    Show();
+                }
             });
         }
 

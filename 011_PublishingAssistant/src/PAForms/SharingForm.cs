@@ -48,6 +48,7 @@ namespace PublishingAssistant.PAForms
 		private bool haveServerData = false;
 		private List<SharingFormData> allData;
 		private List<SharingFormData> filteredData;
+		private FormFilter? cachedFilter;
 		/// <summary>
 		/// Falls back to UserActiveJobs while nothing is selected, so FilterList and LocalJobs can
 		/// run before the combo box is populated.
@@ -125,11 +126,11 @@ namespace PublishingAssistant.PAForms
 		/// ------------------------------------------------------------------------------------
 		private List<SharedJob> LocalJobs(bool justUser)
 		{
-			// New jobs exist only remotely, so no local jobs are gathered. The remote pass in
-			// RefreshSendReceiveList then supplies every row.
+			// New jobs exist only remotely, but all local jobs are gathered so that remote jobs
+			// already present locally are matched in RefreshSendReceiveList and not listed as new.
 			if (Filter == FormFilter.UserNewJobs)
 			{
-				return new List<SharedJob>();
+				return SharingUtilities.FindAllLocalSendReceivableJobs(justUser).ToList();
 			}
 
 			List<SharedJob> jobs = SharingUtilities.FindAllLocalSendReceivableJobs(justUser).ToList();
@@ -325,9 +326,18 @@ namespace PublishingAssistant.PAForms
                 }
 			}
 
+			// The cache holds the local jobs chosen by the filter it was built for, so a change of
+			// filter clears both flags.
+			if (cachedFilter != Filter)
+			{
+				haveUserData = false;
+				haveServerData = false;
+				cachedFilter = Filter;
+			}
+
 			// The user and server lists are cached separately, and filling one clears the other's
-			// flag. Switching between a user filter and a server filter therefore always reloads,
-			// while switching within the same side reuses allData.
+			// flag. Switching to another filter therefore always reloads, while re-filtering with
+			// the same filter reuses allData.
 			if (justUser && !haveUserData)
 			{
 				Hide();
@@ -536,11 +546,17 @@ namespace PublishingAssistant.PAForms
 			if (filteredData[selIndex].Job == null)
 			{
 				Hide();
-				ActiveCacheUtilities.RecordActiveNames(filteredData[selIndex].Project.Directory, filteredData[selIndex].jobCatalogItem.JobName, null);
-				// FetchNewJob returns null when the user declines to overwrite an existing local
-				// job. In that case the row stays without a job.
-				filteredData[selIndex].Job = FetchNewJob(filteredData[selIndex].Project, filteredData[selIndex].jobCatalogItem);
-				Show();
+				try
+				{
+					ActiveCacheUtilities.RecordActiveNames(filteredData[selIndex].Project.Directory, filteredData[selIndex].jobCatalogItem.JobName, null);
+					// FetchNewJob returns null when the user declines to overwrite an existing local
+					// job. In that case the row stays without a job.
+					filteredData[selIndex].Job = FetchNewJob(filteredData[selIndex].Project, filteredData[selIndex].jobCatalogItem);
+				}
+				finally
+				{
+					Show();
+				}
 			}
 			else if (controlKey)
 			{

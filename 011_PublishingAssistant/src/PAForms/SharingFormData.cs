@@ -202,8 +202,8 @@ namespace PublishingAssistant.PAForms
 
         public override string ToString()
         {
-            // Uses the job's FriendlyName, not this row's ProjectName \ JobName.
-            return Job.FriendlyName;
+            // Uses the job's FriendlyName when a local job exists, else this row's ProjectName \ JobName.
+            return Job != null ? Job.FriendlyName : FriendlyName;
         }
     }
 }

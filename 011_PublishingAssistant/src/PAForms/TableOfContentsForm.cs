@@ -191,6 +191,7 @@ namespace PublishingAssistant.PAForms
         {
             DebugUtilities.CatchClickExceptions(() => {
                 Visible = false;
+                try {
                 ErrorUtils.LogParameters("uiFirstComboBox.Text", uiFirstComboBox.Text,
                     "uiSecondComboBox.Text", uiSecondComboBox.Text,
                     "uiThirdComboBox.Text", uiThirdComboBox.Text);
@@ -245,9 +246,12 @@ namespace PublishingAssistant.PAForms
                         table.SetUserCodeValues(source, firstCode, secondCode, thirdCode);
                     }
                 }
-                // Visible is not restored if an exception is thrown above, such as the duplicate
-                // check. The form then stays hidden.
-                Visible = true;
+                }
+                finally {
+                    // Visible is restored even if an exception is thrown above, such as the
+                    // duplicate check.
+                    Visible = true;
+                }
             });
         }
 

@@ -325,9 +325,9 @@ namespace PublishingAssistant
 		}
 		private AdjustmentResult ExpandSpacing()
 		{
-			double wsExpStrain = WordSpacingExpandStrain();
-			double gExpStrain = GlyphScalingExpandStrain();
-			double tExpStrain = TrackingExpandStrain();
+			double wsExpStrain = adjustmentProps.AllowWordSpacing ? WordSpacingExpandStrain() : double.MaxValue;
+			double gExpStrain = adjustmentProps.AllowGlyphScale ? GlyphScalingExpandStrain() : double.MaxValue;
+			double tExpStrain = adjustmentProps.AllowTracking ? TrackingExpandStrain() : double.MaxValue;
 
 			double minExpStrain = Math.Min(Math.Min(wsExpStrain, gExpStrain), tExpStrain);
 
@@ -400,9 +400,9 @@ namespace PublishingAssistant
 		}
 		private AdjustmentResult ShrinkSpacing()
 		{
-			double wsShrinkStrain = WordSpacingShrinkStrain();
-			double gShrinkStrain = GlyphScalingShrinkStrain();
-			double tShrinkStrain = TrackingShrinkStrain();
+			double wsShrinkStrain = adjustmentProps.AllowWordSpacing ? WordSpacingShrinkStrain() : double.MaxValue;
+			double gShrinkStrain = adjustmentProps.AllowGlyphScale ? GlyphScalingShrinkStrain() : double.MaxValue;
+			double tShrinkStrain = adjustmentProps.AllowTracking ? TrackingShrinkStrain() : double.MaxValue;
 
 			double minShrinkStrain = Math.Min(Math.Min(wsShrinkStrain, gShrinkStrain), tShrinkStrain);
 

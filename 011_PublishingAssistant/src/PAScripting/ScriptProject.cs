@@ -29,7 +29,8 @@ namespace PublishingAssistant.PAScripting
 		/// </summary>
 		public ScriptProject(string folderPath)
 		{
-			System.Diagnostics.Debugger.Break();
+			if (System.Diagnostics.Debugger.IsAttached)
+				System.Diagnostics.Debugger.Break();
 			ScriptProjectPath = folderPath;
 			if (!Directory.Exists(folderPath))
 				CreateNew();
@@ -146,8 +147,8 @@ namespace PublishingAssistant.PAScripting
 
 		public static bool ValidateEntryPoint(string entryPointFilePath, bool throwErrors)
 		{
-			// Without throwErrors a missing entry point is not reported, so this always returns
-			// true in that case.
+			// Without throwErrors a missing entry point is not reported, and this returns false in
+			// that case.
 			if (!File.Exists(entryPointFilePath))
 				if (throwErrors)
 				{
@@ -156,7 +157,7 @@ namespace PublishingAssistant.PAScripting
 						entryPointFilePath);
 				}
 
-			return true;
+			return File.Exists(entryPointFilePath);
 		}
 
 		public static bool ValidateProjectFolder(string projectFolderPath, bool throwErrors)

@@ -182,7 +182,7 @@ namespace PublishingAssistant
 				{
 					// Keeps going while the captured point stays on the last line of the same
 					// frame; any other outcome ends the loop.
-					if (lastLineChar.Lines.IDFirst().Index == LastWorkingTextFrame.Lines.IDLast().Index || idp.Id != LastWorkingTextFrame.Id)
+					if (lastLineChar.Lines.IDFirst().Index == LastWorkingTextFrame.Lines.IDLast().Index && idp.Id == LastWorkingTextFrame.Id)
 						continue;
 					lineChanged = true;
 				}

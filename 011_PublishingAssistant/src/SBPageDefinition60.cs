@@ -332,9 +332,16 @@ namespace PublishingAssistant
 				// This is an old file that we need to migrate
 				FileUtilities.MyReadFile(textFile, out var fileString, StringEncoders.UTF8);
 				var pageDefs = new SBPageDefinition60();
-				// The result of Load is not checked here. UpdateRestrictedCats then throws if any
+				// A failed Load is reported as a corrupted file. UpdateRestrictedCats then throws if any
 				// frame names an undefined category.
-				pageDefs.Load(fileString, project);
+				if (!pageDefs.Load(fileString, project))
+				{
+					string msg = $"The study Bible custom layout file ({textFile}) was corrupted.";
+					string localizedMsg = string.Format(
+						Localizer.Str("The study Bible custom layout file ({0}) was corrupted."),
+						textFile);
+					throw new InvalidPADataException(msg, localizedMsg);
+				}
 
 				pageDefs.UpdateRestrictedCats();
 				return pageDefs;

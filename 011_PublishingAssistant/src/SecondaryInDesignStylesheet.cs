@@ -34,8 +34,9 @@ namespace PublishingAssistant
             // The Diglot notes column doesn't require or support a rule below the notes frame.
             if (ParaStyles.ContainsKey("note frame rule_Diglot"))
             {
-                // Zeroing both indents of the rule below keeps it out of the notes column, which
+                // Turning the rule below off keeps it out of the notes column, which
                 // has no rule under its frame.
+                ParaStyles["note frame rule_Diglot"].MergeFeature("pRuleBelowOn", "0");
                 ParaStyles["note frame rule_Diglot"].MergeFeature("pRuleBelowLeftIndent", "0");
                 ParaStyles["note frame rule_Diglot"].MergeFeature("pRuleBelowRightIndent", "0");
             }
@@ -44,7 +45,7 @@ namespace PublishingAssistant
             {
                 // The indent on each side is a quarter of the column width, capped at 72 points,
                 // so a 200-point column gets 50 on each side, leaving a rule of 100.
-                var introRuleLengthString = Math.Min(72, TaggedTextUtilities.SecondaryColumnWidth(vrs)/4).ToString("F6");
+                var introRuleLengthString = Math.Min(72, TaggedTextUtilities.SecondaryColumnWidth(vrs)/4).ToString("F6", System.Globalization.CultureInfo.InvariantCulture);
                 ParaStyles["intro rule_Diglot"].MergeFeature("pRuleAboveLeftIndent", introRuleLengthString);
                 ParaStyles["intro rule_Diglot"].MergeFeature("pRuleAboveRightIndent", introRuleLengthString);
             }

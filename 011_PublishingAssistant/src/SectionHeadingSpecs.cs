@@ -72,10 +72,10 @@ namespace PublishingAssistant
         {
             var baseValue = val1.ConvertStringValueToUnits(MeasuringUnits.MuPoints, MeasuringUnits.MuPoints, defaultValue);
             var addValue = val2.ConvertStringValueToUnits(MeasuringUnits.MuPoints, MeasuringUnits.MuPoints, defaultValue);
-            // Each part falls back to the default on its own, so one missing part adds the default
-            // to the other; two defaults of DEFAULT_DOUBLE sum to twice it and so do not map to
-            // DEFAULT_STRING.
-            var result = baseValue + addValue;
+            // Each part falls back to the default on its own; a part that comes back as
+            // DEFAULT_DOUBLE is left out of the sum, so two such parts still map to DEFAULT_STRING.
+            var result = baseValue == DEFAULT_DOUBLE ? addValue
+                : addValue == DEFAULT_DOUBLE ? baseValue : baseValue + addValue;
             return result == DEFAULT_DOUBLE ? DEFAULT_STRING : result.ToString("F6", CultureInfo.InvariantCulture);
         }
 

@@ -88,7 +88,7 @@ namespace PublishingAssistant.StudyBible
 			adjustmentProps = sbDoc.AdjustmentProps;
 			Job = sbDoc.Job;
 			
-			paTextFrame = new PATextFrame(this.IDTextFrame, adjustmentProps, idDoc, docPrefs, parentSBPage, sbFrame.SBPage.CreateAsPrevPage, this,breakingChanges);
+			paTextFrame = new PATextFrame(this.IDTextFrame, adjustmentProps, idDoc, docPrefs, parentSBPage, sbFrame.SBPage.CreateAsPrevPage, this,sbFrame.breakingChanges);
 			pythonNoteProcessor=new PythonNoteProcessor(Job,fProps.SbfName);
 			notesPlaceFile = sbFrame.notesPlaceFile;
 			this.breakingChanges = sbFrame.breakingChanges;
@@ -762,7 +762,7 @@ namespace PublishingAssistant.StudyBible
 			}
 
 			paTextFrame.SetFramesGluedToMeAsExisting(framesGluedToMeAsExistingFrame);
-			if (IsTopLevel())
+			if (!IsTopLevel())
 			{
 				nameOfExistingFrameIAmGluedTo = fProps.GlueToFrame;
 			}
@@ -1785,7 +1785,7 @@ namespace PublishingAssistant.StudyBible
 					foreach (var growFrame in GrowToFrames)
 					{
 						//PAE-15252
-						if (!IsTopLevel())
+						if (growFrame.IsTopLevel())
 						{
 							growFrame.InclusivePushDown();
 							CancelUtilities.CheckCancel();

@@ -401,18 +401,18 @@ namespace PublishingAssistant.StudyBible
 			unchecked
 			{
 				var hashCode = (SbfName != null ? SbfName.GetHashCode() : 0);
-				// Arrays and lists add reference-based hash codes, so two objects that are equal
-				// by content may still hash differently.
-				hashCode = (hashCode * 397) ^ (SbfGeometricBounds != null ? SbfGeometricBounds.GetHashCode() : 0);
+				// Arrays and lists add hash codes from their contents or their counts, so two
+				// objects that are equal by content hash alike.
+				hashCode = (hashCode * 397) ^ (SbfGeometricBounds != null ? SbfGeometricBounds.Aggregate(0, (h, s) => (h * 31) ^ (s != null ? s.GetHashCode() : 0)) : 0);
 				hashCode = (hashCode * 397) ^ SbfCols;
-				hashCode = (hashCode * 397) ^ (SbfSfmNewLines != null ? SbfSfmNewLines.GetHashCode() : 0);
-				hashCode = (hashCode * 397) ^ (SbfSfms != null ? SbfSfms.GetHashCode() : 0);
+				hashCode = (hashCode * 397) ^ (SbfSfmNewLines != null ? SbfSfmNewLines.Aggregate(0, (h, t) => (h * 31) ^ (t != null ? t.GetHashCode() : 0)) : 0);
+				hashCode = (hashCode * 397) ^ (SbfSfms != null ? SbfSfms.Count : 0);
 				hashCode = (hashCode * 397) ^ SbfRuleAbove.GetHashCode();
 				hashCode = (hashCode * 397) ^ SbfBalanceColumns.GetHashCode();
 				hashCode = (hashCode * 397) ^ (int)GluePosition;
 				hashCode = (hashCode * 397) ^ (GlueToFrame != null ? GlueToFrame.GetHashCode() : 0);
-				hashCode = (hashCode * 397) ^ (GrowToFrames != null ? GrowToFrames.GetHashCode() : 0);
-				hashCode = (hashCode * 397) ^ (NoteConfiguration != null ? NoteConfiguration.GetHashCode() : 0);
+				hashCode = (hashCode * 397) ^ (GrowToFrames != null ? GrowToFrames.Count : 0);
+				hashCode = (hashCode * 397) ^ (NoteConfiguration != null ? NoteConfiguration.Count : 0);
 				hashCode = (hashCode * 397) ^ (m_GlueToFrameSpace != null ? m_GlueToFrameSpace.GetHashCode() : 0);
 				hashCode = (hashCode * 397) ^ (m_SbfGutter != null ? m_SbfGutter.GetHashCode() : 0);
 				hashCode = (hashCode * 397) ^ (m_SbfRuleWeight != null ? m_SbfRuleWeight.GetHashCode() : 0);

@@ -420,7 +420,7 @@ namespace PublishingAssistant.StudyBible
 					// index [1] fail.
 					noteType = tm.Data.Split('_')[1].GetNoteType();
 				}
-				catch (ArgumentOutOfRangeException)
+				catch (Exception ex) when (ex is IndexOutOfRangeException || ex is ArgumentOutOfRangeException)
 				{
 					var logMessage = string.Format("Invalid NoteId found in sidebar frame: {0}.", tm.Contents);
 					var logMessageInOtherLanguage = string.Format(Localizer.Str("Invalid NoteId found in sidebar frame: {0}."), tm.Contents);
@@ -1655,6 +1655,11 @@ namespace PublishingAssistant.StudyBible
             var otherPage = GetOppositePage();
             if (otherPage == null) return;
             var linkedFrame = IDUtilities.GetFrameByLabel(tf.Label, otherPage.Page, true);
+            if (linkedFrame == null)
+            {
+                LogError("There is no corresponding note frame on the other side of this spread.", Localizer.Str("There is no corresponding note frame on the other side of this spread."), Localizer.Str("Threading Problems"), options);
+                return;
+            }
 
             bool tfIsEmpty = string.IsNullOrWhiteSpace(tf.ParentStory.IDContents());
             bool linkedFrameIsEmpty = string.IsNullOrWhiteSpace(linkedFrame.ParentStory.IDContents());

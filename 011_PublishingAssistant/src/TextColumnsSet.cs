@@ -32,6 +32,8 @@ namespace PublishingAssistant
 		/// </summary>
 		private bool balancedAttempted;
 
+		private static int hashCounter;
+
 		#endregion members
 		#region constructor
 
@@ -42,9 +44,9 @@ namespace PublishingAssistant
 			SpanColumnType = spanColType;
 			this.owningTextFrame = owningTextFrame;
 			this.balancedAttempted = false;
-			// This is a random value, so two sets can rarely share it.
+			// This value is unique to each set.
 			// IsLastTextColSetInBodyTextFrame identifies the set by this value.
-			Hash = new Random().Next();
+			Hash = System.Threading.Interlocked.Increment(ref hashCounter);
 			}
 
 		#endregion constructor
@@ -297,6 +299,7 @@ namespace PublishingAssistant
 						{
 						firstColSearching = true;
 						i++; // flip over to other EvenOdd colcount set
+						tc = this.paTextColumns[i];
 						continue;
 						}
 

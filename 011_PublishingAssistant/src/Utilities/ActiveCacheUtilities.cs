@@ -800,14 +800,15 @@ namespace PublishingAssistant.Utilities
             if (IDUtilities.IsIDAppRunning())
             {
                 // An open document is validated first. Only when no documents are open does the
-                // book-only path run, and only when more than one book is open.
+                // book-only path run, and only when exactly one book is open.
                 if (PAGlobal.IDApp.Documents.Count > 0)
                 {
                     ValidateAndGetActiveDocumentLocation(out doc, out book, out job);
                 }
-                else if (PAGlobal.IDApp.Books.Count > 1)
+                else if (PAGlobal.IDApp.Books.Count == 1)
                 {
                     ValidateAndGetActiveJobLocation(out job);
+                    book = ActiveBook;
                 }
             }
         }

@@ -48,8 +48,8 @@ namespace PublishingAssistant.Utilities
 		[DebuggerNonUserCode]
 		public static void DeleteWithDelays(string fileName)
 		{
-			// Retries forever, doubling the wait, for example 100, 200, 400 ms; a file that stays
-			// locked never returns, and the int delay eventually overflows.
+			// Retries with a doubling wait, for example 100, 200, 400 ms; a file that stays
+			// locked makes it rethrow once the wait would exceed 6400 ms.
 			var delayMs = 100;
 			while (true)
 			{
@@ -63,6 +63,8 @@ namespace PublishingAssistant.Utilities
 				}
 				catch (IOException)
 				{
+					if (delayMs > 6400)
+						throw;
 					// The file is likely in use by another program or thread. 
 					// Retry after an increasing delay.
 					Thread.Sleep(delayMs);
@@ -75,9 +77,11 @@ namespace PublishingAssistant.Utilities
 		public static void DeleteFolderWithDelays(string fileName)
 		{
 			var delayMs = 100;
-			// Same unbounded doubling retry, driven by the return value instead of an exception.
+			// Same bounded doubling retry, driven by the return value instead of an exception.
 			while (!FileUtils.DeleteDirectory_ErrorMasked(fileName))
 			{
+				if (delayMs > 6400)
+					throw new IOException("Unable to delete folder " + fileName);
 				// The file is likely in use by another program or thread. 
 				// Retry after an increasing delay.
 				Thread.Sleep(delayMs);

@@ -439,9 +439,8 @@ namespace PublishingAssistant.Utilities
             // The loop ends only on a group or on a null selection, and the cast keeps a null
             // selection null.
             var result = (InDesign.Group)idSel;
-            // Reading ParentPage fails when the selection is null, and that exception is not
-            // caught here.
-            if (result.ParentPage == null)
+            // A null selection gives a null result before ParentPage is read.
+            if (result == null || result.ParentPage == null)
             {
                 // if we are looking at an object that no longer exists (for example, in Master Items)
                 // this would be a Group within a Group within the Master Spread.

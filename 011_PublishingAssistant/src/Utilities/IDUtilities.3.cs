@@ -373,11 +373,12 @@ namespace PublishingAssistant.Utilities
 								MessageBoxButtons.YesNoCancel,
 								docPrefs.Job,
 								WarningForm.WarningKey.BodyFrameStyleFirstBaseLine);
-							// Only the first-baseline mode is reset here.
-							// EnableTextFrameBaselineOptions is left as it was found.
+							// The first-baseline mode is reset here and the baseline options are
+							// enabled so that the reset takes effect.
 							if (answeredYes == DialogResult.Yes)
 							{
 								ostyleBodyFrame.TextFramePreferences.FirstBaselineOffset = InDesign.idFirstBaseline.idLeadingOffset;
+								ostyleBodyFrame.EnableTextFrameBaselineOptions = true;
 							}
 							else if (answeredYes == DialogResult.Cancel)
 							{

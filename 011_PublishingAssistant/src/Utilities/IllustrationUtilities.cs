@@ -381,7 +381,7 @@ namespace PublishingAssistant.Utilities
                     // this figure.
                     if (parentPage.AskUserAboutIllustration(hintOfProblem, hintOfProblemLoc,
                         shortTitleLoc, true,
-                        existingIllustrationParent, pageWeWant.DocumentOffset, MyParentPage(illustrationGroup).DocumentOffset,
+                        existingIllustrationParent, pageWeWant.DocumentOffset, (MyParentPage(illustrationGroup) ?? pageWeWant).DocumentOffset,
                         options))
                         continue; // it is where it should be
 

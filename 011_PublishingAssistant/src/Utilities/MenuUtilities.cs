@@ -419,6 +419,8 @@ namespace PublishingAssistant.Utilities
 				// The backup routine returns null when the user is not a supporter or cancels the
 				// folder dialog.
 				backupPath = BackupSRServerData();
+				if (backupPath == null)
+					throw new QuietPACancel("The user decided not to update the links.");
 			}
 			else
 			{

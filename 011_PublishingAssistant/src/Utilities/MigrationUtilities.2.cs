@@ -473,7 +473,25 @@ namespace PublishingAssistant.Utilities
 				foreach (var outlierBook in specialBookRenamingDictionary)
 				{
 					if (fileName.StartsWith(outlierBook.Key, StringComparison.OrdinalIgnoreCase))
-						File.Move(filePath, Path.Combine(workspaceDirectory, outlierBook.Value + fileName.Substring(outlierBook.Key.Length)));
+					{
+						var newFileName = Path.Combine(workspaceDirectory, outlierBook.Value + fileName.Substring(outlierBook.Key.Length));
+						if (File.Exists(newFileName))
+						{
+							if (File.GetLastWriteTime(newFileName) > File.GetLastWriteTime(filePath))
+							{ // The newer file already exists - destroy the old file
+								File.Delete(filePath);
+							}
+							else
+							{ // The existing file is older - replace it with the renamed old file
+								File.Delete(newFileName);
+								File.Move(filePath, newFileName);
+							}
+						}
+						else
+						{
+							File.Move(filePath, newFileName);
+						}
+					}
 				}
 			}
 		}

@@ -94,8 +94,8 @@ namespace PublishingAssistant.Utilities
 				GetValue(MtData.mtDefaultFontSize, "9 pt"), GetValue(MtData.mtDescenderPadding, "0.3 em"),
 				GetValue(MtData.mtHeaderSpaceBelow, "10 pt"), GetValue(MtData.mtHasFooter, "No"), GetValue(MtData.mtBodyLineSize, "10 pt"), true);
 			// An existing inset is kept only as its difference from the computed one, so 8 mm
-			// stored against 6 mm computed becomes "2 mm". If the two are equal, the old value
-			// stays unchanged.
+			// stored against 6 mm computed becomes "2 mm". If the two are equal, it becomes
+			// "0 mm".
 			if (GetValue(MtData.mtNoteFrameBottomInsetSpacing, "") != "")
 			{
 				double oldNoteFrameBotInset = UnitUtilities.ConvertStringValueToUnits(GetValue(MtData.mtNoteFrameBottomInsetSpacing, ""),
@@ -106,6 +106,10 @@ namespace PublishingAssistant.Utilities
 				{
 					double noteFrameBottomInsetAdjustment = (oldNoteFrameBotInset - newNoteFrameBotInset);
 					dmt[MtData.mtNoteFrameBottomInsetSpacing] = noteFrameBottomInsetAdjustment.ToString("0.######", CultureInfo.InvariantCulture)  + " mm";
+				}
+				else
+				{
+					dmt[MtData.mtNoteFrameBottomInsetSpacing] = "0 mm";
 				}
 			}
 			else

@@ -548,7 +548,7 @@ namespace PublishingAssistant.Utilities
 		{
 			// Doubles a lone backslash that has a character on each side, for example "a\b"
 			// becomes "a\\b". Pairs that are already doubled are left as they are.
-			return Regex.Replace(input, @"([^\\])\\([^\\])", @"$1\\$2");
+			return Regex.Replace(input, @"(?<=[^\\])\\(?=[^\\])", @"\\");
 		}
 
 		private static void CopyTemplate(MigrationJob sourceJob, out string templateFilename, out bool hasPa5Template, out bool hasPa6Template)

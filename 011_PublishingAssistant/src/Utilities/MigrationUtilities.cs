@@ -600,8 +600,9 @@ namespace PublishingAssistant.Utilities
 				jobSpecsText = EnsureEscapedBackslashes(jobSpecsText);
 				File.WriteAllText(jobSpecsPath, jobSpecsText);
 
-				// Assumes the INI object is reloaded or written consistently with the text just
-				// rewritten on disk; the order of these writes matters.
+				// The INI object is reloaded so it matches the text just rewritten on disk; the
+				// order of these writes matters.
+				jobSpecsIni.Load();
 				AddPA70JobSpecsINIValues(jobSpecsIni, newProject, newJobName);
 
 				// default the new options to there defaut or desired version.

@@ -236,7 +236,7 @@ namespace PublishingAssistant.Utilities
 				{
 					// This assumes the hidden notes in the shorter story are the first N of the
 					// cached ones, in the same order.
-					var notes = cachedNoteSimilarStory.Item3.Take(currentNotesInObject.Count).ToList(); // .Take will reallocate.
+					var notes = cachedNoteSimilarStory.Item3.Take(currentNotesInObject.Sum(n => Regex.Matches(n.Contents, ":([a-z]+[0-9]+)").Count)).ToList(); // .Take will reallocate.
 
 					// update cache with the new story
 					cachedNotes.Add(new Tuple<string, string, List<PANote>>(noteTypeKey, thisContents, notes));

@@ -728,9 +728,9 @@ namespace PublishingAssistant.Utilities
 
 		public static bool ElevatePAAccessToInDesignFoldersAndRegistry(string englishMessage, string localizedMessage, string englisherrorMessage, string localizederrorMessage)
 		{
-			string englishDebugMessage = string.Format(englishMessage,
+			string englishDebugMessage = string.Format(englisherrorMessage,
 				$@"{Path.Combine(System.Windows.Forms.Application.StartupPath, @"ElevateRegAccessToIndesignFoldersAndRegistry.exe")}");
-			string localizedDebugMessage = string.Format(localizedMessage,
+			string localizedDebugMessage = string.Format(localizederrorMessage,
 				$@"{Path.Combine(System.Windows.Forms.Application.StartupPath, @"ElevateRegAccessToIndesignFoldersAndRegistry.exe")}");
 
 			if (UI.TestableMessageBox(englishMessage, localizedMessage, Localizer.Str("Publishing Assistant"), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)

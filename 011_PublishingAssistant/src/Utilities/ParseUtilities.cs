@@ -331,7 +331,7 @@ namespace PublishingAssistant.Utilities
             if (fraction == null)
                 return 0;
 
-            var matches = Regex.Match(fraction.Trim(), @"^ *(-?) *([0-9]*) *([0-9]+) *\/ *([1-9]+[0-9]*) *$");
+            var matches = Regex.Match(fraction.Trim(), @"^ *(-?) *(?:([0-9]+) +)?([0-9]+) *\/ *([1-9]+[0-9]*) *$");
 
             // Input that does not match gives 0, the same as null.
             if (!matches.Success)

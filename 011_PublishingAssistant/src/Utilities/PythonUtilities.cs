@@ -113,10 +113,10 @@ namespace PublishingAssistant.Utilities
             // They need to exist in advance in order to be filled in, and the filled ones are the key.
             foreach (var variable in returnVariables)
             {
-                // Throws if the script removed the name; a value the script set to None makes
-                // ToString throw, and neither is inside the try above.
+                // Throws if the script removed the name, which is not inside the try above; a value
+                // the script set to None comes back as an empty string.
                 var val = engine.Globals[variable.Key];
-                retDictionary.Add(variable.Key, val.ToString());
+                retDictionary.Add(variable.Key, Convert.ToString(val));
             }
             // The caller's dictionary is replaced, not updated, so only the requested keys come
             // back, each as a string.
@@ -142,9 +142,8 @@ namespace PublishingAssistant.Utilities
             if (FileUtilities.MyReadFile(pythonFile, out readFile, myEncoder))
             {
                 var reInitializeModule = new Regex("if\\s+__name__\\s*==\\s*'__main__'");
-                // Both separators are the same, so this is a plain split on CRLF; files with bare
-                // LF line endings come through as a single line.
-                var lines = readFile.Split(new[] { Environment.NewLine, Environment.NewLine }, StringSplitOptions.None);
+                // Splits on the platform line ending or on a bare LF.
+                var lines = readFile.Split(new[] { Environment.NewLine, "\n" }, StringSplitOptions.None);
                 // Starts at 1, so the first line is never rewritten.
                 for (int i = 1; i <= lines.GetUpperBound(0); i++)
                 {

@@ -15,7 +15,7 @@ namespace PublishingAssistant.Utilities
         [DllImport("user32")]
         static extern int GetDesktopWindow();
 
-        [DllImport("shell32.dll")]
+        [DllImport("shell32.dll", CharSet = CharSet.Unicode)]
         public static extern int ShellExecute(int hwnd, string lpOperation,
             string lpFile, string lpParameters, string lpDirectory, int nShowCmd);
 

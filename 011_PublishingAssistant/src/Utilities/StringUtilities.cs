@@ -370,7 +370,7 @@ namespace PublishingAssistant.Utilities
                             lineLength = 0;
                         }
                     }
-                    else if (lineLength + word.Length > maxLength)
+                    else if (lineLength + (lineLength > 0 ? 1 : 0) + word.Length > maxLength)
                     {
                         sb.AppendLine();
                         sb.Append(word);
@@ -379,7 +379,10 @@ namespace PublishingAssistant.Utilities
                     else
                     {
                         if (lineLength > 0)
+                        {
                             sb.Append(" ");
+                            lineLength++;
+                        }
                         sb.Append(word);
                         lineLength += word.Length;
                     }

@@ -113,10 +113,10 @@ namespace PublishingAssistant.Utilities
 				if (value.Contains("pt") || value.Contains("po"))
 					return ConvertUnits(convertedValue, MeasuringUnits.MuPoints, MeasuringUnits.MuMillimeters);
 				if (value.Contains("picas"))
-					return ((convertedValue * 12) + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("picas", StringComparison.Ordinal))) + 6) /
+					return ((convertedValue * 12) + ParseUtilities.SafeParseDouble(value.Substring(value.IndexOf("picas", StringComparison.Ordinal) + 5))) /
 						   MM_TO_POINTS;
 				if (value.Contains("pica"))
-					return ((convertedValue * 12) + ParseUtilities.ParseDouble(value.Substring(value.IndexOf("pica", StringComparison.Ordinal))) + 5) /
+					return ((convertedValue * 12) + ParseUtilities.SafeParseDouble(value.Substring(value.IndexOf("pica", StringComparison.Ordinal) + 4))) /
 						   MM_TO_POINTS;
 				// Handles pica-point notation. For "3p6": 3 × 12 + 6 = 42 points, and 42 / 2.83465
 				// ≈ 14.817 mm. The text after "p" is read as extra points.
@@ -125,6 +125,8 @@ namespace PublishingAssistant.Utilities
 						   MM_TO_POINTS;
 				if (value.Contains("in"))
 					return ConvertUnits(convertedValue, MeasuringUnits.MuInches, MeasuringUnits.MuMillimeters);
+				if (value.Contains("cicero"))
+					return ConvertUnits(convertedValue, MeasuringUnits.MuCiceros, MeasuringUnits.MuMillimeters);
 				if (value.Contains("cm") || value.Contains("ce"))
 					return ConvertUnits(convertedValue, MeasuringUnits.MuCentimeters, MeasuringUnits.MuMillimeters);
 			}
@@ -230,9 +232,9 @@ namespace PublishingAssistant.Utilities
 		/// </summary>
 		private static string FormatNumberWithUnits(double value, MeasuringUnits mu)
 		{
-			// Pica values are written as "XpY", so the value passed in must already be in points.
+			// Pica values are written as "XpY", so the value in picas is first converted to points.
 			if (mu == MeasuringUnits.MuPicas)
-				return FormatPointsToPicas(value);
+				return FormatPointsToPicas(value * 12);
 			// Rounded to at most three decimals with an invariant decimal point. For example,
 			// 0.0014 in is formatted as "0.001 in".
 			return value.ToString("0.###", CultureInfo.InvariantCulture) + " " +
@@ -613,7 +615,7 @@ namespace PublishingAssistant.Utilities
 			}
 
 			var valMm = IsRelativeUnit(from)
-				? ConvertUnits(value / fromBaseline, fromBaselineUnits, MeasuringUnits.MuMillimeters)
+				? ConvertUnits(value * fromBaseline / (from == MeasuringUnits.MuPercent ? 100 : 1), fromBaselineUnits, MeasuringUnits.MuMillimeters)
 				: ConvertUnits(value, from, MeasuringUnits.MuMillimeters);
 			    
 			var converted = IsRelativeUnit(to)

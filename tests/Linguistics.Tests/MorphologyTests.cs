@@ -94,6 +94,16 @@ namespace Linguistics.Tests
 		}
 
 		[Test]
+		public void AddMorphGroupInfl_AddsTheFormsOfAKnownInflectionSet()
+		{
+			var group = new MorphGroup { Root = new StemRoot("pamob") };
+			group.AddMorphGroupInfl(new MorphGroupInfl { InflSet = new InflSet(new SuffixInfl("a")), SurfForms = new[] { "pamoba" } });
+			group.AddMorphGroupInfl(new MorphGroupInfl { InflSet = new InflSet(new SuffixInfl("a")), SurfForms = new[] { "Pamoba" } });
+
+			Assert.That(group.MorphGroupInfls.Single().SurfForms, Is.EqualTo(new[] { "pamoba", "Pamoba" }));
+		}
+
+		[Test]
 		public void InflSystems_SplitWordsWithinTheirLimits()
 		{
 			var suffix = new SuffixInflSystem();

@@ -1,9 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using Linguistics;
 using Linguistics.Morph;
 using NUnit.Framework;
+using PtxUtils;
 
 namespace Linguistics.Tests
 {
@@ -101,6 +103,24 @@ namespace Linguistics.Tests
 			group.AddMorphGroupInfl(new MorphGroupInfl { InflSet = new InflSet(new SuffixInfl("a")), SurfForms = new[] { "Pamoba" } });
 
 			Assert.That(group.MorphGroupInfls.Single().SurfForms, Is.EqualTo(new[] { "pamoba", "Pamoba" }));
+		}
+
+		[Test]
+		public void LoadXml_ReadsAnUncompressedDatabase()
+		{
+			string path = Path.GetTempFileName();
+			try
+			{
+				using (var writer = new StreamWriter(path))
+					Memento.CreateXmlSerializer(typeof(SemanticDB)).Serialize(writer, new SemanticDB { Verses = new[] { "GEN 1:1" },
+						Entries = new[] { new SemanticDBEntry { Name = "C0", Verses = new[] { "GEN 1:1" } } } });
+
+				Assert.That(SemanticDB.LoadXml(path).Entries.Single().Name, Is.EqualTo("C0"));
+			}
+			finally
+			{
+				File.Delete(path);
+			}
 		}
 
 		[Test]

@@ -124,6 +124,19 @@ namespace ParatextInternalShared.Tests
 		}
 
 		[Test]
+		public void Get_WithoutAnAssociatedProject_GivesTheAnalysesFile()
+		{
+			ScrText scrText = projects.Add("TST", "xx", "");
+			XmlLexicon lexicon = XmlLexicon.Get(scrText);
+			lexicon.AddWordAnalysis(lexicon.CreateWordAnalysis("made", new[] { lexicon.FindOrCreateLexeme(LexemeType.Stem, "made") }));
+
+			var analyses = WordAnalysesManager.Get(scrText);
+
+			Assert.That(analyses, Is.SameAs(WordAnalysesFile.Get(scrText, lexicon)));
+			Assert.That(lexicon.WordAnalyses, Is.Empty);
+		}
+
+		[Test]
 		public void InterlinearDisplayString_MarksEachKindOfLexeme()
 		{
 			ScrText scrText = projects.Add("TST", "xx", "");

@@ -45,6 +45,23 @@ namespace ParatextBase.Tests
 		}
 
 		[Test]
+		public void RequireSelectedBook_with_every_book_unchecked_disables_OK()
+		{
+			using (var form = new BookChooserForm("Books", new BookSet(new[] { "GEN", "EXO" }), new BookSet(new[] { "GEN" })))
+			{
+				form.RequireSelectedBook = true;
+				var chooser = Find<BookChooserControl>(form);
+				Assert.IsNotNull(chooser.Handle); // so the change is reported after the check state changes
+				var ok = (Button)form.Controls.Find("cmdOK", true).Single();
+
+				Find<CheckedListBox>(chooser).SetItemChecked(0, false);
+				Application.DoEvents();
+
+				Assert.IsFalse(ok.Enabled);
+			}
+		}
+
+		[Test]
 		public void Without_a_project_the_priorities_tab_is_left_out()
 		{
 			using (var form = new BookChooserForm("Books", new BookSet(new[] { "GEN" }), new BookSet()))

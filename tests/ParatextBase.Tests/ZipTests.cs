@@ -113,6 +113,32 @@ namespace ParatextBase.Tests
 		}
 
 		[Test]
+		public void Extract_IntoEmptyFolderName_WritesTopLevelEntryToCurrentDirectory()
+		{
+			var zipFile = Path.Combine(folder, "top.zip");
+			using (var zip = new ZipFile())
+			{
+				zip.AddEntry("top.txt", "t");
+				zip.Save(zipFile);
+			}
+			var oldDirectory = Environment.CurrentDirectory;
+			Environment.CurrentDirectory = folder;
+			try
+			{
+				using (var unzip = new Unzip())
+				{
+					unzip.Load(zipFile);
+					Assert.AreEqual(1, unzip.Extract(name => name == "top.txt", ""));
+				}
+			}
+			finally
+			{
+				Environment.CurrentDirectory = oldDirectory;
+			}
+			Assert.AreEqual("t", File.ReadAllText(Path.Combine(folder, "top.txt")));
+		}
+
+		[Test]
 		public void ExtractToBaseFolder_EntryLeavingTheFolder_IsRefused()
 		{
 			var zipFile = Path.Combine(folder, "evil.zip");

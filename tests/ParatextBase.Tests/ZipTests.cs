@@ -139,6 +139,23 @@ namespace ParatextBase.Tests
 		}
 
 		[Test]
+		public void Load_WithEncoding_ReadsEntryNamesOfAnExistingZipInThatEncoding()
+		{
+			var zipFile = Path.Combine(folder, "names.zip");
+			var westernEuropean = System.Text.Encoding.GetEncoding(1252);
+			using (var zip = new ZipFile(westernEuropean))
+			{
+				zip.AddEntry("Genèse.txt", "g");
+				zip.Save(zipFile);
+			}
+			using (var unzip = new Unzip())
+			{
+				unzip.Load(zipFile, westernEuropean);
+				CollectionAssert.AreEqual(new[] { "Genèse.txt" }, unzip.ListAll().ConvertAll(m => m.FileName));
+			}
+		}
+
+		[Test]
 		public void ExtractToBaseFolder_EntryLeavingTheFolder_IsRefused()
 		{
 			var zipFile = Path.Combine(folder, "evil.zip");

@@ -12,7 +12,7 @@ namespace PublishingAssistant.Utilities
 		[DllImport("user32", EntryPoint = "GetDesktopWindow")]
 		static extern int GetDesktopWindow();
 
-		[DllImport("shell32.dll", EntryPoint = "ShellExecute")]
+		[DllImport("shell32.dll", EntryPoint = "ShellExecute", CharSet = CharSet.Unicode)]
 		public static extern int ShellExecute(int hwnd, string lpOperation, string lpFile, string lpParameters, string lpDirectory, int nShowCmd);
 
 		public static void OpenFileInApplication(string filename, string path, string parameters = "")

@@ -58,6 +58,9 @@ Public Class ClsExportToPtw
 			ScrTextCollection.Add(newScrText, False, False)
 		Else
 			If PtxUtils.ErrorUtils.IsFirstTime() Then Diagnostics.Trace.Fail($"Project {newName} already exists.")
+			UI.TestableMessageBox($"Project {newName} already exists.", String.Format(Localizer.Str("Project {0} already exists.", "", "", ""), newName),
+									Nothing, MessageBoxButtons.OK, MessageBoxIcon.Hand)
+			Exit Sub
 		End If
 
 		CreatePtwProjectFromUsfmFiles(job, newScrText)

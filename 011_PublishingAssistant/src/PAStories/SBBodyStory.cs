@@ -105,7 +105,7 @@ namespace PublishingAssistant.PAStories
                 // Several notes under the same chapter share a key; appending "1" until unique
                 // keeps all of them, e.g. a key, then the key plus "1", then plus "11", in
                 // insertion order.
-                string key = itemToAdd.BBBCCCVVV.ToString() + itemToAdd.ItemType.ToString();
+                string key = itemToAdd.BBBCCCVVV.ToString().PadLeft(9, '0') + itemToAdd.ItemType.ToString();
                 while (manualInsertionItems.ContainsKey(key))
                 {
                     key += "1";

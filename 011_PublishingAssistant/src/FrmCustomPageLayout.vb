@@ -917,6 +917,7 @@ Public Class FrmCustomPageLayout
     m_DeletedFrameDefs = undoPoint.DeletedFrameDefinitions
     m_UndoStack.RemoveAt(m_UndoStack.Count - 1)
     DrawFrames()
+    UpdateFrameList(m_SBPageDef.FrameDefs)
   End Sub
 
   Private Sub Redo()
@@ -929,6 +930,7 @@ Public Class FrmCustomPageLayout
     m_DeletedFrameDefs = redoPoint.DeletedFrameDefinitions
     m_RedoStack.RemoveAt(m_RedoStack.Count - 1)
     DrawFrames()
+    UpdateFrameList(m_SBPageDef.FrameDefs)
   End Sub
 
   ' Add a point that can be used for undo or redo operations

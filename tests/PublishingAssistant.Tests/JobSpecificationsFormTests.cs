@@ -171,6 +171,22 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test]
+		public void AnOptionChangedInAnOlderJobSettingsFileStaysChangedAfterSaving()
+		{
+			WithJobSpecificationsForm(form => CreateJob(form, "NT"));
+			string path = PathUtilities.GetJobSettingsPath(Project, "NT");
+			// The job's settings as version 7 kept them, its options also in the older dictionary.
+			var settings = JobSettings.Load(path, false);
+			settings.FileVersion = 7;
+			settings.DevelopmentOptions = new PtxUtils.SerializableDictionary<DevelopmentOption, bool> { [DevelopmentOption.SkipNoteFrameResize] = false };
+			settings.Save();
+			settings = JobSettings.Load(path, false);
+			settings.Development[nameof(DevelopmentOption.SkipNoteFrameResize)] = true.ToString();
+			settings.Save();
+			Assert.That(JobSettings.Load(path, false).GetDevelopmentOption(DevelopmentOption.SkipNoteFrameResize), Is.True);
+		}
+
+		[Test]
 		public void CustomPageLayoutIsEditedAndSavedForACustomLayoutJob()
 		{
 			WithJobSpecificationsForm(form =>

@@ -187,6 +187,16 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test]
+		public void AJobWithoutAConcordanceEntryIsRead()
+		{
+			WithJobSpecificationsForm(form => CreateJob(form, "NT"));
+			// An older version's job: its specifications have no concordance entry.
+			string specsPath = PathUtilities.GetJobSpecsPath(PathUtilities.GetJobDirectory(Project, "NT"));
+			File.WriteAllLines(specsPath, File.ReadAllLines(specsPath).Where(line => !line.StartsWith("ppConcordance=", StringComparison.Ordinal)));
+			Assert.That(new JobSpecs("NT", Project).GetSavedSpecs()["ppJobName"], Is.EqualTo("NT"));
+		}
+
+		[Test]
 		public void CustomPageLayoutIsEditedAndSavedForACustomLayoutJob()
 		{
 			WithJobSpecificationsForm(form =>

@@ -465,7 +465,7 @@ Partial Public Class ClsBBPage
                 ' and -then- moving the note if necessary.
 
                 ' First Adjust for the weird factors that are associated with notes or graphics that straddle the col1/col2 gap.
-                If m_Pg.Name = m_IdDoc.Pages.LastItem.Name AndAlso m_ColumnBalanceFrame.GeometricBounds(0) < m_NoteFrame.GeometricBounds(0) Then
+                If m_Pg.Name = m_IdDoc.Pages.LastItem.Name AndAlso m_ColumnBalanceFrame IsNot Nothing AndAlso m_ColumnBalanceFrame.GeometricBounds(0) < m_NoteFrame.GeometricBounds(0) Then
                     ' This doc only has one column followed by another full-width frame. So col1=col2
                     Dim col2balanceSuccess As Boolean = False
                     Dim col1 As PAColumn = Nothing, col1c As PAColumn = Nothing, col2 As PAColumn = Nothing, col2c As PAColumn = Nothing

@@ -510,7 +510,12 @@ Partial Public Class ClsBBPage
 
 			If success Then Exit Do
 
-			ReinitColsIfNecessary(col, col)
+			' The first column is passed as both columns; any other is rebuilt from its own frame.
+			If idCol.Id = m_BodyFrames.First.Id Then
+				ReinitColsIfNecessary(col, col)
+			Else
+				ReinitColIfNecessary(col, idCol)
+			End If
 			DetermineColDepth(idCol, colBottom)
 		Loop
 
@@ -540,6 +545,16 @@ Partial Public Class ClsBBPage
 
 		Return success
 	End Function
+
+	Private Sub ReinitColIfNecessary(ByRef col As PAColumn, idCol As IDTextFrame)
+		If col.FirstParagraphStillInColumn AndAlso col.LastParagraphStillInColumn Then Exit Sub
+		Dim colSave As PAColumn = col
+		col = New PAColumn(idCol, m_AdjustmentProps, m_DocPrefs.IsCJKJob)
+		For rowIndx As Integer = 0 To col.ParagraphCount - 1
+			Dim myPos As Integer = colSave.ParagraphExistsInColumn(col.ParasInColumn()(rowIndx))
+			If myPos >= 0 Then col.ReplaceParagraph(colSave.ParasInColumn()(myPos))
+		Next
+	End Sub
 
 #End Region
 End Class

@@ -556,7 +556,7 @@ Friend Class ClsCONCDocument
             aTf = pg.TextFrames.IDAdd()
             SetStoryDirection(aTf, m_CommonDoc.DocPrefs)
             If m_CommonDoc.DocPrefs.RTL Then
-                bounds(1) = y - (w * i) - CDbl(pg.MarginPreferences.ColumnGutter) * i
+                bounds(1) = y - w - CDbl(pg.MarginPreferences.ColumnGutter)
                 bounds(3) = bounds(1) + w
             Else
                 ' In LTR each new column sits one width plus one gutter to the right of the
@@ -650,7 +650,7 @@ Friend Class ClsCONCDocument
             prevFrame = frame ' prepare to flow onto the next page.
             frame = Nothing
             If m_CommonDoc.IdDoc.Pages.IDLast().Name = pg.Name Then
-                AddPage()
+                pg = AddPage()
             Else
                 pg = m_CommonDoc.IdDoc.Pages.IDNext(pg)
             End If

@@ -110,8 +110,9 @@ namespace PublishingAssistant
 		protected static bool CheckFormat(string docBookNamesMetaData)
 		{
 			// Each entry must be "<code|a|b|c|d>": a non-empty code then exactly four fields, none
-			// containing '|', '<' or '>'. An empty string fails the check.
-			return Regex.IsMatch(docBookNamesMetaData, @"^(<[^|<>]+(\|[^|<>]*){4}>)+$");
+			// containing '|', '<' or '>'. Text between entries is allowed, as the parser skips it.
+			// An empty string fails the check.
+			return Regex.IsMatch(docBookNamesMetaData, @"^<[^|<>]+(\|[^|<>]*){4}>([^<>]*<[^|<>]+(\|[^|<>]*){4}>)*$");
 		}
 
 		/// <summary>

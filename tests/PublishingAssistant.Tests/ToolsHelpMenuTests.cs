@@ -281,6 +281,9 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 			Assert.That(Directory.GetFiles(Path.Combine(job.JobDirectory, "POD_NT")).Select(Path.GetFileName),
 				Is.SupersetOf(new[] { "08RUT.indd", "32JON.indd", "inside.pdf", "cover.pdf", "cover.jpg", "NT_Backup.zip", "PODSpecs.xml" }));
+			// Each document of the job is an inside entry of the submission.
+			var submission = PublishingAssistant.Archiving.Submission.DeserializeSubmission(Path.Combine(job.JobDirectory, "POD_NT", "PODSpecs.xml"));
+			Assert.That(submission.GetContentsByType(SubmissionContentTypeEnum.Inside).Select(content => content.RelativeFileName), Is.EqualTo(new[] { "08RUT.indd", "32JON.indd" }));
 			// The backup closes the saved documents it took: they are opened again, as the user would.
 			foreach (var book in new[] { "08RUT", "32JON" })
 				PAGlobal.IDApp.Open(Path.Combine(job.JobDirectory, book + ".indd"));

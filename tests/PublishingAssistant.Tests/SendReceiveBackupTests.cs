@@ -3,6 +3,7 @@ using System.Collections;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using NUnit.Framework;
 using Paratext.Base;
@@ -49,6 +50,7 @@ namespace PublishingAssistant.Tests
 			// The user closes InDesign, loses the job and chooses the zip in File › Restore Job's file dialog
 			// (which opens in the folder of the last restore).
 			PAGlobal.IDApp = null;
+			var projectGuid = Regex.Match(File.ReadAllText(Path.Combine(job, "JobSpecs.ini")), @"ppProjectGuid=\w+").Value;
 			Directory.Delete(job, true);
 			PAGlobal.AppSettings.SaveSetting("General", "lastRestoreFolder", Path.GetDirectoryName(zip));
 			var timer = new Timer { Interval = 50 };
@@ -68,6 +70,8 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 			string[] files = { "JobSpecs.ini", "NT.indb", "08RUT.indd", Path.Combine("Import", "08RUT.txt") };
 			Assert.That(files.Where(file => !File.Exists(Path.Combine(job, file))), Is.Empty);
+			// The restored job still names its project.
+			Assert.That(File.ReadAllText(Path.Combine(job, files[0])), Does.Match(@"ppProjectGuid=\w+").And.Contain(projectGuid));
 			Assert.That(PAGlobal.IDApp.ActiveBook.FullName, Is.EqualTo(Path.Combine(job, "NT.indb")));
 			var ruth = (InDesign.Document)PAGlobal.IDApp.Open(Path.Combine(job, files[2]));
 			Assert.That(ruth.TextFrames.Cast<InDesign.TextFrame>().Select(f => (string)f.ParentStory.Contents), Has.Some.Contains("Elimelech"));

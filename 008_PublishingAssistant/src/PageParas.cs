@@ -218,10 +218,10 @@ namespace PublishingAssistant
                                 overshrunk = true;
                                 break;
                             }
-                            // Success only when the marker is still in the last frame but no
-                            // longer on its last line.
+                            // Success once the marker is no longer on the last line of the last
+                            // frame, including when it moved into an earlier frame.
                             if (lastWorkingFrameLastInsertionPoint.Lines.IDFirst().Index != LastWorkingTextFrame.Lines.IDLast().Index 
-                                && tf.Id == LastWorkingTextFrame.Id)
+                                || tf.Id != LastWorkingTextFrame.Id)
                             {
                                 overshrunk = true;
                                 shrinkLineCouldMoveToNextPage = true;

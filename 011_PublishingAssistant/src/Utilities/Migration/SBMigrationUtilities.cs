@@ -43,7 +43,9 @@ namespace PublishingAssistant.Utilities.Migration
 			if (!File.Exists(filesToOpen))
 				return null;
 			var sbPageDef = new SBPageDefinition60();
-			sbPageDef.Load(File.ReadAllText(filesToOpen), project);
+			if (!sbPageDef.Load(File.ReadAllText(filesToOpen), project))
+				throw new InvalidPADataException($"The study Bible custom layout file ({filesToOpen}) was corrupted.",
+					string.Format(Localizer.Str("The study Bible custom layout file ({0}) was corrupted."), filesToOpen));
 			return sbPageDef;
 		}
 

@@ -1458,7 +1458,7 @@ Public Module Common
 
         PAGlobal.ProgressForm.Close()
 
-        Return book.IdBook
+        Return book?.IdBook
     End Function
 
     Public Function ClickSaveNoteFrameEdits_AllPages(shiftKey As Boolean, controlKey As Boolean, altKey As Boolean)
@@ -1477,7 +1477,7 @@ Public Module Common
                 doc.DoSaveCaptionEdits()
             End If
         End If
-        Return doc.IdDoc
+        Return doc?.IdDoc
     End Function
 
     Public Sub ClickAbout()

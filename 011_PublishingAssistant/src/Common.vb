@@ -185,7 +185,7 @@ Public Module Common
 
             book.AutomaticPagination = True
         End If
-        Return doc.IdDoc
+        Return doc?.IdDoc
     End Function
 
     Public Function ClickAddPage(shiftKey As Boolean, controlKey As Boolean, altKey As Boolean)
@@ -218,7 +218,7 @@ Public Module Common
             ' Nothing.
             Throw New InvalidPADataException("You must have an InDesign document open in order to add a page.", loc.Str("You must have an InDesign document open in order to add a page."))
         End If
-        Return doc.IdDoc.Pages.IDLast
+        Return doc?.IdDoc.Pages.IDLast
     End Function
 
     Public Function ClickAdjustAll(shiftKey As Boolean, controlKey As Boolean, altKey As Boolean)
@@ -1643,7 +1643,7 @@ Public Module Common
                 End If
             End If
         End If
-        Return doc.IdDoc
+        Return doc?.IdDoc
     End Function
 
     Public Function ClickSBMoveNote(shiftKey As Boolean, controlKey As Boolean, altKey As Boolean)
@@ -1699,7 +1699,7 @@ Public Module Common
                 MsgBox(prompt)
             End If
         End If
-        Return doc.IdDoc
+        Return doc?.IdDoc
     End Function
 
 
@@ -2457,7 +2457,7 @@ Public Module Common
 
         End If
         ' Returns the book when all documents were processed, otherwise the document.
-        Return IIf(doAllPages, book.IdBook, doc.IdDoc)
+        Return IIf(doAllPages, book?.IdBook, doc?.IdDoc)
 
     End Function
 

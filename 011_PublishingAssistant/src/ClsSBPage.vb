@@ -364,7 +364,7 @@ Public Class ClsSBPage
                 Dim parts() As String = tsr.Data.Split("_"c)
                 notetype = GetNoteType(parts(1))
                 noteid = GetNoteId(parts(1))
-            Catch ex As ArgumentOutOfRangeException
+            Catch ex As Exception When TypeOf ex Is IndexOutOfRangeException OrElse TypeOf ex Is ArgumentOutOfRangeException
                 MessageBox.Show(String.Format(Localizer.Str("Invalid NoteId found in sidebar frame: {0}."), tsr.Data), Localizer.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
                 Trace.TraceInformation(String.Format("~~~ Invalid NoteId found in sidebar frame: {0}.", tsr.Data))
                 Continue For

@@ -245,7 +245,7 @@ namespace PublishingAssistant
 							// This second expand passes different flags from the attempt above,
 							// and it is tried only after that attempt succeeded without balancing.
 							if (second.ShrinkOrExpandOneLine(PATextColumn.ShrinkOrExpandAction.DoExpand, true,
-									(frameIsBody && skipFirstPara && second.IdTextColumn.Index == this.paTextColumns[0].IdTextColumn.Index),
+									(!frameIsBody && skipFirstPara && second.IdTextColumn.Index == this.paTextColumns[0].IdTextColumn.Index),
 									frameIsBody, false, false))
 								{
 								if (!this.TextColsAreBalanced())

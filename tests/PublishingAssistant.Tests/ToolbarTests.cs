@@ -178,6 +178,19 @@ namespace PublishingAssistant.Tests
 			Assert.That(UI.ExpectedMessages, Is.Empty);
 		}
 
+		[Test, Order(7)]
+		public void AddPageDoesNothingInADocumentOfNoJob()
+		{
+			// A new document, never saved, is of no job: Add Page and Add All Pages leave it as it is, with no error.
+			var untitled = Host.Documents.Add();
+			Host.ActiveDocument = untitled;
+			Field<Button>(mainForm, "uiAddPageButton").PerformClick();
+			Field<Button>(mainForm, "uiAddAllPagesButton").PerformClick();
+			ThrowIfFailed();
+			Assert.That(untitled.Pages.Count, Is.EqualTo(1));
+			untitled.Close(InDesign.idSaveOptions.idNo);
+		}
+
 		[Order(8)]
 		[TestCase(66, 2, "columns are not balanced on page \"2\"")]
 		[TestCase(72, 3, "The text on page \"2\" does not fit in its frames")]

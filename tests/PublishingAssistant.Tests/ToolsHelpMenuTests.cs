@@ -226,6 +226,13 @@ namespace PublishingAssistant.Tests
 			using (var form = new TableOfContentsForm(IDUtilities.GetSelectedInsertionPoint(doc), document, book))
 			{
 				form.Show();
+				// The same field in two boxes is refused, and the form stays in view.
+				var second = Field<ComboBox>(form, "uiSecondComboBox");
+				second.SelectedIndex = Field<ComboBox>(form, "uiFirstComboBox").SelectedIndex + 1;
+				Expect("o", "Duplicate codes are not allowed");
+				Field<Button>(form, "uiEditDataButton").PerformClick();
+				Assert.That(form.Visible, Is.True);
+				second.SelectedIndex = 0;
 				WhenShown<TableOfContentsDataForm>(data =>
 				{
 					var rows = ((DataTable)Field<DataGridView>(data, "dataGridView").DataSource).Rows;

@@ -644,10 +644,14 @@ namespace PublishingAssistant
 				CancelUtilities.CheckCancel();
 
 				// Works from the last paragraph upward and stops at the first change that moves
-				// the frame's last line. ignoreRefresh is left true on that early return, so
-				// RefreshTextColumns does nothing until a full pass runs.
+				// the frame's last line. On that early return ignoreRefresh is cleared and the
+				// columns are refreshed before returning.
 				if (paragraphs[i].ShrinkOnce().SpacingChanged && d.Index != LastIdLine.Index)
+				{
+					ignoreRefresh = false;
+					RefreshTextColumns();
 					return true;
+				}
 			}
 			ignoreRefresh = false;
 			RefreshTextColumns();
@@ -663,10 +667,13 @@ namespace PublishingAssistant
 			{
 				CancelUtilities.CheckCancel();
 
-				// Same pattern as ShrinkAllParas. An early return leaves ignoreRefresh set and
-				// skips the refresh.
+				// Same pattern as ShrinkAllParas, including the refresh on an early return.
 				if (paragraphs[i].ExpandOneIncrement().SpacingChanged && d.Index != LastIdLine.Index)
+				{
+					ignoreRefresh = false;
+					RefreshTextColumns();
 					return true;
+				}
 			}
 			ignoreRefresh = false;
 			RefreshTextColumns();

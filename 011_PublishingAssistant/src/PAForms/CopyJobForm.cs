@@ -89,9 +89,6 @@ namespace PublishingAssistant.PAForms
                 {
                     try
                     {
-                        // A name is proposed only while the box is empty, so a name the user typed
-                        // survives later job changes.
-                        if (NewJobTextBox.Text.Length <= 0)
                         {
                             var job = JobComboBox.Text;
                             if (string.IsNullOrEmpty(job))
@@ -131,7 +128,10 @@ namespace PublishingAssistant.PAForms
                                 comboBoxIDVersion.Text = Localizer.Str("InDesign version not installed");
                                 comboBoxIDVersion.Enabled = false;
                             }
-                            NewJobTextBox.Text = GetUniqueNameForJob(job);
+                            // A name is proposed only while the box is empty, so a name the user typed
+                            // survives later job changes.
+                            if (NewJobTextBox.Text.Length <= 0)
+                                NewJobTextBox.Text = GetUniqueNameForJob(job);
                         }
                     }
                     catch (PAException ex)

@@ -611,9 +611,8 @@ namespace PublishingAssistant.Utilities
         /// </summary>
         public static string GetTempTemplateMigrationDirectory(bool deleteExisting = false)
         {
-            // The backing field is read directly instead of WritableDataDirectory, so no lazy
-            // initialisation or migration happens on this path.
-            string dirPath = Path.Combine(writableDataDirectory, "tempTempMig");
+            // WritableDataDirectory is read, so the folder is resolved if it has not been read yet.
+            string dirPath = Path.Combine(WritableDataDirectory, "tempTempMig");
             // The folder is deleted recursively only when deleteExisting is true.
             // Directory.CreateDirectory always runs afterwards, so the folder exists on return
             // either way.
@@ -628,12 +627,12 @@ namespace PublishingAssistant.Utilities
         /// </summary>
         public static string GetTempInDesignDocumentPath()
         {
-            return Path.Combine(writableDataDirectory, "tempDoc.indd");
+            return Path.Combine(WritableDataDirectory, "tempDoc.indd");
         }
 
         public static string GetTempIdmlPath(string fileName)
         {
-            string idmlPath = Path.Combine(writableDataDirectory, "tempIdml");
+            string idmlPath = Path.Combine(WritableDataDirectory, "tempIdml");
             // The tempIdml folder is created as a side effect of asking for the path.
             Directory.CreateDirectory(idmlPath);
             // Every occurrence of ".indd" is replaced, and the match is case-sensitive. Example:

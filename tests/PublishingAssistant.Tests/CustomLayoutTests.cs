@@ -127,6 +127,27 @@ namespace PublishingAssistant.Tests
 			});
 		}
 
+		[Test]
+		public void FramesGluedToEachOtherAreReportedWithoutHanging()
+		{
+			// Below the body, frame "a" is glued to "b" above it and "b" to "a", both growing down, "a" with no
+			// grow-to frame and "b" in its way: the check of "a" walks their glue and comes back.
+			var layout = StudyBible.SBPageDefinition.InitializeFromFile(PathUtilities.GetJobDirectory(Project, "NT"));
+			StudyBible.SBFrameProperties Frame(string name, string top, string bottom, string glueTo) => new StudyBible.SBFrameProperties
+			{
+				SbfName = name, SbfGeometricBounds = new[] { top, "0%", bottom, "100%" }, SbfCols = 1, GlueToFrame = glueTo,
+				GluePosition = glueTo == null ? GluePositionTypes.GpGlueToPageTop : GluePositionTypes.GpGlueToFrameAbove,
+				GrowToFrames = new List<StudyBible.SBGrowToFrameItem>(), SbfSfms = new List<SBSfm>(),
+			};
+			layout.FrameDefs = new Dictionary<string, StudyBible.SBFrameProperties>
+			{
+				["body"] = Frame("body", "0%", "40%", null), ["a"] = Frame("a", "50%", "60%", "b"), ["b"] = Frame("b", "70%", "80%", "a"),
+			};
+			var validation = System.Threading.Tasks.Task.Run(() => layout.ValidateFrameDefinitions(150, 200, MeasuringUnits.MuMillimeters, MeasuringUnits.MuMillimeters));
+			Assert.That(validation.Wait(System.TimeSpan.FromSeconds(30)), "the validation does not end");
+			Assert.That(validation.Result, Does.Contain("The frame named \"a\" has no grow-to-frame specified but the frame below, named \"b\", is in the way."));
+		}
+
 		/// <summary>Opens Tools › Library Manager on the document, runs the steps on it and closes it.</summary>
 		private void OpenLibraryManager(string document, System.Action<LibraryManagerForm> steps)
 		{

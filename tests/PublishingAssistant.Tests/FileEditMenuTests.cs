@@ -97,6 +97,29 @@ namespace PublishingAssistant.Tests
 		}
 
 		[Test]
+		public void CopyJobChecksAJobChosenAfterTheNewName()
+		{
+			// A job with no InDesign version chosen cannot be copied, also when the new name was typed first.
+			var draft = PathUtilities.GetJobDirectory(Project, "Draft");
+			Directory.CreateDirectory(draft);
+			File.Copy(PathUtilities.GetJobSpecsPath(jobFolder), PathUtilities.GetJobSpecsPath(draft));
+			var specs = new JobSpecs("Draft", Project);
+			specs.SetValue("ppIDVersion", "");
+			specs.SaveIni();
+			WhenShown<CopyJobForm>(form =>
+			{
+				Field<TextBox>(form, "NewJobTextBox").Text = "Draft2";
+				Field<ComboBox>(form, "JobComboBox").SelectedItem = "Draft";
+				Assert.That(Field<ComboBox>(form, "JobComboBox").SelectedIndex, Is.EqualTo(-1));
+				Assert.That(Field<Button>(form, "CopyButton").Enabled, Is.False);
+			});
+			Expect("o", "You need to open the \"Draft\" job and choose the InDesign version");
+			Click(mainForm, "CopyJobToolStripMenuItem");
+			Directory.Delete(draft, true);
+			Assert.That(UI.ExpectedMessages, Is.Empty, "a message did not come: " + UI.DisplayedMessage);
+		}
+
+		[Test]
 		public void CreateJobArchive()
 		{
 			var archive = Path.Combine(projectsFolder, "NT.zip");

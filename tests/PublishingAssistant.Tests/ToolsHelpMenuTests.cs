@@ -226,6 +226,13 @@ namespace PublishingAssistant.Tests
 			using (var form = new TableOfContentsForm(IDUtilities.GetSelectedInsertionPoint(doc), document, book))
 			{
 				form.Show();
+				// The same field in two boxes is refused, and the form stays in view.
+				var second = Field<ComboBox>(form, "uiSecondComboBox");
+				second.SelectedIndex = Field<ComboBox>(form, "uiFirstComboBox").SelectedIndex + 1;
+				Expect("o", "Duplicate codes are not allowed");
+				Field<Button>(form, "uiEditDataButton").PerformClick();
+				Assert.That(form.Visible, Is.True);
+				second.SelectedIndex = 0;
 				WhenShown<TableOfContentsDataForm>(data =>
 				{
 					var rows = ((DataTable)Field<DataGridView>(data, "dataGridView").DataSource).Rows;
@@ -281,6 +288,9 @@ namespace PublishingAssistant.Tests
 			ThrowIfFailed();
 			Assert.That(Directory.GetFiles(Path.Combine(job.JobDirectory, "POD_NT")).Select(Path.GetFileName),
 				Is.SupersetOf(new[] { "08RUT.indd", "32JON.indd", "inside.pdf", "cover.pdf", "cover.jpg", "NT_Backup.zip", "PODSpecs.xml" }));
+			// Each document of the job is an inside entry of the submission.
+			var submission = PublishingAssistant.Archiving.Submission.DeserializeSubmission(Path.Combine(job.JobDirectory, "POD_NT", "PODSpecs.xml"));
+			Assert.That(submission.GetContentsByType(SubmissionContentTypeEnum.Inside).Select(content => content.RelativeFileName), Is.EqualTo(new[] { "08RUT.indd", "32JON.indd" }));
 			// The backup closes the saved documents it took: they are opened again, as the user would.
 			foreach (var book in new[] { "08RUT", "32JON" })
 				PAGlobal.IDApp.Open(Path.Combine(job.JobDirectory, book + ".indd"));

@@ -2695,7 +2695,7 @@ namespace PublishingAssistant.Utilities
         }
 #endif
 
-#if false // repeats: 011 IDUtilities.2.cs holds the newer copies of these members (with the document preferences)
+#if false // repeats: 011 IDUtilities.FramesAndAdjustments.cs holds the newer copies of these members (with the document preferences)
         public static bool ResetPara(Document idDoc, Paragraph idPara)
         {
             var props = new AdjustmentProperties(Path.Combine(idDoc.FilePath, "AdjustmentProps.ini"));

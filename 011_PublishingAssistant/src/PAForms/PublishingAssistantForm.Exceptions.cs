@@ -8,7 +8,7 @@ using PublishingAssistant.Utilities;
 
 namespace PublishingAssistant.PAForms
 {
-	// The handlers the page tools' exception catching (PublishingAssistantForm.4.cs) hands to.
+	// The handlers the page tools' exception catching (PublishingAssistantForm.PageTools.cs) hands to.
 	public partial class PublishingAssistantForm
 	{
 		/// <summary>

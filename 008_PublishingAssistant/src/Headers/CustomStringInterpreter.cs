@@ -20,9 +20,9 @@ namespace PublishingAssistant.Headers
 		/// <param name="isHeader"> </param>
 		/// <param name="isLeft"> </param>
 		/// <param name="isRTLReversed"> </param>
-		/// <param name="referencgalviTecer"> </param>
+		/// <param name="referenceInterpreter"> </param>
 		/// <returns></returns>
-		public static string HeaderFooter(Dictionary<string, List<string>> userDefinedValues, IDocPreferences docPreferences, bool isHeader, bool isLeft, bool isRTLReversed, CustomReferencgalviTecer referencgalviTecer, string pageNumber)
+		public static string HeaderFooter(Dictionary<string, List<string>> userDefinedValues, IDocPreferences docPreferences, bool isHeader, bool isLeft, bool isRTLReversed, CustomReferenceInterpreter referenceInterpreter, string pageNumber)
 		{
 			string formatString;
 			if (!isHeader)
@@ -42,7 +42,7 @@ namespace PublishingAssistant.Headers
 
 			// Interpret already pads, so padding again here changes nothing; a padded string ends
 			// in a space, not in char 8.
-			return PadRightIndentTab(Interpret(userDefinedValues, docPreferences, isLeft, formatString, referencgalviTecer, pageNumber, new NumberScripts.CustomScriptData(docPreferences)));
+			return PadRightIndentTab(Interpret(userDefinedValues, docPreferences, isLeft, formatString, referenceInterpreter, pageNumber, new NumberScripts.CustomScriptData(docPreferences)));
 		}
 
 		/// <summary>
@@ -87,7 +87,7 @@ namespace PublishingAssistant.Headers
 			}
 
 			// Chapter titles skip the character styles and are not padded.
-			return Interpret(userDefinedValues, null, true, ppChapterString, new CustomReferencgalviTecer(bookHeader, chapter, vrs, null, job), "", new NumberScripts.CustomScriptData(vrs), true);
+			return Interpret(userDefinedValues, null, true, ppChapterString, new CustomReferenceInterpreter(bookHeader, chapter, vrs, null, job), "", new NumberScripts.CustomScriptData(vrs), true);
 		}
 
 		/// <summary>
@@ -104,15 +104,15 @@ namespace PublishingAssistant.Headers
 			return PadRightIndentTab(Interpret(null, docPreferences, false, formatString, null, pageNumber, new NumberScripts.CustomScriptData(docPreferences)));
 		}
 
-		protected static string Interpret(Dictionary<string, List<string>> userDefinedValues, IDocPreferences docPreferences, bool isLeft, string formatString, CustomReferencgalviTecer referencgalviTecer, string pageNumber, NumberScripts.CustomScriptData scripts)
+		protected static string Interpret(Dictionary<string, List<string>> userDefinedValues, IDocPreferences docPreferences, bool isLeft, string formatString, CustomReferenceInterpreter referenceInterpreter, string pageNumber, NumberScripts.CustomScriptData scripts)
 		{
-			return PadRightIndentTab(Interpret(userDefinedValues, docPreferences, isLeft, formatString, referencgalviTecer, pageNumber, scripts, false));
+			return PadRightIndentTab(Interpret(userDefinedValues, docPreferences, isLeft, formatString, referenceInterpreter, pageNumber, scripts, false));
 		}
 
-		private static string Interpret(Dictionary<string, List<string>> userDefinedValues, IDocPreferences docPreferences, bool isLeft, string formatString, CustomReferencgalviTecer referencgalviTecer, string pageNumber, NumberScripts.CustomScriptData scripts, bool suppressCharFormatting)
+		private static string Interpret(Dictionary<string, List<string>> userDefinedValues, IDocPreferences docPreferences, bool isLeft, string formatString, CustomReferenceInterpreter referenceInterpreter, string pageNumber, NumberScripts.CustomScriptData scripts, bool suppressCharFormatting)
 		{
 			var result = "";
-			var interpreter = new CustomCodgalviTecer(userDefinedValues, docPreferences, isLeft, referencgalviTecer, pageNumber, scripts, false, suppressCharFormatting);
+			var interpreter = new CustomCodeInterpreter(userDefinedValues, docPreferences, isLeft, referenceInterpreter, pageNumber, scripts, false, suppressCharFormatting);
 			// The capture group keeps each <...> code in the split result; without it the codes
 			// would be dropped. Empty pieces between adjacent codes are skipped.
 			foreach (var code in Regex.Split(formatString, "(<[^>]*>)").Where(s1 => s1.Length > 0)) // do not remove the (), they are needed!
@@ -163,23 +163,23 @@ namespace PublishingAssistant.Headers
 					}
 					else if (code.ToLowerInvariant().StartsWith("<t", StringComparison.Ordinal)) // tab, optionally followed by character codes
 					{
-						result += CustomCodgalviTecer.Character(code.Substring(1, code.Length - 2));
+						result += CustomCodeInterpreter.Character(code.Substring(1, code.Length - 2));
 					}
 					else if (code.ToLowerInvariant().StartsWith("<<", StringComparison.Ordinal)) // literal "<", optionally followed by character codes
 					{
-						result += CustomCodgalviTecer.Character(code.Substring(1, code.Length - 2));
+						result += CustomCodeInterpreter.Character(code.Substring(1, code.Length - 2));
 					}
 					else if (code[1] >= '0' && code[1] <= '9') // hexadecimal character code e.g. <0546> <5461>
 					{
-						result += CustomCodgalviTecer.Character(code.Substring(1, code.Length - 2));
+						result += CustomCodeInterpreter.Character(code.Substring(1, code.Length - 2));
 					}
 					else if (code.ToLowerInvariant()[1] >= 'a' && code.ToLowerInvariant()[1] <= 'f') // hexadecimal character code e.g. <a02d>
 					{
-						result += CustomCodgalviTecer.Character(code.Substring(1, code.Length - 2));
+						result += CustomCodeInterpreter.Character(code.Substring(1, code.Length - 2));
 					}
 					else if (code[1] == '=') // literal "<" in tagged text e.g. <=t> <=p>
 					{
-						result += CustomCodgalviTecer.TaggedText(code.Substring(2));
+						result += CustomCodeInterpreter.TaggedText(code.Substring(2));
 					}
 					else
 					{

@@ -10,7 +10,7 @@ namespace PublishingAssistant.Headers
 	class CustomStringInterpreterDiglot
 	{
 		public static string HeaderFooter(Dictionary<string, List<string>> primaryUserDefinedValues, Dictionary<string, List<string>> secondaryUserDefinedValues, IDocPreferences primaryDocPreferences, IDocPreferences secondaryDocPreferences, bool isHeader, bool isLeft, bool isRTLReversed, 
-			CustomReferencgalviTecer primaryReferencgalviTecer, CustomReferencgalviTecer secondaryReferencgalviTecer, string pageNumber)
+			CustomReferenceInterpreter primaryReferenceInterpreter, CustomReferenceInterpreter secondaryReferenceInterpreter, string pageNumber)
 		{
 			string formatString;
 			// Running-header and page-number sources are both read from the primary preferences;
@@ -27,7 +27,7 @@ namespace PublishingAssistant.Headers
 				formatString = Joiner(primaryDocPreferences.HeaderOutsideRP, primaryDocPreferences.HeaderCenterRP, primaryDocPreferences.HeaderInsideRP, res, pgRes, false, isRTLReversed, false);
 			// The interpreted string is padded again here, even though Interpret already pads its
 			// own result.
-			return CustomStringInterpreter.PadRightIndentTab(Interpret(primaryUserDefinedValues, secondaryUserDefinedValues, primaryDocPreferences, secondaryDocPreferences, isLeft, formatString, primaryReferencgalviTecer, secondaryReferencgalviTecer, pageNumber, new CustomScriptData(primaryDocPreferences), new CustomScriptData(secondaryDocPreferences)));
+			return CustomStringInterpreter.PadRightIndentTab(Interpret(primaryUserDefinedValues, secondaryUserDefinedValues, primaryDocPreferences, secondaryDocPreferences, isLeft, formatString, primaryReferenceInterpreter, secondaryReferenceInterpreter, pageNumber, new CustomScriptData(primaryDocPreferences), new CustomScriptData(secondaryDocPreferences)));
 		}
 
 		public static string CenteredPageNumber(IDocPreferences primaryDocPreferences, IDocPreferences secondaryDocPreferences, string pageNumber, bool isLeft)
@@ -42,11 +42,11 @@ namespace PublishingAssistant.Headers
 		}
 
 		protected static string Interpret(Dictionary<string, List<string>> primaryUserDefinedValues, Dictionary<string, List<string>> secondaryUserDefinedValues, IDocPreferences primaryDocPreferences, IDocPreferences secondaryDocPreferences, bool isLeft, string formatString,
-			CustomReferencgalviTecer primaryReferencgalviTecer, CustomReferencgalviTecer secondaryReferencgalviTecer, string pageNumber, CustomScriptData primaryScripts, CustomScriptData secondaryScripts)
+			CustomReferenceInterpreter primaryReferenceInterpreter, CustomReferenceInterpreter secondaryReferenceInterpreter, string pageNumber, CustomScriptData primaryScripts, CustomScriptData secondaryScripts)
 		{
 			var result = "";
-			var code = new CustomCodgalviTecer(primaryUserDefinedValues, primaryDocPreferences, isLeft, primaryReferencgalviTecer, pageNumber, primaryScripts, false, false);
-			var otherCode = new CustomCodgalviTecer(secondaryUserDefinedValues, secondaryDocPreferences, isLeft, secondaryReferencgalviTecer, pageNumber, secondaryScripts, true, false);
+			var code = new CustomCodeInterpreter(primaryUserDefinedValues, primaryDocPreferences, isLeft, primaryReferenceInterpreter, pageNumber, primaryScripts, false, false);
+			var otherCode = new CustomCodeInterpreter(secondaryUserDefinedValues, secondaryDocPreferences, isLeft, secondaryReferenceInterpreter, pageNumber, secondaryScripts, true, false);
 			// Splitting on a captured tag pattern keeps the tags as items between the literal
 			// runs, and empty items are dropped. For example, "a<p.1>b" becomes "a", "<p.1>", "b".
 			foreach (var format in Regex.Split(formatString, "(<[^>]*>)").Where(s1 => s1.Length > 0))
@@ -88,15 +88,15 @@ namespace PublishingAssistant.Headers
 				else if (format.ToLowerInvariant().StartsWith(@"<\", StringComparison.Ordinal))
 					result += code.SFM(format.ToLowerInvariant());
 				else if (format.ToLowerInvariant().StartsWith("<t", StringComparison.Ordinal))
-					result += CustomCodgalviTecer.Character(format.Substring(1, format.Length - 2));
+					result += CustomCodeInterpreter.Character(format.Substring(1, format.Length - 2));
 				else if (format.ToLowerInvariant().StartsWith("<<", StringComparison.Ordinal))
-					result += CustomCodgalviTecer.Character(format.Substring(1, format.Length - 2));
+					result += CustomCodeInterpreter.Character(format.Substring(1, format.Length - 2));
 				else if (format[1] >= '0' && format[1] <= '9')
-					result += CustomCodgalviTecer.Character(format.Substring(1, format.Length - 2));
+					result += CustomCodeInterpreter.Character(format.Substring(1, format.Length - 2));
 				else if (format.ToLowerInvariant()[1] >= 'a' && format.ToLowerInvariant()[1] <= 'f')
-					result += CustomCodgalviTecer.Character(format.Substring(1, format.Length - 2));
+					result += CustomCodeInterpreter.Character(format.Substring(1, format.Length - 2));
 				else if (format[1] == '=')
-					result += CustomCodgalviTecer.TaggedText(format.Substring(2));
+					result += CustomCodeInterpreter.TaggedText(format.Substring(2));
 				else
 					result += format;
 			}

@@ -157,7 +157,7 @@ namespace PublishingAssistant.Headers
 			foreach (var var in match)
 			{
 				string code, count;
-				CustomCodgalviTecer.ParseSFMCode(((Match)var).Value, out code, out count);
+				CustomCodeInterpreter.ParseSFMCode(((Match)var).Value, out code, out count);
 				if (!list.Contains(code))
 					list.Add(code);
 			}

@@ -20,7 +20,7 @@ namespace PublishingAssistant.Headers
 		/// This method just munges the three options of the Header or Footer into a single Format String.
 		/// </summary>
 		public static string HeaderFooter(Dictionary<string, List<string>> userDefinedValues, PADocPreferences docPreferences, bool isHeader, bool isLeft, bool isRTLReversed,
-			CustomReferencgalviTecer referencgalviTecer, string pageNumber)
+			CustomReferenceInterpreter referenceInterpreter, string pageNumber)
 		{
 			string formatString;
 			if (!isHeader)
@@ -36,7 +36,7 @@ namespace PublishingAssistant.Headers
 				 formatString = Joiner(docPreferences.HeaderOutsideRP, docPreferences.HeaderCenterRP, docPreferences.HeaderInsideRP, false, isRTLReversed, false);
 			}
 			// turn the Format String into a string suitable for a chapter heading, RunningHeader or Footer.
-			return Interpret(userDefinedValues, docPreferences, isLeft, formatString, referencgalviTecer, pageNumber, new CustomScriptData(docPreferences), false);
+			return Interpret(userDefinedValues, docPreferences, isLeft, formatString, referenceInterpreter, pageNumber, new CustomScriptData(docPreferences), false);
 		}
 
 		/// <summary>
@@ -58,7 +58,7 @@ namespace PublishingAssistant.Headers
 			// <c>".
 			if (!chapterString.Contains("<"))
 				chapterString += " <c>";
-			return Interpret(userDefinedValues, null, true, chapterString, new CustomReferencgalviTecer(bookCode,
+			return Interpret(userDefinedValues, null, true, chapterString, new CustomReferenceInterpreter(bookCode,
 				vrs["ppDefaultHeader"], chapter, vrs, null, job), "", new CustomScriptData(vrs), true);
 		}
 
@@ -78,13 +78,13 @@ namespace PublishingAssistant.Headers
 		/// A CodeString is something like  <p.2>
 		/// </summary>
 		public static string Interpret(Dictionary<string, List<string>> userDefinedValues, PADocPreferences docPreferences, bool isLeft, string formatString,
-			CustomReferencgalviTecer referencgalviTecer, string pageNumber, CustomScriptData scripts, bool suppressCharFormatting)
+			CustomReferenceInterpreter referenceInterpreter, string pageNumber, CustomScriptData scripts, bool suppressCharFormatting)
 		{
 			// Parse the string into CodeString or RealString sections
 			var text = "";
 			// Secondary (diglot) styling is never requested here; the diglot forms come only from
 			// SFM codes.
-			var interpreter = new CustomCodgalviTecer(userDefinedValues, docPreferences, isLeft, referencgalviTecer,
+			var interpreter = new CustomCodeInterpreter(userDefinedValues, docPreferences, isLeft, referenceInterpreter,
 				pageNumber, scripts, false, suppressCharFormatting);
 
 			// Process each section.
@@ -145,28 +145,28 @@ namespace PublishingAssistant.Headers
 				// reference tests above and never reach here.
 				if (s.StartsWith("<t", StringComparison.OrdinalIgnoreCase))
 				{
-					text += CustomCodgalviTecer.Character(s.Substring(1, s.Length - 2));
+					text += CustomCodeInterpreter.Character(s.Substring(1, s.Length - 2));
 					continue;
 				}
 				if (s.StartsWith("<<", StringComparison.OrdinalIgnoreCase))
 				{
-					text += CustomCodgalviTecer.Character(s.Substring(1, s.Length - 2));
+					text += CustomCodeInterpreter.Character(s.Substring(1, s.Length - 2));
 					continue;
 				}
 				if (s[1] >= '0' && s[1] <= '9')
 				{
-					text += CustomCodgalviTecer.Character(s.Substring(1, s.Length - 2));
+					text += CustomCodeInterpreter.Character(s.Substring(1, s.Length - 2));
 					continue;
 				}
 				if (s.ToLowerInvariant()[1] >= 'a' && s.ToLowerInvariant()[1] <= 'f')
 				{
-					text += CustomCodgalviTecer.Character(s.Substring(1, s.Length - 2));
+					text += CustomCodeInterpreter.Character(s.Substring(1, s.Length - 2));
 					continue;
 				}
 				// "<=xyz>" outputs "<xyz>" unchanged, so raw InDesign tags can be inserted.
 				if (s[1] == '=') // just tag it up
 				{
-					text += CustomCodgalviTecer.TaggedText(s.Substring(2));
+					text += CustomCodeInterpreter.TaggedText(s.Substring(2));
 					continue;
 				}
 				// Any other code is copied verbatim as InDesign markup.

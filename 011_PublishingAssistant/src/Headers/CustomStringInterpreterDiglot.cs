@@ -22,8 +22,8 @@ namespace PublishingAssistant.Headers
 			PADocPreferences primaryDocPreferences,
 			PADocPreferences secondaryDocPreferences,
 			bool isHeader, bool isLeft, bool isRTLReversed,
-			CustomReferencgalviTecer primaryReferencgalviTecer,
-			CustomReferencgalviTecer secondaryReferencgalviTecer,
+			CustomReferenceInterpreter primaryReferenceInterpreter,
+			CustomReferenceInterpreter secondaryReferenceInterpreter,
 			string pageNumber)
 		{
 			string formatString;
@@ -50,7 +50,7 @@ namespace PublishingAssistant.Headers
 					runningHeaderUseSecondarySource, pgNumUseSecondarySource, false, isRTLReversed, false);
 			}
 			return Interpret(primaryUserDefinedValues, secondaryUserDefinedValues, primaryDocPreferences, secondaryDocPreferences,
-				isLeft, formatString, primaryReferencgalviTecer, secondaryReferencgalviTecer, pageNumber,
+				isLeft, formatString, primaryReferenceInterpreter, secondaryReferenceInterpreter, pageNumber,
 				new CustomScriptData(primaryDocPreferences), new CustomScriptData(secondaryDocPreferences));
 		}
 
@@ -84,17 +84,17 @@ namespace PublishingAssistant.Headers
 			PADocPreferences primaryDocPreferences,
 			PADocPreferences secondaryDocPreferences,
 			bool isLeft, string formatString,
-			CustomReferencgalviTecer primaryReferencgalviTecer,
-			CustomReferencgalviTecer secondaryReferencgalviTecer,
+			CustomReferenceInterpreter primaryReferenceInterpreter,
+			CustomReferenceInterpreter secondaryReferenceInterpreter,
 			string pageNumber,
 			CustomScriptData primaryScripts,
 			CustomScriptData secondaryScripts)
 		{
 			string returnValue = "";
-			CustomCodgalviTecer primaryCodgalviTecer = new CustomCodgalviTecer(primaryUserDefinedValues, primaryDocPreferences, isLeft,
-				primaryReferencgalviTecer, pageNumber, primaryScripts, false);
-			CustomCodgalviTecer secondaryCodgalviTecer = new CustomCodgalviTecer(secondaryUserDefinedValues, secondaryDocPreferences, isLeft,
-				secondaryReferencgalviTecer, pageNumber, secondaryScripts, diglotSecondary: true);
+			CustomCodeInterpreter primaryCodeInterpreter = new CustomCodeInterpreter(primaryUserDefinedValues, primaryDocPreferences, isLeft,
+				primaryReferenceInterpreter, pageNumber, primaryScripts, false);
+			CustomCodeInterpreter secondaryCodeInterpreter = new CustomCodeInterpreter(secondaryUserDefinedValues, secondaryDocPreferences, isLeft,
+				secondaryReferenceInterpreter, pageNumber, secondaryScripts, diglotSecondary: true);
 			// Splitting on the capture group keeps each "<...>" code as its own element between
 			// the literal runs, and empty pieces between adjacent codes are dropped. For
 			// "<p.1>\t<bc.r.2>" this gives "<p.1>", "\t" and "<bc.r.2>".
@@ -110,61 +110,61 @@ namespace PublishingAssistant.Headers
 				}
 				else if (figure.StartsWith("<p", StringComparison.OrdinalIgnoreCase) && IsSecondaryPgNumSource(primaryDocPreferences, isLeft, figure)) // Page Number
 				{
-					returnValue += (secondaryCodgalviTecer.P());
+					returnValue += (secondaryCodeInterpreter.P());
 				}
 				else if (figure.StartsWith("<p", StringComparison.OrdinalIgnoreCase)) // Page Number
 				{
-					returnValue += (primaryCodgalviTecer.P());
+					returnValue += (primaryCodeInterpreter.P());
 				}
 				else if (figure.StartsWith("<bcv", StringComparison.OrdinalIgnoreCase) && IsDiglotRunningHeaderSource(primaryDocPreferences, isLeft, figure)) // Book Chapter Verse
 				{
 					// The remainder after the prefix is lowercased, so ".R.2>" and ".r.2>" reach
 					// BCV the same way.
-					returnValue += (secondaryCodgalviTecer.BCV(figure.Substring(4).ToLowerInvariant()));
+					returnValue += (secondaryCodeInterpreter.BCV(figure.Substring(4).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<bcv", StringComparison.OrdinalIgnoreCase)) // Book Chapter Verse
 				{
-					returnValue += (primaryCodgalviTecer.BCV(figure.Substring(4).ToLowerInvariant()));
+					returnValue += (primaryCodeInterpreter.BCV(figure.Substring(4).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<bc", StringComparison.OrdinalIgnoreCase) && IsDiglotRunningHeaderSource(primaryDocPreferences, isLeft, figure)) // Book Chapter
 				{
-					returnValue += (secondaryCodgalviTecer.BC(figure.Substring(3).ToLowerInvariant()));
+					returnValue += (secondaryCodeInterpreter.BC(figure.Substring(3).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<bc", StringComparison.OrdinalIgnoreCase)) // Book Chapter
 				{
-					returnValue += (primaryCodgalviTecer.BC(figure.Substring(3).ToLowerInvariant()));
+					returnValue += (primaryCodeInterpreter.BC(figure.Substring(3).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<cv", StringComparison.OrdinalIgnoreCase) && IsDiglotRunningHeaderSource(primaryDocPreferences, isLeft, figure)) // Chapter Verse
 				{
-					returnValue += (secondaryCodgalviTecer.CV(figure.Substring(3).ToLowerInvariant()));
+					returnValue += (secondaryCodeInterpreter.CV(figure.Substring(3).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<cv", StringComparison.OrdinalIgnoreCase)) // Chapter Verse
 				{
-					returnValue += (primaryCodgalviTecer.CV(figure.Substring(3).ToLowerInvariant()));
+					returnValue += (primaryCodeInterpreter.CV(figure.Substring(3).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<b", StringComparison.OrdinalIgnoreCase) && IsDiglotRunningHeaderSource(primaryDocPreferences, isLeft, figure)) // Book
 				{
-					returnValue += (secondaryCodgalviTecer.B(figure.Substring(2).ToLowerInvariant()));
+					returnValue += (secondaryCodeInterpreter.B(figure.Substring(2).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<b", StringComparison.OrdinalIgnoreCase)) // Book
 				{
-					returnValue += (primaryCodgalviTecer.B(figure.Substring(2).ToLowerInvariant()));
+					returnValue += (primaryCodeInterpreter.B(figure.Substring(2).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<c", StringComparison.OrdinalIgnoreCase) && IsDiglotRunningHeaderSource(primaryDocPreferences, isLeft, figure)) // Chapter
 				{
-					returnValue += (secondaryCodgalviTecer.C(figure.Substring(2).ToLowerInvariant()));
+					returnValue += (secondaryCodeInterpreter.C(figure.Substring(2).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<c", StringComparison.OrdinalIgnoreCase)) // Chapter
 				{
-					returnValue += (primaryCodgalviTecer.C(figure.Substring(2).ToLowerInvariant()));
+					returnValue += (primaryCodeInterpreter.C(figure.Substring(2).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<v", StringComparison.OrdinalIgnoreCase) && IsDiglotRunningHeaderSource(primaryDocPreferences, isLeft, figure)) // Verse
 				{
-					returnValue += (secondaryCodgalviTecer.V(figure.Substring(2).ToLowerInvariant()));
+					returnValue += (secondaryCodeInterpreter.V(figure.Substring(2).ToLowerInvariant()));
 				}
 				else if (figure.StartsWith("<v", StringComparison.OrdinalIgnoreCase)) // Verse
 				{
-					returnValue += (primaryCodgalviTecer.V(figure.Substring(2).ToLowerInvariant()));
+					returnValue += (primaryCodeInterpreter.V(figure.Substring(2).ToLowerInvariant()));
 				}
 				else
 				{
@@ -175,35 +175,35 @@ namespace PublishingAssistant.Headers
 					{
 						if (Regex.IsMatch(figure, @"\..*2") || Regex.IsMatch(figure, @"[^.]*_diglot[.>]"))
 						{
-							returnValue += (secondaryCodgalviTecer.SFM(figure.ToLowerInvariant()));
+							returnValue += (secondaryCodeInterpreter.SFM(figure.ToLowerInvariant()));
 							continue;
 						}
 					}
 					if (figure.StartsWith(@"<\", StringComparison.OrdinalIgnoreCase))  // If first if block failed, this will pick it up.
 					{
-						returnValue += (primaryCodgalviTecer.SFM(figure.ToLowerInvariant()));
+						returnValue += (primaryCodeInterpreter.SFM(figure.ToLowerInvariant()));
 					}
 					else if (figure.StartsWith("<t", StringComparison.OrdinalIgnoreCase))
 					{
 						// "<t...>", "<<...>", digit and a-f codes all hand the text between the
 						// angle brackets to Character. For "<2014>" that is "2014".
-						returnValue += (CustomCodgalviTecer.Character(figure.Substring(1, figure.Length - 2)));
+						returnValue += (CustomCodeInterpreter.Character(figure.Substring(1, figure.Length - 2)));
 					}
 					else if (figure.StartsWith("<<", StringComparison.OrdinalIgnoreCase))
 					{
-						returnValue += (CustomCodgalviTecer.Character(figure.Substring(1, figure.Length - 2)));
+						returnValue += (CustomCodeInterpreter.Character(figure.Substring(1, figure.Length - 2)));
 					}
 					else if (figure[1] >= '0' && figure[1] <= '9') // digit character codes
 					{
-						returnValue += (CustomCodgalviTecer.Character(figure.Substring(1, figure.Length - 2)));
+						returnValue += (CustomCodeInterpreter.Character(figure.Substring(1, figure.Length - 2)));
 					}
 					else if (figure.ToLowerInvariant()[1] >= 'a' && figure.ToLowerInvariant()[1] <= 'f') // hex character codes
 					{
-						returnValue += (CustomCodgalviTecer.Character(figure.Substring(1, figure.Length - 2)));
+						returnValue += (CustomCodeInterpreter.Character(figure.Substring(1, figure.Length - 2)));
 					}
 					else if (figure[1] == '=') // text tagging
 					{
-						returnValue += (CustomCodgalviTecer.TaggedText(figure.Substring(2)));
+						returnValue += (CustomCodeInterpreter.TaggedText(figure.Substring(2)));
 					}
 					else // Unrecognized code - just send back out
 					{

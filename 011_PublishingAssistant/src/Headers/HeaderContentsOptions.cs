@@ -236,7 +236,7 @@ namespace PublishingAssistant.Headers
 			// Each marker is added once, in the order it first appears.
 			foreach (Match match in Regex.Matches(GetCodes(), @"<\\[^>]*[>]"))
 			{
-				CustomCodgalviTecer.ParseSFMCode(match.Value, out string code, out string other);
+				CustomCodeInterpreter.ParseSFMCode(match.Value, out string code, out string other);
 				if (!list.Contains(code))
 				{
 					list.Add(code);

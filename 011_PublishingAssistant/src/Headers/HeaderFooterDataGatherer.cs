@@ -107,13 +107,13 @@ namespace PublishingAssistant.Headers
 				return "";
 			}
 
-			CustomReferencgalviTecer crefInterp = null;
+			CustomReferenceInterpreter crefInterp = null;
 
 			var isLeft = (page.Side == idPageSideOptions.idLeftHand);
 
 			if (docPreferences.ShowingHeaderFooterReferences(isHeader, page.Side))
 			{
-				crefInterp = GetReferencgalviTecer(page, frames, introFrame, docPreferences, options);
+				crefInterp = GetReferenceInterpreter(page, frames, introFrame, docPreferences, options);
 			}
 
 			string headerFooter = CustomStringInterpreter.HeaderFooter(userDataDict, docPreferences,
@@ -123,7 +123,7 @@ namespace PublishingAssistant.Headers
 			return (headerFooter);
 		}
 
-		private CustomReferencgalviTecer GetReferencgalviTecer(Page page, List<IDTextFrame> frames, IDTextFrame introFrame, PADocPreferences docPreferences, OperationOptions options)
+		private CustomReferenceInterpreter GetReferenceInterpreter(Page page, List<IDTextFrame> frames, IDTextFrame introFrame, PADocPreferences docPreferences, OperationOptions options)
 		{
 			var isLeft = (page.Side == idPageSideOptions.idLeftHand);
 
@@ -167,7 +167,7 @@ namespace PublishingAssistant.Headers
 				lastBookHeader = firstBookHeader;
 			}
 
-			var refInterpr = new CustomReferencgalviTecer(firstBookHeader, lastBookHeader, firstChapter, lastChapter, firstVerse, lastVerse, docPreferences, isLeft);
+			var refInterpr = new CustomReferenceInterpreter(firstBookHeader, lastBookHeader, firstChapter, lastChapter, firstVerse, lastVerse, docPreferences, isLeft);
 
 			// Cache some info for next header
 			currentPageIdCache = page.Id;
@@ -189,7 +189,7 @@ namespace PublishingAssistant.Headers
 				return new HeaderFooterValues();
 			}
 
-			var refInterpr = GetReferencgalviTecer(page, frames, introFrame, docPreferences, options);
+			var refInterpr = GetReferenceInterpreter(page, frames, introFrame, docPreferences, options);
 			var hfValues = new HeaderFooterValues();
 			if (page.Side == idPageSideOptions.idLeftHand)
 			{
@@ -243,8 +243,8 @@ namespace PublishingAssistant.Headers
 
 			var isLeft = (page.Side == idPageSideOptions.idLeftHand);
 
-			CustomReferencgalviTecer primaryCRefInterp = null;
-			CustomReferencgalviTecer secondaryCRefInterp = null;
+			CustomReferenceInterpreter primaryCRefInterp = null;
+			CustomReferenceInterpreter secondaryCRefInterp = null;
 
 			if (paDocument.Preferences.ShowingHeaderFooterReferences(isHeader, page.Side))
 			{
@@ -265,7 +265,7 @@ namespace PublishingAssistant.Headers
 
 				}
 
-				primaryCRefInterp = new CustomReferencgalviTecer(primaryFirstBookHeader, primaryLastBookHeader, primaryFirstChapter, primaryLastChapter, primaryFirstVerse, primaryLastVerse, primaryDocPreferences, isLeft);
+				primaryCRefInterp = new CustomReferenceInterpreter(primaryFirstBookHeader, primaryLastBookHeader, primaryFirstChapter, primaryLastChapter, primaryFirstVerse, primaryLastVerse, primaryDocPreferences, isLeft);
 
 				// Then the secondary document.
 				GetRefDataForFrames(secondaryFrames, (paDocument.Preferences.HeaderReferenceHandling == HeaderContentsEnum.PartialVerseYes),
@@ -284,7 +284,7 @@ namespace PublishingAssistant.Headers
 					secondaryLastBookHeader = secondaryFirstBookHeader;
 				}
 
-				secondaryCRefInterp = new CustomReferencgalviTecer(secondaryFirstBookHeader, secondaryLastBookHeader,
+				secondaryCRefInterp = new CustomReferenceInterpreter(secondaryFirstBookHeader, secondaryLastBookHeader,
 					secondaryFirstChapter, secondaryLastChapter,
 					secondaryFirstVerse, secondaryLastVerse, secondaryDocPreferences, isLeft);
 				// Cache some info for next header

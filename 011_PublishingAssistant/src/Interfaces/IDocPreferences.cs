@@ -10,7 +10,7 @@ namespace PublishingAssistant.Interfaces
 		/// </summary>
 		bool BreakingChangeValue(BreakingChangesEnum breakingChange);
 
-		// What the callers of the interface read (008's CustomReferencgalviTecer, FigureAdjustmentsBase,
+		// What the callers of the interface read (008's CustomReferenceInterpreter, FigureAdjustmentsBase,
 		// IDUtilities.FitFrame*ToText; the VB ClsDocPreferences implements the first three).
 		double BodyLineSize { get; }
 		DocBookNameData BookNameInfos { get; set; }

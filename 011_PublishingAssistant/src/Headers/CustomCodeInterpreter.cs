@@ -5,25 +5,25 @@ using PublishingAssistant.NumberScripts;
 namespace PublishingAssistant.Headers
 {
 	/// <summary>
-	/// CustomCodgalviTecer's job is to produce the string that will be output in response to
+	/// CustomCodeInterpreter's job is to produce the string that will be output in response to
 	/// a CodeString coded for in a FormatString.
 	/// </summary>
-	public class CustomCodgalviTecer
+	public class CustomCodeInterpreter
 	{
 		private readonly string pageNumber;
 		private readonly CustomScriptData scripts;
-		private readonly CustomReferencgalviTecer referencgalviTecer;
+		private readonly CustomReferenceInterpreter referenceInterpreter;
 		private readonly bool isLeft;
 		private readonly Dictionary<string, List<string>> userDefinedValues;
 		private readonly PADocPreferences docPreferences;
 		private readonly bool diglotSecondary;
 		private readonly bool suppressCharFormatting;
 
-		public CustomCodgalviTecer(Dictionary<string, List<string>> userDefinedValues, PADocPreferences docPreferences,
-			bool isLeft, CustomReferencgalviTecer referencgalviTecer, string pageNumber, CustomScriptData scripts,
+		public CustomCodeInterpreter(Dictionary<string, List<string>> userDefinedValues, PADocPreferences docPreferences,
+			bool isLeft, CustomReferenceInterpreter referenceInterpreter, string pageNumber, CustomScriptData scripts,
 			bool diglotSecondary)
 		{
-			this.referencgalviTecer = referencgalviTecer;
+			this.referenceInterpreter = referenceInterpreter;
 			this.pageNumber = pageNumber;
 			this.scripts = scripts;
 			this.isLeft = isLeft;
@@ -36,11 +36,11 @@ namespace PublishingAssistant.Headers
 		/// <summary>
 		/// Constructor when wish to suppress character formatting.
 		/// </summary>
-		public CustomCodgalviTecer(Dictionary<string, List<string>> userDefinedValues, PADocPreferences docPreferences,
-			bool isLeft, CustomReferencgalviTecer referencgalviTecer, string pageNumber, CustomScriptData scripts,
+		public CustomCodeInterpreter(Dictionary<string, List<string>> userDefinedValues, PADocPreferences docPreferences,
+			bool isLeft, CustomReferenceInterpreter referenceInterpreter, string pageNumber, CustomScriptData scripts,
 			bool diglotSecondary, bool suppressCharFormatting)
 		{
-			this.referencgalviTecer = referencgalviTecer;
+			this.referenceInterpreter = referenceInterpreter;
 			this.pageNumber = pageNumber;
 			this.scripts = scripts;
 			this.isLeft = isLeft;
@@ -122,37 +122,37 @@ namespace PublishingAssistant.Headers
 
 		public string B(string options)
 		{
-			var value = referencgalviTecer.B(options);
+			var value = referenceInterpreter.B(options);
 			return AddCharStyleTags(value);
 		}
 
 		public string C(string options)
 		{
-			var value = referencgalviTecer.C(options);
+			var value = referenceInterpreter.C(options);
 			return AddCharStyleTags(value);
 		}
 
 		public string V(string options)
 		{
-			var value = referencgalviTecer.V(options);
+			var value = referenceInterpreter.V(options);
 			return AddCharStyleTags(value);
 		}
 
 		public string BC(string options)
 		{
-			var value = referencgalviTecer.BC(options);
+			var value = referenceInterpreter.BC(options);
 			return AddCharStyleTags(value);
 		}
 
 		public string CV(string options)
 		{
-			var value = referencgalviTecer.CV(options);
+			var value = referenceInterpreter.CV(options);
 			return AddCharStyleTags(value);
 		}
 
 		public string BCV(string options)
 		{
-			var value = referencgalviTecer.BCV(options);
+			var value = referenceInterpreter.BCV(options);
 			return AddCharStyleTags(value);
 		}
 

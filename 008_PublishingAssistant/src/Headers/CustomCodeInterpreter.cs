@@ -8,24 +8,24 @@ namespace PublishingAssistant.Headers
 	/// Turns one header code into tagged text, wrapping reference results in a character style
 	/// unless suppressCharFormatting is set.
 	/// </summary>
-	class CustomCodgalviTecer
+	class CustomCodeInterpreter
 	{
 		readonly string pageNumber;
 		readonly NumberScripts.CustomScriptData scripts;
-		readonly CustomReferencgalviTecer referencgalviTecer;
+		readonly CustomReferenceInterpreter referenceInterpreter;
 		readonly bool isLeft;
 		readonly Dictionary<string,List<string>> userDefinedValues;
 		readonly Interfaces.IDocPreferences docPreferences;
 		readonly bool diglotSecondary;
 		readonly bool suppressCharFormatting;
 
-		public CustomCodgalviTecer(Dictionary<string, List<string>> userDefinedValues, Interfaces.IDocPreferences docPreferences, bool isLeft, CustomReferencgalviTecer referencgalviTecer, string pageNumber, NumberScripts.CustomScriptData scripts, bool diglotSecondary)
-			: this(userDefinedValues, docPreferences, isLeft, referencgalviTecer, pageNumber, scripts, diglotSecondary, false)
+		public CustomCodeInterpreter(Dictionary<string, List<string>> userDefinedValues, Interfaces.IDocPreferences docPreferences, bool isLeft, CustomReferenceInterpreter referenceInterpreter, string pageNumber, NumberScripts.CustomScriptData scripts, bool diglotSecondary)
+			: this(userDefinedValues, docPreferences, isLeft, referenceInterpreter, pageNumber, scripts, diglotSecondary, false)
 		{ }
 
-		public CustomCodgalviTecer(Dictionary<string, List<string>> userDefinedValues, Interfaces.IDocPreferences docPreferences, bool isLeft, CustomReferencgalviTecer referencgalviTecer, string pageNumber, NumberScripts.CustomScriptData scripts, bool diglotSecondary, bool suppressCharFormatting)
+		public CustomCodeInterpreter(Dictionary<string, List<string>> userDefinedValues, Interfaces.IDocPreferences docPreferences, bool isLeft, CustomReferenceInterpreter referenceInterpreter, string pageNumber, NumberScripts.CustomScriptData scripts, bool diglotSecondary, bool suppressCharFormatting)
 		{
-			this.referencgalviTecer = referencgalviTecer;
+			this.referenceInterpreter = referenceInterpreter;
 			this.pageNumber = pageNumber;
 			this.scripts = scripts;
 			this.isLeft = isLeft;
@@ -100,42 +100,42 @@ namespace PublishingAssistant.Headers
 		// <b
 		public string B(string options)
 		{
-			string result = referencgalviTecer.B(options);
+			string result = referenceInterpreter.B(options);
 			return AddCharStyleTags(result);
 		}
 
 		// <c
 		public string C(string options)
 		{
-			string result = referencgalviTecer.C(options);
+			string result = referenceInterpreter.C(options);
 			return AddCharStyleTags(result);
 		}
 
 		// <v
 		public string V(string options)
 		{
-			string result = referencgalviTecer.V(options);
+			string result = referenceInterpreter.V(options);
 			return AddCharStyleTags(result);
 		}
 
 		// <bc
 		public string BC(string options)
 		{
-			string result = referencgalviTecer.BC(options);
+			string result = referenceInterpreter.BC(options);
 			return AddCharStyleTags(result);
 		}
 	
 		// <cv
 		public string CV(string options)
 		{
-			string result = referencgalviTecer.CV(options);
+			string result = referenceInterpreter.CV(options);
 			return AddCharStyleTags(result);
 		}
 
 		// <bcv
 		public string BCV(string options)
 		{
-			string result = referencgalviTecer.BCV(options);
+			string result = referenceInterpreter.BCV(options);
 			return AddCharStyleTags(result);
 		}
 

@@ -10,7 +10,7 @@ namespace PublishingAssistant.Headers
 	/// Builds book, chapter and verse text for the range a page covers, choosing the first or last
 	/// end or the whole range.
 	/// </summary>
-	public class CustomReferencgalviTecer
+	public class CustomReferenceInterpreter
 	{
 		readonly IDocumentHeaderPreferences docPreferences;
 
@@ -25,7 +25,7 @@ namespace PublishingAssistant.Headers
 		readonly bool isLeft;
 		readonly CustomScriptData scripts;
 
-		public CustomReferencgalviTecer(string firstBookHeader, string lastBookHeader, string firstChapter, string lastChapter, string firstVerse, string lastVerse, PADocPreferences docPreferences, bool isLeft)
+		public CustomReferenceInterpreter(string firstBookHeader, string lastBookHeader, string firstChapter, string lastChapter, string firstVerse, string lastVerse, PADocPreferences docPreferences, bool isLeft)
 		{
 			this.firstBookHeader = firstBookHeader;
 			this.lastBookHeader = lastBookHeader;
@@ -44,7 +44,7 @@ namespace PublishingAssistant.Headers
 		/// This constructor is for chapter titles. It covers a single book (found by its code; its
 		/// header text names it) and chapter, and no verse, which makes every verse display empty.
 		/// </summary>
-		public CustomReferencgalviTecer(string bookCode, string bookHeader, string chapter, Dictionary<string, string> vrs, DocBookNameData testingBookNames, Job job)
+		public CustomReferenceInterpreter(string bookCode, string bookHeader, string chapter, Dictionary<string, string> vrs, DocBookNameData testingBookNames, Job job)
 		{
 			firstBookHeader = bookHeader;
 			lastBookHeader = bookHeader;

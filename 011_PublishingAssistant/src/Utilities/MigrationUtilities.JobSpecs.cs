@@ -443,7 +443,7 @@ namespace PublishingAssistant.Utilities
 					foreach (var outlierBook in specialBookRenamingDictionary)
 					{
 						if (!fileName.StartsWith(outlierBook.Key, StringComparison.OrdinalIgnoreCase)) continue;
-						var newFileName = Path.Combine(jobDirectory, outlierBook.Value + fileName.Substring(outlierBook.Key.Length));
+						var newFileName = Path.Combine(Path.GetDirectoryName(filePath), outlierBook.Value + fileName.Substring(outlierBook.Key.Length));
 						// When both names exist, the file with the later write time is kept under
 						// the new name and the other is deleted.
 						if (File.Exists(newFileName))
@@ -467,33 +467,7 @@ namespace PublishingAssistant.Utilities
 			}
 			FixFileNames(Directory.GetFiles(jobDirectory));
 			var workspaceDirectory = PathUtilities.GetImportDirectory(jobDirectory);
-			foreach (var filePath in Directory.GetFiles(workspaceDirectory))
-			{
-				var fileName = Path.GetFileName(filePath);
-				foreach (var outlierBook in specialBookRenamingDictionary)
-				{
-					if (fileName.StartsWith(outlierBook.Key, StringComparison.OrdinalIgnoreCase))
-					{
-						var newFileName = Path.Combine(workspaceDirectory, outlierBook.Value + fileName.Substring(outlierBook.Key.Length));
-						if (File.Exists(newFileName))
-						{
-							if (File.GetLastWriteTime(newFileName) > File.GetLastWriteTime(filePath))
-							{ // The newer file already exists - destroy the old file
-								File.Delete(filePath);
-							}
-							else
-							{ // The existing file is older - replace it with the renamed old file
-								File.Delete(newFileName);
-								File.Move(filePath, newFileName);
-							}
-						}
-						else
-						{
-							File.Move(filePath, newFileName);
-						}
-					}
-				}
-			}
+			FixFileNames(Directory.GetFiles(workspaceDirectory));
 		}
 
 		static string FixOldDataVersion(string parsedDataVersion, JobCreatedTypes sourceVersion)

@@ -1152,8 +1152,7 @@ namespace PublishingAssistant
                 try
                 {
                     ExtractAndWriteFile(fileName, fontEntry);
-                    if (!fileName.EndsWith(".pfb", StringComparison.OrdinalIgnoreCase) &&
-                        new[] { ".ttf", ".otf", ".ttc", ".otc", ".pfm", ".fon" }.Contains(Path.GetExtension(fileName), StringComparer.OrdinalIgnoreCase))
+                    if (new[] { ".ttf", ".otf", ".ttc", ".otc", ".pfm", ".fon" }.Contains(Path.GetExtension(fileName), StringComparer.OrdinalIgnoreCase))
                     {
                         Process.Start(fileName);
                     }

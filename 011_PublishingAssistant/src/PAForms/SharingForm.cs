@@ -126,13 +126,9 @@ namespace PublishingAssistant.PAForms
 		/// ------------------------------------------------------------------------------------
 		private List<SharedJob> LocalJobs(bool justUser)
 		{
-			// New jobs exist only remotely, but all local jobs are gathered so that remote jobs
-			// already present locally are matched in RefreshSendReceiveList and not listed as new.
-			if (Filter == FormFilter.UserNewJobs)
-			{
-				return SharingUtilities.FindAllLocalSendReceivableJobs(justUser).ToList();
-			}
-
+			// New jobs exist only remotely, but all local jobs are gathered for them too, so that
+			// remote jobs already present locally are matched in RefreshSendReceiveList and not
+			// listed as new.
 			List<SharedJob> jobs = SharingUtilities.FindAllLocalSendReceivableJobs(justUser).ToList();
 
 			if (Filter == FormFilter.UserChangedJobs)

@@ -320,11 +320,7 @@ namespace PublishingAssistant
 						return InitializeFromFile(directory, project);
 					}
 
-					string msg = $"The study Bible custom layout file ({xmlFile}) was corrupted.";
-					string localizedMsg = string.Format(
-						Localizer.Str("The study Bible custom layout file ({0}) was corrupted."),
-						xmlFile);
-					throw new InvalidPADataException(msg, localizedMsg);
+					throw CorruptedFileException(xmlFile);
 				}
 			}
 			else if (File.Exists(textFile))
@@ -335,18 +331,21 @@ namespace PublishingAssistant
 				// A failed Load is reported as a corrupted file. UpdateRestrictedCats then throws if any
 				// frame names an undefined category.
 				if (!pageDefs.Load(fileString, project))
-				{
-					string msg = $"The study Bible custom layout file ({textFile}) was corrupted.";
-					string localizedMsg = string.Format(
-						Localizer.Str("The study Bible custom layout file ({0}) was corrupted."),
-						textFile);
-					throw new InvalidPADataException(msg, localizedMsg);
-				}
+					throw CorruptedFileException(textFile);
 
 				pageDefs.UpdateRestrictedCats();
 				return pageDefs;
 			}
 			return null;
+		}
+
+		internal static InvalidPADataException CorruptedFileException(string file)
+		{
+			string msg = $"The study Bible custom layout file ({file}) was corrupted.";
+			string localizedMsg = string.Format(
+				Localizer.Str("The study Bible custom layout file ({0}) was corrupted."),
+				file);
+			return new InvalidPADataException(msg, localizedMsg);
 		}
 
 		private bool FrameDefIsCustomSbar(SBFrameProperties60 frameProperties)

@@ -44,8 +44,7 @@ namespace PublishingAssistant.Utilities.Migration
 				return null;
 			var sbPageDef = new SBPageDefinition60();
 			if (!sbPageDef.Load(File.ReadAllText(filesToOpen), project))
-				throw new InvalidPADataException($"The study Bible custom layout file ({filesToOpen}) was corrupted.",
-					string.Format(Localizer.Str("The study Bible custom layout file ({0}) was corrupted."), filesToOpen));
+				throw SBPageDefinition60.CorruptedFileException(filesToOpen);
 			return sbPageDef;
 		}
 

@@ -66,6 +66,9 @@ namespace PublishingAssistant.Utilities
 			}
 		}
 
+		/// <summary>A note id in hidden note text, such as ":f12"; its group is the id.</summary>
+		const string NoteIdPattern = @":([a-z]+[0-9]+)";
+
 		static List<NoteInfo> FindNotes(List<TextMetadata> notesInObject, 
 			string[] noteTypes,
 			List<InDesign.TextStyleRange> fnoteCallers, 
@@ -81,7 +84,7 @@ namespace PublishingAssistant.Utilities
 			{
 				// Each hidden note may hold several ids such as ":f12", so every match yields a
 				// note.
-				MatchCollection matchesInNoteText = System.Text.RegularExpressions.Regex.Matches(noteText.Contents, @":([a-z]+[0-9]+)");
+				MatchCollection matchesInNoteText = System.Text.RegularExpressions.Regex.Matches(noteText.Contents, NoteIdPattern);
 				foreach (Match match in matchesInNoteText)
 				{
 					string noteType, noteId;
@@ -198,7 +201,7 @@ namespace PublishingAssistant.Utilities
 				var cachedNotesLocal = cachedNotes.FirstOrDefault(n => n.Item1 == noteTypeKey && n.Item2.StartsWith(thisContents, StringComparison.Ordinal));
 				if (cachedNotesLocal != null)
 				{
-					var idCount = notesInObject.Sum(n => System.Text.RegularExpressions.Regex.Matches(n.Contents, @":([a-z]+[0-9]+)").Count);
+					var idCount = notesInObject.Sum(n => System.Text.RegularExpressions.Regex.Matches(n.Contents, NoteIdPattern).Count);
 					var result = cachedNotesLocal.Item3.Take(idCount).ToList();
 					cachedNotes.Add(new Tuple<string, string, List<NoteInfo>>(noteTypeKey, thisContents, result));
 					return result.Where(n => n != null).ToList();

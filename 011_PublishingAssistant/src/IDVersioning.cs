@@ -79,7 +79,7 @@ namespace PublishingAssistant
 			fullReleaseNumber = idApplication.Version;
 			var textLanguage = idApplication.TextDefaults.IDAppliedLanguage();
 			// Only versions after CS4 seem have the required member IcuLocaleName.
-			var icuLocale = new IDApplicationVersion(idApplication.ScriptPreferences.Version.ToString(), "").IDRelease > IDReleases.CS4 ?
+			var icuLocale = new IDApplicationVersion(Convert.ToString(idApplication.ScriptPreferences.Version, CultureInfo.InvariantCulture), "").IDRelease > IDReleases.CS4 ?
 				textLanguage.IcuLocaleName : "(unknown)";
 			Trace.TraceInformation("{0}", "InDesign Version " + fullReleaseNumber + " (" + ReleaseName + "); FeatureSet " + RegionName + "; Interface ICU: " + icuLocale + "; Interface Name: " + textLanguage.Name + "; FullName: " + idApplication.FullName);
 		}

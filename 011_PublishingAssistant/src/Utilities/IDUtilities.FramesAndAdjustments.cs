@@ -1014,7 +1014,7 @@ namespace PublishingAssistant.Utilities
         /// </summary>
         public static bool IsAutoSizing(IDTextFrame tf)
         {
-            var version = new IDApplicationVersion(PAGlobal.IDApp.ScriptPreferences.Version.ToString());
+            var version = new IDApplicationVersion(Convert.ToString(PAGlobal.IDApp.ScriptPreferences.Version, System.Globalization.CultureInfo.InvariantCulture));
             if (version.IDRelease <= IDReleases.CS55)
                 return false; // this is no such property
             return tf.TextFramePreferences.AutoSizingType != InDesign.idAutoSizingTypeEnum.idOff;

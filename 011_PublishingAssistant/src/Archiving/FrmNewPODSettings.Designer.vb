@@ -282,7 +282,7 @@ Partial Class FrmNewPODSettings
         Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0005!))
         Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 19.9985!))
         Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0!))
-        Me.TableLayoutPanel2.Controls.Add(Me.txtCurrentOutsideMargin, 0, 5)
+        Me.TableLayoutPanel2.Controls.Add(Me.txtCurrentOutsideMargin, 1, 5)
         Me.TableLayoutPanel2.Controls.Add(Me.Label7, 0, 5)
         Me.TableLayoutPanel2.Controls.Add(Me.Label1, 0, 0)
         Me.TableLayoutPanel2.Controls.Add(Me.Label4, 0, 2)

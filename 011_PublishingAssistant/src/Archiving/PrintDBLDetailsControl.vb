@@ -98,9 +98,6 @@ Public Class PrintDBLDetailsControl
     Public Function GetResults() As DetailStepResult Implements DetailStep.GetResults
         Dim existingMetadata = workspaceManager.GetMetadata()
         If existingMetadata IsNot Nothing Then
-            ' Update displayed table values to match those from the metadata file
-            uiEntryID.Text = GetAttributeValue(existingMetadata, "/DBLMetadata/@id", "")
-            uiTextEntryID.Text = GetAttributeValue(existingMetadata, "/DBLMetadata/relationships/relation[@type='text']/@id", "")
             Dim response = MessageBox.Show(Localizer.Str("Your workspace has found metadata saved for this project. Would you like to reuse it? {0}{0}" & _
                                                          "If you choose not to reuse it, your metadata fields will be blank or reloaded from DBL.").Replace("{0}", vbCrLf),
                                            Localizer.Str("Reuse metadata?"),
@@ -111,6 +108,10 @@ Public Class PrintDBLDetailsControl
             If response <> DialogResult.Yes Then
                 workspaceManager.ArchiveMetadata()
                 existingMetadata = Nothing
+            Else
+                ' Update displayed table values to match those from the metadata file
+                uiEntryID.Text = GetAttributeValue(existingMetadata, "/DBLMetadata/@id", "")
+                uiTextEntryID.Text = GetAttributeValue(existingMetadata, "/DBLMetadata/relationships/relation[@type='text']/@id", "")
             End If
         End If
 

@@ -417,6 +417,10 @@ Namespace PublishingAssistant
                                                     "")
             End If
 
+            If headerFrame Is Nothing Then
+                Return
+            End If
+
             'Adjust the x of the header bounds
             Dim hfGb As Double() = headerFrame.IDGeometricBounds()
             ' GeometricBounds is ordered top, left, bottom, right, so index 1, compared below, is

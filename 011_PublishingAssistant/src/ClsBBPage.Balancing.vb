@@ -154,7 +154,7 @@ Partial Public Class ClsBBPage
 					Dim nothingLeftToTry As Boolean = False
 					' Any note-count change cancels this round's success, even if a revert was
 					' made.
-					If NotesHaveChanged(col2, nothingLeftToTry, col1Save, col2Save, firstParaSpanned, skipFirstParaIfItSpans, skipFirstParaIfItSpans, skipToNextLoop, neededToRecalculateGutterRule, needToVerifyNotes) Then success = False
+					If NotesHaveChanged(col2, nothingLeftToTry, col1Save, col2Save, firstParaSpanned, skipLastParaIfItSpans, skipFirstParaIfItSpans, skipToNextLoop, neededToRecalculateGutterRule, needToVerifyNotes) Then success = False
 					' Both saved columns have been restored to initial values, so further rounds
 					' would start from scratch with nothing new to try.
 					If nothingLeftToTry Then

@@ -32,9 +32,9 @@ Partial Public Class ClsBBPage
         col1LastFits = col1.LastParagraphStillInColumn
         ' In single-column layout damagedRighty is never set, so col2 is neither read nor rebuilt.
         If m_DocPrefs.NumberOfColumns = 1 Then
-            If col1FirstFits Then
+            If col1FirstFits = False Then
                 damagedLefty = True
-            ElseIf col1LastFits Then
+            ElseIf col1LastFits = False Then
                 damagedLefty = True
             End If
         Else
@@ -106,11 +106,11 @@ Partial Public Class ClsBBPage
     End Sub
 
     ''' <summary>
-    ''' Matches on the name of each image recorded in m_FigImages by PlaceImage. Callers pass "fig"
+    ''' Matches on the label of each image recorded in m_FigImages by PlaceImage. Callers pass "fig"
     ''' &amp; LinkID.
     ''' </summary>
     Private Function ImageExistsOnPage(name As String) As Boolean
-        Return m_FigImages.Exists(Function(x) x.name = name)
+        Return m_FigImages.Exists(Function(x) x.label = name)
     End Function
 
     ''' <summary>
@@ -393,6 +393,8 @@ nextPic:
             locPlaceResult = MyRectanglePlace(imageRect, f.FilePath)
         Catch ex As System.Runtime.InteropServices.COMException
             If ex.ErrorCode = 2 Then  'Don't throw an exception (or error report) if we tried to place a non-existent file.  That's just annoying.
+                imageRect.Delete()
+                Return Nothing
             Else  'Any other COMException is worth reporting.
                 Throw
             End If

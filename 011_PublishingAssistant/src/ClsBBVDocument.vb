@@ -382,10 +382,10 @@ Class ClsBBVDocument
             ' frame carries the highest number.
             column.label = "body" & i + 1
             column.TextFramePreferences.UseFixedColumnWidth = True
-            ' This runs only for the first frame created. It threads from the "body" +
-            ' NumberOfColumns frame of the preceding page, which is the last column in flow order.
+            ' This runs only for the first frame created. It threads from the last column in flow
+            ' order of the preceding page: "body" + NumberOfColumns, or "body1" in rtl.
             ' After that, each new column chains from the one created before it.
-            If previousBodyFrame Is Nothing Then previousBodyFrame = IDUtilities.GetFrameByLabel("body" & m_CommonDoc.DocPrefs.NumberOfColumns, m_CommonDoc.IdDoc.Pages.IDPrevious(endPage), True)
+            If previousBodyFrame Is Nothing Then previousBodyFrame = IDUtilities.GetFrameByLabel("body" & If(m_CommonDoc.DocPrefs.rtl, "1", CStr(m_CommonDoc.DocPrefs.NumberOfColumns)), m_CommonDoc.IdDoc.Pages.IDPrevious(endPage), True)
             IDUtilities.ApplyObjectStyleToObject(m_CommonDoc.IdDoc, column, "BodyFrame", False, False, False)
             column.PreviousTextFrame = previousBodyFrame ' InDesign will assign the frame's content
             previousBodyFrame = column
@@ -777,6 +777,7 @@ NextOne:
             PAGlobal.CheckCancel()
             newPage = AddPage(tf)
             If IDUtilities.GetFrameByLabel("body1", newPage, True).IDContents = "" Then Exit While
+            tf = IDUtilities.GetFrameByLabel("body" & If(m_CommonDoc.DocPrefs.rtl, "1", CStr(m_CommonDoc.DocPrefs.NumberOfColumns)), newPage, True)
         End While
         m_CommonDoc.Doc.ProgressFormSetValue(5, True)
 

@@ -903,7 +903,7 @@ Friend Class ClsDGDocument
                     If pg.Name <> m_IdDoc.Pages.IDFirst().Name Then
                         ' try to find the body-diglotPrimary frame on the previous page and then link to it.
                         Dim prevPage As Page = m_IdDoc.Pages.IDPrevious(pg)
-                        Dim prevDiglotPrimaryFrame As IDTextFrame = GetFrameByLabel("body_DiglotPrimaryText", prevPage, True)
+                        Dim prevDiglotPrimaryFrame As IDTextFrame = GetFrameByLabel("body", prevPage, False)
                         tf.PreviousTextFrame = prevDiglotPrimaryFrame
                     End If
                 End If
@@ -1217,7 +1217,7 @@ Friend Class ClsDGDocument
         ' The secondary note frame is created only when it is missing.
         If tfSecondary Is Nothing Then
             newTextFrame = pg.TextFrames.IDAdd()
-            SetStoryDirection(newTextFrame, m_DocPrefsDGPrimary)
+            SetStoryDirection(newTextFrame, m_DocPrefsDGSecondary)
             bounds = newTextFrame.IDGeometricBounds()
             bounds(0) = pg.IDBounds()(2) - pg.MarginPreferences.IDBottom() +
                         UnitUtilities.ConvertUnits(0.1, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
@@ -1233,7 +1233,7 @@ Friend Class ClsDGDocument
             ApplyObjectStyleToObject(m_IdDoc, newTextFrame, "NoteFrame", True, False, False)
             newTextFrame.SendToBack()
 
-            SetupOMA(newTextFrame, m_DocPrefsDGPrimary, m_IdDoc)
+            SetupOMA(newTextFrame, m_DocPrefsDGSecondary, m_IdDoc)
 
             tfSecondary = newTextFrame
         End If
@@ -1738,6 +1738,8 @@ Friend Class ClsDGDocument
             End If
             If IsNothing(prevDiglotSecondaryFrame) Then
                 stf = CreateDiglotSecondaryFrame(pg, stf)
+            Else
+                stf = prevDiglotSecondaryFrame
             End If
 
             ' A fresh page object per page keeps the event handlers bound to this page.

@@ -211,10 +211,10 @@ Partial Public Class ClsDGPage
                 SelectedTF_MP = selection.parent 'Added as Long as it does not affect the existing changes 
                 If SelectedTF_MP Is Nothing Then SelectedTF_MP = IDUtilities.MyParentTextFrame(selection)
                 If Not TypeOf SelectedTF_MP Is IDTextFrame Then
-                    ' Climbing stops at the page, at Nothing, or at the application, so the loop
-                    ' cannot run past the top of the object tree.
+                    ' Climbing stops at a text frame, at the page, at Nothing, or at the application,
+                    ' so the loop cannot run past the top of the object tree.
                     While Not (TypeOf SelectedTF_MP Is InDesign.Page)
-                        If SelectedTF_MP Is Nothing OrElse TypeOf SelectedTF_MP Is InDesign.Application Then Exit While
+                        If SelectedTF_MP Is Nothing OrElse TypeOf SelectedTF_MP Is InDesign.Application OrElse TypeOf SelectedTF_MP Is InDesign.TextFrame OrElse TypeOf SelectedTF_MP Is InDesign.EndnoteTextFrame Then Exit While
                         SelectedTF_MP = SelectedTF_MP.Parent
                     End While
                 End If

@@ -180,8 +180,10 @@ Namespace PublishingAssistant
                 ' If the remembered path lies under "<settings>\<project>\InDesign\", the backup
                 ' is named after the first folder below that, usually the job. For example,
                 ' "...\InDesign\Job1\GEN.indd" gives "...\InDesign\Job1_Exception_Backup". Any
-                ' other path, and a bare drive root, fall back to "Exceptions" in that folder.
-                If zipPath.StartsWith(scrDir, StringComparison.CurrentCultureIgnoreCase) AndAlso Not zipPath.EndsWith(":\") Then
+                ' other path, a path with no folder below that one, and a bare drive root, fall
+                ' back to "Exceptions" in that folder.
+                If zipPath.StartsWith(scrDir, StringComparison.CurrentCultureIgnoreCase) AndAlso Not zipPath.EndsWith(":\") AndAlso
+                        zipPath.IndexOf(Path.DirectorySeparatorChar, scrDir.Length) >= 0 Then
                     shortFilename = zipPath.Replace(scrDir, "", True)
                     shortFilename = shortFilename.Substring(0, shortFilename.IndexOf(Path.DirectorySeparatorChar))
                     zipPath = scrDir & shortFilename
@@ -232,9 +234,9 @@ Namespace PublishingAssistant
                     backupResult = "Exception backup not created."
                     Return filesInZip
                 End If
-                If Not skipIdBackup Then backupResult = "Exception backup not complete."
                 fileSize = FileUtilities.GetFileSize(backupFilename)
                 backupResult = "Exception Backup Created:  " & backupFilename & ", " & fileSize.ToString & " bytes.  "
+                If Not skipIdBackup Then backupResult = "Exception backup not complete.  " & backupResult
                 ' The formatted size is set only when the backup file exists.
                 backupFileSize = FileSizeFormat(fileSize)
 
@@ -856,6 +858,7 @@ Namespace PublishingAssistant
             ' Static locals are kept per instance, so peripheral files are added at most once for
             ' each backup, however many documents are processed.
             Static addedPeriphs As Boolean
+            Static addedDiglotPeriphs As Boolean
             Dim idDoc As InDesign.Document
             Dim sFileName As String
             Dim ImportStartsWith As String = ""
@@ -929,7 +932,7 @@ Namespace PublishingAssistant
                     AddFiles(Path.Combine(job.ImportPathDiglot, sFileName & "*.txt"))
                     AddFiles(Path.Combine(job.ImportPathDiglot, m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & ".ini"))
                     AddFiles(Path.Combine(diglotSecondaryJob.ImportPath, m_Doc.DocPrefs.DiglotSecondaryProjectName & "_" & sFileName & ".ini"))
-                    If Not AddPtwBookFiles(sFileName, m_ScrDiglotSecondary, addedPeriphs, idDoc) Then _
+                    If Not AddPtwBookFiles(sFileName, m_ScrDiglotSecondary, addedDiglotPeriphs, idDoc) Then _
                         success = False
                 End If
             End If
@@ -968,6 +971,7 @@ Namespace PublishingAssistant
                         For Each fname As String In FontsKey.GetValueNames
                             If fname.StartsWith(fontfamilyLike, StringComparison.Ordinal) Then ffStrings.Add(FontsKey.GetValue(fname).ToString)
                         Next
+                        FontsKey.Close()
                     End If
                 Else
                     AddFontFiles(sType)
@@ -1071,8 +1075,8 @@ Namespace PublishingAssistant
                         Next
                         ' The last three characters of the document name are tried as a book ID.
                         ' For example, "Abc_GEN" adds "GEN". A name of exactly three characters is
-                        ' only covered by the "mt space before" scan above.
-                        If docname.Length > 3 Then
+                        ' tried whole, so "GEN" adds "GEN".
+                        If docname.Length >= 3 Then
                             Dim bookId As String = docname.Substring(docname.Length - 3)
                             If Canon.BookIdToNumber(bookId) > 0 AndAlso
                                    Not bookList.Contains(bookId) Then

@@ -514,6 +514,7 @@ Public Class ClsDocPreferences
                 ' The loop walks FontStyle values from Regular (0) to Strikeout (8), including
                 ' combinations, and uses the first style the family has. If none is found,
                 ' InvalidPADataException is thrown.
+                Try
                 For style As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular To System.Drawing.FontStyle.Strikeout
                     If family.IsStyleAvailable(style) Then
                         ' The descent is scaled from font units to the font size in picas.
@@ -526,6 +527,9 @@ Public Class ClsDocPreferences
                 Dim message As String = String.Format("Could not find an available font style for {0}.", Me.DefaultFontName)
                 Dim messageTranslated As String = String.Format(NetLoc.Localizer.Str("Could not find an available font style for {0}."), DefaultFontName)
                 Throw New InvalidPADataException(message, messageTranslated)
+                Finally
+                    family.Dispose()
+                End Try
             End If
 
             Return UnitUtilities.ConvertUnits(m_DescenderHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
@@ -546,15 +550,19 @@ Public Class ClsDocPreferences
                     Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                 End Try
 
+                Try
                 For style As System.Drawing.FontStyle = System.Drawing.FontStyle.Regular To System.Drawing.FontStyle.Strikeout
                     If family.IsStyleAvailable(style) Then
-                        Me.m_AscentHeight = family.GetCellAscent(System.Drawing.FontStyle.Regular) / family.GetEmHeight(System.Drawing.FontStyle.Regular) * Me.m_DefaultFontSize
+                        Me.m_AscentHeight = family.GetCellAscent(style) / family.GetEmHeight(style) * Me.m_DefaultFontSize
                         Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)
                     End If
                 Next
                 Dim message As String = String.Format("Could not find an available font style for {0}. You could try installing the font again.", Me.DefaultFontName)
                 Dim messageTranslated As String = String.Format(NetLoc.Localizer.Str("Could not find an available font style for {0}. You could try installing the font again."), DefaultFontName)
                 Throw New InvalidPADataException(message, messageTranslated)
+                Finally
+                    family.Dispose()
+                End Try
             End If
 
             Return UnitUtilities.ConvertUnits(m_AscentHeight, MeasuringUnits.MuPicas, MeasuringUnits.MuRulerUnits, 2, m_IdDoc)

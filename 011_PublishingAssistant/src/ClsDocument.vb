@@ -192,9 +192,8 @@ Public Class ClsDocument
 
 	''' <summary>
 	''' If the document has unsaved changes, any open copy at the same path that has no unsaved
-	''' changes is closed first, saving it. On a lock error (&amp;H633C or &amp;HE02), this polls
-	''' every 2.5 seconds until such an open copy is found, waits another 2.5 seconds, and tries
-	''' once more. A second failure propagates, as does any other COM error.
+	''' changes is closed first, saving it. On a lock error (&amp;H633C or &amp;HE02), this waits
+	''' 2.5 seconds and tries once more. A second failure propagates, as does any other COM error.
 	''' </summary>
 	Public Sub Save()
 		Dim docPath As String = Path.Combine(mIdDocFolder, mDocName)
@@ -210,11 +209,6 @@ Public Class ClsDocument
 			System.Windows.Forms.Application.DoEvents()
 		Catch exc1 As COMException
 			If exc1.ErrorCode = &H633C OrElse exc1.ErrorCode = &HE02 Then    ' File locked... common problem...
-				Dim openDoc As Document = GetOpenDoc(Path.Combine(mIdDocFolder, mDocName))
-				While IsNothing(openDoc)
-					Thread.Sleep(2500)
-					openDoc = GetOpenDoc(Path.Combine(mIdDocFolder, mDocName))
-				End While
 				Thread.Sleep(2500)
 				IdDoc.Save(docPath, False)
 				System.Windows.Forms.Application.DoEvents()

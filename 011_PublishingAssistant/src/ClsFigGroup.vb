@@ -131,6 +131,14 @@ Public Class ClsFigGroup
         intersectWidth2 = 0
 
         frames = IDUtilities.GetBodyFrames(figurePage)
+        If frames.Count = 0 Then
+            Dim themeMessage =
+                $"Page {figurePage.Name} doesn't have any body frames. You could try deleting the page or creating the document again."
+            Dim locMessage =
+                String.Format(NetLoc.Localizer.Str(
+                    "Page {0} doesn't have any body frames. You could try deleting the page or creating the document again.", "", "", ""), figurePage.Name)
+            Throw New InvalidPADataException(themeMessage, locMessage)
+        End If
 
         ' With StudyBible both frames are frames(0), so asking for more than one column spans that
         ' single frame and never throws.

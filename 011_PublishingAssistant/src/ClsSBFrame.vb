@@ -1145,14 +1145,14 @@ Namespace PublishingAssistant
                 Return dDistance - Bottom
             Else
                 Dim dDistance As Double = 0
-                If GrowToFrames.Count = 0 Then Return Top - CDbl(m_Pg.MarginPreferences.Top)
+                If GrowToFrames.Count = 0 Then Return CDbl(m_Pg.MarginPreferences.Top) - Top
 
                 For Each ctl As ClsSBFrame In GrowToFrames
                     Dim pos As Double = ctl.InDesignTextFrame.IDGeometricBounds(2)
                     If Not ctl.IsEmpty Then
                         pos += Me(ctl.Name)
                     ElseIf ctl.Name = m_NameOfExistingFrameIAmGluedTo Then
-                        pos += ctl.Top + Me(ctl.Name)
+                        pos = ctl.Top + Me(ctl.Name)
                     End If
                     ' When growing up, the highest obstacle bottom plus its spacing is kept. The
                     ' result, that position minus this top, is negative when there is room above.
@@ -2646,7 +2646,7 @@ Namespace PublishingAssistant
                 Dim ps As InDesign.ParagraphStyle = pStory.Paragraphs.IDItem(cur_index).IDAppliedParagraphStyle
                 ' Styles from index 2 on that are not rules and not based on defaultheadings give
                 ' the answer. The first explicit leading above 1 point is returned at once.
-                If ps.Index >= 2 AndAlso ps.Name.IndexOf("rule", StringComparison.OrdinalIgnoreCase) <= 0 AndAlso Not ParaStyleIsBasedOnDefaultHeadings(ps) Then
+                If ps.Index >= 2 AndAlso ps.Name.IndexOf("rule", StringComparison.OrdinalIgnoreCase) < 0 AndAlso Not ParaStyleIsBasedOnDefaultHeadings(ps) Then
                     ' When Leading equals this constant, the leading is computed from point size
                     ' and AutoLeading. For 10 points at 120 percent the leading is 12.
                     If CInt(ps.Leading) = 1635019116 Then

@@ -210,7 +210,7 @@ Public Class ClsTemplate
                     If writtenFiles.Contains(newFileName) Then
                         Dim existingFileText As String = ""
                         FileUtilities.MyReadFileUnicode(newFileName, existingFileText)
-                        File.WriteAllText(newFileName, existingFileText & vbCrLf & "# Begin section: current.txt " & fileText & vbCrLf & fsFileText & vbCrLf & "# End section: current.txt" & vbCrLf, Encoding.Unicode)
+                        File.WriteAllText(newFileName, existingFileText & vbCrLf & "# Begin section: current.txt " & vbCrLf & fsFileText & vbCrLf & "# End section: current.txt" & vbCrLf, Encoding.Unicode)
                     Else
                         File.WriteAllText(newFileName, fileText & vbCrLf & fsFileText, Encoding.Unicode)
                         writtenFiles.Add(newFileName)

@@ -156,7 +156,10 @@ Public Class FrmCustomPageLayout
         RemoveHandler ctrl.MouseMove, AddressOf MyFrameMouseMove
         RemoveHandler ctrl.MouseUp, AddressOf MyFrameMouseUp
         RemoveHandler ctrl.DoubleClick, AddressOf MyFrameDoubleClick
+        Dim oldImage As Image = DirectCast(ctrl, PictureBox).Image
         PanelPage.Controls.Remove(ctrl)
+        ctrl.Dispose()
+        If oldImage IsNot Nothing Then oldImage.Dispose()
       End If
     Next
 
@@ -1143,7 +1146,7 @@ Public Class FrmCustomPageLayout
       Exit Sub
     End If
     Dim oldName As String = ListBoxFrames.SelectedItem.ToString()
-    Dim newFrameNameProp As New FrmEditProperty(NetLoc.Localizer.Str("New Frame Name", "", "", ""), oldName, Nothing, Nothing, "")
+    Using newFrameNameProp As New FrmEditProperty(NetLoc.Localizer.Str("New Frame Name", "", "", ""), oldName, Nothing, Nothing, "")
     Dim result As DialogResult = newFrameNameProp.ShowDialog
 
     If result = DialogResult.OK Then
@@ -1173,6 +1176,7 @@ Public Class FrmCustomPageLayout
       Next
 
     End If
+    End Using
 
   End Sub
 

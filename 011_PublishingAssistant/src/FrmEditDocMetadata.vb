@@ -17,6 +17,8 @@ Public Class FrmEditDocMetadata
     Private table As DataTable
     Private WithEvents dataGridView1 As New DataGridView
     Private selectionInProcess As Boolean
+    ' Rows whose document could not be opened during the last save
+    Private unsavedRows As New HashSet(Of Integer)
 
     Private Sub New()
 
@@ -91,7 +93,7 @@ Public Class FrmEditDocMetadata
     Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles ButtonOK.Click
         If SaveChangesVerbose() Then
             ' Setting DialogResult closes the form and runs FormClosing, which checks again. After
-            ' a Yes, columns 2 and 3 already match, so there is no second prompt.
+            ' a Yes or a No, columns 2 and 3 already match, so there is no second prompt.
             DialogResult = DialogResult.OK
         End If
     End Sub
@@ -218,6 +220,9 @@ Public Class FrmEditDocMetadata
             If result = DialogResult.Cancel Then
                 Return False
             ElseIf result = DialogResult.No Then
+                For cell = 0 To selectedDocuments.Count - 1
+                    table.Rows(cell)(3) = table.Rows(cell)(2)
+                Next
                 Return True
             Else
                 SaveChanges()
@@ -231,6 +236,7 @@ Public Class FrmEditDocMetadata
     Private Sub SaveChanges()
         ' Determine which documents have changed metadata
         Dim index As Integer = 0
+        unsavedRows.Clear()
         For Each path In selectedDocuments
             ' Only rows whose new value differs are written, and each such document is saved by
             ' itself.
@@ -240,6 +246,8 @@ Public Class FrmEditDocMetadata
                     Dim value As String = table.Rows(index)(3).ToString
                     DocumentMetadata.Metadata(doc.IdDoc)(currentPropertyIndex) = value
                     doc.IdDoc.Save()
+                Else
+                    unsavedRows.Add(index)
                 End If
             End If
             index += 1
@@ -249,7 +257,9 @@ Public Class FrmEditDocMetadata
         For index = 0 To selectedDocuments.Count - 1
 
             ' Once saved, the new values become the current ones, so later checks find no changes.
-            table.Rows(index)(2) = table.Rows(index)(3)
+            If Not unsavedRows.Contains(index) Then
+                table.Rows(index)(2) = table.Rows(index)(3)
+            End If
         Next
     End Sub
 
@@ -269,7 +279,9 @@ Public Class FrmEditDocMetadata
         SaveChanges()
         ' Update the second column to make the current settings the original settings
         For index = 0 To selectedDocuments.Count - 1
-            table.Rows(index)(2) = table.Rows(index)(3)
+            If Not unsavedRows.Contains(index) Then
+                table.Rows(index)(2) = table.Rows(index)(3)
+            End If
         Next
     End Sub
 

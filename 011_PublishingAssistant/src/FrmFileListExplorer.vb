@@ -3,6 +3,7 @@ Imports NetLoc
 Namespace PublishingAssistant
 Public Class FrmFileListExplorer
     Private ReadOnly m_FileList As List(Of String)
+    Private ReadOnly m_CallerList As List(Of String)
     Private m_CurrentDir As String
     Public FileList As List(Of String)
     
@@ -22,9 +23,9 @@ Public Class FrmFileListExplorer
 
         ' Add any initialization after the InitializeComponent() call.
         Icon = Module1.PaIcon
-        ' The caller's list is kept by reference, so adds and removals change it directly, even
-        ' when the dialog is cancelled.
-        m_FileList = fileList
+        ' The caller's list is copied, so adds and removals reach it only when OK is pressed.
+        m_CallerList = fileList
+        m_FileList = New List(Of String)(fileList)
         m_CurrentDir = initialDir
         If caption <> "" Then
             Text = caption
@@ -47,7 +48,9 @@ Public Class FrmFileListExplorer
 
     Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles OK_Button.Click
         ' FileList is set only here and stays Nothing after Cancel.
-        FileList = m_FileList
+        m_CallerList.Clear()
+        m_CallerList.AddRange(m_FileList)
+        FileList = m_CallerList
         DialogResult = DialogResult.OK
         Close()
     End Sub

@@ -471,6 +471,7 @@ Partial Public Class FrmJobSpecifications
                 ' and skip the font lookup. Example: a cell descent of 434 / 170.667 gives "2.543
                 ' pt".
                 ppASHDescenderPadding.Text = (defaultFont.FontFamily.GetCellDescent(style) / sizeUnit).ToString("0.###", CultureInfo.InvariantCulture) & " pt"
+                defaultFont.Dispose()
                 descenderOffset = SafeParseDouble(ppASHDescenderPadding.Text)
             Else
                 descenderOffset = SafeParseDouble(ppASHDescenderPadding.Text)
@@ -488,7 +489,8 @@ Partial Public Class FrmJobSpecifications
         ' Available White Space
         Dim lineSpacing = ConvertStringValueToUnits(TextBoxASHppSpacingInterline.Text, MeasuringUnits.MuMillimeters, MeasuringUnits.MuPoints)
         ' Truncation counts only whole lines. Example: 676.99 / 13 gives 52 lines. A zero line
-        ' spacing makes the quotient infinite, and CInt then throws OverflowException.
+        ' spacing leaves the previous results on screen.
+        If lineSpacing = 0 Then Return
         Dim maxLineCount As Integer = CInt(Math.Truncate(bodyFrameHeight / lineSpacing))
         ' This is the space left under the last full line. Example: 676.99 − 13 × 52 = 0.99 pt.
         Dim leftOverSpace = bodyFrameHeight - lineSpacing * maxLineCount
@@ -534,16 +536,19 @@ Partial Public Class FrmJobSpecifications
         If m_IgnoreClick OrElse m_Loading Then Return
         m_IgnoreClick = True
 
-        ' The tab is matched by its Text here, but by Name in the tab-change handler.
-        Select Case TabControlAlignmentTools.SelectedTab.Text
-            Case TabPageCalculateTopMargin.Text
-                UpdateTopMarginCalculations()
-            Case TabPageCalculateNoteFramesBottomInsetSpacing.Text
-                UpdateBISTabCalculations()
-            Case TabPageAlignmentSettingsHelper.Text
-                UpdateASHTabCalculations()
-        End Select
-        m_IgnoreClick = False
+        Try
+            ' The tab is matched by its Text here, but by Name in the tab-change handler.
+            Select Case TabControlAlignmentTools.SelectedTab.Text
+                Case TabPageCalculateTopMargin.Text
+                    UpdateTopMarginCalculations()
+                Case TabPageCalculateNoteFramesBottomInsetSpacing.Text
+                    UpdateBISTabCalculations()
+                Case TabPageAlignmentSettingsHelper.Text
+                    UpdateASHTabCalculations()
+            End Select
+        Finally
+            m_IgnoreClick = False
+        End Try
     End Sub
 
     Private Sub UpdateASHFootnoteRecommendations()

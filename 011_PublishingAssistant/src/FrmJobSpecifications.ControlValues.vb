@@ -142,7 +142,7 @@ Partial Public Class FrmJobSpecifications
 	End Sub
 
 	Private Sub HandleRightPageHeaderCombos(paJobVersion As JobCreatedTypes)
-		LabelHeaderRP.Enabled = True
+		LabelHeaderRP.Enabled = paJobVersion >= JobCreatedTypes.PA3
 		ppHeaderInsideRP.Enabled = paJobVersion >= JobCreatedTypes.PA3
 		ppHeaderCenterRP.Enabled = ppHeaderInsideRP.Enabled
 		ppHeaderOutsideRP.Enabled = ppHeaderInsideRP.Enabled

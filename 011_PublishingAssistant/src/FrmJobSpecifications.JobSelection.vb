@@ -378,9 +378,9 @@ Partial Public Class FrmJobSpecifications
 				m_NewJobResetSpecs = Not newJobForm.UseExistingSettings.Checked
 			End Using
 		End If
-		' Items.Contains compares strings exactly, so a name that differs only in case is not
+		' Names are compared ignoring letter case, so a name that differs only in case is also
 		' caught here.
-		If ppTypesettingJob.Items.Contains(jobName) Then
+		If JobNameExists(jobName) Then
 			MsgBox(Localizer.Str("A job with this name already exists.", "", "", ""),
 				IIf(PAGlobal.UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0))
 			Trace.TraceInformation("~~~ A job with this name already exists.")
@@ -473,6 +473,13 @@ Partial Public Class FrmJobSpecifications
 		End Try
 	End Sub
 
+
+	Private Function JobNameExists(jobName As String) As Boolean
+		For Each item As Object In ppTypesettingJob.Items
+			If String.Equals(Convert.ToString(item), jobName, StringComparison.OrdinalIgnoreCase) Then Return True
+		Next
+		Return False
+	End Function
 
 	Private Function UserSelectedIDVersion() As IDApplicationVersion
 		Return New IDApplicationVersion(ppIDVersion.Text, ppIDVersionRegion.Text)

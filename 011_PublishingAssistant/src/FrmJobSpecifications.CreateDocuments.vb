@@ -633,9 +633,11 @@ Partial Public Class FrmJobSpecifications
     ''' <param name="idVersion"></param>
     ''' <returns>True if the font catalog was changed; False otherwise</returns>
     Private Function UpdateFontCatalog(idVersion As String) As Boolean
-        ' A non-empty idVersion skips the comparison, so the catalog is always reloaded for it.
+        ' A non-empty idVersion is compared directly with the current catalog key.
         If idVersion = "" Then
             If Not NeedToUpdateFontCatalog(idVersion) Then Return False
+        ElseIf currentFontCatalogKey = idVersion Then
+            Return False
         End If
         Dim hasFonts = False
         Dim invalidIDLibraryVersion = False

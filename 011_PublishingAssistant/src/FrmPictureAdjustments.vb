@@ -389,10 +389,13 @@ Public Class FrmPictureAdjustments
                         ' A different group index, or no wrapper yet, means a new selection.
                         ' Dropping the wrapper makes ResetForm build a fresh one, and the tick
                         ' stops here so the image lookup is skipped.
-                        If m_PreviousGrpIndex <> m_SelectedGrp.Index OrElse IsNothing(m_SelectedObjectCls) Then
+                        If m_PreviousGrpIndex <> m_SelectedGrp.Index OrElse IsNothing(m_SelectedObjectCls) OrElse IsNothing(m_SelectedGrpCls) Then
                             'Somehow the user can quickly select a different grp without clicking away. This catches that.
                             m_PreviousGrpIndex = m_SelectedGrp.Index
                             m_SelectedGrpCls = Nothing
+                            m_SelectedImage = Nothing
+                            m_SelectedImageCls = Nothing
+                            m_PreviousImageIndex = 0
                             Call ResetForm()
                             Exit Sub
                         End If

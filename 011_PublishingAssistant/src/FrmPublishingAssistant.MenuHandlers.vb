@@ -45,6 +45,8 @@ Partial Public Class FrmPublishingAssistant
             ToolStripImportPic.Padding = New Padding(0, 0, 0, 0)
             ToolStripStudyBible.Padding = New Padding(0, 0, 0, 0)
             ToolStripPlaceNotes.Padding = New Padding(0, 0, 0, 0)
+            ToolStripMoveNote.Padding = New Padding(0, 0, 0, 0)
+            ToolStripNextBook.Padding = New Padding(0, 0, 0, 0)
             ' A strip taller than two button heights means the button text has wrapped into a
             ' vertical stack.
             If ToolStripParas.Height > (ToolStripButtonParaShrink.Height * 2) Then

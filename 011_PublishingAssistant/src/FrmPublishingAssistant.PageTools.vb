@@ -26,6 +26,7 @@ Partial Public Class FrmPublishingAssistant
         ' Static, so the folder last picked is kept between clicks for the life of the process. It
         ' starts at SettingsFolder.
         Static sFolder As String = SettingsFolder
+        Try
         With dlgOpen
             .CheckFileExists = True
             .CheckPathExists = True
@@ -39,7 +40,10 @@ Partial Public Class FrmPublishingAssistant
                 sFolder = FileUtils.GetFolderName(.FileName)
             End If
         End With
-        FontCatalog.JustIdling = True
+        Finally
+            dlgOpen.Dispose()
+            FontCatalog.JustIdling = True
+        End Try
 
     End Sub
 

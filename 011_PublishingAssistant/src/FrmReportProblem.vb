@@ -38,6 +38,7 @@ Public Class FrmReportProblem
         ' The private constructor runs the designer setup, localization and icon before any field
         ' or control is used.
         MyClass.New()
+        m_Book = book
         m_Doc = doc
         m_Job = job
 
@@ -100,6 +101,7 @@ Public Class FrmReportProblem
             m_FilesToBackup = x.FileList
         End If
         x.Close()
+        x.Dispose()
         UpdateFilesList()
     End Sub
 
@@ -313,7 +315,6 @@ Public Class FrmReportProblem
                 AddHandler FeedbackManager.ProvideCaseNumber, AddressOf PAObtainCaseNumber
                 Dim problemData As New ParatextSupportFeedbackData("PAS", FeedbackType.Bug, subjectLine, fullDescription, txtEmail.Text, "Publishing Assistant", False, New FeedbackAttachment() {attachment, logAttachment})
                 ProblemReporter.ProblemReporter.ReportProblem(problemData)
-                RemoveHandler FeedbackManager.ProvideCaseNumber, AddressOf PAObtainCaseNumber
                 ' Clearing attachFile after a successful send keeps the manual-send branch below
                 ' from running.
                 uploadSuccess = True
@@ -324,6 +325,8 @@ Public Class FrmReportProblem
             Catch ex As HttpException
                 ErrorUtils.LogException(ex)
                 Trace.TraceWarning("The problem report wasn't sent because PA couldn't connect to YouTrack.")
+            Finally
+                RemoveHandler FeedbackManager.ProvideCaseNumber, AddressOf PAObtainCaseNumber
             End Try
 
             ' PT-1141 - If we tried to upload the data but it didn't upload correctly, then report that there is no supporting data

@@ -57,6 +57,8 @@ Public Class FrmRevertPA5Docs
 
     Private Sub ScanJobForRevertableDocs()
         Dim thisDoc As Document = Nothing
+        ' A document the scan opened is closed unsaved; one the user already had open asks first.
+        Dim wasOpen As Boolean
         try
             
             For i = 1 To _book.BookContents.Count
@@ -73,6 +75,7 @@ Public Class FrmRevertPA5Docs
                 If File.Exists(fileName) AndAlso File.Exists(fileName & ".bak") AndAlso File.Exists(filenameKey & ".bak") Then
                     ' newly added to prevent update to incompatible formats
                     System.Windows.Forms.Application.DoEvents()
+                    wasOpen = IDUtilities.IsDocOpen(fileName) IsNot Nothing
                     thisDoc = IDApp.Open(fileName, True, idOpenOptions.idDefaultValue)
                     Dim savedScriptVersionNumber = DocumentMetadata.Metadata(thisDoc)(MtData.mtPADataVersion)
                     If savedScriptVersionNumber = "" Then savedScriptVersionNumber = "0.0.0.0"
@@ -86,7 +89,7 @@ Public Class FrmRevertPA5Docs
                     End If
                     ' close all current documents
                     If Not IsNothing(thisDoc) Then
-                        thisDoc.Close(idSaveOptions.idAsk)
+                        thisDoc.Close(If(wasOpen, idSaveOptions.idAsk, idSaveOptions.idNo))
                         ' need this to set thisDoc to nothing
                         System.Windows.Forms.Application.DoEvents()
                         ' Clearing the reference keeps the Finally block from closing the same
@@ -99,7 +102,7 @@ Public Class FrmRevertPA5Docs
             ' This closes a document left open when an exception is thrown between opening and
             ' closing it.
             If Not IsNothing(thisDoc) Then
-                ThisDoc.Close(idSaveOptions.idAsk)
+                ThisDoc.Close(If(wasOpen, idSaveOptions.idAsk, idSaveOptions.idNo))
                 System.Windows.Forms.Application.DoEvents()
             End If
         End Try

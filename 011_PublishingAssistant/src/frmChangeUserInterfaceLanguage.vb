@@ -128,6 +128,8 @@ Public Class FrmChangeUserInterfaceLanguage
 
         Dim uiLocKeys = Localizer.FindAllLocKeysInNamespaces({"PublishingAssistant*"})
 
+        Try
+
         For Each file In IO.Directory.GetFiles(path, "*.xml")
             Dim lang = LocLanguage.Load(file)
             ' English is the source language, so it is never translated.
@@ -148,6 +150,7 @@ Public Class FrmChangeUserInterfaceLanguage
             PAGlobal.CheckCancel()
         Next
 
+        Finally
         ' The loop leaves the interface in "en" and the help in the last language processed, so
         ' both are restored here.
         Localizer.Default.LanguageId = currentLang
@@ -155,6 +158,7 @@ Public Class FrmChangeUserInterfaceLanguage
 
         PAGlobal.ProgressForm.Close()
         Cursor = Cursors.Default
+        End Try
     End Sub
 
     Private Shared Sub CopyParatextLocalizationData(languageCode As String)

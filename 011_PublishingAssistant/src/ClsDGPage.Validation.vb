@@ -424,6 +424,10 @@ Partial Public Class ClsDGPage : Inherits ClsPageBase
             MapAndPlaceHeaderFooter(m_Job, footerFrame, footerString, False, m_Pg, ftrStyle.Name)
         End If
 
+        If headerFrame Is Nothing Then
+            Return
+        End If
+
         Dim hdrGB() As Double = Module1.DoubleArray(headerFrame.GeometricBounds)
         ' This uses the page-binding direction, whereas FixHeaderFooterLRPositions uses the
         ' primary RTL setting. The bounds are written back only when the left edge actually

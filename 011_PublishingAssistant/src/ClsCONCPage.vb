@@ -488,6 +488,10 @@ Public Class ClsCONCPage : Inherits ClsPageBase
       IDUtilities.MapAndPlaceHeaderFooter(m_Job, Me.footerFrame, headerInfo, False, m_Pg, "")
     End If
 
+    If Me.headerFrame Is Nothing Then
+      Return
+    End If
+
     GBs = Module1.DoubleArray(Me.headerFrame.GeometricBounds)
     IDUtilities.AdjustGbLeftRightMargins(m_Pg, GBs, m_DocPrefs.RTL)
 

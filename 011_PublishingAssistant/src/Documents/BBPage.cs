@@ -2202,11 +2202,11 @@ namespace PublishingAssistant.Documents
 			col1FirstParaOnCol = col1.FirstParagraphStillInColumn();
 			col1LastParaOnCol = col1.LastParagraphStillInColumn();
 
-			// With one column, rebuilding happens when a boundary paragraph is still in place,
-			// which is the reverse of the two-column test.
+			// With one column, rebuilding happens when a boundary paragraph is no longer in place,
+			// as in the two-column test.
 			if (this.DocumentPreferences.NumberOfColumns == 1)
 			{
-				needToReinitCol1 = col1FirstParaOnCol || col1LastParaOnCol;
+				needToReinitCol1 = !col1FirstParaOnCol || !col1LastParaOnCol;
 			}
 			else
 			{

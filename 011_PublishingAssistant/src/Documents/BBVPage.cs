@@ -1987,6 +1987,8 @@ namespace PublishingAssistant.Documents
             {
                 if (e.ErrorCode != 2)
                     throw;
+                pageAnchor.Delete();
+                return null;
             }
 
             IDO.SetLabel(image, illustrationInfo.FullLinkID);

@@ -1614,6 +1614,8 @@ Public Class ClsSBPage
             placedImage = IDUtilities.MyRectanglePlace(rec, f.FilePath)
         Catch ex As System.Runtime.InteropServices.COMException
             If ex.ErrorCode <> 2 Then Throw 'Ignore error if no file available 
+            rec.Delete()
+            Return Nothing
         End Try
 
         IDO.SetLabel(placedImage, "fig" & f.LinkID)

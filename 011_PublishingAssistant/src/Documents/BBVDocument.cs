@@ -369,7 +369,7 @@ namespace PublishingAssistant.Documents
                 // of the last body column, then plain "body". Each later frame threads to the
                 // frame created just before it.
                 if (previousBodyFrame == null)
-                    previousBodyFrame = IDUtilities.GetFrameByLabel("body" + Preferences.NumberOfColumns.ToString(), prevPage, true);
+                    previousBodyFrame = IDUtilities.GetFrameByLabel("body" + (Preferences.RTL ? "1" : Preferences.NumberOfColumns.ToString()), prevPage, true);
                 if (previousBodyFrame == null)
                     previousBodyFrame = IDUtilities.GetFrameByLabel("body", prevPage, true);
                 if (previousBodyFrame == null)

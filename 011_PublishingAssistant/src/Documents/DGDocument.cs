@@ -1657,6 +1657,10 @@ namespace PublishingAssistant.Documents
                 {
                     tf_DiglotSecondary = CreateDiglotSecondaryFrame(pg, tf_DiglotSecondary);
 				}
+				else
+				{
+					tf_DiglotSecondary = tfSecBody;
+				}
 
 				m_DGPage = DGPage.Create(this, pg, options);
 

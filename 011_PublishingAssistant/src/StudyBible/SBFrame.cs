@@ -3120,7 +3120,7 @@ namespace PublishingAssistant.StudyBible
 			foreach (var para in story.Paragraphs.IDToEnumerable())
 			{
 				var pStyle = para.IDAppliedParagraphStyle();
-				if (pStyle.Index >= 2 && ( pStyle.Name.IndexOf("rule", StringComparison.OrdinalIgnoreCase) <= 0)  && !ParaStyleIsBasedOnDefaultHeadings(pStyle))
+				if (pStyle.Index >= 2 && ( pStyle.Name.IndexOf("rule", StringComparison.OrdinalIgnoreCase) < 0)  && !ParaStyleIsBasedOnDefaultHeadings(pStyle))
 				{
 					if (pStyle.IDIsAutoLeading())
 						lastDefaultLeading = pStyle.IDAutoLeading();

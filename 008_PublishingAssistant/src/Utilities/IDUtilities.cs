@@ -4236,7 +4236,7 @@ namespace PublishingAssistant.Utilities
             double leadingBody = 0.0;
             foreach (var paraStyle in story.Paragraphs.IDToList().Select(x => x.IDAppliedParagraphStyle()))
             {
-                if (paraStyle.Index >= 2 && paraStyle.Name.IndexOf("rule", StringComparison.OrdinalIgnoreCase) <= 0 && !ParaStyleIsBasedOnDefaultHeadings(paraStyle))
+                if (paraStyle.Index >= 2 && paraStyle.Name.IndexOf("rule", StringComparison.OrdinalIgnoreCase) < 0 && !ParaStyleIsBasedOnDefaultHeadings(paraStyle))
                 {
                     if (paraStyle.IDIsAutoLeading())
                     {

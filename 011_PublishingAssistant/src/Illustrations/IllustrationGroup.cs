@@ -411,7 +411,7 @@ namespace PublishingAssistant.Illustrations
 
             double newImageHeight;
             double[] newImagePosition = new double[2];
-            List<IDTextFrame> copyOfPageItems = Page.GetBodyFrames();
+            List<IDTextFrame> copyOfPageItems = GetBodyFrames(Page);
 
             // I could create a new get body column function, but we only need it here,
             // and we have got all the text frames already.

@@ -131,7 +131,8 @@ namespace PublishingAssistant
 				}
 				string jobsParentParent = PathUtilities.GetJobsDirectory(PathUtilities.GetProjectDirectory(projectSubdirectory));
 				string jobsFolderWithSlash = jobsParentParent + Path.DirectorySeparatorChar;
-				if (zipPath.StartsWith(jobsFolderWithSlash, StringComparison.OrdinalIgnoreCase) && !zipPath.EndsWith(@":\", StringComparison.Ordinal))
+				if (zipPath.StartsWith(jobsFolderWithSlash, StringComparison.OrdinalIgnoreCase) && !zipPath.EndsWith(@":\", StringComparison.Ordinal) &&
+					zipPath.IndexOf(Path.DirectorySeparatorChar, jobsFolderWithSlash.Length) >= 0)
 				{
 					// Several strings with a similar start to the path were captured. Check that the closest possible option for how the exceptions
 					// folder is created is retained.
@@ -200,12 +201,12 @@ namespace PublishingAssistant
 					traceMessage = "Exception backup not created.";
 					return filesInZip;
 				}
-				if (!isBackupDone)
-				{
-					traceMessage = "Exception backup not complete.";
-				}
 				double fileSize = FileUtilities.GetFileSize(backupFilePath);
 				traceMessage = "Exception Backup Created:  " + backupFilePath + ", " + fileSize.ToString() + " bytes. ";
+				if (!isBackupDone)
+				{
+					traceMessage = "Exception backup not complete.  " + traceMessage;
+				}
 				backupFileSize = FileSizeFormat(fileSize);
 			}
 			finally
@@ -263,6 +264,7 @@ namespace PublishingAssistant
 		// Boolean flag to indicate if we've already zipped the PTW peripheral files
 		// so we can avoid adding them for every doc or every book.
 		bool alreadyAddedPeriphs;
+		bool alreadyAddedDiglotPeriphs;
 
 		private Zip m_ZipStream;
 
@@ -978,12 +980,12 @@ namespace PublishingAssistant
 				AddFiles(Path.Combine(job.ImportDiglotDirectory, bookname + ".ini"));
 				AddFiles(Path.Combine(diglotSecondaryJob.ImportDirectory, bookname + ".ini"));
 
-				if (!AddPtwBookFiles(bookname, m_ScrDiglotSecondary, iddoc))
+				if (!AddPtwBookFiles(bookname, m_ScrDiglotSecondary, ref alreadyAddedDiglotPeriphs, iddoc))
 				{
 					docAdded = false;
 				}
 			}
-			if (!AddPtwBookFiles(bookname, m_Scr, iddoc))
+			if (!AddPtwBookFiles(bookname, m_Scr, ref alreadyAddedPeriphs, iddoc))
 			{
 				docAdded = false;
 			}
@@ -1030,6 +1032,7 @@ namespace PublishingAssistant
 								localFontPaths.Add(fonts.GetValue(key).ToString());
 							}
 						}
+						fonts.Close();
 					}
 				}
 				else
@@ -1133,7 +1136,7 @@ namespace PublishingAssistant
 		/// <param name="docname"></param>
 		/// <param name="scr"></param>
 		/// <param name="iddoc"></param>
-		private bool AddPtwBookFiles(string docname, ScrText scr, IDDoc iddoc)
+		private bool AddPtwBookFiles(string docname, ScrText scr, ref bool alreadyAddedPeriphs, IDDoc iddoc)
 		{
 			VerseRef srf = new VerseRef();
 			bool wasSuccessful = true;
@@ -1221,7 +1224,7 @@ namespace PublishingAssistant
 						// However, the docname may end with "Old Testament", "New Testament", "Old Testament Introductions", etc.
 						// So we will just try to grab the last three characters, which is usually correct (unless of course
 						// there is a proper book name of a different length.
-						if (docname.Length > 3)
+						if (docname.Length >= 3)
 						{
 							string possibleBookName = docname.Substring(docname.Length - 3);
 							if ((Canon.BookIdToNumber(possibleBookName) > 0) && !strPtWBookNames.Contains(possibleBookName))

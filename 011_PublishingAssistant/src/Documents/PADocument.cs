@@ -1516,12 +1516,7 @@ namespace PublishingAssistant.Documents
                     throw;
                 }
 
-                // On the two tolerated error codes, this polls every 1250 ms with no upper limit
-                // until a saved document at the current name's path is open, then saves again.
-                while (GetOpenDoc(Path.Combine(DocDirectory, DocFileName + ".indd")) == null)
-                {
-                    IDSleep(1250);
-                }
+                // On the two tolerated error codes, this waits 1250 ms, then saves again.
                 IDSleep(1250);
                 IDDoc.RepeatedlySave();
                 IDDoc.SaveDocument(filePath); // checked save with retry

@@ -172,7 +172,7 @@ namespace PublishingAssistant
 				{
 					var existing = "";
 					FileUtilities.MyReadFileUnicode(childPath, ref existing);
-					File.WriteAllText(childPath, existing + "\r\n# Begin section: current.txt " + fileText + "\r\n" + text + "\r\n# End section: current.txt\r\n", Encoding.Unicode);
+					File.WriteAllText(childPath, existing + "\r\n# Begin section: current.txt \r\n" + text + "\r\n# End section: current.txt\r\n", Encoding.Unicode);
 				}
 				else
 				{

@@ -138,7 +138,7 @@ namespace PublishingAssistant.PAForms
 				if (SaveChangesVerbose())
 				{
 					// Setting DialogResult closes a modal form, which runs FormClosing; after the
-					// save Current equals New, so no second prompt appears.
+					// save or a No Current equals New, so no second prompt appears.
 					DialogResult = DialogResult.OK;
 				}
 			});
@@ -309,6 +309,10 @@ namespace PublishingAssistant.PAForms
 			}
 			if (msgboxResult == DialogResult.No)
 			{
+				for (int i = 0; i <= selectedDocuments.Count - 1; i++)
+				{
+					table.Rows[i][3] = table.Rows[i][2];
+				}
 				return true;
 			}
 			SaveChanges();
@@ -321,11 +325,12 @@ namespace PublishingAssistant.PAForms
 		void SaveChanges()
 		{
 			int i = 0; // Table and selectedDocuments should be identical
+			unsavedRows.Clear();
 			foreach (string docpath in selectedDocuments)
 			{
 				PADocument doc;
-				// Rows whose document is no longer active are skipped, but their New value still
-				// becomes Current below.
+				// Rows whose document is no longer active are skipped, and keep their Current
+				// value below.
 				if (table.Rows[i][2].ToString() != table.Rows[i][3].ToString()
 					&& ActiveCacheUtilities.GetActiveDocument(docpath, out doc, out book))
 				{
@@ -334,12 +339,15 @@ namespace PublishingAssistant.PAForms
 					// Type.Missing leaves the COM optional arguments at their defaults.
 					doc.IDDoc.Save(Type.Missing, false, Type.Missing, false);
 				}
+				else if (table.Rows[i][2].ToString() != table.Rows[i][3].ToString())
+					unsavedRows.Add(i);
 				i++;
 			}
 			// This would be better placed in the "if", but that would then require additional work to copy back into the combo table.
 			for (int i2 = 0; i2 <= selectedDocuments.Count - 1; i2++)
 			{
-				table.Rows[i2][2] = table.Rows[i2][3];
+				if (!unsavedRows.Contains(i2))
+					table.Rows[i2][2] = table.Rows[i2][3];
 			}
 		}
 
@@ -379,7 +387,8 @@ namespace PublishingAssistant.PAForms
 				// This would be better placed in the "if", but that would then require additional work to copy back into the combo table.
 				for (int i = 0; i <= selectedDocuments.Count - 1; i++)
 				{
-					table.Rows[i][2] = table.Rows[i][3];
+					if (!unsavedRows.Contains(i))
+						table.Rows[i][2] = table.Rows[i][3];
 				}
 			});
 		}
@@ -602,6 +611,8 @@ namespace PublishingAssistant.PAForms
 		readonly DataGridView dataGridView;
 		bool selectionInProcess;
 		int nextPropertyIndex;
+		// Rows whose document could not be opened during the last save
+		readonly HashSet<int> unsavedRows = new HashSet<int>();
 		private System.ComponentModel.IContainer components;
 		internal Button ButtonCancel;
 		internal Button ButtonOK;

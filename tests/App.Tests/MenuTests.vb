@@ -375,7 +375,8 @@ Public Class MenuTests
         Assert.That(picture.Label, [Is].Empty)
 
         ' Edit Document Metadata, once its warning is accepted: Jonah's data version made a 5.x
-        ' document's (Jonah chosen: the program's test mode takes it as the answer).
+        ' document's (Jonah chosen: the program's test mode takes it as the answer); a further edit,
+        ' discarded by Close and No, is asked about once.
         MessageOf(Sub() ClickMenu("EditDocumentMetadataToolStripMenuItem"))
         UI.InputBoxResponse = jonah.FullName
         UI.MoreDialogResults("n", New List(Of String) From {"backup pictures"})
@@ -383,8 +384,11 @@ Public Class MenuTests
             Sub(form)
                 Find(Of ComboBox)(form, "propertyComboBox").SelectedItem = "mtPADataVersion"
                 Find(Of Button)(form, "selectDocumentsButton").PerformClick()
-                CType(form.Controls.Find("MainTableLayoutPanel", True)(0).Controls.OfType(Of DataGridView)().Single().DataSource, DataTable).Rows(0)(3) = "5.1.0.0"
+                Dim table = CType(form.Controls.Find("MainTableLayoutPanel", True)(0).Controls.OfType(Of DataGridView)().Single().DataSource, DataTable)
+                table.Rows(0)(3) = "5.1.0.0"
                 Find(Of Button)(form, "saveButton").PerformClick()
+                table.Rows(0)(3) = "6.0.0.0"
+                MessageOf(Sub() Find(Of Button)(form, "ButtonOK").PerformClick(), DialogResult.No)
             End Sub)
         Assert.That(DocumentMetadata.Metadata(InDesignApp().Documents("32JON.indd"))(MtData.mtPADataVersion), [Is].EqualTo("5.1.0.0"))
 

@@ -52,7 +52,9 @@ Public Class MenuTests
         ' Template (which takes current.txt), makes its documents again with the change and its own size and leading;
         ' each time it is opened again, the job shows the choice it saved, and ("") keeps it. So does a second job set to
         ' a bundle made so (only the .tb stays in the folder). With Current.txt and the bundle they also have the object style.
+        ' The intro section's changes go into the template's child, and into the bundle's copy of it as a section of their own.
         Assert.That(File.ReadAllText(JobFile("current.txt")), Does.Not.Contain("[DefineParaStyle:default]"))
+        File.WriteAllText(JobFile("intro_current.txt"), "[DefineParaStyle:ip]", Text.Encoding.Unicode)
         Dim saved = "None"
         For Each stylesheet In {"Current", "NT layout.isty", "", "NT bundle.tb"}
             WithJobSpecifications(
@@ -70,6 +72,9 @@ Public Class MenuTests
                     End If
                     If stylesheet.EndsWith(".tb") Then
                         Assert.That(Directory.GetFiles(PAGlobal.StylesAndTemplatesFolder, "NT bundle*").Select(AddressOf Path.GetFileName), [Is].EqualTo({stylesheet}))
+                        Using bundle = Ionic.Zip.ZipFile.Read(Path.Combine(PAGlobal.StylesAndTemplatesFolder, stylesheet)), child As New StreamReader(bundle.Entries.Single(Function(entry) entry.FileName.EndsWith("NT bundle_intro.istyp")).OpenReader())
+                            Assert.That(child.ReadToEnd(), Does.EndWith(vbCrLf & "# Begin section: current.txt " & vbCrLf & "[DefineParaStyle:ip]" & vbCrLf & "# End section: current.txt" & vbCrLf))
+                        End Using
                         CreateJob(form, "OT")
                     End If
                     If stylesheet <> "" Then choice.SelectedItem = stylesheet : saved = stylesheet

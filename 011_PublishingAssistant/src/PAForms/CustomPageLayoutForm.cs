@@ -190,6 +190,8 @@ namespace PublishingAssistant.PAForms
 					pictureBox.MouseUp -= MyFrameMouseUp;
 					pictureBox.DoubleClick -= MyFrameDoubleClick;
 					PanelPage.Controls.Remove(pictureBox);
+					pictureBox.Image?.Dispose();
+					pictureBox.Dispose();
 				}
 			}
 

@@ -370,10 +370,13 @@ namespace PublishingAssistant.PAForms
                             SetupObjectStyles(newOrChangedDoc);
                             try
                             {
-                                if (lastSelectGrpIndex != selectedGroup.Index || selectedBase == null)
+                                if (lastSelectGrpIndex != selectedGroup.Index || selectedBase == null || selectedIllustrationGroup == null)
                                 {
                                     lastSelectGrpIndex = selectedGroup.Index;
                                     selectedIllustrationGroup = null;
+                                    selectedImage = null;
+                                    selectedFigImage = null;
+                                    lastSelectedImageIndex = 0;
                                     ResetForm();
                                     return;
                                 }

@@ -32,6 +32,12 @@ Public Class JobSpecificationsTests
                 Dim specsPath As String = Path.Combine(project.Directory, "InDesign", "Ruth", "JobSpecs.ini")
                 Assert.That(New JobSpecs("Ruth", project, False, specsPath).GetValue("ppPageWidth"), [Is].EqualTo("148 mm"))
 
+                ' A name that differs only in case names the same job (the same folder on Windows): it is refused.
+                UI.InputBoxResponse = "RUTH"
+                UI.MoreDialogResults("yn", New List(Of String) From {"use existing settings", "is POD"})
+                Assert.That(MessageOf(Sub() Find(Of Button)(form, "ButtonCreate_New_Job").PerformClick()), Does.Contain("A job with this name already exists."))
+                Assert.That(Directory.Exists(Path.Combine(project.Directory, "InDesign", "RUTH")), [Is].False)
+
                 ' A second new job in the same form is opened: the values changed for it (not saved in the first job) are saved in it.
                 Find(Of TextBox)(form, "ppPageWidth").Text = "150 mm"
                 UI.InputBoxResponse = "Jonah"
@@ -77,6 +83,18 @@ Public Class JobSpecificationsTests
                 Raise(Find(Of LinkLabel)(form, "LinkLabelASHBodyFrameHeight"), "OnClick")
 
                 Assert.That(UI.DisplayedMessage, Does.Contain("Amount of usable vertical space in the text column on the page."))
+            End Sub)
+    End Sub
+
+    <Test>
+    Public Sub AlignmentSettingsHelperOpensWithTheLineSpacingCleared()
+        WithJobSpecifications(
+            Sub(form)
+                ' With no line spacing no lines are counted; the helper opens all the same.
+                Find(Of TextBox)(form, "ppSpacingInterline").Text = ""
+                Find(Of TabControl)(form, "TabControlSpecs").SelectedTab = Find(Of TabPage)(form, "TabPageAlignmentHelper")
+                Find(Of TabControl)(form, "TabControlAlignmentTools").SelectedTab = Find(Of TabPage)(form, "TabPageAlignmentSettingsHelper")
+                Assert.That(Find(Of TextBox)(form, "TextBoxASHCurrentLineCount").Text, [Is].Empty)
             End Sub)
     End Sub
 

@@ -269,6 +269,19 @@ Public Class MenuTests
             Find(Of ComboBox)(adjust, "ComboBoxHeight").Text = size
             Find(Of Button)(adjust, "ButtonAdjustPic").PerformClick()
         Next
+        ' Then Ruth's illustration is placed on her first page and its group selected: the form now adjusts the group
+        ' (its caption too), not the picture.
+        Dim ruth = CType(InDesignApp().Open(JobFile("08RUT.indd")), InDesign.Document)
+        CType(ruth.Pages(1), InDesign.Page).Select()
+        ClickToolbarButton("ToolStripButtonImportPic")
+        CType(ruth.Pages(1), InDesign.Page).Groups.Cast(Of InDesign.Group)().Single().Select()
+        waited = 0
+        Do Until Find(Of CheckBox)(adjust, "CheckBoxCaption").Enabled OrElse waited > 100
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+            waited += 1
+        Loop
+        Assert.That(Find(Of CheckBox)(adjust, "CheckBoxCaption").Enabled, [Is].True)
         adjust.Close()
         Assert.That(UI.ExpectedMessages, [Is].Empty)
         Assert.That(picture.GeometricBounds, [Is].EqualTo({20.0, 20.0, 40.0, 50.0}))

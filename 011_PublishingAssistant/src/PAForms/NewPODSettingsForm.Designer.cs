@@ -106,7 +106,7 @@ namespace PublishingAssistant.PAForms
             TableLayoutPanel2.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20.0005f));
             TableLayoutPanel2.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 19.9985f));
             TableLayoutPanel2.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 20f));
-            TableLayoutPanel2.Controls.Add(txtCurrentOutsideMargin, 0, 5);
+            TableLayoutPanel2.Controls.Add(txtCurrentOutsideMargin, 1, 5);
             TableLayoutPanel2.Controls.Add(Label7, 0, 5);
             TableLayoutPanel2.Controls.Add(Label1, 0, 0);
             TableLayoutPanel2.Controls.Add(Label4, 0, 2);

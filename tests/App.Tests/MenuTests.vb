@@ -352,6 +352,13 @@ Public Class MenuTests
                         ChooseFile(Sub() Find(Of Button)(files, "ButtonAddFiles").PerformClick(), "JobSpecs.ini")
                         Find(Of Button)(files, "OK_Button").PerformClick()
                     End Sub)
+                ' A file added and then cancelled is not included.
+                OnForm(Of FrmFileListExplorer)(Sub() Find(Of Button)(form, "ButtonFiles").PerformClick(),
+                    Sub(files)
+                        ChooseFile(Sub() Find(Of Button)(files, "ButtonAddFiles").PerformClick(), "32JON.indd")
+                        Find(Of Button)(files, "Cancel_Button").PerformClick()
+                    End Sub)
+                Assert.That(Find(Of Label)(form, "LabelFilesList").Text, Does.StartWith("1 files"))
                 Find(Of TextBox)(form, "txtDescription").Text = "The verses are too small."
                 ' Jonah, laid out and not saved, makes the report larger than 100 KB: not uploaded, it is
                 ' left on the desktop to be sent by hand.

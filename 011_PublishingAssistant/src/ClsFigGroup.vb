@@ -131,14 +131,7 @@ Public Class ClsFigGroup
         intersectWidth2 = 0
 
         frames = IDUtilities.GetBodyFrames(figurePage)
-        If frames.Count = 0 Then
-            Dim themeMessage =
-                $"Page {figurePage.Name} doesn't have any body frames. You could try deleting the page or creating the document again."
-            Dim locMessage =
-                String.Format(NetLoc.Localizer.Str(
-                    "Page {0} doesn't have any body frames. You could try deleting the page or creating the document again.", "", "", ""), figurePage.Name)
-            Throw New InvalidPADataException(themeMessage, locMessage)
-        End If
+        If frames.Count = 0 Then Throw NoBodyFramesError()
 
         ' With StudyBible both frames are frames(0), so asking for more than one column spans that
         ' single frame and never throws.
@@ -299,14 +292,7 @@ Public Class ClsFigGroup
 
             Dim frames = IDUtilities.GetBodyFrames(figurePage)
             ' This is checked here because frames(0) is indexed just below.
-            If frames.Count = 0 Then
-                Dim themeMessage =
-                    $"Page {figurePage.Name} doesn't have any body frames. You could try deleting the page or creating the document again."
-                Dim locMessage =
-                    String.Format(NetLoc.Localizer.Str(
-                        "Page {0} doesn't have any body frames. You could try deleting the page or creating the document again.", "", "", ""), figurePage.Name)
-                Throw New InvalidPADataException(themeMessage, locMessage)
-            End If
+            If frames.Count = 0 Then Throw NoBodyFramesError()
 
             Dim frame1 As IDTextFrame
             Dim frame2 As IDTextFrame
@@ -449,6 +435,16 @@ Public Class ClsFigGroup
     Sub GetSizeSettings(ByRef setting As String, ByRef x As String, ByRef y As String, ByRef maintainAspectRatio As Boolean)
         BaseGetSizeSettings(setting, x, y, maintainAspectRatio, figureGroup.Label)
     End Sub
+
+    ''' <summary>The error for a page with no body frames, whose first frame the caller would take.</summary>
+    Private Function NoBodyFramesError() As InvalidPADataException
+        Dim themeMessage =
+            $"Page {figurePage.Name} doesn't have any body frames. You could try deleting the page or creating the document again."
+        Dim locMessage =
+            String.Format(NetLoc.Localizer.Str(
+                "Page {0} doesn't have any body frames. You could try deleting the page or creating the document again.", "", "", ""), figurePage.Name)
+        Return New InvalidPADataException(themeMessage, locMessage)
+    End Function
 
     Private Sub NudgePicToClosestBaseline(ByVal mustMoveUp As Boolean)
         SetFrameBottomToClosestBaselineGrid(figureGroup, figurePage, False, mustMoveUp, True, CType(figureDocument, ClsDocument).DocPrefs)

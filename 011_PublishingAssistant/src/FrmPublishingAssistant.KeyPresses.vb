@@ -9,7 +9,7 @@ Partial Public Class FrmPublishingAssistant
     ''' <summary>Which modifier came with the key: Ctrl alone, or Shift without Alt.</summary>
     Private Enum CoupletResult
         ControlOnly
-        AltOnly
+        ShiftOnly
     End Enum
 
     ''' <summary>A form this form owns is open, so the keys typed belong to it.</summary>
@@ -28,9 +28,9 @@ Partial Public Class FrmPublishingAssistant
         If grp Is Nothing Then Return
         Dim key As Keys = CType(keyValue, Keys)
         Dim amount As Double = If(couplet = CoupletResult.ControlOnly, 0, 1)
-        If key = Keys.Add OrElse (couplet = CoupletResult.AltOnly AndAlso key = Keys.Up) Then
+        If key = Keys.Add OrElse (couplet = CoupletResult.ShiftOnly AndAlso key = Keys.Up) Then
             ResizePicture(False, GetActivePicGrpCls(grp), amount)
-        ElseIf key = Keys.Subtract OrElse (couplet = CoupletResult.AltOnly AndAlso key = Keys.Down) Then
+        ElseIf key = Keys.Subtract OrElse (couplet = CoupletResult.ShiftOnly AndAlso key = Keys.Down) Then
             ResizePicture(True, GetActivePicGrpCls(grp), amount)
         End If
     End Sub

@@ -534,7 +534,7 @@ Partial Public Class FrmPublishingAssistant
                 If Control.ModifierKeys = DoubleKeyPress.Ctrl Then ProcessKeyPress(CoupletResult.ControlOnly,
                                                                                    e.KeyValue)
                 If e.Shift AndAlso Not e.Alt AndAlso
-                    Not ParaMarkInSubForm Then ProcessKeyPress(CoupletResult.AltOnly, e.KeyValue)
+                    Not ParaMarkInSubForm Then ProcessKeyPress(CoupletResult.ShiftOnly, e.KeyValue)
 
             End Sub)
     End Sub

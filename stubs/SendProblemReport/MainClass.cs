@@ -1,4 +1,4 @@
-// Stand-in for the outside problem-report tool (SendProblemReport.MainClass) that 009_PAForceShutdown
+// Stand-in for the outside problem-report tool (SendProblemReport.MainClass) that PAForceShutdown
 // and the program call. ForceShutdown ends the process of the given id, as its callers and name
 // say; the report it would send to the maker's report service is not sent (there is none here),
 // so the tracker manager is only kept for the call's form.

@@ -55,8 +55,8 @@ Public MustInherit Class ProgramFixture
         projectsFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Dim repo As String = Path.Combine(SampleProjectsFolder(), "..", "..", "..")
         CopyFolder(Path.Combine(SampleProjectsFolder(), "SMP"), Path.Combine(projectsFolder, "SMP"))
-        CopyFolder(Path.Combine(repo, "011_PublishingAssistant", "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"))
-        CopyFolder(Path.Combine(repo, "011_PublishingAssistant", "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"))
+        CopyFolder(Path.Combine(repo, "PublishingAssistant", "DefaultFiles"), Path.Combine(projectsFolder, "_PA_DefaultFiles", "PublishingAssistant70"))
+        CopyFolder(Path.Combine(repo, "PublishingAssistant", "StylesAndTemplates"), Path.Combine(projectsFolder, "_PA_StylesAndTemplates", "PublishingAssistant70"))
         ' As the program's start takes it from the host's registry value.
         PAGlobal.SettingsFolder = projectsFolder
         ScrTextCollection.Initialize(projectsFolder, False)

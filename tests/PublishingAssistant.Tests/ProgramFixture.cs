@@ -56,7 +56,7 @@ namespace PublishingAssistant.Tests
 			UI.TestSetup("", new List<string>());
 			var folder = Path.Combine(Path.GetTempPath(), "PATests-" + Guid.NewGuid().ToString("N"));
 			CopyFolder(Path.Combine(SampleProjectsFolder(), ProjectName), Path.Combine(folder, ProjectName));
-			string program = Path.Combine(RepoFolder(), "011_PublishingAssistant");
+			string program = Path.Combine(RepoFolder(), "PublishingAssistant");
 			CopyFolder(Path.Combine(program, "DefaultFiles"), Path.Combine(folder, "_PA_DefaultFiles", "PublishingAssistant70"));
 			CopyFolder(Path.Combine(program, "StylesAndTemplates"), Path.Combine(folder, "_PA_StylesAndTemplates", "PublishingAssistant70"));
 			UseProjectsFolder(folder);

@@ -34,7 +34,7 @@ namespace PublishingAssistant.Tests
 			ProjectsFolder = Path.Combine(runFolder, "Projects");
 			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(runFolder, "Registry"));
 			TestHelpers.CopyFolder(TestHelpers.SampleProjectsFolder(), ProjectsFolder);
-			using (var install = Process.Start(new ProcessStartInfo("sh", $"\"{Path.Combine(TestHelpers.RepoFolder(), "011_PublishingAssistant", "install-default-files.sh")}\" \"{ProjectsFolder}\"") { UseShellExecute = false }))
+			using (var install = Process.Start(new ProcessStartInfo("sh", $"\"{Path.Combine(TestHelpers.RepoFolder(), "PublishingAssistant", "install-default-files.sh")}\" \"{ProjectsFolder}\"") { UseShellExecute = false }))
 				install.WaitForExit();
 			Registry.SetValue(@"HKEY_LOCAL_MACHINE\SOFTWARE\WOW6432Node\Paratext\8", "Settings_Directory", ProjectsFolder);
 			// The program keeps the projects folder of its first start (PathUtilities): as it starts.

@@ -17,8 +17,6 @@ Public Class FrmEditDocMetadata
     Private table As DataTable
     Private WithEvents dataGridView1 As New DataGridView
     Private selectionInProcess As Boolean
-    ' Rows whose document could not be opened during the last save
-    Private unsavedRows As New HashSet(Of Integer)
 
     Private Sub New()
 
@@ -236,7 +234,6 @@ Public Class FrmEditDocMetadata
     Private Sub SaveChanges()
         ' Determine which documents have changed metadata
         Dim index As Integer = 0
-        unsavedRows.Clear()
         For Each path In selectedDocuments
             ' Only rows whose new value differs are written, and each such document is saved by
             ' itself.
@@ -246,20 +243,12 @@ Public Class FrmEditDocMetadata
                     Dim value As String = table.Rows(index)(3).ToString
                     DocumentMetadata.Metadata(doc.IdDoc)(currentPropertyIndex) = value
                     doc.IdDoc.Save()
-                Else
-                    unsavedRows.Add(index)
+                    ' Once saved, the new value becomes the current one, so later checks find no
+                    ' change; a document that could not be opened keeps its current value.
+                    table.Rows(index)(2) = value
                 End If
             End If
             index += 1
-        Next
-
-        ' Update the second column to make the current settings the original settings
-        For index = 0 To selectedDocuments.Count - 1
-
-            ' Once saved, the new values become the current ones, so later checks find no changes.
-            If Not unsavedRows.Contains(index) Then
-                table.Rows(index)(2) = table.Rows(index)(3)
-            End If
         Next
     End Sub
 
@@ -277,12 +266,6 @@ Public Class FrmEditDocMetadata
 
     Private Sub SaveButton_Click(sender As Object, e As EventArgs) Handles saveButton.Click
         SaveChanges()
-        ' Update the second column to make the current settings the original settings
-        For index = 0 To selectedDocuments.Count - 1
-            If Not unsavedRows.Contains(index) Then
-                table.Rows(index)(2) = table.Rows(index)(3)
-            End If
-        Next
     End Sub
 
     Private Sub FrmEditDocMetadata_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing

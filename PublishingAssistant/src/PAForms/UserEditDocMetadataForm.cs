@@ -325,12 +325,11 @@ namespace PublishingAssistant.PAForms
 		void SaveChanges()
 		{
 			int i = 0; // Table and selectedDocuments should be identical
-			unsavedRows.Clear();
 			foreach (string docpath in selectedDocuments)
 			{
 				PADocument doc;
 				// Rows whose document is no longer active are skipped, and keep their Current
-				// value below.
+				// value.
 				if (table.Rows[i][2].ToString() != table.Rows[i][3].ToString()
 					&& ActiveCacheUtilities.GetActiveDocument(docpath, out doc, out book))
 				{
@@ -338,16 +337,9 @@ namespace PublishingAssistant.PAForms
 					DocumentMetadata.Metadata(doc.IDDoc)[currentPropertyIndex] = value;
 					// Type.Missing leaves the COM optional arguments at their defaults.
 					doc.IDDoc.Save(Type.Missing, false, Type.Missing, false);
+					table.Rows[i][2] = value;
 				}
-				else if (table.Rows[i][2].ToString() != table.Rows[i][3].ToString())
-					unsavedRows.Add(i);
 				i++;
-			}
-			// This would be better placed in the "if", but that would then require additional work to copy back into the combo table.
-			for (int i2 = 0; i2 <= selectedDocuments.Count - 1; i2++)
-			{
-				if (!unsavedRows.Contains(i2))
-					table.Rows[i2][2] = table.Rows[i2][3];
 			}
 		}
 
@@ -383,13 +375,6 @@ namespace PublishingAssistant.PAForms
 			DebugUtilities.CatchClickExceptions(() =>
 			{
 				SaveChanges();
-
-				// This would be better placed in the "if", but that would then require additional work to copy back into the combo table.
-				for (int i = 0; i <= selectedDocuments.Count - 1; i++)
-				{
-					if (!unsavedRows.Contains(i))
-						table.Rows[i][2] = table.Rows[i][3];
-				}
 			});
 		}
 
@@ -611,8 +596,6 @@ namespace PublishingAssistant.PAForms
 		readonly DataGridView dataGridView;
 		bool selectionInProcess;
 		int nextPropertyIndex;
-		// Rows whose document could not be opened during the last save
-		readonly HashSet<int> unsavedRows = new HashSet<int>();
 		private System.ComponentModel.IContainer components;
 		internal Button ButtonCancel;
 		internal Button ButtonOK;

@@ -1041,6 +1041,8 @@ SkipThisElement:
 
     Else
 
+      ' Pages are added after the thread's last body frame (the intro's page may have added one).
+      tfBody = tfBody.IDEndTextFrame()
       While tfBody.Overflows
         'Add a new page to the document and put text into it until the
         ' last text frame doesn't overflow
@@ -1050,6 +1052,7 @@ SkipThisElement:
         CheckCancel()
 
         pg = AddPage(tfBody)  ' last body frame
+        tfBody = tfBody.IDEndTextFrame()
 
         ' make sure that if there is an exception the user gets the cancel dialog rather than a that-other-exception dialog
         CheckCancel()

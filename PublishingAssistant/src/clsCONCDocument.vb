@@ -525,6 +525,8 @@ Friend Class ClsCONCDocument
             m_CommonDoc.Doc.ProgressFormSetValue(oneFrameAdded, True)
             CheckCancel()
             pg = AddPage(bodyFrame)
+            ' The next page is chained after the last body frame of this one.
+            bodyFrame = bodyFrame.IDEndTextFrame()
             Dim tf As IDTextFrame = IDUtilities.GetFrameByLabel("body1", pg, True)
 
             If tf.IDContents() Is Nothing Then Exit While

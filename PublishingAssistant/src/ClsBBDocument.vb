@@ -1086,8 +1086,8 @@ SkipThisElement:
     Dim Gb As Double()
     Dim Lp As InDesign.Page = m_CommonDoc.IdDoc.Pages.IDLast
 
-    ' If the page already has one frame per column, its first frame is returned unchanged.
-    If Lp.TextFrames.Count = m_CommonDoc.DocPrefs.NumberOfColumns Then Return Lp.TextFrames.IDFirst
+    ' If the page already has one frame per column, nothing is added and the last frame of their thread is returned.
+    If Lp.TextFrames.Count = m_CommonDoc.DocPrefs.NumberOfColumns Then Return Lp.TextFrames.IDFirst.IDEndTextFrame()
     tfPrevious = Lp.TextFrames.IDFirst
     Gb = tfPrevious.IDGeometricBounds
     L = Gb(1)

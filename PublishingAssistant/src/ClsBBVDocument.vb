@@ -787,10 +787,10 @@ NextOne:
 
     Private Function AddNecessaryColsToLastPage() As IDTextFrame
         Dim lastPage As InDesign.Page = m_CommonDoc.IdDoc.Pages.IDLast
-        ' The first frame is returned only when the page already has exactly NumberOfColumns
-        ' frames.
+        ' When the page already has exactly NumberOfColumns frames, the last frame of their thread
+        ' is returned.
         If lastPage.TextFrames.Count = m_CommonDoc.DocPrefs.NumberOfColumns Then
-            Return lastPage.TextFrames.IDFirst
+            Return lastPage.TextFrames.IDFirst.IDEndTextFrame()
         Else
             Dim i As Integer
             Dim column As IDTextFrame

@@ -543,7 +543,7 @@ Friend Class ClsCONCDocument
         ' The count covers every text frame on the last page. If it already equals
         ' NumberOfColumns, no columns are added.
         If pg.TextFrames.Count = m_CommonDoc.DocPrefs.NumberOfColumns Then
-            Return pg.TextFrames.IDFirst()
+            Return pg.TextFrames.IDFirst().IDEndTextFrame()
         End If
         Dim prevTf As IDTextFrame = pg.TextFrames.IDFirst()
         Dim bounds() As Double = prevTf.IDGeometricBounds()

@@ -59,6 +59,7 @@ Partial Public Class ClsDGPage
 				result = True
 			End If
 		End If
+LabelExit:
 		If showStatus Then
 			If (Not (result)) Then
 				SetNoteFrameErrorStatus(True, m_NoteFrame_Active)
@@ -66,7 +67,6 @@ Partial Public Class ClsDGPage
 				SetNoteFrameErrorStatus(False, m_NoteFrame_Active)
 			End If
 		End If
-LabelExit:
 		Return result
 	End Function
 

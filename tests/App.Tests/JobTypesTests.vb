@@ -83,6 +83,12 @@ Public Class JobTypesTests
         ' notes, so no body text is pushed off its page.
         press("ToolStripButtonUpdateHeaderPage", pages(1))
         Assert.That(MessageOf(Sub() press("ToolStripButtonValidatePage", pages(1))), [Is].Null)
+        ' With the primary note frame holding another note's id (as many notes as callers), the frame is marked in error.
+        Dim noteFrame = pages(1).TextFrames.Cast(Of InDesign.TextFrame)().Single(Function(frame) frame.Label.StartsWith("noteDGPrimary", StringComparison.Ordinal))
+        Dim noteId = noteFrame.ParentStory.TextStyleRanges.Cast(Of InDesign.TextStyleRange)().Single(Function(range) range.AppliedCharacterStyle.Name = "noteId")
+        noteId.Contents = noteId.Contents.ToString().Replace("f0001", "f0009")
+        press("ToolStripButtonValidatePage", pages(1))
+        Assert.That(noteFrame.FillColor.Name, [Is].EqualTo("Note Error"))
     End Sub
 
     <Test>

@@ -2905,11 +2905,7 @@ namespace PublishingAssistant.Documents
 				GatherNoteIdsInActiveNoteFrame();
 				if (ActiveInlineNotes.Count == ActiveNotesInNoteFrame.Count)
 				{
-					if (ActiveInlineNotes.Any(note => ActiveNotesInNoteFrame.All(x => x.NoteID != note.NoteID)))
-					{
-						return false;
-					}
-					result = true;
+					result = !ActiveInlineNotes.Any(note => ActiveNotesInNoteFrame.All(x => x.NoteID != note.NoteID));
 				}
 			}
 			if (showStatus)

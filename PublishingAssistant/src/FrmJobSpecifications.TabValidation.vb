@@ -119,7 +119,8 @@ Partial Public Class FrmJobSpecifications
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginTop, Localizer.Str("The top margin needs to be larger to allow for the headers and white space.", "", "", ""))
                 valuesHaveProblems = True
-            ElseIf ppPOD.Text = "Yes" AndAlso Not ValidatePODTopMargin() Then
+                ' The POD rules read the running head position too, so they also wait until it is valid.
+            ElseIf ppPOD.Text = "Yes" AndAlso ParseUtilities.ValidateNonNegativeMeasurement(ppRunningHeaderSpaceBelow.Text) AndAlso Not ValidatePODTopMargin() Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginTop, Localizer.Str("For a POD job, there needs to be more white space at the top of the page. Run ""Tools > Adjust job for POD..."".", "", "", ""))
                 valuesHaveProblems = True
@@ -133,7 +134,7 @@ Partial Public Class FrmJobSpecifications
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginBottom, Localizer.Str("Page Margin Bottom must be specified", "", "", ""))
                 valuesHaveProblems = True
-            ElseIf ppPOD.Text = "Yes" AndAlso Not ValidatePODBottomMargin() Then
+            ElseIf ppPOD.Text = "Yes" AndAlso (Not ShowingFooter() OrElse ParseUtilities.ValidateNonNegativeMeasurement(ppRunningHeaderSpaceBelow.Text)) AndAlso Not ValidatePODBottomMargin() Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginBottom, Localizer.Str("For a POD job, there needs to be more white space at the bottom of the page. Run ""Tools > Adjust job for POD..."".", "", "", ""))
                 valuesHaveProblems = True

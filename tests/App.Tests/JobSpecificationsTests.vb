@@ -3,6 +3,7 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Threading
 Imports Paratext.Data
+Imports Paratext.Data.ProblemReporter
 Imports Paratext.Data.Users
 Imports PublishingAssistant
 Imports PublishingAssistant.Utilities
@@ -72,6 +73,26 @@ Public Class JobSpecificationsTests
                 Assert.That(ErrorShown(form, marginTop), [Is].Empty)
                 Assert.That(marginTop.Text, [Is].EqualTo("15 mm"))
                 Assert.That(fontSize.Text, [Is].EqualTo("10.5 pt"))
+
+                ' On a print-on-demand job with a header, and then a footer too, a bad space between header and body
+                ' (or footer and body) is marked when the job is saved.
+                CreateJob(form, "NT")
+                Find(Of TextBox)(form, "ppPageWidth").Text = "148 mm"
+                Find(Of TextBox)(form, "ppPageHeight").Text = "210 mm"
+                Find(Of ComboBox)(form, "ppPOD").Text = "Yes"
+                Dim spaceBelow = Find(Of TextBox)(form, "ppRunningHeaderSpaceBelow")
+                spaceBelow.Text = "12 furlongs"
+                For Each footer In {"", "ppFooterCenter"}
+                    If footer <> "" Then Find(Of ComboBox)(form, footer).SelectedIndex = Find(Of ComboBox)(form, "ppHeaderOutsideLP").SelectedIndex
+                    UI.MoreDialogResults("yn", New List(Of String) From {"no hyphenation", "not again"})
+                    ErrorReporter.Default = New FailingReporter()
+                    Try
+                        MenuItem(form.Controls.OfType(Of MenuStrip)().Single().Items, "SaveToolStripMenuItem").PerformClick()
+                    Finally
+                        ErrorReporter.Default = New ErrorReporter()
+                    End Try
+                    Assert.That(ErrorShown(form, spaceBelow), Does.Contain("Invalid Measurement"), footer)
+                Next
             End Sub)
     End Sub
 

@@ -92,7 +92,7 @@ public class BreakingChanges
 
     private static bool GetValue(IniLines iniFile, BreakingChangesEnum key)
     {
-        var value = iniFile.Read("Settings", "ppNew" + key, "No");
+        var value = iniFile.Read(GetSectionName(iniFile), "ppNew" + key, "No");
         return value.StartsWith("Y", StringComparison.InvariantCultureIgnoreCase);
     }
 

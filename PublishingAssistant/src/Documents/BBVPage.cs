@@ -1269,7 +1269,7 @@ namespace PublishingAssistant.Documents
         private void AddAPageIfMissingCallerIsPastEndOfDoc(NoteInfo note, OperationOptions options)
         {
             // When the caller has flowed past the last frame, a page is added so it gets a parent
-            // frame. The loop then waits until the layout places it.
+            // frame. The page then settles so the layout places it.
             if (note.NoteText.StartOffset.MyParentTextFrame() == null)
             {
                 if (page.Id == Document.Pages.IDLast().Id)
@@ -1277,15 +1277,14 @@ namespace PublishingAssistant.Documents
                     parentBBVDocument.AddPage(options, bodyFrames.Last());
                 }
                 IDUtilities.MySetActivePage(page);
-                while (note.NoteText.StartOffset.MyParentTextFrame() == null)
-                {
-                }
+                WaitForPageToSettle();
             }
         }
 
         private bool NoteCallerOnPage(NoteInfo note)
         {
-            return note.NoteText.StartOffset.MyParentPage().Id == page.Id;
+            // A caller still in overflow is on no page.
+            return !note.NoteText.StartOffset.InOverflow() && note.NoteText.StartOffset.MyParentPage().Id == page.Id;
         }
 
         /// <summary>

@@ -203,11 +203,9 @@ namespace PublishingAssistant.Utilities
                 // caption information
                 captionText = f.Caption;
             }
-            // Because && binds tighter than ||, the reference is appended whenever the breaking
-            // change flag is off, even with no caption, no reference or the preference off. The
-            // three conditions apply together only when the flag is on. Example: with the flag off
-            // and an empty caption, the text becomes " (" + reference + ")".
-            if (f.Reference.Length > 0 && docPreferences.ShowFigReference && captionText.Trim().Length > 0 || !BreakingChanges.GetValue(job.JobSpecs.GetSavedSpecs(), BreakingChangesEnum.IllustrationReferenceOnlyWithCaption))
+            // The reference is added only with ShowFigReference, and when there is no caption text
+            // only if the reference-only-with-caption breaking change is off.
+            if (f.Reference.Length > 0 && docPreferences.ShowFigReference && (captionText.Trim().Length > 0 || !BreakingChanges.GetValue(job.JobSpecs.GetSavedSpecs(), BreakingChangesEnum.IllustrationReferenceOnlyWithCaption)))
             {
                 // prepare reference information
                 captionText = captionText + " (" + Utilities.ReferenceUtilities.LocalizeReference(f.Reference, docPreferences) + ")";

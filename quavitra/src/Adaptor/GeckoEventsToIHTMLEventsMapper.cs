@@ -779,9 +779,9 @@ namespace Adaptor
 				htmlEventObj.EventType = "keydown";
 				ConvertModifierKeys(e, htmlEventObj);
 
-				// Passes KeyPress mode on keydown; when the command key is handled, DoEvent and
-				// the designers never see this keydown.
-				if (_firefoxHtmlEditor.DoProcessCmdKey(e, GeckoKeyConverterMode.KeyPress))
+				// When the command key is handled, DoEvent and the designers never see this
+				// keydown.
+				if (_firefoxHtmlEditor.DoProcessCmdKey(e, GeckoKeyConverterMode.KeyDown))
 				{
 					e.PreventDefault();
 					return;

@@ -32,20 +32,21 @@ namespace PublishingAssistant.Utilities
         {
             if (library != null)
             {
+                // FullName is read before Close, as the file is deleted after the library is
+                // closed and the variable cleared.
+                string fileName = library.FullName;
 				library.Close();
-                // The variable is cleared before the wait call, yet that call reads its FullName,
-                // so this path dereferences null.
                 library = null;
-                WaitForInDesignToCloseTheLibrary(ref library);
+                WaitForInDesignToCloseTheLibrary(fileName);
             }
         }
 
         /// <summary>
         /// Deletes the library file, retrying while it may still be locked after closing.
         /// </summary>
-        private static void WaitForInDesignToCloseTheLibrary(ref Library library)
+        private static void WaitForInDesignToCloseTheLibrary(string libraryFileName)
         {
-            FileUtilities.DeleteWithDelays(library.FullName);
+            FileUtilities.DeleteWithDelays(libraryFileName);
         }
 
         /// <summary>

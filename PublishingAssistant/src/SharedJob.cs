@@ -1088,7 +1088,7 @@ namespace PublishingAssistant {
     /// </summary>
     public void CreateLocalRepository(List<SharedSetChangeInformation> setsToSync)
     {
-      if (CloudRepositoryExists(RemoteDirectory)) {
+      if (CloudRepositoryExists(RepositoryName)) {
         // Someone else has already begun this shared job. We must clone it in.
         CloneRepository(this);
         return;

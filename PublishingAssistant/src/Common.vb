@@ -2042,9 +2042,10 @@ Public Module Common
         ' mode.
         Dim super As Boolean = Not UI.TestMode AndAlso GetKeyState(16) < 0
         DebugUtilities.LogKeys("UpdateHelp", super, False, False)
-        ' Super mode requires the upload password. A wrong entry stops before any sync. Normal
-        ' mode syncs without a prompt.
-        If super AndAlso Paratext.Base.CommonForms.InputBoxForm.Show(f, loc.Str("Enter help upload password")) <> "HELP_UPLOAD_PASSWORD" Then
+        ' Super mode requires the upload password of the application's settings (General, HelpUploadPassword);
+        ' while none is set, no entry is right. A wrong entry stops before any sync. Normal mode syncs without a prompt.
+        Dim uploadPassword As String = PAGlobal.AppSettings.GetSetting("General", "HelpUploadPassword", "")
+        If super AndAlso (Paratext.Base.CommonForms.InputBoxForm.Show(f, loc.Str("Enter help upload password")) <> uploadPassword OrElse uploadPassword = "") Then
             MessageBox.Show(loc.Str("Incorrect password"), loc.Str("Publishing Assistant"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End If

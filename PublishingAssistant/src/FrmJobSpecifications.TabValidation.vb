@@ -119,7 +119,7 @@ Partial Public Class FrmJobSpecifications
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginTop, Localizer.Str("The top margin needs to be larger to allow for the headers and white space.", "", "", ""))
                 valuesHaveProblems = True
-                ' The POD rules read the running head position too, so they also wait until it is valid.
+            ' The POD rules read the running head position too, so they also wait until it is valid.
             ElseIf ppPOD.Text = "Yes" AndAlso ParseUtilities.ValidateNonNegativeMeasurement(ppRunningHeaderSpaceBelow.Text) AndAlso Not ValidatePODTopMargin() Then
                 TabControlSpecs.SelectTab(TabPageBasics)
                 ErrorProvider1.SetError(ppMarginTop, Localizer.Str("For a POD job, there needs to be more white space at the top of the page. Run ""Tools > Adjust job for POD..."".", "", "", ""))

@@ -750,7 +750,7 @@ Public Class ClsSBPage
                     CheckCancel()
                     ' Balancing broke validation, so the whole procedure reruns from the top. This
                     ' is the only recursive path.
-                    smallestSize = AdjustPage(externalNotes, bodyFrameBalanceColsSuccess, True)
+                    smallestSize = AdjustPage(externalNotes, bodyFrameBalanceColsSuccess, useLibraryContent, True)
                     If smallestSize Then
                         CheckCancel()
                         BalanceFrames()

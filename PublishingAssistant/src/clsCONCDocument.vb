@@ -138,7 +138,7 @@ Friend Class ClsCONCDocument
         m_CommonDoc.Init(idDoc, docPreferences, scrText, adjustmentProperties, doc, idBook, job, ClsCommonDocumentProcedures.PageTypeClass.Concordance)
 
         ' This only warns; Init carries on.
-        If m_CommonDoc.DocPrefs.CJKLayout <> CJKLayoutEnum.Horizontal AndAlso Not IDUtilities.CJKIdInstalled() Then
+        If m_CommonDoc.DocPrefs.CJKLayout <> 0 AndAlso Not IDUtilities.CJKIdInstalled() Then
             MsgBox(Localizer.Str("You must have InDesign Chinese or InDesign Japanese installed to typeset this project", "", "", ""), CType(IIf(UiIsRTL, MsgBoxStyle.MsgBoxRtlReading, 0), MsgBoxStyle))
         End If
     End Sub

@@ -6,7 +6,7 @@ Imports PublishingAssistant
 Imports PublishingAssistant.Utilities
 
 ''' <summary>
-''' The VB program's other kinds of job (diglot, study Bible): their documents made by Create
+''' The VB program's other kinds of job (diglot, study Bible, concordance): their documents made by Create
 ''' Documents and the Tools menu's jobs for them on an open document.
 ''' </summary>
 <TestFixture>
@@ -89,6 +89,26 @@ Public Class JobTypesTests
         noteId.Contents = noteId.Contents.ToString().Replace("f0001", "f0009")
         press("ToolStripButtonValidatePage", pages(1))
         Assert.That(noteFrame.FillColor.Name, [Is].EqualTo("Note Error"))
+    End Sub
+
+    <Test>
+    Public Sub AConcordanceJobsPagesAreAdded()
+        ' Job NT as a concordance in two columns: Ruth's document, of two pages.
+        CreateJobWithDocuments({"RUT"},
+            Sub(form)
+                Find(Of ComboBox)(form, "ppNumberOfColumns").Text = "2"
+                Find(Of ComboBox)(form, "ppConcordance").Text = "Yes"
+            End Sub)
+        Dim ruth = InDesignApp().Documents("08RUT.indd")
+        InDesignApp().ActiveDocument = ruth
+        ' The toolbar's Add Page on the last page, twice, with no message (the project is not Chinese or Japanese).
+        For i = 1 To 2
+            ruth.Select(Nothing)
+            CType(ruth.Pages(-1), InDesign.Page).Select()
+            UI.TestSetup()
+            Assert.That(MessageOf(Sub() ClickToolbarButton("ToolStripButtonAddPage")), [Is].Null)
+        Next
+        Assert.That(ruth.Pages.Count, [Is].EqualTo(4))
     End Sub
 
     <Test>

@@ -231,7 +231,7 @@ Friend Class ClsCONCDocument
                 pageWidth = newPage.IDBounds()(3) - newPage.MarginPreferences.IDRight() - newPage.MarginPreferences.IDLeft() - (newPage.MarginPreferences.ColumnCount - 1) * newPage.MarginPreferences.IDColumnGutter()
                 left = newPage.IDBounds()(1) + newPage.MarginPreferences.IDLeft()
             Else
-                pageWidth = newPage.IDBounds()(1) - newPage.MarginPreferences.IDRight() - newPage.MarginPreferences.IDLeft() - (newPage.MarginPreferences.ColumnCount - 1) * newPage.MarginPreferences.IDColumnGutter()
+                pageWidth = newPage.IDBounds()(3) - newPage.MarginPreferences.IDRight() - newPage.MarginPreferences.IDLeft() - (newPage.MarginPreferences.ColumnCount - 1) * newPage.MarginPreferences.IDColumnGutter()
                 left = CDbl(newPage.MarginPreferences.Left)
             End If
         Else

@@ -109,6 +109,9 @@ Public Class JobTypesTests
             Assert.That(MessageOf(Sub() ClickToolbarButton("ToolStripButtonAddPage")), [Is].Null)
         Next
         Assert.That(ruth.Pages.Count, [Is].EqualTo(4))
+        ' Page 3, a right-hand page, gets its columns as wide as the left-hand page 4's.
+        Dim widths = Function(page As Integer) CType(ruth.Pages(page), InDesign.Page).TextFrames.Cast(Of InDesign.TextFrame)().Where(Function(f) f.Label.StartsWith("body", StringComparison.Ordinal)).Select(Function(f) CDbl(CType(f.GeometricBounds, Object())(3)) - CDbl(CType(f.GeometricBounds, Object())(1)))
+        Assert.That(widths(3), [Is].EqualTo(widths(4)).Within(0.1))
     End Sub
 
     <Test>

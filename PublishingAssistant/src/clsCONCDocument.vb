@@ -201,10 +201,9 @@ Friend Class ClsCONCDocument
         ' "ABC_Conc_header.txt".
         Dim contentsFileName As String = Path.Combine(m_CommonDoc.Job.ImportPath, m_CommonDoc.ScrText.Name & "_" & docName)
         success = m_CommonDoc.Create(contentsFileName)
-        ' If placing or page setup returns False, the result of m_CommonDoc.Create is returned as
-        ' is.
-        If Not PlaceFiles(contentsFileName & "_intro.txt", contentsFileName & ".txt") Then Return success
-        If Not SetupCreatedPages(contentsFileName & "_header.txt", 1) Then Return success
+        ' If placing or page setup returns False, so does Create.
+        If Not PlaceFiles(contentsFileName & "_intro.txt", contentsFileName & ".txt") Then Return False
+        If Not SetupCreatedPages(contentsFileName & "_header.txt", 1) Then Return False
         success = True
 
         Return success

@@ -528,7 +528,7 @@ Friend Class ClsCONCDocument
             bodyFrame = bodyFrame.IDEndTextFrame()
             Dim tf As IDTextFrame = IDUtilities.GetFrameByLabel("body1", pg, True)
 
-            If tf.IDContents() Is Nothing Then Exit While
+            If tf.IDContents() = "" Then Exit While
         End While
 
         m_CommonDoc.Doc.ProgressFormSetValue(5, True)

@@ -487,6 +487,18 @@ namespace PublishingAssistant.Tests
 			Expect("n", "backup illustrations");
 			Click(mainForm, "CreateDiglotWhiteSpaceReportToolStripMenuItem");
 			Assert.That(report, Does.Contain("Total analyzed InDesign pages = 2").And.Contain("Secondary Text Statistics:"));
+
+			// Add Page on Ruth's last page adds a diglot page: both bodies threaded on from the page before, with its note frames.
+			var ruth = ((InDesign.Application)PAGlobal.IDApp).Documents.Cast<InDesign.Document>().Single(d => d.Name == "08RUT.indd");
+			((InDesign.Application)PAGlobal.IDApp).ActiveDocument = ruth;
+			var last = (InDesign.Page)ruth.Pages[ruth.Pages.Count];
+			last.Select();
+			Field<Button>(mainForm, "uiAddPageButton").PerformClick();
+			ThrowIfFailed();
+			var added = ((InDesign.Page)ruth.Pages[ruth.Pages.Count]).TextFrames.Cast<InDesign.TextFrame>().ToList();
+			Assert.That(new[] { "body", "body_DiglotSecondaryText" }.Select(label => ((InDesign.TextFrame)added.Single(frame => frame.Label == label).PreviousTextFrame).ParentPage.Name),
+				Is.EqualTo(new[] { last.Name, last.Name }));
+			Assert.That(added.Select(frame => frame.Label), Has.Some.StartsWith("noteDGPrimary").And.Some.StartsWith("noteDGSecondary"));
 		}
 	}
 }

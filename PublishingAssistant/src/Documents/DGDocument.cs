@@ -457,8 +457,9 @@ namespace PublishingAssistant.Documents
         /// <param name="options"></param>
         public override void AddPage(bool adjAfterInsert, OperationOptions options)
         {
-            // All arguments are dropped and nulls are passed to the base overload.
-            base.AddPage((OperationOptions)null, (IDTextFrame)null, (InDesign.Page)null);
+            // The adjAfterInsert flag is not used. The diglot page is added after the last page,
+            // its frames threaded on from those of the page before.
+            AddPage((IDTextFrame)null, (IDTextFrame)null, options);
         }
 
 		public void AddPage(IDTextFrame previousBodyFrame, IDTextFrame previousDGSecondaryFrame, OperationOptions options)

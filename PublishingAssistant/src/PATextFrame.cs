@@ -781,7 +781,7 @@ namespace PublishingAssistant
 		/// walked in order, and the last mark that starts before the cursor opens the note. The
 		/// first mark is always taken, even if it starts after the cursor. The note runs to the
 		/// insertion point just before the next mark, or to the end of the story when there is no
-		/// next mark.
+		/// next mark. A story with no mark holds no note, and the user is told to click on one.
 		/// </summary>
 		private Text GetSelectedNote(InsertionPoint idSelection, out string noteId, string docName)
 		{
@@ -791,6 +791,10 @@ namespace PublishingAssistant
 
 			// Get the number of notes in the story
 			int storyParaCount = tmds.Count;
+			// With no mark there is no note to select.
+			if (storyParaCount == 0)
+				throw new InvalidPADataException(@"Before you click on the ""Move Note"" icon you must use the text tool to click on the note in a note frame.",
+					Localizer.Str(@"Before you click on the ""Move Note"" icon you must use the text tool to click on the note in a note frame."));
 
 			ProgressForm.Reinitialize();
 			PAGlobal.ProgressForm.Show();

@@ -277,6 +277,8 @@ Public Class ToolbarTests
         ' Ruth's footnote is placed in page 1's notes frame; clicked in, that frame is split: threaded on to the notes frame of a page added as its partner.
         Press("ToolStripButtonPlaceNotes", Page(1), "")
         Assert.That(Frame(1, "notes").Contents, Does.Contain("A man of standing in the town."))
+        ' Move Note, clicked in that note, finds no note of the layout it reads (hidden note text) and says so.
+        Press("ToolStripButtonSBMoveNote", Frame(1, "notes").InsertionPoints(3), "o", "click on the note in a note frame")
         Press("ToolStripButtonSBSplitNotesFrame", Frame(1, "notes").InsertionPoints(3), "")
         Assert.That(CType(Frame(1, "notes").NextTextFrame, InDesign.TextFrame).ParentPage.Name, [Is].EqualTo("3"))
     End Sub

@@ -547,7 +547,7 @@ namespace PublishingAssistant
                         RefreshTextColumns();
                         bal1 = tcSet.BalanceCols(true);
                     }
-                    else if (firstParagraphContainsNotes && !previousSBPage.ValidateAllFrames(ref ignoreErr, false))
+                    else if (firstParagraphContainsNotes && previousSBPage != null && !previousSBPage.ValidateAllFrames(ref ignoreErr, false))
                     {
                         firstSpannedParagraph.ResetToInitialValues();
                         RefreshTextColumns();
@@ -555,7 +555,7 @@ namespace PublishingAssistant
                         bal1 = tcSet.BalanceCols(true);
                     }
                     else
-                        previousSBPage.UpdateSBHeader();
+                        previousSBPage?.UpdateSBHeader();
                 }
                 result &= bal1;
                 PAGlobal.CheckCancel();

@@ -550,11 +550,11 @@ namespace PublishingAssistant
 			return true;
 		}
 
-		/// <summary>Validates the previous page's frames (the program's page, or the VB program's).</summary>
+		/// <summary>Validates the previous page's frames (the program's page, or the VB program's); with none (the document's first page) there is nothing to validate.</summary>
 		private bool PreviousPageIsValid(OperationOptions options)
 		{
 			if (previousVbPage == null)
-				return previousSBPage.ValidateAllFrames(null, false, false, options);
+				return previousSBPage?.ValidateAllFrames(null, false, false, options) ?? true;
 			string errors = "";
 			return previousVbPage.ValidateAllFrames(ref errors, false, false);
 		}
@@ -621,7 +621,7 @@ namespace PublishingAssistant
 					else
 					{
 						// Save the overflow row and line positions on the prev page
-						if (previousVbPage == null) previousSBPage.UpdateSBHeader(options); else previousVbPage.UpdateSBHeader();
+						if (previousVbPage == null) previousSBPage?.UpdateSBHeader(options); else previousVbPage.UpdateSBHeader();
 					}
 				}
 

@@ -2396,7 +2396,7 @@ Namespace PublishingAssistant
             ' All columns get an equal share of the frame width. A 540-point frame with 3 columns
             ' gives 180 points each. With no column tags nothing is replaced.
             Dim pageWidth As Double = WidthInPoints() / cols
-            table = re.Replace(table, "${1}" & pageWidth.ToString & "${3}")
+            table = re.Replace(table, "${1}" & pageWidth.ToString(Globalization.CultureInfo.InvariantCulture) & "${3}")
         End Sub
 
         Private Function RemoveEmptyParaCategory(ByRef note As String) As Boolean

@@ -258,7 +258,7 @@ namespace PublishingAssistant
 			if (BreakingChanges.GetValue(vrs, BreakingChangesEnum.TableSpaceBefore))
 				result = Regex.Replace(result, "<tBeforeSpace:[0-9\\.]+><tAfterSpace:[0-9\\.]+>(.*?)(<ParaStyle:thr?>.*?)[\r\n]*(<CellEnd:>)", @"<tBeforeSpace:"+ spaceBefore + @"><tAfterSpace:"+ spaceAfter + @">$1$2" + "\r\n" + "<ParaStyle:th space after>" + @" $3"); //Common for first row.
 			else
-				result = Regex.Replace(result, "<tBeforeSpace:[0-9\\.]+><tAfterSpace:[0-9\\.]+>(.*?)(<ParaStyle:thr?>.*?)[\r\n]*(<CellEnd:>)", @"<tBeforeSpace:" + ((ParseUtilities.SafeParseDouble(inDesignStylesheet.Leading)*0.75)).ToString() + @"><tAfterSpace:" + ((ParseUtilities.SafeParseDouble(inDesignStylesheet.Leading) * 0.75)).ToString() + @">$1$2" + "\r\n" + "<ParaStyle:th space after>" + @" $3"); //Common for first row.
+				result = Regex.Replace(result, "<tBeforeSpace:[0-9\\.]+><tAfterSpace:[0-9\\.]+>(.*?)(<ParaStyle:thr?>.*?)[\r\n]*(<CellEnd:>)", @"<tBeforeSpace:" + ((ParseUtilities.SafeParseDouble(inDesignStylesheet.Leading)*0.75)).ToString(CultureInfo.InvariantCulture) + @"><tAfterSpace:" + ((ParseUtilities.SafeParseDouble(inDesignStylesheet.Leading) * 0.75)).ToString(CultureInfo.InvariantCulture) + @">$1$2" + "\r\n" + "<ParaStyle:th space after>" + @" $3"); //Common for first row.
 			PALog.Progress(MethodInfo.GetCurrentMethod().Name, "tableText 7", result);
 			result = Regex.Replace(result, @"(<CellEnd:>)\r?\n?", "$1"); //Cellends are only allowed to be consecutive if there are no blank cells so remove any newline added earlier
 			PALog.Progress(MethodInfo.GetCurrentMethod().Name, "tableText 8", result);

@@ -270,6 +270,32 @@ namespace PublishingAssistant.Tests
 				UseNewProjectsFolder();
 			}
 		}
+
+		[Test]
+		public void CreateDocumentsWritesATablesSpacingWithAPointInACommaCulture()
+		{
+			// Ruth ends with a table (its markers added to the project's stylesheet), made on a machine whose culture writes
+			// decimals with a comma: the space around its header row (three quarters of the 11 pt leading) is a tagged text number.
+			File.AppendAllText(Path.Combine(projectsFolder, ProjectName, "usfm.sty"), "\n\\Marker tr\n\\OccursUnder c\n\\TextProperties paragraph publishable vernacular\n\\TextType VerseText\n\\StyleType Paragraph\n"
+				+ string.Concat(new[] { "th1", "th2", "tc1", "tc2" }.Select(m => $"\n\\Marker {m}\n\\Endmarker {m}*\n\\OccursUnder tr\n\\TextProperties publishable vernacular\n\\TextType VerseText\n\\StyleType Character\n")));
+			File.AppendAllText(Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM"), "\n\\tr \\th1 Name \\th2 Age\n\\tr \\tc1 Naomi \\tc2 50\n");
+			// A job made before the table's space before and after could be set: three quarters of the leading.
+			WithJobSpecificationsForm(form => CreateJob(form, "NT"));
+			string specs = PathUtilities.GetJobSpecsPath(PathUtilities.GetJobDirectory(Project, "NT"));
+			File.WriteAllText(specs, File.ReadAllText(specs).Replace("ppNewTableSpaceBefore=Yes", "ppNewTableSpaceBefore=No"));
+			var culture = Thread.CurrentThread.CurrentCulture;
+			Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+			try
+			{
+				WithJobSpecificationsForm(form => CreateDocuments(form, "RUT"));
+			}
+			finally
+			{
+				Thread.CurrentThread.CurrentCulture = culture;
+			}
+			var tagged = File.ReadAllText(Path.Combine(PathUtilities.GetJobDirectory(Project, "NT"), "Import", "08RUT.txt"));
+			Assert.That(tagged, Does.Contain("<tBeforeSpace:8.25><tAfterSpace:8.25>"));
+		}
 		#endregion
 
 		#region Rules the jobs rest on

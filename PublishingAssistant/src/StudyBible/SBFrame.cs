@@ -2851,7 +2851,7 @@ namespace PublishingAssistant.StudyBible
 			// Every column gets the same width, in points: the frame's inner width divided by the
 			// number of columns. For example, a 300 pt width with 3 columns gives 100 pt each.
 			double optimalColWidth = WidthInPoints() / colCount;
-			table = rx.Replace(table, @"${1}" + optimalColWidth.ToString() + @"${3}");
+			table = rx.Replace(table, @"${1}" + optimalColWidth.ToString(System.Globalization.CultureInfo.InvariantCulture) + @"${3}");
 		}
 		
 		private bool RemoveEmptyParaCategory(ref string note)

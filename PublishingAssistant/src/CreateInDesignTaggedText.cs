@@ -2375,7 +2375,7 @@ namespace PublishingAssistant
 				WriteFile(fileout + "_notes.txt", NotesText, Encoding.UTF8, false);
 				//create special file with _fnotes text only
 				var s = "";
-				foreach (Match m in Regex.Matches(NotesText, @"f\d{4}\|.*?\r\n"))
+				foreach (Match m in Regex.Matches(NotesText, @"(?m)^f\d{4}\|.*?\r\n"))
 				{
 					var s1 = Regex.Replace(m.Value, @"(f\d{4})\|", "<ParaStyle:f><cConditionalText:HiddenNote>$1<cConditionalText:>");
 					s1 = Regex.Replace(s1, @"\\([<>])", @"$1");

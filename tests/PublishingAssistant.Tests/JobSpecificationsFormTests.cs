@@ -296,6 +296,24 @@ namespace PublishingAssistant.Tests
 			var tagged = File.ReadAllText(Path.Combine(PathUtilities.GetJobDirectory(Project, "NT"), "Import", "08RUT.txt"));
 			Assert.That(tagged, Does.Contain("<tBeforeSpace:8.25><tAfterSpace:8.25>"));
 		}
+
+		[Test]
+		public void CreateDocumentsOfAStudyBibleWritesNoExtendedFootnoteToTheFootnotesFile()
+		{
+			// Ruth's footnote made an extended footnote, in a custom layout (study Bible) job: it is a note, not a footnote.
+			var ruth = Path.Combine(projectsFolder, ProjectName, "08RUTSMP.SFM");
+			File.WriteAllText(ruth, File.ReadAllText(ruth).Replace("\\f + \\fr 2:1 \\ft A man of standing in the town.\\f*", "\\ef + \\fr 2:1 \\ft A man of standing in the town.\\ef*"));
+			WithJobSpecificationsForm(form =>
+			{
+				CreateJob(form, "NT");
+				var jobTypes = Field<ComboBox>(form, "ppJobType");
+				jobTypes.SelectedItem = jobTypes.Items.Cast<ListItem>().First(t => (JobTypes)t.Key == JobTypes.CustomLayoutStandard);
+				CreateDocuments(form, "RUT");
+			});
+			string import = Path.Combine(PathUtilities.GetJobDirectory(Project, "NT"), "Import");
+			Assert.That(File.ReadAllText(Path.Combine(import, "08RUT_notes.txt")), Does.Contain("ef0001|").And.Contain("A man of standing"));
+			Assert.That(File.ReadAllText(Path.Combine(import, "08RUT_fnotes.txt")), Does.Not.Contain("A man of standing"));
+		}
 		#endregion
 
 		#region Rules the jobs rest on
